@@ -1,0 +1,2 @@
+Partial Public Class Controller
+End Class

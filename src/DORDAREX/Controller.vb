@@ -1,0 +1,381 @@
+Imports P2A2021
+Imports DORDAREX.A
+
+Namespace Global.DORDAREX
+Partial Public Class Controller
+
+
+	Private c215f5fd218d660cbcc721af2ddce1d2e As Boolean
+	Private c4d1486a6bbdbb68be7402dca4cd8c43d As Single
+	Private cdf12a09453d3cfeda2fe21cbb1d3c80a As Object
+	Private c558e57478a05d72ce085f9cc7f36b927 As Object
+	Private cf044233b12f33d8af5d0e4db81d9633b As Date
+	Private c4a08dc5ea8bce0d8a4e20f14a572a608 As Single
+	Private c240fccd27d1107d3bcf0ac9111b87b95 As Single
+	Private c0fe5ec304b8247c346c4b73b601bf564 As Single
+	Private c4680617d32b7439c40c7d47b0d6d5e90 As Single
+
+
+#Region "OnTrigger proc"
+
+
+#Region "Off and On Course Triggers"
+
+
+	Public Sub rOnOffApproachCourse(ByRef Rtn As String, ByRef SugRes As String)
+		Dim NewHeading As Single
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H339D6) & Now.ToLongTimeString)
+		If (IsNewWaypoint) Then
+			' With the 5-second check below, no correction is made until more than 20 seconds
+			' after a new waypoint.
+			cf044233b12f33d8af5d0e4db81d9633b = Now.AddSeconds(15)
+			IsNewWaypoint = False
+		End If
+		Do While gATCFlt.NextWaypoint.Identifier.ToLower = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H6903)
+			gATCFlt.NextWaypoint = gATCFlt.NextWaypoint.SubsequentWaypoint
+		Loop
+		Dim BearingDegrees = gATCFlt.NextWaypoint.PreviousWaypoint.Position.BearingToMag(gATCFlt.NextWaypoint.Position, gATCFlt.NextWaypoint.MagVar)
+		' A leg with a TrackDistance of 0 takes its bearing from the waypoint two back, when one
+		' exists.
+		If gATCFlt.NextWaypoint.TrackDistance = 0 Then
+			If gATCFlt.NextWaypoint.PreviousWaypoint.PreviousWaypoint IsNot Nothing Then
+				BearingDegrees = gATCFlt.NextWaypoint.PreviousWaypoint.PreviousWaypoint.Position.BearingToMag(gATCFlt.NextWaypoint.Position, gATCFlt.NextWaypoint.MagVar)
+			End If
+		End If
+		If Now.Subtract(cf044233b12f33d8af5d0e4db81d9633b).TotalSeconds > 5 Then
+			If gATCFlt.TimeToNextWaypoint > 1 / 4 Then
+				Dim DistanceOffCourse = Geo.GetDistanceOffCourseNM(gATCFlt.NextWaypoint.PreviousWaypoint.Position, gATCFlt.NextWaypoint.Position, gAcft.Position)
+				' Only act when the offset has not shrunk since the last reading. Otherwise just
+				' record it, so an aircraft already converging gets no new turn.
+				If Math.Abs(DistanceOffCourse) >= Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d) Then
+					' Offsets of 0.2 NM or less are only recorded and never cause a turn.
+					If Math.Abs(DistanceOffCourse) > 1 / 5 Then
+						Dim NewDistanceOffCourse As Single
+						' Same side as the last reading gives how far the offset grew; opposite
+						' sides give the whole swing across the course. Last -0.3 and now 0.5
+						' gives 0.8.
+						If Math.Sign(DistanceOffCourse) = Math.Sign(c4d1486a6bbdbb68be7402dca4cd8c43d) Then
+							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) - Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d)
+						Else
+							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) + Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d)
+						End If
+						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+						c240fccd27d1107d3bcf0ac9111b87b95 = gAcft.WindAdjustedHeading(BearingDegrees)
+						' The intercept step grows with the offset: 0.4 gives 2, 0.8 gives 4, and
+						' 2.0 gives 10. At 3 or more, 10 × d is at least 30, so the step is always
+						' 15.
+						If NewDistanceOffCourse < 1 Then
+							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(5, Math.Abs(5 * NewDistanceOffCourse))
+						ElseIf NewDistanceOffCourse < 3 Then
+							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(10, Math.Abs(10 * NewDistanceOffCourse))
+						Else
+							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(15, Math.Abs(10 * NewDistanceOffCourse))
+						End If
+						' The turn adds onto the previous intercept and is capped at 20. It is
+						' reset only when the aircraft returns to course, so repeated growth
+						' steepens the intercept. A previous 10 plus a new 10 gives 20, and it
+						' stays at 20.
+						Dim TurnDegrees = Math.Min(c0fe5ec304b8247c346c4b73b601bf564 + c4a08dc5ea8bce0d8a4e20f14a572a608, 20)
+						c4a08dc5ea8bce0d8a4e20f14a572a608 = TurnDegrees
+						' A positive offset gives a negative turn.
+						If DistanceOffCourse > 0 Then
+							TurnDegrees *= -1
+						End If
+						NewHeading = RoundedHeading5Deg(Geo.NormalizeBearing(c240fccd27d1107d3bcf0ac9111b87b95 + TurnDegrees))
+					Else
+						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+					End If
+				Else
+					c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+				End If
+				' NewHeading stays 0 unless a correction was computed in this call.
+				If NewHeading > 0 Then
+					If Math.Abs(Geo.TurnToBearingDegrees(gATC.AssignedHeading, NewHeading)) >= 5 Then
+						' Restarting the timer means the next correction comes at least 5 seconds
+						' after this one.
+						cf044233b12f33d8af5d0e4db81d9633b = Now
+						If gATC.AssignedHeading <> RoundedHeading5Deg(NewHeading) Then
+							gATC.AssignedHeading = RoundedHeading5Deg(NewHeading)
+							gATC.NewAssignedHeading = gATC.AssignedHeading
+							c4680617d32b7439c40c7d47b0d6d5e90 = gATC.AssignedHeading
+							Rtn &= SpokenTurnToFix(gAcft.MagHeading, gATC.AssignedHeading, TurnDirection.ShortestTurn)
+							SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H329AE) & GenerateHeadingPhonetic(gATC.AssignedHeading) & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H77CC)
+							' rOnReturnedToApproachCourse acts only while this flag is set.
+							gATCFlt.State.IsOffApproachCourse = True
+						End If
+					End If
+				End If
+			End If
+		End If
+	End Sub
+
+	Public Sub rOnReturnedToApproachCourse(ByRef Rtn As String, ByRef SugRes As String)
+		If gATCFlt.State.IsOffApproachCourse Then
+			' A value of 0 means no intercept course was ever computed.
+			If c240fccd27d1107d3bcf0ac9111b87b95 <> 0 Then
+				Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A01) & Now.ToLongTimeString)
+				' The flag clears even when the turn back is under 5 degrees and nothing is
+				' spoken.
+				gATCFlt.State.IsOffApproachCourse = False
+				Dim BearingDegrees = Geo.NormalizeBearing(c240fccd27d1107d3bcf0ac9111b87b95)
+				If BearingDegrees > 0 Then
+					Dim TurnToBearingDegrees = Math.Abs(Geo.TurnToBearingDegrees(gATC.AssignedHeading, RoundedHeading5Deg(BearingDegrees)))
+					If TurnToBearingDegrees >= 5 Then
+						cf044233b12f33d8af5d0e4db81d9633b = Now
+						' The next departure from course starts its intercept from 0 again.
+						c4a08dc5ea8bce0d8a4e20f14a572a608 = 0
+						gATC.AssignedHeading = RoundedHeading5Deg(BearingDegrees)
+						gATC.NewAssignedHeading = gATC.AssignedHeading
+						Rtn &= SpokenTurnToFix(gAcft.MagHeading, gATC.AssignedHeading, TurnDirection.ShortestTurn)
+						SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H329AE) & GenerateHeadingPhonetic(gATC.AssignedHeading) & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H77CC)
+					End If
+				End If
+			End If
+		End If
+	End Sub
+
+#End Region
+
+
+#End Region
+
+	Public Sub rOnOffRestrictedSpeed(ByRef Rtn As String, ByRef SugRes As String)
+		Static mRestrictionRepeat As Integer
+
+		If (gATCFlt.ActiveSpeedRestriction > 0) Then
+			' The spoken speed is LeadSpeed - 10. A restriction of 250 is spoken as 250. For a
+			' heavy with the same restriction, LeadSpeed is 290, so 280 is spoken.
+			Dim LeadSpeed = gATCFlt.ActiveSpeedRestriction + 10
+			If (gAcft.IsHeavy) Then LeadSpeed = Math.Max(gATCFlt.ActiveSpeedRestriction, 290)
+			' A stored 0 means no instruction is pending, so the first call records the IAS and
+			' gives the instruction.
+			If (cdf12a09453d3cfeda2fe21cbb1d3c80a = 0) Then
+				cdf12a09453d3cfeda2fe21cbb1d3c80a = gAcft.IASKts
+				Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A3A) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A4D)
+				SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
+			Else
+				If (LeadSpeed - gAcft.IASKts) < 10 Then
+					cdf12a09453d3cfeda2fe21cbb1d3c80a = 0
+				Else
+					' Repeat when IAS fell less than 20 kt since the last call, for example from
+					' 300 to 285. Also repeat after more than 3 repeats, which resets the count.
+					If cdf12a09453d3cfeda2fe21cbb1d3c80a - gAcft.IASKts < 20 OrElse mRestrictionRepeat > 3 Then
+						Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A6E) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33AA9)
+						SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
+						If (mRestrictionRepeat > 3) Then
+							mRestrictionRepeat = 0
+						Else
+							mRestrictionRepeat += 1
+						End If
+					End If
+					' The stored speed updates on every call, so the 20 kt drop is measured
+					' between calls.
+					cdf12a09453d3cfeda2fe21cbb1d3c80a = gAcft.IASKts
+				End If
+			End If
+		End If
+
+		' Removing the key lets this trigger fire again.
+		gATCFlt.State.HandledTriggers.Remove(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33ABA))
+	End Sub
+
+	Public Sub rOnOffAltitudeSpeed(ByRef Rtn As String, ByRef SugRes As String)
+		Static mAltitudeSpeedRestrrictionRepeat As Integer
+		' 260 is spoken as 250, and 290 for a heavy as 280.
+		Dim LeadSpeed = 260
+		If (gAcft.IsHeavy) Then LeadSpeed = 290
+
+		If (c558e57478a05d72ce085f9cc7f36b927 = 0) Then
+			c558e57478a05d72ce085f9cc7f36b927 = gAcft.IASKts
+			Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A3A) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A4D)
+			SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
+		Else
+			' Falling below the lead speed clears the stored speed, so the next call starts over.
+			If gAcft.IASKts < LeadSpeed Then
+				c558e57478a05d72ce085f9cc7f36b927 = 0
+			Else
+				If c558e57478a05d72ce085f9cc7f36b927 - gAcft.IASKts < 20 OrElse mAltitudeSpeedRestrrictionRepeat > 4 Then
+					Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A6E) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33AA9)
+					SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
+					If (mAltitudeSpeedRestrrictionRepeat > 3) Then
+						mAltitudeSpeedRestrrictionRepeat = 0
+					Else
+						mAltitudeSpeedRestrrictionRepeat += 1
+					End If
+				End If
+				c558e57478a05d72ce085f9cc7f36b927 = gAcft.IASKts
+			End If
+		End If
+
+
+		' Removing the key lets this trigger fire again.
+		gATCFlt.State.HandledTriggers.Remove(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33ADF))
+	End Sub
+
+#Region "Off and On Course Triggers"
+	Public Sub rOnOffEnrouteCourse(ByRef Rtn As String, ByRef SugRes As String)
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33B00) & gATCFlt.DistanceOffCourse & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H9FB3) & Now.ToLongTimeString)
+
+		Dim BearingDegrees As Integer = gAcft.GetBearingToOnCourse(gATCFlt.NextWaypoint, 20)
+		Dim Heading As Integer = gAcft.WindAdjustedHeading(BearingDegrees)
+		' A new heading is given only for a turn over 10 degrees, and only while bank is under 15
+		' degrees, so none is issued mid-turn.
+		If Math.Abs(Geo.TurnToBearingDegrees(gAcft.MagHeading, Heading)) > 10 Then
+			If Math.Abs(gAcft.BankAngle) < 15 Then
+				gATC.AssignedHeading = RoundedHeading5Deg(Heading)
+				gATC.NewAssignedHeading = gATC.AssignedHeading
+				Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33B2D) & SpokenTurnToFix(gAcft.MagHeading, gATC.AssignedHeading, TurnDirection.ShortestTurn) & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33B58)
+				SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H329AE) & GenerateHeadingPhonetic(gATC.AssignedHeading) & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H77CC)
+				gATCFlt.State.IsOffEnrouteCourse = True
+			End If
+		End If
+
+	End Sub
+
+#End Region
+
+
+#Region "Vertical Profile Triggers"
+
+	Public Sub rOnAboveAssignedAltitude(ByRef Rtn As String, ByRef SugRes As String)
+		' It is flipped after every call, so consecutive calls pass alternating values to
+		' SpokenAltitudeChange.
+		Static mLastClimbDescendHigher As Boolean
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33B85) & Now.ToLongTimeString)
+
+		If {FlightState.TakeoffIFR, FlightState.DepartureIFR, FlightState.EnRouteIFR}.Contains(gATCFlt.State.State) Then
+			' rOnOffEnrouteAltitude adds this same key once the aircraft reaches cruise altitude,
+			' which silences this trigger.
+			If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385)) Then
+				Dim ReportAboveFL = 18000
+				If TransitionAltitude <> 18000 Then
+					ReportAboveFL = TransitionFlightLevelAltitude
+				End If
+				' The tolerance here is half of gAltVar, while rOnOffEnrouteAltitude uses the full
+				' gAltVar.
+				Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendHigher, True)
+				c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+				' The readback is built from the same call with the same toggle value, so it
+				' matches the controller phrase. The prefix is added only when SugRes is empty.
+				If Not gATCFlt.CallSignIsValid(Rtn) Then
+					If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
+					SugRes &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendHigher, True)
+				End If
+				mLastClimbDescendHigher = Not mLastClimbDescendHigher
+			End If
+		End If
+	End Sub
+
+	Public Sub rOnBelowAssignedAltitude(ByRef Rtn As String, ByRef SugRes As String)
+		Static mLastClimbDescendLower As Boolean
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33BB8) & Now.ToLongTimeString)
+
+		' This runs only in vectored arrival states and shares the cruise key with the climb
+		' trigger.
+		If {FlightState.VFRVectoredArrival, FlightState.VectoredVisualApproach, FlightState.IFRVectoredArrival}.Contains(gATCFlt.State.State) Then
+			If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385)) Then
+				Dim ReportAboveFL = 18000
+				If TransitionAltitude <> 18000 Then
+					ReportAboveFL = TransitionFlightLevelAltitude
+				End If
+
+				Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendLower, True)
+				c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+				If Not gATCFlt.CallSignIsValid(Rtn) Then
+					If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
+					SugRes &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendLower, True)
+				End If
+				mLastClimbDescendLower = Not mLastClimbDescendLower
+			End If
+		End If
+	End Sub
+
+	Public Sub rOnPastLastSIDAltitudeRestriction(ByRef Rtn As String, ByRef SugRes As String)
+		' This key is added by rOnAboveSIDAltitudeRestriction. It is not removed here, so later
+		' calls repeat the instruction.
+		If gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33BEB)) Then
+			Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33C1A) & SpokenAssignedAltitude
+			SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33C3D) & SpokenAssignedAltitude
+			' Zeroing this lets rOnOffEnrouteAltitude speak altitude changes again.
+			gATCFlt.SIDClimbRestrictionAltitude = 0
+		End If
+	End Sub
+
+	''' <summary>
+	''' If the current SID plan contains a last altitude restriction it adds it to report when we pass that altitude.
+	''' </summary>
+	''' <param name="Rtn">Controller speech</param>
+	''' <param name="SugRes">Suggested player response.</param>
+	Public Sub rOnAboveSIDAltitudeRestriction(ByRef Rtn As String, ByRef SugRes As String)
+		Static mLastSIDAltitudeRestricionHigher As Boolean
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33C60) & Now.ToLongTimeString)
+		Dim ReportAboveFL = 18000
+		If TransitionAltitude <> 18000 Then
+			ReportAboveFL = TransitionFlightLevelAltitude
+		End If
+		Dim AssignedSidPlan = gATC.AssignedSID
+		If (AssignedSidPlan IsNot Nothing) Then
+			Dim LastAltitudeWpt = AssignedSidPlan.GetNextAtOrBelowAltConstrainedWpt(gATCFlt.NextWaypoint.PreviousWaypoint)
+			If (LastAltitudeWpt IsNot Nothing) Then
+				' Speak when descending at gAltChgRate fpm or faster, or when above the constraint
+				' by more than gAltVar. With a constraint of 5000 and a gAltVar of 200, that means
+				' above 5200.
+				If gAcft.VerticalSpeedFPM <= gAltChgRate * -1 OrElse gAcft.IndicatedAltitudeMSL > LastAltitudeWpt.FirstAltitude + gAltVar Then
+					Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, LastAltitudeWpt.FirstAltitude, gAltVar / 2, ReportAboveFL, mLastSIDAltitudeRestricionHigher, True)
+					c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+					If Not gATCFlt.CallSignIsValid(Rtn) Then
+						Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33C9F) & GeneratePhonetic(LastAltitudeWpt.Identifier)
+						If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
+						SugRes &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, LastAltitudeWpt.FirstAltitude, gAltVar / 2, ReportAboveFL, mLastSIDAltitudeRestricionHigher, True)
+					End If
+					mLastSIDAltitudeRestricionHigher = Not mLastSIDAltitudeRestricionHigher
+				End If
+				' Both steps run whenever a constrained waypoint exists, even if nothing was
+				' spoken. The long key is added only once.
+				gATCFlt.State.HandledTriggers.Remove(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33CBE))
+				If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33BEB)) Then gATCFlt.State.LongHandledTriggers.Add(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33BEB))
+			End If
+		End If
+	End Sub
+
+	Public Sub rOnOffEnrouteAltitude(ByRef Rtn As String, ByRef SugRes As String)
+		Static mLastCruiseAltitudeChangeLower As Boolean
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33CF5) & Now.ToLongTimeString)
+		If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385)) OrElse c215f5fd218d660cbcc721af2ddce1d2e Then
+			If gAcft.IndicatedAltitudeMSL >= gATCFlightPlan.CruiseAltitude Then
+				gATCFlt.State.LongHandledTriggers.Add(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385))
+			End If
+		End If
+		' No altitude call is made while a SID climb restriction is still set.
+		If gATCFlt.SIDClimbRestrictionAltitude <= 0 Then
+			Dim ReportAboveFL = 18000
+			If TransitionAltitude <> 18000 Then
+				ReportAboveFL = TransitionFlightLevelAltitude
+			End If
+			Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar, ReportAboveFL, mLastCruiseAltitudeChangeLower, True)
+
+			c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+
+			If Not gATCFlt.CallSignIsValid(Rtn) Then
+				If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
+				SugRes &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar, ReportAboveFL, mLastCruiseAltitudeChangeLower, True)
+			End If
+			mLastCruiseAltitudeChangeLower = Not mLastCruiseAltitudeChangeLower
+		End If
+	End Sub
+
+#End Region
+
+	Private Sub rOnReturnedToEnrouteCourse(ByRef Rtn As String, ByRef SugRes As String)
+		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33D22) & Now.ToLongTimeString)
+		Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33D4B)
+		SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33D72)
+		' Zero clears the assigned heading that rOnOffEnrouteCourse set.
+		gATC.AssignedHeading = 0
+		gATC.NewAssignedHeading = 0
+		gATCFlt.State.HandledTriggers.Remove(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33D97))
+		gATCFlt.State.IsOffEnrouteCourse = False
+	End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,77 @@
+Imports System.IO
+Imports System.Xml.Serialization
+
+Public Class URLManager
+    ''' <summary>
+    ''' The FlightLesson folder must already exist before Save runs, because StreamWriter does not
+    ''' create missing folders.
+    ''' </summary>
+    Private FileName As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\FlightLesson\LessonManager.xml"
+    Private theURLList As New List(Of URLObject)
+    Private _serializer As XmlSerializer = New XmlSerializer(theURLList.GetType)
+
+    Public Sub New()
+        If File.Exists(FileName) Then
+            Load()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Each read reloads the list from disk when the file exists, so additions and deletions that
+    ''' have not been saved are lost.
+    ''' </summary>
+    Public ReadOnly Property URL_List As Object
+        Get
+            Load()
+            Return theURLList
+        End Get
+    End Property
+
+    Public Sub AddURL(ByVal NewURL As URLObject)
+        theURLList.Add(NewURL)
+    End Sub
+
+    ''' <summary>
+    ''' URLObject keeps reference equality, so only the same instance held in the list is removed. A
+    ''' copy, or an object taken before a reload, is left in place.
+    ''' </summary>
+    Public Sub DeleteURL(ByVal URLToDelete As URLObject)
+        Dim status As Boolean = theURLList.Remove(URLToDelete)
+    End Sub
+
+    Public Function GetURLByName(ByVal URLName As String) As URLObject
+        Return (From c In Me.theURLList Where c.Name = URLName Select c).FirstOrDefault
+    End Function
+
+    Public Function getURLByURL(ByVal URL As String) As URLObject
+        Return (From c In Me.theURLList Where c.URL = URL Select c).FirstOrDefault
+    End Function
+
+    Public Sub Load()
+        If File.Exists(FileName) Then
+            Dim reader As New StreamReader(FileName)
+            theURLList = CType(_serializer.Deserialize(reader), List(Of URLObject))
+            reader.Close()
+            'sort list by name
+            Dim SortedList = From c In theURLList Order By c.Name
+        End If
+    End Sub
+
+    Public Sub Save()
+        Dim writer As New StreamWriter(FileName)
+        _serializer.Serialize(writer, theURLList)
+        writer.Close()
+    End Sub
+End Class
+
+Public Class URLObject
+    Public Property URL As String
+    Public Property Name As String
+
+    ''' <summary>
+    ''' XmlSerializer needs this parameterless constructor to rebuild entries.
+    ''' </summary>
+    Public Sub New()
+
+    End Sub
+End Class

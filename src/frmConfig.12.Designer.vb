@@ -1,0 +1,49 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label105 As System.Windows.Forms.Label
+    Friend WithEvents numSpeechRecognizedToneVolume As System.Windows.Forms.NumericUpDown
+    Friend WithEvents GroupBox69 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkHotKeysRequireFocus As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDisplayNextATCWaypoint As System.Windows.Forms.CheckBox
+    Friend WithEvents cbChatterRegion As System.Windows.Forms.ComboBox
+    Friend WithEvents Label106 As System.Windows.Forms.Label
+    Friend WithEvents chkRandomizeApproachTypes As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox74 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkLaunchSpeechAssistantAsChildWindow As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPauseOnSIMPause As System.Windows.Forms.CheckBox
+    Friend WithEvents chkUseXPlane11Format As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox75 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtXPHostIPAddress As System.Windows.Forms.TextBox
+    Friend WithEvents Label108 As System.Windows.Forms.Label
+    Friend WithEvents Label109 As System.Windows.Forms.Label
+    Friend WithEvents btnSaveXPIPAddress As System.Windows.Forms.Button
+    Friend WithEvents chkUseXP115Traffic As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox76 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkEnableCopilotRespondToRadioHotKey As System.Windows.Forms.CheckBox
+    Friend WithEvents btnSetCopilotRespondToRadioHotKey As System.Windows.Forms.Button
+    Friend WithEvents lblCopilotRespondToRadioKeyCode As System.Windows.Forms.Label
+    Friend WithEvents btnClearCopilotRespondToRadioHotKey As System.Windows.Forms.Button
+    Friend WithEvents Label115 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox77 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkEnableCopilotRespondToRadioBtn As System.Windows.Forms.CheckBox
+    Friend WithEvents btnClearCopilotRespondToRadioBtn As System.Windows.Forms.Button
+    Friend WithEvents btnSetCopilotRespondToRadioBtn As System.Windows.Forms.Button
+    Friend WithEvents lblCopilotRespondToRadioBtnNumber As System.Windows.Forms.Label
+    Friend WithEvents lblCopilotRespondToRadioBtnJoystickDevice As System.Windows.Forms.Label
+    Friend WithEvents Label112 As Label
+    Friend WithEvents Label113 As Label
+    Friend WithEvents Label111 As Label
+    Friend WithEvents lblXP115RootDir As Label
+    Friend WithEvents btnXP115RootDir As Button
+    Friend WithEvents btnInstallXP115Plugin As Button
+    Friend WithEvents Label110 As Label
+    Friend WithEvents btnDeactivate As Button
+    Friend WithEvents btnWxRefresh As Button
+    Friend WithEvents chkAllowNegativeScreenLocations As CheckBox
+    Friend WithEvents chkUseSlowXPLink As CheckBox
+    Friend WithEvents chkEnableHiddenAcft As CheckBox
+    Friend WithEvents btnReloadVoices As Button
+    Friend WithEvents GroupBox73 As GroupBox
+    Friend WithEvents LblPlayChatterHotKey As Label
+End Class

@@ -1,0 +1,51 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lblPTTJoyName As System.Windows.Forms.Label
+    Friend WithEvents Label85 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents tabATCSettings As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel10 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents txtVFRSquawkCode As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label73 As System.Windows.Forms.Label
+    Friend WithEvents cbUnitsOfMeasure As System.Windows.Forms.ComboBox
+    Friend WithEvents chkP2AProvidesATIS As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel4 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label34 As Label
+    Friend WithEvents Label35 As Label
+    Friend WithEvents Label39 As Label
+    Friend WithEvents Label40 As Label
+    Friend WithEvents txtTowerRadius As System.Windows.Forms.TextBox
+    Friend WithEvents txtDepartureRadius As System.Windows.Forms.TextBox
+    Friend WithEvents txtApproachRadius As System.Windows.Forms.TextBox
+    Friend WithEvents txtATCCenterRadius As System.Windows.Forms.TextBox
+    Friend WithEvents txtControllerNameRadius As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel5 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Label74 As Label
+    Friend WithEvents Label41 As Label
+    Friend WithEvents Label42 As Label
+    Friend WithEvents Label43 As Label
+    Friend WithEvents txtAllowedAltVar As System.Windows.Forms.TextBox
+    Friend WithEvents txtAcceptableVS As System.Windows.Forms.TextBox
+    Friend WithEvents txtAllowedHeadingVariance As System.Windows.Forms.TextBox
+    Friend WithEvents txtHeadingWarningInterval As System.Windows.Forms.TextBox
+    Friend WithEvents Label83 As System.Windows.Forms.Label
+    Friend WithEvents Label82 As System.Windows.Forms.Label
+    Friend WithEvents txtAltWarningInterval As System.Windows.Forms.TextBox
+    Friend WithEvents Label69 As Label
+    Friend WithEvents txtMinEnRouteAGL As System.Windows.Forms.TextBox
+    Friend WithEvents Label70 As Label
+    Friend WithEvents txtMinApproachAGL As System.Windows.Forms.TextBox
+    Friend WithEvents Label71 As Label
+    Friend WithEvents txtVFRPatternAGL As System.Windows.Forms.TextBox
+    Friend WithEvents Label72 As Label
+    Friend WithEvents txtIFRPatternAGL As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txtAllowedCourseDeviation As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As Label
+End Class

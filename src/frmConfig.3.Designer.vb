@@ -1,0 +1,51 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtVFRPatternSizeAdjustment As TextBox
+    Friend WithEvents txtDirectToPause As TextBox
+    Friend WithEvents Label84 As Label
+    Friend WithEvents txtOffCourseWarningInterval As TextBox
+    Friend WithEvents tabSounds As TabPage
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents TableLayoutPanel8 As TableLayoutPanel
+    Friend WithEvents txtRadioBackgroundFileName As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents btnRadioBackgroundFileName As Button
+    Friend WithEvents numRadioBackgroundVolumePercent As NumericUpDown
+    Friend WithEvents btnClearRadioBackgroundFIleName As Button
+    Friend WithEvents GroupBox6 As GroupBox
+    Friend WithEvents TableLayoutPanel3 As TableLayoutPanel
+    Friend WithEvents btnClearUnicom As Button
+    Friend WithEvents btnClearFSS As Button
+    Friend WithEvents btnClearApproach As Button
+    Friend WithEvents btnClearCenters As Button
+    Friend WithEvents btnClearDeparture As Button
+    Friend WithEvents btnClearDestTower As Button
+    Friend WithEvents btnClearDepTower As Button
+    Friend WithEvents btnClearDestGround As Button
+    Friend WithEvents btnClearDepGround As Button
+    Friend WithEvents Label47 As Label
+    Friend WithEvents btnApproachAudioFile As Button
+    Friend WithEvents btnATCCenterAudioFile As Button
+    Friend WithEvents btnDepartureAudioFile As Button
+    Friend WithEvents txtApproachAudio As TextBox
+    Friend WithEvents txtATCCenterAudio As TextBox
+    Friend WithEvents txtDepartureAudio As TextBox
+    Friend WithEvents Label14 As Label
+    Friend WithEvents Label15 As Label
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label17 As Label
+    Friend WithEvents Label18 As Label
+    Friend WithEvents Label19 As Label
+    Friend WithEvents txtClearanceDelAudio As TextBox
+    Friend WithEvents btnClearanceDelAudioFile As Button
+    Friend WithEvents Label37 As Label
+    Friend WithEvents txtGroundAudio As TextBox
+    Friend WithEvents btnGroundAudioFile As Button
+    Friend WithEvents txtDestGroundAudio As TextBox
+    Friend WithEvents btnDestGroundAudio As Button
+    Friend WithEvents Label38 As Label
+    Friend WithEvents txtTowerAudio As TextBox
+    Friend WithEvents txtDestTowerAudio As TextBox
+End Class

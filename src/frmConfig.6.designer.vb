@@ -1,0 +1,51 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnTstClrDel As System.Windows.Forms.Button
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents numSpeedClrDel As System.Windows.Forms.NumericUpDown
+    Friend WithEvents GroupBox45 As System.Windows.Forms.GroupBox
+    Friend WithEvents cbPilotVoice As System.Windows.Forms.ComboBox
+    Friend WithEvents Label79 As System.Windows.Forms.Label
+    Friend WithEvents numSpeedPilot As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnTestPilot As System.Windows.Forms.Button
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents numSpeedATIS As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label86 As System.Windows.Forms.Label
+    Friend WithEvents btnTestATIS As System.Windows.Forms.Button
+    Friend WithEvents cbATISVoice As System.Windows.Forms.ComboBox
+    Friend WithEvents tabSpeech As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox29 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkCopilotChangesFreq As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopilotRespondsToRadio As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox28 As System.Windows.Forms.GroupBox
+    Friend WithEvents cbSpeechOutputDevice As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label87 As System.Windows.Forms.Label
+    Friend WithEvents lblSayItJoystickDeviceName As System.Windows.Forms.Label
+    Friend WithEvents lblSayItButtonNumber As System.Windows.Forms.Label
+    Friend WithEvents btnSetSayItButton As System.Windows.Forms.Button
+    Friend WithEvents chkSayItJoystickBtnEnabled As System.Windows.Forms.CheckBox
+    Friend WithEvents btnClearSayItJoyBtn As System.Windows.Forms.Button
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
+    Friend WithEvents LblSayItHotKey As System.Windows.Forms.Label
+    Friend WithEvents btnSetSayItHotKey As System.Windows.Forms.Button
+    Friend WithEvents chkSayItHotKeyEnabled As System.Windows.Forms.CheckBox
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents btnClearSayItHotKey As System.Windows.Forms.Button
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel11 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents numEndSilenceTimeout As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents numInitialSilenceTimeout As System.Windows.Forms.NumericUpDown
+    Friend WithEvents numEndSilenceTimeoutAmbiguous As System.Windows.Forms.NumericUpDown
+    Friend WithEvents tabAITraffic As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox21 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel6 As TableLayoutPanel
+    Friend WithEvents Label64 As Label
+    Friend WithEvents txtNoJoyTrafficAlertInterval As TextBox
+    Friend WithEvents Label65 As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtNoJoyTrafficAlertDistanceInterval As System.Windows.Forms.TextBox
+    Friend WithEvents Label66 As System.Windows.Forms.Label
+    Friend WithEvents txtSightedTrafficAlertInterval As System.Windows.Forms.TextBox
+    Friend WithEvents Label67 As System.Windows.Forms.Label
+    Friend WithEvents txtTrafficALertProximity As System.Windows.Forms.TextBox
+    Friend WithEvents Label68 As System.Windows.Forms.Label
+    Friend WithEvents txtTrafficAlertVerticalSeparation As System.Windows.Forms.TextBox
+    Friend WithEvents chkAirborneTrafficAlertsOn As System.Windows.Forms.CheckBox
+    Friend WithEvents tabFltPln As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox42 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblFlightPlanFolder As System.Windows.Forms.Label
+    Friend WithEvents btnFlightPlanFolder As System.Windows.Forms.Button
+    Friend WithEvents GroupBox41 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblTERPFolder As System.Windows.Forms.Label
+    Friend WithEvents btnTERPFolder As System.Windows.Forms.Button
+    Friend WithEvents GroupBox26 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label76 As System.Windows.Forms.Label
+    Friend WithEvents numAltitudeChangeLeadTimeSecs As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label75 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox25 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox44 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblFSXFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnFSXFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox43 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblP3DFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnP3DFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox20 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblXPlaneFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnXPlaneFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents chkLoadClearedFltPln As System.Windows.Forms.CheckBox
+    Friend WithEvents chkExportClearedFltPln As System.Windows.Forms.CheckBox
+    Friend WithEvents chkExportSIDSTARWaypoints As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox23 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkAutoLoadRecommendedProcedures As System.Windows.Forms.CheckBox
+    Friend WithEvents chkATCIgnoresAltitudeSpeedLimit As System.Windows.Forms.CheckBox
+    Friend WithEvents chkATCAssignsApproaches As System.Windows.Forms.CheckBox
+    Friend WithEvents chkATCIgnoresSpeedLimits As System.Windows.Forms.CheckBox
+    Friend WithEvents chkForcePilotRunwaySelection As System.Windows.Forms.CheckBox
+    Friend WithEvents chkATCAssignsSTARs As System.Windows.Forms.CheckBox
+    Friend WithEvents chkATCAssignsSIDs As System.Windows.Forms.CheckBox
+    Friend WithEvents tabWX As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox31 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox32 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox40 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblREXWxFolder As System.Windows.Forms.Label
+    Friend WithEvents btnREXWeatherFolder As System.Windows.Forms.Button
+End Class

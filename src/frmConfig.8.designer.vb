@@ -1,0 +1,49 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox36 As GroupBox
+    Friend WithEvents GroupBox39 As GroupBox
+    Friend WithEvents lblFSGlobalRealWxFolder As Label
+    Friend WithEvents btnFSGlobalRealWeatherFolder As Button
+    Friend WithEvents GroupBox35 As GroupBox
+    Friend WithEvents GroupBox38 As GroupBox
+    Friend WithEvents lblOPUSWeatherFolder As Label
+    Friend WithEvents btnOPUSWeatherFolder As Button
+    Friend WithEvents GroupBox34 As GroupBox
+    Friend WithEvents GroupBox37 As GroupBox
+    Friend WithEvents lblASNWeatherFolder As Label
+    Friend WithEvents btnASNWeatherFolder As Button
+    Friend WithEvents GroupBox33 As GroupBox
+    Friend WithEvents GroupBox27 As GroupBox
+    Friend WithEvents lblXplaneRootWxFolder As Label
+    Friend WithEvents btnXPlaneRootWxFolder As Button
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents rbREXWx As RadioButton
+    Friend WithEvents rbFSGRWx As RadioButton
+    Friend WithEvents rbOPUSWx As RadioButton
+    Friend WithEvents rbASNWx As RadioButton
+    Friend WithEvents rbSIMWx As RadioButton
+    Friend WithEvents rbNOAAWx As RadioButton
+    Friend WithEvents GroupBox30 As GroupBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents dlgOpen As OpenFileDialog
+    Friend WithEvents dlgFolders As FolderBrowserDialog
+    Friend WithEvents numFSSVol As NumericUpDown
+    Friend WithEvents Label89 As Label
+    Friend WithEvents numUnicomVol As NumericUpDown
+    Friend WithEvents Label88 As Label
+    Friend WithEvents numDestTwrVol As NumericUpDown
+    Friend WithEvents Label81 As Label
+    Friend WithEvents numDestGndVol As NumericUpDown
+    Friend WithEvents Label80 As Label
+    Friend WithEvents numAppVol As NumericUpDown
+    Friend WithEvents Label77 As Label
+    Friend WithEvents numATCVol4 As NumericUpDown
+    Friend WithEvents Label45 As Label
+    Friend WithEvents numATCVol3 As NumericUpDown
+    Friend WithEvents Label44 As Label
+    Friend WithEvents numATCVol2 As NumericUpDown
+    Friend WithEvents Label30 As Label
+    Friend WithEvents numATCVol1 As NumericUpDown
+    Friend WithEvents Label28 As Label
+End Class

@@ -1,0 +1,52 @@
+Partial Class frmConfig
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents tabP2ASetup As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnTestComRadioSwapTone As System.Windows.Forms.Button
+    Friend WithEvents cbComRadioSwapTone As System.Windows.Forms.ComboBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents chkPlayComRadioSwapTone As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox18 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnClearMiniHotKey As System.Windows.Forms.Button
+    Friend WithEvents txtMiniHotKeyCode As System.Windows.Forms.TextBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblHardwareId As System.Windows.Forms.Label
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents btnCopyLicKey As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblLicenseKey As System.Windows.Forms.Label
+    Friend WithEvents btnCopyHardwareId As System.Windows.Forms.Button
+    Friend WithEvents GroupBox19 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSaveCallSign As System.Windows.Forms.Button
+    Friend WithEvents txtFlightTailNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtAirlineMfg As System.Windows.Forms.TextBox
+    Friend WithEvents chkHeavy As System.Windows.Forms.CheckBox
+    Friend WithEvents lblFlightTailNumber As System.Windows.Forms.Label
+    Friend WithEvents lblAirlineMfg As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents chkReverseComChannels As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStayCenteredWhenZooming As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIgnoreAvionicsSwitch As System.Windows.Forms.CheckBox
+    Friend WithEvents chkUseDecimal As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowCurrrentlyAssignedFreq As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowGrammarHelp As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCalcSafeEnRouteAltitudes As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnTestSpeechRecognitionTone As System.Windows.Forms.Button
+    Friend WithEvents cbSpeechRecognitionTone As System.Windows.Forms.ComboBox
+    Friend WithEvents Label63 As System.Windows.Forms.Label
+    Friend WithEvents chkPlaySpeechRecognitionTone As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSetPTTHotKey As System.Windows.Forms.Button
+    Friend WithEvents lblPTTKeyCode As System.Windows.Forms.Label
+    Friend WithEvents btnClearPTTHotKey As System.Windows.Forms.Button
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSetPTTJoystick As System.Windows.Forms.Button
+    Friend WithEvents lblPTTJoyBtnNum As System.Windows.Forms.Label
+End Class

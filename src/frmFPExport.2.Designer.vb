@@ -1,0 +1,50 @@
+Partial Class frmFPExport
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkXP11Export As System.Windows.Forms.CheckBox
+    Friend WithEvents chkFSXExport As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMSFSExport As System.Windows.Forms.CheckBox
+    Friend WithEvents chkXP10Export As System.Windows.Forms.CheckBox
+    Friend WithEvents chkP3DExport As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblXPlane11FltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnXPlane11FltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox20 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblXPlane10FltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnXPlane10FltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblMSFSFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnMSFSFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox43 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblP3DFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnP3DFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox44 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblFSXFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnFSXFltPlnPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblUFMCFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnUFMCFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblGTNFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnGTNFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblFlightFactorFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnFlightFactorFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblAerosoftFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnAerosoftFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblTextLineFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnTextLineFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblxFMCFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnxFMCFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblTFDiFltPlanPath As System.Windows.Forms.Label
+    Friend WithEvents btnTFDiFltPlanPath As System.Windows.Forms.Button
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents dlgFolders As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents chkGTNExport As System.Windows.Forms.CheckBox
+    Friend WithEvents chkFltFactorExport As System.Windows.Forms.CheckBox
+End Class

@@ -1,0 +1,55 @@
+Partial Class frmGrammarMgr
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents gbPhrases As System.Windows.Forms.GroupBox
+    Friend WithEvents cbPhraseNames As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents PageSetupDialog1 As System.Windows.Forms.PageSetupDialog
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents PrintDialog1 As System.Windows.Forms.PrintDialog
+    Friend WithEvents PrintPreviewDialog1 As System.Windows.Forms.PrintPreviewDialog
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtPracticeSpeech As System.Windows.Forms.TextBox
+    Friend WithEvents BtnPractice As System.Windows.Forms.Button
+    Friend WithEvents btnPTT As System.Windows.Forms.Button
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnAddPhrase As System.Windows.Forms.Button
+    Friend WithEvents txtSelectedPhrase As System.Windows.Forms.TextBox
+    Friend WithEvents btnDeletePhrase As System.Windows.Forms.Button
+    Friend WithEvents btnSaveAddedPhrase As System.Windows.Forms.Button
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents cbPhraseTypes As System.Windows.Forms.ComboBox
+    Friend WithEvents lbPhrases As System.Windows.Forms.ListBox
+    Friend WithEvents gbAllowedControllers As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBox8 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox7 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents cbControllerNames As System.Windows.Forms.ComboBox
+    Friend WithEvents bsPhrases As System.Windows.Forms.BindingSource
+    Friend WithEvents btnSaveGrammar As System.Windows.Forms.Button
+    Friend WithEvents btnCopyGrammar As System.Windows.Forms.Button
+    Friend WithEvents txtGRXMLFile As System.Windows.Forms.TextBox
+    Friend WithEvents btnGRXMLFileBrwse As System.Windows.Forms.Button
+    Friend WithEvents btnClearGRXMLFileLocation As System.Windows.Forms.Button
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents dlgOpen As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtP2ABinFolder As System.Windows.Forms.TextBox
+    Friend WithEvents btnClearP2ABinFolder As System.Windows.Forms.Button
+    Friend WithEvents btnP2ABinFolder As System.Windows.Forms.Button
+    Friend WithEvents dlgFolder As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents btnCopyDBToP2ABinFolder As System.Windows.Forms.Button
+    Friend WithEvents btnSayItTest As System.Windows.Forms.Button
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtDecodedPhrase As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtDepartureICAO As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtArrivalICAO As TextBox
+End Class

@@ -1,0 +1,353 @@
+Imports System.IO
+Imports System.Speech.Recognition
+Imports System.Speech.Recognition.SrgsGrammar
+Imports System.Xml
+
+Partial Public Class frmGrammarMgr
+    Inherits Form
+
+    Private gGrammarPath As String
+    Private RecoEngCustomized As Boolean
+
+    Public Sub LoadRecoEngineSettings()
+        If RecoEng Is Nothing Then Exit Sub
+        ' Timeouts are applied only while audio is stopped. Otherwise the method exits and
+        ' RecoEngCustomized keeps its previous value.
+        If RecoEng.AudioState <> AudioState.Stopped Then
+            Exit Sub
+        End If
+
+        ' Val yields 0 for a missing or non-numeric setting, which selects the defaults below.
+        gEndSilenceTimeout = Val(gAppDataMgr.GetValue(gEndSilenceTimeoutKey, SectionSpeechRecoTimeouts))
+        gEndSIlenceTimeoutAmbiguous = Val(gAppDataMgr.GetValue(gEndSilenceTimeoutAmbiguousKey, SectionSpeechRecoTimeouts))
+
+        If gEndSilenceTimeout > 0 Then
+            ' The last TimeSpan argument is milliseconds, e.g. a setting of 300 gives 0.3 s. A
+            ' value of zero or less falls back to 200 ms (150 ms ambiguous, 500 ms initial).
+            RecoEng.EndSilenceTimeout = New TimeSpan(0, 0, 0, 0, gEndSilenceTimeout)
+        Else
+            RecoEng.EndSilenceTimeout = New TimeSpan(0, 0, 0, 0, 200)
+        End If
+
+        If gEndSIlenceTimeoutAmbiguous > 0 Then
+            RecoEng.EndSilenceTimeoutAmbiguous = New TimeSpan(0, 0, 0, 0, gEndSIlenceTimeoutAmbiguous)
+        Else
+            RecoEng.EndSilenceTimeoutAmbiguous = New TimeSpan(0, 0, 0, 0, 150)
+        End If
+
+        ' gInitialSilenceTimeout is not reloaded here, so its current value is used.
+        If gInitialSilenceTimeout > 0 Then
+            RecoEng.InitialSilenceTimeout = New TimeSpan(0, 0, 0, 0, gInitialSilenceTimeout)
+        Else
+            RecoEng.InitialSilenceTimeout = New TimeSpan(0, 0, 0, 0, 500)
+        End If
+
+        RecoEngCustomized = True
+    End Sub
+
+    Private Sub SetDeparturenameBACKUP(RecoEng As SpeechRecognitionEngine)
+        ' All grammars are unloaded before the try. If GetBaseGrammar returns Nothing or any step
+        ' throws, the engine is left with no grammar loaded.
+        RecoEng.UnloadAllGrammars()
+
+        Try
+            Dim Grammar = RecoEng.Grammars.Where(Function(e) e.Name = gGrammarName).Select(Function(g) g).FirstOrDefault
+            If Grammar IsNot Nothing Then
+                If RecoEng.Grammars.Contains(Grammar) Then
+                    RecoEng.RecognizeAsyncCancel()
+                    RecoEng.UnloadGrammar(Grammar)
+                End If
+            End If
+
+            Dim GramDoc As SrgsDocument = GetBaseGrammar()
+            If GramDoc Is Nothing Then Exit Sub
+
+            ' A rule id can appear only once in the document, so any existing rule is removed
+            ' before its replacement is added.
+            If GramDoc.Rules.Contains("Military_Types") Then
+                GramDoc.Rules.Remove("Military_Types")
+            End If
+            ' Three alternatives, each matched as the whole phrase its function returns.
+            Dim Airliners As New SrgsOneOf({New SrgsItem(gStrAirliners()), New SrgsItem(gStrMilitaryFighters()), New SrgsItem(gStrPrivatePlanes())})
+            Dim CVTypes As New SrgsRule("Military_Types", Airliners)
+            CVTypes.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(CVTypes)
+
+            If GramDoc.Rules.Contains("Flight_Levels") Then
+                Dim Elem = GramDoc.Rules.Remove("Flight_Levels")
+            End If
+            ' Each phrase is one complete alternative of the Flight_Levels rule.
+            Dim GivenFLTCHGs As New List(Of String) From {
+                "Maintain",
+                "Climb And Maintain",
+                "Descend And Maintain"
+            }
+            Dim FlLevels As New SrgsRule("Flight_Levels")
+            Dim FLOneOf = New SrgsOneOf()
+            For Each A In GivenFLTCHGs
+                Dim GivenFltchgItem As New SrgsItem(A)
+                FLOneOf.Add(GivenFltchgItem)
+            Next
+            FlLevels.Add(FLOneOf)
+            FlLevels.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(FlLevels)
+
+            'Departure Name
+            If GramDoc.Rules.Contains("Depart_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSIDPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSIDPlan.Name
+                        TrName = gATCFlightPlan.ActiveSIDPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Maintain Runway Heading"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Maintain Runway Heading"
+                    TrName = "Vectors"
+                End If
+
+                ' Both flags are False so only the in-memory document changes. It is written,
+                ' compiled and loaded once, below.
+                SetDepartureName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            'Arrival Name
+            If GramDoc.Rules.Contains("Arrive_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSTARPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSTARPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSTARPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Arrival"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Arrival"
+                    TrName = "Vectors"
+                End If
+
+                SetArrivalName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            ' The XML is written, read back and compiled to a binary grammar. The source file is
+            ' only an intermediate and is deleted after compiling.
+            Dim Xmlfile = XmlWriter.Create(gGrammarPath & gGrammarSourceXML)
+            GramDoc.WriteSrgs(Xmlfile)
+            Xmlfile.Close()
+
+            If File.Exists(gGrammarPath & gGrammarSourceXML) Then
+                Dim Fin As New SrgsDocument(gGrammarPath & gGrammarSourceXML)
+                Dim Fster As New FileStream(gGrammarPath & gGrammarCompiled, FileMode.Create)
+                SrgsGrammarCompiler.Compile(Fin, Fster)
+                Fster.Close()
+            End If
+
+            ' File.Delete does not throw when the file is absent, so this also runs after a
+            ' skipped compile.
+            File.Delete(gGrammarPath & gGrammarSourceXML)
+
+            'and load the compiled file.
+            Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
+                .Name = gGrammarName
+            }
+            RecoEng.LoadGrammarAsync(FileGram)
+
+            File.Delete(gGrammarPath & gGrammarCompiled)
+
+        Catch ee As Exception
+            ' Any failure in the rebuild ends here and is shown to the user. Nothing is rethrown.
+            Dim Resp = MsgBox(ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Unlike the routine above, this compiles the in-memory document directly, with no XML round
+    ''' trip. It writes to gGrammarDirectory, not gGrammarPath.
+    ''' </summary>
+    Private Sub SetProcedureNames(RecoEng As SpeechRecognitionEngine)
+        RecoEng.UnloadAllGrammars()
+
+        Try
+            Dim Grammar = RecoEng.Grammars.Where(Function(e) e.Name = gGrammarName).Select(Function(g) g).FirstOrDefault
+            If Grammar IsNot Nothing Then
+                If RecoEng.Grammars.Contains(Grammar) Then
+                    RecoEng.RecognizeAsyncCancel()
+                    RecoEng.UnloadGrammar(Grammar)
+                End If
+            End If
+
+            Dim GramDoc As SrgsDocument = GetBaseGrammar()
+            If GramDoc Is Nothing Then Exit Sub
+
+            AddAmbiguousNamesList(GramDoc)
+
+            'Departure Name
+            If GramDoc.Rules.Contains("Depart_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSIDPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSIDPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSIDPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Departure"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Departure"
+                    TrName = "Vectors"
+                End If
+
+                SetDepartureName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            'Arrival Name
+            If GramDoc.Rules.Contains("Arrive_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSTARPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSTARPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSTARPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Arrival"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Arrival"
+                    TrName = "Vectors"
+                End If
+
+                SetArrivalName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            Dim Fster As New FileStream(gGrammarDirectory & gGrammarCompiled, FileMode.Create)
+            SrgsGrammarCompiler.Compile(GramDoc, Fster)
+            Fster.Close()
+
+            'and load the compiled file.
+            Dim FileGram = New Grammar(gGrammarDirectory & gGrammarCompiled) With {
+                    .Name = gGrammarName
+                    }
+            RecoEng.LoadGrammarAsync(FileGram)
+
+            File.Delete(gGrammarDirectory & gGrammarCompiled)
+        Catch ee As Exception
+            Dim Resp = MsgBox(ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the Military_Types rule with the three aircraft-type alternatives.
+    ''' </summary>
+    Private Sub AddAmbiguousNamesList(ByRef GramDoc As SrgsDocument)
+        If GramDoc.Rules.Contains("Military_Types") Then
+            Dim Elem = GramDoc.Rules.Remove("Military_Types")
+        End If
+        Dim Airliners As New SrgsOneOf({New SrgsItem(gStrAirliners()), New SrgsItem(gStrMilitaryFighters()), New SrgsItem(gStrPrivatePlanes())})
+        Dim CVTypes As New SrgsRule("Military_Types", Airliners)
+        CVTypes.Scope = SrgsRuleScope.Public
+        GramDoc.Rules.Add(CVTypes)
+    End Sub
+
+    ''' <summary>
+    ''' Loads the saved grammar source from disk and applies the change to it.
+    ''' </summary>
+    Public Sub SetArrivalName(ArrName As String, TransName As String, SaveGrammarDoc As Boolean, LoadGrammar As Boolean)
+        Dim GramPath As String = gGrammarPath & gGrammarSourceXML
+        Dim GramDoc As New SrgsDocument(GramPath)
+        SetArrivalName(GramDoc, ArrName, TransName, SaveGrammarDoc, LoadGrammar)
+    End Sub
+
+    Public Sub SetArrivalName(GramDoc As SrgsDocument, ArrName As String, TransName As String, SaveGrammarDoc As Boolean, LoadGrammar As Boolean)
+        ' Without an engine, nothing is changed, not even the document.
+        If RecoEng Is Nothing Then Return
+
+        Dim Grammar = RecoEng.Grammars.Where(Function(e) e.Name = gGrammarName).Select(Function(g) g).FirstOrDefault
+        If Grammar IsNot Nothing Then
+            If RecoEng.Grammars.Contains(Grammar) Then
+                ' Recognition is cancelled before the named grammar is unloaded and replaced.
+                RecoEng.RecognizeAsyncCancel()
+                RecoEng.UnloadGrammar(Grammar)
+            End If
+        End If
+
+        ' A null or empty name leaves any existing Arrive_Procedure rule as it is. The same
+        ' applies to TransName below.
+        If Not String.IsNullOrEmpty(ArrName) Then
+            If GramDoc.Rules.Contains("Arrive_Procedure") Then
+                GramDoc.Rules.Remove("Arrive_Procedure")
+            End If
+            Dim DepProcItem As New SrgsItem(ArrName)
+            Dim DepProcRule As New SrgsRule("Arrive_Procedure", DepProcItem)
+            DepProcRule.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(DepProcRule)
+        End If
+
+        If Not String.IsNullOrEmpty(TransName) Then
+            If GramDoc.Rules.Contains(gStrArriveTransition) Then
+                Dim Elem = GramDoc.Rules.Remove(gStrArriveTransition)
+            End If
+            Dim DepProcTrans As New SrgsItem(TransName)
+            Dim DepProcTransRule As New SrgsRule(gStrArriveTransition, DepProcTrans)
+            DepProcTransRule.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(DepProcTransRule)
+        End If
+
+        ' The document is saved before loading because the load step below compiles from the XML
+        ' file on disk, not from GramDoc. LoadGrammar without SaveGrammarDoc compiles whatever was
+        ' saved last and ignores the changes made above.
+        If SaveGrammarDoc Then
+            Try
+                Dim Xmlfile = XmlWriter.Create(gGrammarPath & gGrammarSourceXML)
+                GramDoc.WriteSrgs(Xmlfile)
+                Xmlfile.Close()
+            Catch ee As Exception
+                MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+            End Try
+        End If
+
+        If LoadGrammar Then
+            ' If the source file is missing, compiling is skipped and the existing compiled file
+            ' is loaded.
+            If File.Exists(gGrammarPath & gGrammarSourceXML) Then
+                Try
+                    Dim Fin As New SrgsDocument(gGrammarPath & gGrammarSourceXML)
+                    Dim Fster As New FileStream(gGrammarPath & gGrammarCompiled, FileMode.Create)
+                    SrgsGrammarCompiler.Compile(Fin, Fster)
+                    Fster.Close()
+                Catch ee As Exception
+                    MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+                End Try
+            End If
+
+            Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
+                .Name = gGrammarName
+        }
+            ' Loads synchronously, unlike the async loads in the full rebuilds.
+            RecoEng.LoadGrammar(FileGram)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Same as the arrival overload: applies the departure change to the saved grammar source.
+    ''' </summary>
+    Public Sub SetDepartureName(DepName As String, TransName As String, SaveGrammarDoc As Boolean, LoadGrammar As Boolean)
+        Dim GramPath As String = gGrammarPath & gGrammarSourceXML
+        Dim GramDoc As New SrgsDocument(GramPath)
+        SetDepartureName(GramDoc, DepName, TransName, SaveGrammarDoc, LoadGrammar)
+    End Sub
+
+End Class

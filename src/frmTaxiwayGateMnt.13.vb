@@ -1,0 +1,253 @@
+Imports Organizer
+Imports System.Xml
+Imports System.ComponentModel
+Imports System.Data.Entity
+Partial Public Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Dim c07225f62705ced1b92c40d3f7b0b8d8c As String
+    Dim c8e17e7d602d88266333b8f4caa9f5bad As Integer
+    Dim c156923944c5b917a56d6f9638a45ced8 As Integer
+    Dim c943fa7e689eb2f967f32db4cad961e73 As List(Of Airport)
+
+    Private Sub bkgwkrReadCenters_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadCenters.DoWork
+        gTaxiMntImportInProgress = True
+        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
+        ' A missing file ends the work silently. The in-progress flag set above is still cleared
+        ' by RunWorkerCompleted.
+        If Not IO.File.Exists(c07225f62705ced1b92c40d3f7b0b8d8c) Then Exit Sub
+        Try
+            worker.ReportProgress(0)
+            c156923944c5b917a56d6f9638a45ced8 = 0
+            Dim airspaceList As New List(Of Airspace)
+            Dim boundaryPointList As New List(Of BoundaryPoint)
+            Dim airspaceControllerList As New List(Of AirspaceATCController)
+            Dim highestControllerId As Integer = 0
+            Dim highestAirspaceId As Integer = 0
+            Dim highestBoundaryPointId As Integer = 0
+            ' Controllers linked to any airspace are removed and committed first, so the
+            ' highest-Id lookup below only sees the controllers that remain. New controller Ids
+            ' continue from there.
+            Dim deleteControllers = (From c In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Airspaces.Count > 0).ToList
+            c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.RemoveRange(deleteControllers)
+            Dim iRet As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges
+            Dim userControllers = (From c In Me.c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
+            Dim lastRecord = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
+            If lastRecord IsNot Nothing Then
+                highestControllerId = lastRecord.Id
+            End If
+            Dim controllerList As New List(Of ATCController)
+            Dim xmlDoc As XmlDocument = New XmlDocument
+            xmlDoc.Load(c07225f62705ced1b92c40d3f7b0b8d8c)
+            If xmlDoc IsNot Nothing Then
+                ' Only children of the first PolygonParent element with more than one attribute
+                ' become airspaces. Without a PolygonParent this throws, and the outer Catch skips
+                ' the completion message.
+                Dim airspaces = (From a As XmlNode In xmlDoc.GetElementsByTagName("PolygonParent")(0).ChildNodes Where a.Attributes.Count > 1).ToList
+                With airspaces
+                    ' Progress is reported about once per percent. For example, 1000 airspaces
+                    ' gives chunk 10, so reports run 1 to 100. Under 50 airspaces CInt rounds to
+                    ' 0, so chunk becomes Count and there is a single report.
+                    Dim chunk As Integer = CInt(.Count / 100)
+                    If chunk = 0 Then chunk = .Count
+                    Dim airspacesProcessed As Integer = 0
+                    For Each p As XmlNode In .ToList
+                        highestAirspaceId += 1
+                        ' The same Type value is used by the cleanup delete of empty airspaces
+                        ' below.
+                        Dim airspace = New Airspace With {.Id = highestAirspaceId, .Type = 13, .Name = p.Attributes("Name").Value}
+                        airspaceList.Add(airspace)
+                        Dim airspaceBoundaryPoints As New List(Of BoundaryPoint)
+                        For Each c As XmlNode In p.ChildNodes
+                            Select Case c.Name
+                                Case "Polygon"
+                                    Dim sLat As String = c.Attributes("Latitude").Value
+                                    Dim sLon As String = c.Attributes("Longitude").Value
+                                    ' Only the latitude is tested. The longitude is assumed to use
+                                    ' the same format.
+                                    If IsNumeric(sLat) Then
+                                        airspace.CenterPoint = New GeoPoint(CSng(Val(sLat)), CSng(Val(sLon)))
+                                    Else
+                                        airspace.CenterPoint = New GeoPoint(CSng(Geo.DegLatToDec(sLat)), CSng(Geo.DegLonToDec(sLon)))
+                                    End If
+                                Case "ATCAirportName"
+                                    Dim atts = c.Attributes
+                                    highestControllerId += 1
+                                    Dim controller = New ATCController() With {.Id = highestControllerId,
+                                                                                .Frequency = Val(atts(0).Value),
+                                                                                .Type = ATCControllerType.Center,
+                                                                                .Name = atts(2).Value, .UserModified = True}
+                                    ' set the position after building the polygon list, see Dim center below
+                                    controllerList.Add(controller)
+                                    ' This link points at the current airspace. It may be
+                                    ' redirected below if another airspace has the same center.
+                                    Dim airspaceController = New AirspaceATCController With {.Airspace_Id = highestAirspaceId, .ATCController_Id = controller.Id}
+                                    airspaceControllerList.Add(airspaceController)
+                                Case "BoundaryPoint"
+                                    Dim sLat As String = c.Attributes("Latitude").Value
+                                    Dim sLon As String = c.Attributes("Longitude").Value
+                                    Dim Lat As Double
+                                    Dim Lon As Double
+                                    If IsNumeric(sLat) Then
+                                        ' CSng narrows the value to single precision before it is
+                                        ' stored in the Double.
+                                        Lat = CSng(Val(sLat))
+                                        Lon = CSng(Val(sLon))
+                                    Else
+                                        Lat = CSng(Geo.DegLatToDec(sLat))
+                                        Lon = CSng(Geo.DegLonToDec(sLon))
+                                    End If
+                                    highestBoundaryPointId += 1
+                                    Dim boundaryPoint As New BoundaryPoint() With {.Id = highestBoundaryPointId, .Position_Latitude = Lat,
+                                    .Position_Longitude = Lon, .AirspaceId = highestAirspaceId}
+                                    boundaryPointList.Add(boundaryPoint)
+                                    airspaceBoundaryPoints.Add(boundaryPoint)
+                            End Select
+
+                        Next
+                        airspacesProcessed += 1
+                        ' Until the final update below, the loaded count only moves on chunk
+                        ' boundaries.
+                        If airspacesProcessed Mod chunk = 0 Then
+                            c156923944c5b917a56d6f9638a45ced8 = airspacesProcessed
+                            worker.ReportProgress(CInt(airspacesProcessed / chunk))
+                        End If
+                        ' The controller position is the center of this airspace's boundary
+                        ' points.
+                        If controllerList.Count > 0 Then
+                            ' set position for the controller
+                            Dim center = GetBoundaryCenterPoint(airspaceBoundaryPoints)
+                            ' update the last controller's setting, which relates to the airspace
+                            controllerList.Last.Position = center
+
+                            ' is there already an airspace centered at this location?
+                            Dim dups = (From a In airspaceList Where a.CenterPoint.Latitude = center.Latitude AndAlso a.CenterPoint.Longitude = center.Longitude).ToList
+                            ' An airspace with the same center already exists. The last link is
+                            ' moved to it and the new airspace is dropped from the insert list.
+                            If dups.Count > 0 Then
+                                airspaceControllerList.Last.Airspace_Id = dups(0).Id
+                                airspaceList.Remove(airspace)
+                            Else
+                                airspace.CenterPoint = center
+                            End If
+                        End If
+
+                    Next
+                    c156923944c5b917a56d6f9638a45ced8 = airspacesProcessed
+                End With
+                Try
+                    worker.ReportProgress(99)
+                    If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
+                        c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+                    End If
+                    ' The order is: links first, then Type 13 airspaces with no boundary points,
+                    ' then boundary points whose airspace no longer exists.
+                    Dim commandText As String = "DELETE FROM AirspaceATCController;"
+                    Dim r1 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+                    commandText = "Delete From Airspaces where Airspaces.Type = 13 AND (SELECT count(*) from BoundaryPoints where BoundaryPoints.AirspaceId = Airspaces.Id) = 0"
+                    Dim r2 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+                    commandText = "delete From dbo.BoundaryPoints where AirspaceId NOT in (select Id from Airspaces)"
+                    Dim r3 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+                    Dim cs = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                    ' Controllers and airspaces are inserted before the boundary points and links
+                    ' that carry their Ids.
+                    Me.BulkInsert(Of ATCController)(cs, "ATCControllers", controllerList)
+                    Me.BulkInsert(Of Airspace)(cs, "Airspaces", airspaceList)
+                    Me.BulkInsert(Of BoundaryPoint)(cs, "BoundaryPoints", boundaryPointList)
+                    Me.BulkInsert(Of AirspaceATCController)(cs, "AirspaceATCController", airspaceControllerList)
+                    worker.ReportProgress(100)
+                    bkgwkrReadAllTaxiways_RunWorkerCompleted()
+                Catch ex As Exception
+                    Trace.WriteLine("frmAirspaceMaintenance.bkgwkrReadAirspaces_DoWork: " & ex.ToString)
+                End Try
+
+            End If
+            ' A 0 report after loading shows the final count, because the loaded count is no
+            ' longer 0.
+            worker.ReportProgress(0)
+            gTaxiMntImportInProgress = False
+            MsgBox("Center import completed.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Center Import")
+        Catch ex As Exception
+        End Try
+    End Sub
+    Private Sub Me_bkgwkrReadCentersProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadCenters.ProgressChanged
+        ' 0 with nothing loaded is the start of a run, so only the bare captions are shown.
+        If e.ProgressPercentage = 0 Then
+            If c156923944c5b917a56d6f9638a45ced8 = 0 Then
+                SetTextPropertySafely("Taxiways: ", lblCentersPercentDone)
+                SetTextPropertySafely("Loaded: ", lblCentersDone)
+                Exit Sub
+            End If
+        End If
+        SetTextPropertySafely("Taxiways: " & e.ProgressPercentage, lblCentersPercentDone)
+        SetTextPropertySafely("Loaded: " & c156923944c5b917a56d6f9638a45ced8, lblCentersDone)
+    End Sub
+
+    Private Sub bkgwkrReadCenters_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadCenters.RunWorkerCompleted
+        gTaxiMntImportInProgress = False
+        SetCursorPropertySafely(Cursors.Default, Me)
+    End Sub
+
+    Private Sub bkgwkrReadMakeRwysXMLAirports_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.DoWork
+        gTaxiMntImportInProgress = True
+        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
+        loadTaxiDatabase(worker)
+    End Sub
+
+    Private Sub bkgwkrReadMakeRwysXMLAirports_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.ProgressChanged
+        ' The percentage is not shown here, only the processed count.
+        SetTextPropertySafely("Taxiways: ", lblTaxiwayPercentDone)
+        SetTextPropertySafely("Processed: " & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+    End Sub
+    Private Sub bkgwkrReadMakeRwysXMLAirports_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.RunWorkerCompleted
+        gTaxiMntImportInProgress = False
+        MsgBox("Taxiway import completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
+    End Sub
+    Private Sub bkgwkrReadAllTaxiways_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadAllTaxiways.DoWork
+        gTaxiMntImportInProgress = True
+        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
+        c8e17e7d602d88266333b8f4caa9f5bad = 0
+        worker.ReportProgress(0)
+        Dim bDbOpenedLocal As Boolean = False
+        ' The connection is opened here so the deletes share it, and it is closed only if it was
+        ' opened here.
+        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
+            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+            bDbOpenedLocal = True
+        End If
+        ' User-modified airports are read into memory before the Airports table is emptied below.
+        If Not cd644e3483e9c491eb520d1c4c9186a79 Then
+            c943fa7e689eb2f967f32db4cad961e73 = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports Where a.UserModified = True).ToList
+        End If
+
+        Try
+            ' The timeout is 180 seconds, for deletes over whole tables.
+            c66196d167ec480b5a0ee30c3b1a39dc1.Database.CommandTimeout = 180
+            ' Boundary points and taxiways are deleted before airports. This also removes every
+            ' center airspace boundary point.
+            Dim commandText As String = "DELETE FROM dbo.BoundaryPoints;"
+            Dim r1 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            commandText = "delete from dbo.Taxiways"
+            Dim r2 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            commandText = "DELETE FROM dbo.Airports"
+            Dim r3 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            If bDbOpenedLocal Then
+                c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
+            End If
+        Catch ex As Exception
+            ' On a failed delete the import stops here and the load below is skipped.
+            Dim mr = MsgBox("Error with SQL delete: " & ex.ToString, MsgBoxStyle.Exclamation, Nothing)
+            SetCursorPropertySafely(Cursors.Default, Me)
+            Exit Sub
+        End Try
+
+        loadTaxiDatabase(worker)
+        If cd644e3483e9c491eb520d1c4c9186a79 Then
+            loadAirportsInDatabase(worker)
+        End If
+
+        bkgwkrReadAllTaxiways_RunWorkerCompleted()
+        SetCursorPropertySafely(Cursors.Default, Me)
+    End Sub
+
+End Class

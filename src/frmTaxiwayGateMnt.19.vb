@@ -1,0 +1,307 @@
+Imports System.ComponentModel
+Imports System.Data.Entity
+Imports System.Data.Entity.Spatial
+Imports System.Data.SqlClient
+Imports System.IO
+Imports P2A2021.clsExtensionMethods
+Imports BeatlesBlog.SimConnect.Helpers
+
+Partial Public Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Private Sub c4505d51a6006772f7f2dbc07c8c9fd75(worker As Object)
+        Dim icaoCode = CurAirport.ICAO_Code
+        Dim newPaths As New List(Of TaxiPath)
+        Dim newPoints As New List(Of TaxiPoint)
+        Dim pathPointLinks As New List(Of TaxiPathTaxiPoint)
+        Try
+            ' The directory prefix is joined without a separator, so it must end with one.
+            Dim fileName As String = c48f86cd34ef9657596191939111b6f4d + "TaxiwayGates.txt"
+            If File.Exists(fileName) Then
+                worker.Invoke(0)
+                c71f634978447462856a7238ac2a526f4 = False
+
+                c8e17e7d602d88266333b8f4caa9f5bad = 0
+                ' Any line containing "Taxiway" anywhere is dropped, data lines included.
+                Dim lines As List(Of String) = File.ReadAllLines(fileName) _
+        .Where(Function(line) Not line.Contains("Taxiway")).Select(Function(line) line).ToList()
+                ce791439f2931faf3e0184817fb84c039 = lines.Count
+                ' This is a report step of about one percent. For 250 lines CInt(2.5) rounds to
+                ' even, giving 2. For 30 lines it gives 0 and is set to 30, so only the first line
+                ' reports.
+                Dim reportInterval As Integer = CInt(ce791439f2931faf3e0184817fb84c039 / 100R)
+                If reportInterval = 0 Then reportInterval = ce791439f2931faf3e0184817fb84c039
+                Dim connectionString = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection _
+        .ConnectionString
+                Dim newLinks As New List(Of TaxiPathTaxiPoint)
+                ' Ids are set here in memory, not by the database, so link rows can name them
+                ' before anything is inserted. The old rows still exist at this point, so starting
+                ' above their highest Id avoids collisions.
+                If (c0a119b8acaa1027b8ede985f4508b7b1 = 0) Then
+                    c0a119b8acaa1027b8ede985f4508b7b1 =
+            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
+                    c305cefd8fe77633ded7c67c7b65da3c8 =
+            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
+                End If
+                ' With an empty table LastOrDefault gives 0, and this step plus the one before
+                ' each use makes the first new path Id 2.
+                c0a119b8acaa1027b8ede985f4508b7b1 += 1 'dont want 0 (zero) value in DB
+                c305cefd8fe77633ded7c67c7b65da3c8 += 1 'dont want 0 (zero) value in DB
+                Dim addedPoints As New List(Of TaxiPoint)
+                Dim knownPoints As New List(Of TaxiPoint)
+                For lineIndex As Integer = 0 To lines.Count - 1
+                    If lineIndex Mod reportInterval = 0 Then
+                        c8e17e7d602d88266333b8f4caa9f5bad = lineIndex
+                        worker.Invoke((CInt(lineIndex) / CInt(
+                ce791439f2931faf3e0184817fb84c039)))
+                    End If
+                    Dim fields() As String =
+                lines.Item(lineIndex).
+                Split(","c)
+                    Dim pathName As String = fields(1)
+                    Dim secondField As String = fields(2)
+                    Dim fieldIndex = 2
+                    Dim newPath As TaxiPath = Nothing
+                    ' The bound keeps fieldIndex + 7 inside the array. With 14 fields, segments
+                    ' start at 2 and 6 only, because 10 is not below 7.
+                    While fieldIndex < fields.Count - 7 AndAlso
+              Not String.IsNullOrEmpty(fields(fieldIndex))
+                        Dim segmentStart = fieldIndex
+                        ' Every segment becomes its own path row, and all rows from one line share
+                        ' pathName.
+                        c0a119b8acaa1027b8ede985f4508b7b1 += 1
+                        newPath =
+                    New TaxiPath With {.Id = c0a119b8acaa1027b8ede985f4508b7b1, .Airport_Id = CurAirport.Id, .Name = pathName, .Type = TaxiPathType.Taxi}
+                        If IsNumeric(fields(fieldIndex)) Then
+                            newPath.Width = Single.Parse(fields(fieldIndex))
+                        Else
+                            ' A non-numeric width falls back to 50.
+                            newPath.Width = 50
+                        End If
+                        newPaths.Add(newPath)
+
+                        Dim startLatitude As Single = 0
+                        Dim startLongitude As Single = 0
+                        ' A failed parse leaves the coordinate at 0 instead of stopping the
+                        ' import.
+                        Dim startLatParsed = Single.TryParse(fields(segmentStart + 1), startLatitude)
+                        Dim startLonParsed = Single.TryParse(fields(segmentStart + 2), startLongitude)
+                        Dim startPosition As New GeoPoint(startLatitude, startLongitude)
+                        ' knownPoints spans every line of the file, so a junction shared by
+                        ' several paths gets one point Id and several link rows.
+                        Dim existingStart As TaxiPoint = knownPoints _
+                    .Where(Function(point) _
+                    Me.c5ea957584f3a410901248896dc8506af(point, startPosition)).FirstOrDefault
+                        Dim startPoint As TaxiPoint
+                        If (existingStart IsNot Nothing) Then
+                            startPoint = existingStart
+                        Else
+                            c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                            ' Integer.Parse throws on a non-numeric type. The Catch then ends the
+                            ' whole import, and because inserting starts only after the loop, no
+                            ' rows from any line are written.
+                            startPoint = New TaxiPoint With
+                        {
+                            .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                            .Airport_Id = CurAirport.Id,
+                            .Position = startPosition,
+                            .Name = pathName,
+                            .Type = Integer.Parse(fields(segmentStart + 3))
+                        }
+                            newPoints.Add(startPoint)
+                            knownPoints.Add(startPoint)
+                            addedPoints.Add(startPoint)
+                        End If
+                        Dim startLink As New TaxiPathTaxiPoint With
+                    {
+                        .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                        .TaxiPoints_Id = startPoint.Id
+                    }
+                        newLinks.Add(startLink)
+                        Dim endLatitude As Single = 0
+                        Dim endLongitude As Single = 0
+                        Dim endLatParsed = Single.TryParse(fields(segmentStart + 5), endLatitude)
+                        Dim endLonParsed = Single.TryParse(fields(segmentStart + 6), endLongitude)
+                        Dim endPosition As New GeoPoint(endLatitude, endLongitude)
+                        Dim existingEnd As TaxiPoint = knownPoints.Where(Function(point) c5ea957584f3a410901248896dc8506af(point, endPosition)).FirstOrDefault
+                        Dim endPoint As TaxiPoint
+                        If (existingEnd IsNot Nothing) Then
+                            endPoint = existingEnd
+                        Else
+                            c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                            endPoint = New TaxiPoint With
+                        {
+                            .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                            .Airport_Id = CurAirport.Id,
+                            .Position = endPosition,
+                            .Name = pathName,
+                            .Type = Integer.Parse(fields(segmentStart + 7))
+                        }
+                            newPoints.Add(endPoint)
+                            knownPoints.Add(endPoint)
+                            addedPoints.Add(endPoint)
+                        End If
+                        ' A zero-length segment reuses the start point, and a second link row for
+                        ' the same path and point would duplicate the pair.
+                        If (endPoint.Id <> startPoint.Id) Then
+                            Dim endLink As New TaxiPathTaxiPoint With
+                        {
+                            .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                            .TaxiPoints_Id = endPoint.Id
+                        }
+                            newLinks.Add(endLink)
+                        End If
+                        ' Advancing by 4 makes each segment's end point the next segment's start.
+                        ' Fields 2..9 form segment one and fields 6..13 segment two, so field 6 is
+                        ' both segment one's end latitude and segment two's width.
+                        fieldIndex += 4
+                    End While
+                Next
+                ' This makes the label show the full line count, not the last reported index.
+                c8e17e7d602d88266333b8f4caa9f5bad = ce791439f2931faf3e0184817fb84c039
+                ' 99 is sent before the inserts, so 100 is only reported once all three have
+                ' finished.
+                worker.Invoke(99)
+                ' Link rows refer to the Ids of both paths and points, so they are inserted last.
+                Me.BulkInsert(Of TaxiPath)(connectionString, "TaxiPaths", newPaths)
+                Me.BulkInsert(Of TaxiPoint)(connectionString, "TaxiPoints", newPoints)
+                BulkInsertManyToManyTable(connectionString, "TaxiPathTaxiPoints", "TaxiPaths_Id",
+                                          "TaxiPoints_Id", newLinks)
+                newPaths.Clear()
+                newPaths = Nothing
+                newPoints.Clear()
+                newPoints = Nothing
+                newLinks.Clear()
+                newLinks = Nothing
+                worker.Invoke(100)
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Process Taxiway file error: " + ex.ToString())
+        End Try
+    End Sub
+
+    Private Sub c446123eec3733e7aa8eae29af83c9ee5(sender As Object, e As DoWorkEventArgs) Handles bkgwkrReadAptTaxiways.DoWork
+        gTaxiMntImportInProgress = True
+        Dim connectionOpened As Boolean = False
+        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
+            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+            connectionOpened = True
+        End If
+
+        If String.IsNullOrEmpty(gDataDirectory) Then
+            gDataDirectory = Path.GetDirectoryName(Application.ExecutablePath) &
+            "\MSFS_Topdown\Data"
+        End If
+
+        Dim outputFile As String = gDataDirectory &
+        "\TaxiMnt\" & CurAirport.ICAO_Code & "\TaxiMnt.txt"
+        If Not Directory.Exists(Path.GetDirectoryName(outputFile)) Then
+            Dim createdDirectory As DirectoryInfo = Directory.CreateDirectory(
+            Path.GetDirectoryName(outputFile))
+        End If
+        ' An existing output file gets a new name from GetNewFileName and is not reused.
+        If File.Exists(outputFile) Then
+            outputFile = GetNewFileName(Path.GetDirectoryName(outputFile),
+                                                        Path.GetFileNameWithoutExtension(outputFile),
+                                                        Path.GetExtension(outputFile))
+        End If
+        If Not cb8b6cbe8141153b4537cd21e1de03005(CurAirport.ICAO_Code, outputFile) Then
+            If MsgBox("Apt_Taxiway.x file is missing or invalid - continue", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), _
+        Constants.vbSuccess) = MsgBoxResult.No Then
+                gTaxiMntImportInProgress = False
+                ' Answering No ends the work before any rows are marked for deletion.
+                bkgwkrReadAptTaxiways.CancelAsync()
+                Exit Sub
+            End If
+        End If
+
+        ' RemoveRange only marks the old points and paths for deletion in the context. They are
+        ' deleted when SaveChanges runs in the completed handler, after the new rows are already
+        ' bulk inserted.
+        Dim oldPoints As IQueryable(Of TaxiPoint) = From pointRow In _
+        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints
+                                                                           Where (pointRow.Airport.ICAO_Code _
+        = CurAirport.ICAO_Code)
+                                                                           Select pointRow
+        Dim removedPoints = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.RemoveRange(oldPoints)
+
+        Dim oldPaths As IQueryable(Of TaxiPath) = From pathRow In _
+        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths
+                                                                           Where (pathRow.Airport.ICAO_Code _
+        = CurAirport.ICAO_Code)
+                                                                           Select pathRow
+        Dim removedPaths = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.RemoveRange(oldPaths)
+
+        ' The connection is closed only if it was opened above. BulkInsert receives just the
+        ' connection string.
+        If connectionOpened Then
+            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
+        End If
+        Dim worker =
+            DirectCast(sender, BackgroundWorker)
+        c4505d51a6006772f7f2dbc07c8c9fd75(worker)
+        c302ef5dcaa7c7c8cb61a1397079355b6(worker, CurAirport)
+        gTaxiMntImportInProgress = False
+    End Sub
+
+    Private Sub c6c9bba1e804e64a8b9f445fb51692826(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
+        c39bc3ca4d246dec111300fbd88ff7b43("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
+        c39bc3ca4d246dec111300fbd88ff7b43("Taxiways processed:" & CInt(c8e17e7d602d88266333b8f4caa9f5bad), lblTaxiwaysProcessed)
+    End Sub
+
+    Private Sub c6ba1f665bf26b7bda637b2a946d656d1(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAllTaxiways.RunWorkerCompleted
+        gTaxiMntImportInProgress = False
+        MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.OkOnly Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
+    End Sub
+
+    Private Sub c9a240472a174f4de7f5fd4411c896902(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptTaxiways.RunWorkerCompleted
+        gTaxiMntImportInProgress = False
+        ' This deletes the old rows. Errors in the import are only traced, so this still runs and
+        ' removes them even when no new rows were inserted.
+        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+        MsgBox("TaxiWay Import Complete.  You will need to review the data.  Specifically, zooming in or out within the MAP tab will reposition the taxiways.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
+        cd9fc13ca5832ef784d984c9cb5380725()
+        cba97596e57f25e06bc0b1db54d5b544d()
+        If CurAirport IsNot Nothing Then
+            ' The airport is reloaded by ICAO code so the bound lists pick up the new rows before
+            ' ResetBindings.
+            CurAirport = c62b376842b305bb312c6cce400a13a98(CurAirport.ICAO_Code)
+            txtICAO.Text = CurAirport.ICAO_Code
+            bsTaxiPaths.ResetBindings(False)
+            bsTaxiPoints.ResetBindings(False)
+            bsGates.ResetBindings(False)
+            cec1fb074531ac9162c047c26e17173a7()
+            tabsMain.SelectedTab = tabMap
+        End If
+        cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.Default, Me)
+
+    End Sub
+
+    Private Sub cf4ba54c18bd9a5a60db0b91d29165f89(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
+        gTaxiMntImportInProgress = False
+        c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
+        Dim savedCount As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+        Dim result As MsgBoxResult = MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
+        c025bb9440dce5023fd5c9fbff8cf613d()
+        If CurAirport IsNot Nothing Then
+            CurAirport = c62b376842b305bb312c6cce400a13a98(CurAirport.ICAO_Code)
+            txtICAO.Text = CurAirport.ICAO_Code
+            bsTaxiPaths.ResetBindings(False)
+            bsTaxiPoints.ResetBindings(False)
+            bsGates.ResetBindings(False)
+            c1f927f1ff86e0d47883b09056555b368()
+            tabsMain.SelectedTab = tabMap
+        End If
+    End Sub
+
+    Private Function caac01a38b3f90df22a0b9434d6363d62(lines As List(Of String)) _
+        As List(Of String())
+        Dim lineList As List(Of String) = lines
+        Return (From line In lineList
+                Let fields = line.Substring(0, line.IndexOf("  ")).Split(","c)
+                Where Not line.Substring(0, line.IndexOf("  ")).Trim.Contains(" "c)
+                Select fields).ToList().ToList()
+    End Function
+
+
+End Class

@@ -1,0 +1,51 @@
+Partial Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents btnSaveTaxiway As System.Windows.Forms.Button
+    Friend WithEvents btnDisplayRoute As System.Windows.Forms.Button
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cbTaxiPointType As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtTaxiPathID As System.Windows.Forms.TextBox
+    Friend WithEvents txtTaxiPathWidth As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txtTaxiPathWeightLimit As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents cbSurfaceType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents cbTaxiPathType As System.Windows.Forms.ComboBox
+    Friend WithEvents txtTaxiPathName As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents btnShowHideTaxiways As System.Windows.Forms.Button
+    Friend WithEvents GMap1 As GMap.NET.WindowsForms.GMapControl
+    Friend WithEvents bsTaxiPaths As System.Windows.Forms.BindingSource
+    Friend WithEvents bsTaxiPoints As System.Windows.Forms.BindingSource
+    Friend WithEvents bsRunways As System.Windows.Forms.BindingSource
+    Friend WithEvents bsGates As System.Windows.Forms.BindingSource
+    Friend WithEvents cmMap As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents MoveAircraftToHereToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SetActiveRunwayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddTaxiPathToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddTaxiPath_SelectFirstPoint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddTaxiPath_SelectSecondPoint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txtICAO As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents SetTaxiToPosition_ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TextBox1 As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents ToolStripMenuItem4 As ToolStripMenuItem
+    Friend WithEvents AddGateToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents txtGateName As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents txtGateId As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label9 As Label
+End Class

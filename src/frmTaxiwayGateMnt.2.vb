@@ -1,0 +1,77 @@
+Imports Equin.ApplicationFramework
+Imports GMap.NET
+Imports GMap.NET.MapProviders
+Imports GMap.NET.WindowsForms
+Imports GMap.NET.WindowsForms.Markers
+Imports P2A2021.ConflictNodeController
+
+Partial Public Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Private caace9188be1846f6188e8cd39dde1823 As System.ComponentModel.IContainer
+
+    Private c3f24f64882024f9932bc3e585ffb5fae As New GeoPoint
+
+    Private c9c908feb411aeaf92c4fa60ad4373dd5 As Boolean = False
+    Private cd644e3483e9c491eb520d1c4c9186a79 As Boolean = False
+    Private ca4869448479313116f9031731479578e As Boolean = False
+    Private c188a83f9a7a3bc6e475c5163dadf2324 As Boolean = False
+    ''' <summary>
+    ''' One instance per form, because Random objects created in quick succession on .NET Framework
+    ''' share a time-based seed and repeat values.
+    ''' </summary>
+    Private cae3cc0c4e3438fd52930bdb5f6b741be As New System.Random()
+
+    ''' <summary>
+    ''' Each context tracks only the entities it loaded, so base and dynamic records must be saved
+    ''' through their own context.
+    ''' </summary>
+    Friend c66196d167ec480b5a0ee30c3b1a39dc1 As P2ADataModelContainer = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+    Private c3aabf4c203b7d61c897eab45139300c5 As P2ADataModelContainer = New P2ADataModelContainer(FlightData.DynoDB_Connectionstring)
+
+    Private c2124a88a5b9ac1eb74af90f7d2e22b84() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Brown, Drawing.Color.Red, Drawing.Color.Green, Drawing.Color.Gold, Drawing.Color.Purple,
+        Drawing.Color.Coral, Drawing.Color.Cyan}
+
+    Private c5de9c90700a2618eff5b800befdbb5f5 As New List(Of TaxiPoint)
+    Private cee6de107c8f03008d147e470502569c6 As New List(Of TaxiPath)
+    Private c27b0e5ce187856eae275085f44ac6f1a As New List(Of Gate)
+
+    Private ca7d75ab45d02a0de40960ec91d9328a5 As Gate = Nothing
+    Private cf48c768c188549749a408406bf2379b4 As String = A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(175193)
+
+    Private c0a119b8acaa1027b8ede985f4508b7b1 As Integer = 0
+    Private c305cefd8fe77633ded7c67c7b65da3c8 As Integer = 0
+
+    Private c6a5b7c120413199a7a3ba457f7618ca9 As List(Of ParkingAreaType) = New List(Of ParkingAreaType)
+
+    Private c0c8ca9eaa3f0922034caf872ef464790 As String = ""
+    Private c8a2a960c9b8ec47236e9e2fc2de46689 As String = ""
+
+    ''' <summary>
+    ''' GMap.NET providers are shared singletons; holding all three lets the map switch between
+    ''' street and satellite imagery.
+    ''' </summary>
+    Dim c9048ab0b0e54f6c3b5a37d310ddeadda = OpenStreetMapProvider.Instance
+    Dim c8568cfe132a0dc251f5ba3b358385027 = BingSatelliteMapProvider.Instance
+    Dim c493c5f54c3ee641c62584d091c01eff9 = GoogleSatelliteMapProvider.Instance
+
+    Public Sub New()
+        c43d262e7412f31719fb9a8592ccf1069()
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Finally still runs the base Dispose if disposing the container throws.
+        Try
+            ' False means a finalizer call, where other managed objects must not be touched.
+            If disposing Then
+                If caace9188be1846f6188e8cd39dde1823 IsNot Nothing Then
+                    caace9188be1846f6188e8cd39dde1823.Dispose()
+                End If
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+End Class

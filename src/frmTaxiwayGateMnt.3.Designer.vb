@@ -1,0 +1,50 @@
+Partial Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnImportAptGates As System.Windows.Forms.Button
+    Friend WithEvents btnImportGatesAllAirports As System.Windows.Forms.Button
+    Friend WithEvents cbGateType As System.Windows.Forms.ComboBox
+    Friend WithEvents btnDisplayRouteToGate As System.Windows.Forms.Button
+    Friend WithEvents tabsFunctionSelect As System.Windows.Forms.TabControl
+    Friend WithEvents tabTaxiways As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnImportTaxiwaysFromAllAirports As System.Windows.Forms.Button
+    Friend WithEvents btnImportSingleAptTaxiways As System.Windows.Forms.Button
+    Friend WithEvents tabGates As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents dlgOpenFile As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents tabsMain As System.Windows.Forms.TabControl
+    Friend WithEvents tabMap As System.Windows.Forms.TabPage
+    Friend WithEvents tabAirline As System.Windows.Forms.TabPage
+    Friend WithEvents panelAirlines As Panel
+    Friend WithEvents btnSaveAirlines As Button
+    Friend WithEvents chklbGateAirlines As CheckedListBox
+    Friend WithEvents lblTaxiwayPercentDone As Label
+    Friend WithEvents tabImportScenery As TabPage
+    Friend WithEvents dlgFolders As FolderBrowserDialog
+    Friend WithEvents GroupBox9 As GroupBox
+    Friend WithEvents GroupBox10 As GroupBox
+    Friend WithEvents GroupBox13 As GroupBox
+    Friend WithEvents rbImportFromXPlane As RadioButton
+    Friend WithEvents rbImportFromP3D As RadioButton
+    Friend WithEvents GroupBox12 As GroupBox
+    Friend WithEvents txtXPlaneRootFolder As TextBox
+    Friend WithEvents btnXPlaneRootWxFolder As Button
+    Friend WithEvents txtP3DRootFolder As TextBox
+    Friend WithEvents btnP3DRootFolder As Button
+    Friend WithEvents lblGatesPercentDone As Label
+    Friend WithEvents bsAirports As BindingSource
+    Friend WithEvents bkgwkrReadAllGates As System.ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadAptGates As ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadAptTaxiways As System.ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadAllTaxiways As System.ComponentModel.BackgroundWorker
+    Friend WithEvents lblGatesProcessed As Label
+    Friend WithEvents lblTaxiwaysProcessed As Label
+    Friend WithEvents GroupBox14 As GroupBox
+    Friend WithEvents Label20 As Label
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Label18 As Label
+    Friend WithEvents Label17 As Label
+End Class

@@ -1,0 +1,49 @@
+Partial Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bkgwkrReadAllRunways As System.ComponentModel.BackgroundWorker
+    Friend WithEvents btnAddSelectedToFavorites As System.Windows.Forms.Button
+    Friend WithEvents btnClearFavorites As System.Windows.Forms.Button
+    Friend WithEvents txtGateAirlineSearchTerm As System.Windows.Forms.TextBox
+    Friend WithEvents chkSearchAllAirlines As System.Windows.Forms.CheckBox
+    Friend WithEvents btnClearGateAirlineFilter As System.Windows.Forms.Button
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkGateTypeFilter As System.Windows.Forms.CheckBox
+    Friend WithEvents comboGateTypes As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkGateAirlineFilter As System.Windows.Forms.CheckBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents bsGateAirlines As System.Windows.Forms.BindingSource
+    Friend WithEvents chkHightlightTaxiway As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox18 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkGateNameFilter As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboGates As System.Windows.Forms.ComboBox
+    Friend WithEvents chkShowAssignedGates As System.Windows.Forms.CheckBox
+    Friend WithEvents comboAirlines As System.Windows.Forms.ComboBox
+    Friend WithEvents btnShowHideGates As System.Windows.Forms.Button
+    Friend WithEvents tabRunways As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox19 As System.Windows.Forms.GroupBox
+    Friend WithEvents dgvRunwayTakeoffLandingAllowed As System.Windows.Forms.DataGridView
+    Friend WithEvents lblRwyDesc As System.Windows.Forms.Label
+    Friend WithEvents bkgwkrReadXPAptGates As System.ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadXPAllGates As System.ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadXPAllTaxiways As System.ComponentModel.BackgroundWorker
+    Friend WithEvents bkgwkrReadXPAptTaxiways As System.ComponentModel.BackgroundWorker
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainer2 As System.Windows.Forms.SplitContainer
+    Friend WithEvents GroupBox62 As System.Windows.Forms.GroupBox
+    Friend WithEvents numPrefRwyTailwind As System.Windows.Forms.NumericUpDown
+    Friend WithEvents numPrefRwyCrosswind As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label96 As System.Windows.Forms.Label
+    Friend WithEvents Label97 As System.Windows.Forms.Label
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents btnShowRwyNames As System.Windows.Forms.Button
+    Friend WithEvents btnUndoChanges As System.Windows.Forms.Button
+    Friend WithEvents chkOverwriteGatesAtModifiedAirports As System.Windows.Forms.CheckBox
+    Friend WithEvents chkOverwriteTaxiwaysAtModifiedAirports As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox20 As System.Windows.Forms.GroupBox
+    Friend WithEvents lbModifiedAirports As System.Windows.Forms.ListBox
+    Friend WithEvents bsModifiedAirports As System.Windows.Forms.BindingSource
+End Class

@@ -1,0 +1,49 @@
+Partial Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkMarkAirportsAsUnmodified As System.Windows.Forms.CheckBox
+    Friend WithEvents tabSaveLoad As System.Windows.Forms.TabPage
+    Friend WithEvents btnLoadAirportTaxiways As System.Windows.Forms.Button
+    Friend WithEvents btnLoadAirportGates As System.Windows.Forms.Button
+    Friend WithEvents btnSaveAptTaxiways As System.Windows.Forms.Button
+    Friend WithEvents btnSaveAptGates As System.Windows.Forms.Button
+    Friend WithEvents GroupBox22 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents btnReverseChanges As System.Windows.Forms.Button
+    Friend WithEvents dlgSaveFile As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents GroupBox21 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblCentersDone As System.Windows.Forms.Label
+    Friend WithEvents lblCentersPercentDone As System.Windows.Forms.Label
+    Friend WithEvents btnImportARTCCs As System.Windows.Forms.Button
+    Friend WithEvents bkgwkrReadCenters As System.ComponentModel.BackgroundWorker
+    Friend WithEvents tabAirspace As System.Windows.Forms.TabPage
+    Friend WithEvents btnShowARTCCAirspace As System.Windows.Forms.Button
+    Friend WithEvents btnShowAirportAirspace As System.Windows.Forms.Button
+    Friend WithEvents bsARTCCtlrs As System.Windows.Forms.BindingSource
+    Friend WithEvents btnSaveARTCC As System.Windows.Forms.Button
+    Friend WithEvents cmTaxiPt As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiDeleteTaxiPoint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SetTypeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiHoldShortPtType As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiILSHoldShortPtType As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiNormalPtType As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmTaxiPath As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiDeleteTaxiPath As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiAddNewTaxiPoint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiParkingPtType As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmGate As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmiDeleteGate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddTaxiPathToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiAddPathFirstTaxiPt As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiAddTaxiPathSecondTaxiPt As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiRenamePath As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiSetTaxiPathTypeToParking As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,446 @@
+Imports GMap.NET.WindowsForms
+Imports System.Data.Entity
+Imports System.IO
+Imports Microsoft.Win32
+
+Partial Public Class frmTaxiwayGateMnt
+    Inherits System.Windows.Forms.Form
+
+    Private layOverlay As GMapOverlay
+    Private DEPArr As GeoPoint
+    Private showAllTaxiways As Boolean
+    Friend dbContainer As P2ADataModelContainer
+    Private pntMarker As GMapMarker
+    Private routeLine As GMapRoute
+    Private bDragInProgress As Boolean
+    Private bMarkerClicked As Boolean
+    Private STRPoint As TaxiPoint
+    Private FromRwy As Runway
+    Private ToGate As GeoPoint
+    Private CurFileType As String
+    Private MaxFolder As String
+    Private IFRFolder As String
+    Private ICAO_Folder As String
+
+#Region "New point addition"
+    ''' <summary>
+    ''' Splits curPath at gPos. A path from A to B becomes curPath from A to the new point N, plus a
+    ''' new path from N to B. The new path copies the name, surface, type, weight limit and width.
+    ''' Returns N.
+    ''' </summary>
+    Private Function AddNewTaxiPoint(ByVal curPath As TaxiPath, ByVal gPos As GeoPoint, ByVal _TaxiPointType As TaxiPointType) As TaxiPoint
+        ' Creating a new point in the middle of selected path
+        Dim newPoint As New TaxiPoint
+        newPoint.Airport = CurAirport
+        newPoint.Position = gPos
+        newPoint.Reverse = False
+        newPoint.Type = _TaxiPointType
+        bsTaxiPoints.Add(newPoint)
+        CurAirport.TaxiPoints.Add(newPoint)
+
+        ' Remove the last Path from both ends
+        Dim LastPoint As TaxiPoint = curPath.TaxiPoints.Last
+        ' B is unlinked from both sides so the path and point collections stay in step. The new
+        ' point then takes B's place as the end of curPath.
+        LastPoint.TaxiPaths.Remove(curPath)
+        curPath.TaxiPoints.Remove(LastPoint)
+
+        ' Replace Destination with new point
+        curPath.TaxiPoints.Add(newPoint)
+        newPoint.TaxiPaths.Add(curPath)
+
+        ' Add new segment path between previously last point and new added point
+        Dim newPath As Object = bsTaxiPaths.AddNew
+        bsTaxiPaths.Position = bsTaxiPaths.IndexOf(newPath)
+
+        newPath.Airport = CurAirport
+        newPath.Name = curPath.Name
+        newPath.SurfaceType = curPath.SurfaceType
+        newPath.Type = curPath.Type
+        newPath.WeightLimit = curPath.WeightLimit
+        newPath.Width = curPath.Width
+
+        ' Link the new path to points as their origin
+        newPath.TaxiPoints.Add(newPoint)
+        newPath.TaxiPoints.Add(LastPoint)
+
+        ' Now add path to points as a way stop
+        CurAirport.TaxiPaths.Add(newPath)
+        newPoint.TaxiPaths.Add(newPath)
+        LastPoint.TaxiPaths.Add(newPath)
+
+        ' Save changes
+        bsTaxiPaths.EndEdit()
+        bsTaxiPoints.EndEdit()
+
+        ' Let's go to the new added point
+        bsTaxiPoints.Position = bsTaxiPoints.IndexOf(newPoint)
+
+        ' Adding all the paths segments and points
+        MakeAllPaths()
+        MakeAllPoints()
+
+        ' finally! send back the added TP
+        Return newPoint
+
+    End Function
+#End Region
+
+#Region "Right-clicking the Route: Removing points"
+
+    Private Sub tsmiRemovePath_Click(sender As Object, e As EventArgs)
+
+        If routeLine Is Nothing Then
+            Return
+        End If
+
+        Try
+            Dim SelPath As TaxiPath = routeLine.Tag
+            If SelPath Is Nothing Then
+                Return
+            End If
+
+            ' Counting down keeps the lower indices valid if unlinking a point also drops it from
+            ' SelPath.TaxiPoints.
+            For pi = SelPath.TaxiPoints.Count - 1 To 0 Step -1
+                Dim tp As TaxiPoint = SelPath.TaxiPoints.ElementAtOrDefault(pi)
+                ' A point whose only path is the one being removed would be left isolated. It is
+                ' deleted from the binding source, the airport and the context. A shared point
+                ' only loses its link to this path.
+                If tp.TaxiPaths.Count < 2 Then
+                    bsTaxiPoints.Remove(tp)
+                    CurAirport.TaxiPoints.Remove(tp)
+                    dbContainer.TaxiPoints.Remove(tp)
+                Else
+                    tp.TaxiPaths.Remove(SelPath)
+                End If
+            Next
+
+            bsTaxiPaths.Remove(SelPath)
+            CurAirport.TaxiPaths.Remove(SelPath)
+            dbContainer.TaxiPaths.Remove(SelPath)
+
+            bsTaxiPoints.EndEdit()
+            bsTaxiPaths.EndEdit()
+            ' Cleared so a later click returns early at the check above instead of acting on the
+            ' deleted path.
+            routeLine = Nothing
+            MakeAllPaths()
+            MakeAllPoints()
+
+        Catch ex As Exception
+            Trace.WriteLine("Software error in tsmiRemovePath_Click: " & ex.ToString)
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+#End Region
+
+#Region "Right-clicking the Marker : Removing points"
+    Private Sub tsmiAddNewTaxiPoint_Click(sender As Object, e As EventArgs)
+        If pntMarker Is Nothing Then
+            Return
+        End If
+        Try
+            Dim selPoint As TaxiPoint = pntMarker.Tag
+            ' The start point is cleared when it is the one being deleted, so it no longer refers
+            ' to a removed point.
+            If STRPoint IsNot Nothing AndAlso selPoint.Id = STRPoint.Id Then
+                STRPoint = Nothing
+            End If
+            ' A point joining two paths is bridged. With tp1 from A to S and tp2 from S to B, tp2
+            ' becomes A to B and tp1 is deleted. Only the first two paths of the point are looked
+            ' at.
+            If selPoint.TaxiPaths.Count > 1 Then
+                ' path that will be kept and extended
+                Dim tp2 As TaxiPath = selPoint.TaxiPaths.ElementAtOrDefault(1)
+
+                ' path that will be removed
+                Dim tp1 As TaxiPath = selPoint.TaxiPaths.ElementAtOrDefault(0)
+                Dim nextPoint As TaxiPoint = Nothing
+
+                ' tp2 now takes the place of tp1, so it is linked to the other end of tp1
+                If ReferenceEquals(tp1.TaxiPoints.ElementAtOrDefault(0), selPoint) Then
+                    nextPoint = tp1.TaxiPoints.ElementAtOrDefault(1)
+                Else
+                    nextPoint = tp1.TaxiPoints.ElementAtOrDefault(0)
+                End If
+
+                tp2.TaxiPoints.Add(nextPoint)
+                tp2.TaxiPoints.Remove(selPoint)
+
+                bsTaxiPaths.Remove(tp1)
+                CurAirport.TaxiPaths.Remove(tp1)
+                dbContainer.TaxiPaths.Remove(tp1)
+            End If
+
+            bsTaxiPoints.Remove(selPoint)
+            CurAirport.TaxiPoints.Remove(selPoint)
+            dbContainer.TaxiPoints.Remove(selPoint)
+
+            Dim pointState As EntityState = dbContainer.Entry(selPoint).State
+
+            bsTaxiPoints.EndEdit()
+            bsTaxiPaths.EndEdit()
+            ' Marker and drag state are reset so later mouse events do not act on the deleted
+            ' point.
+            pntMarker = Nothing
+            bMarkerClicked = False
+            bDragInProgress = False
+
+            SetFormCursor(Cursors.WaitCursor, Me)
+            MakeAllPaths()
+            MakeAllPoints()
+            SetFormCursor(Cursors.Default, Me)
+
+        Catch ex As Exception
+            Trace.WriteLine("Software error in tsmiAddNewTaxiPoint_Click: " & ex.ToString)
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+#End Region
+
+#Region "Display Route with right click and wizard buttons"
+    Private Sub btnDisplayRoute_Click(sender As Object, e As EventArgs) Handles btnDisplayRoute.Click
+        DisplayRouteToRunway()
+    End Sub
+
+    Private Sub DisplayRouteToRunway()
+        GMapClearOverlay(GMap1, layOverlay)
+        SetFormCursor(Cursors.WaitCursor, Me)
+        ' Each target is tried first within its own parking network and only then with networks
+        ' merged. The message appears only when both attempts fail.
+        Try
+            ' A selected gate takes precedence; the runway branch runs only while ToGate is
+            ' Nothing.
+            If ToGate Is Nothing Then
+                ' With no runway chosen, the airport's IFR departure runway is used. If the
+                ' airport has none and DEPArr is set, the active departure runway is first set to
+                ' the runway nearest DEPArr.
+                If FromRwy Is Nothing Then ' Let's go with Departure/Arrival runway selected from Airport
+                    If CurAirport.IFRDepartureRunway Is Nothing Then
+                        If Not DEPArr Is Nothing Then
+                            ' For airports created from runways scratch
+                            CurAirport.ActiveDepartureRunway = CurAirport.GetNearestRunway(DEPArr)
+                        End If
+                    End If
+                    FromRwy = CurAirport.IFRDepartureRunway
+                End If
+                ' First let's see if the runway is in the same assoc parking position networks
+                If Not FindAndDisplayRoute(CurAirport, FromRwy, False) Then
+                    ' If not, let's check if we can merge to parking position networks 
+                    If Not FindAndDisplayRoute(CurAirport, FromRwy, True) Then
+                        MsgBox("Where can we find a route ?", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Not linked")
+                    End If
+                End If
+            Else
+                ' First let's see if the gate is in the same assoc parking position networks
+                If Not FindAndDisplayRoute(CurAirport, ToGate, False) Then
+                    ' If not, let's check if we can merge to parking position networks 
+                    If Not FindAndDisplayRoute(CurAirport, ToGate, True) Then
+                        Dim msgRet As MsgBoxResult = MsgBox("Where can we find a route ?", CType(&H40000, MsgBoxStyle), "Not linked")
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+        Finally
+            ' Restores the cursor on every path, including errors swallowed by the empty Catch.
+            SetFormCursor(Cursors.Default, Me)
+        End Try
+
+    End Sub
+
+    Private Sub tsmiRouteToRwyPosition_Click(sender As Object, e As EventArgs) Handles tsmiRouteToRwyPosition.Click
+        DisplayRouteToRunway()
+
+    End Sub
+
+    Private Sub btnDisplayRouteToGate_Click(sender As Object, e As EventArgs) Handles btnDisplayRouteToGate.Click
+        DisplayRouteToGate()
+    End Sub
+
+    Private Sub tsmiRouteToGate_Click(sender As Object, e As EventArgs) Handles tsmiRouteToGate.Click
+        DisplayRouteToGate()
+
+    End Sub
+
+    Private Sub DisplayRouteToGate()
+        If bsGates.Current IsNot Nothing Then
+            ' ToGate keeps its previous value when no gate is current. It is not cleared here, so
+            ' afterwards DisplayRouteToRunway also follows the gate branch.
+            ToGate = bsGates.Current.Position
+        End If
+
+        ' Tries the gate's own parking network first, then allows networks to be merged. When both
+        ' fail, no message is shown here, unlike the runway route.
+        If Not FindAndDisplayRoute(CurAirport, ToGate, False) Then
+            FindAndDisplayRoute(CurAirport, ToGate, True)
+        End If
+    End Sub
+#End Region
+
+    Private Sub btnImportSingleAptTaxiways_Click(sender As Object, e As EventArgs) Handles btnImportSingleAptTaxiways.Click
+        ' Without a current airport, the ICAO text is looked up upper-cased, and a match becomes
+        ' the current airport.
+        If CurAirport Is Nothing Then
+            If Not String.IsNullOrEmpty(txtICAO.Text) Then
+                ' Find if it is in the database or not
+                Dim curApt As Airport = FlightData.GetAirport(txtICAO.Text.ToUpper, False, True)
+                ' If the airport is found, then keep it
+                If Not curApt Is Nothing Then
+                    CurAirport = curApt
+                End If
+            End If
+        End If
+
+        If CurAirport Is Nothing Then
+            Dim msgRet As MsgBoxResult = MsgBox("No airport selected. Irrelevant to update any taxiways from a XML file", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No airport")
+            ICAO_Folder = Nothing
+            Return
+        Else
+            ICAO_Folder = CurAirport.ICAO_Code
+        End If
+
+        IFRFolder = "\IFR GPS data"
+
+        Dim dlgres As MsgBoxResult = MsgBox("Do you want to Load Taxiways and Gates data from a folder " & vbCrLf & " and update the current airport ?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Import from a folder ?")
+        If dlgres = MsgBoxResult.Yes Then
+            MaxFolder = SelectMaxFolder()
+            Dim fTWY As String = MaxFolder
+            If Not MaxFolder Is Nothing Then
+                ' A "FOLDER" selection is read as a directory. Any other type needs both the
+                ' configuration and the BGL file in MaxFolder.
+                If CurFileType = "FOLDER" Then
+                    If Directory.Exists(MaxFolder) Then
+                        ReadAndModifyAirportTaxiways()
+                    Else
+                        Dim dlgRet As MsgBoxResult = MsgBox("Sorry, No Selected FTW File found of Airport", CType(&H40000, MsgBoxStyle), "No FTW file found")
+                    End If
+                Else
+                    ' Paths are joined by plain concatenation, so MaxFolder and the file name
+                    ' constants must together supply the separator.
+                    If Not File.Exists(fTWY & CFGFileName) OrElse Not File.Exists(fTWY & BGLFileName) Then
+                        MsgBox("Sorry, No Airport Taxiways data found in folder : " & vbCrLf & "Please check there are both flight1.cfg and flight1.bgl files in the same folder as the scenery.cfg file. Aborting.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No Taxiways data found in file")
+                    Else
+                        ImportSceneryData()
+                    End If
+                End If
+            End If
+        End If
+
+
+    End Sub
+
+    Private Sub btnImportNewMakeRwysAirports_Click(sender As Object, e As EventArgs) Handles btnImportNewMakeRwysAirports.Click
+
+        MaxFolder = SelectMaxFolder()
+
+        If Not MaxFolder Is Nothing Then
+            ' Only the gate names file is checked before the worker starts.
+            If Not File.Exists(MaxFolder & GateNamefileName) Then
+                MsgBox("Sorry, No Airport Gates data found in folder : " & vbCrLf & "Please check there are both flight1.cfg and flight1.bgl files in the same folder as the scenery.cfg file. Aborting.", CType(&H40000, MsgBoxStyle), "No Gate names data found in file")
+            Else
+                ' Progress reporting must be enabled before the worker calls ReportProgress, which
+                ' throws otherwise.
+                bkgwkrReadMakeRwysXMLAirports.WorkerReportsProgress = True
+                ' RunWorkerAsync throws while the worker is still busy, so a click during a
+                ' running import is ignored.
+                If Not bkgwkrReadMakeRwysXMLAirports.IsBusy Then
+                    bkgwkrReadMakeRwysXMLAirports.RunWorkerAsync()
+                End If
+            End If
+        End If
+    End Sub
+
+
+    Private Sub btnImportTaxiwaysFromAllAirports_Click(sender As Object, e As EventArgs) Handles btnImportTaxiwaysFromAllAirports.Click
+        ' ICAO_Folder is cleared here, unlike the single-airport imports, which set it to the
+        ' current ICAO code.
+        ICAO_Folder = Nothing
+        IFRFolder = "\IFR GPS data"
+        Dim dlgres As MsgBoxResult
+
+        ' The confirmation is asked only when showAllTaxiways is set; otherwise the import goes
+        ' ahead directly.
+        If showAllTaxiways Then
+            dlgres = MsgBox("Do you want to Import taxiways from a folder ?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Import from a folder ?")
+        Else
+            dlgres = MsgBoxResult.Yes
+        End If
+        If dlgres = MsgBoxResult.Yes Then
+            MaxFolder = SelectMaxFolder()
+            If Not MaxFolder Is Nothing Then
+                Dim cfgFile As String = MaxFolder & CFGFileName
+                If Not File.Exists(MaxFolder & CFGFileName) OrElse Not File.Exists(MaxFolder & BGLFileName) Then
+                    Dim dlgRet As MsgBoxResult = MsgBox("Sorry, No Airport Taxiways data found in folder : " & vbCrLf & "Please check there are both flight1.cfg and flight1.bgl files in the same folder as the scenery.cfg file. Aborting.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No Taxiways data found in file")
+                    Return
+                End If
+                ' Both files are checked for use by another program before importing, and either
+                ' one in use aborts.
+                If FileInUse(cfgFile) Then
+                    Dim inUseRet As MsgBoxResult = MsgBox("The scenery configuration file is in use by another program. Aborting.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "File in use")
+                    Return
+                End If
+                If FileInUse(MaxFolder & BGLFileName) Then
+                    MsgBox("The scenery data file is in use by another program. Aborting.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "File in use")
+                    Return
+                End If
+                ImportSceneryData()
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Returns True at the first subkey whose named value contains the searched text, and False
+    ''' when none does.
+    ''' </summary>
+    Private Function IsSoftwareInstalled() As Boolean
+        Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("REGISTRY_KEY_PATH")
+        Dim subKeyNames As List(Of String) = regKey.GetSubKeyNames.ToList
+        For Each subKeyName As String In subKeyNames
+            Dim subKey As RegistryKey = regKey.OpenSubKey(subKeyName)
+            If subKey IsNot Nothing Then
+                Dim keyValue As Object = subKey.GetValue("VALUE_NAME")
+                If keyValue IsNot Nothing AndAlso keyValue.Contains("PRODUCT_NAME") Then
+                    Return True
+                End If
+            End If
+        Next
+        Return False
+    End Function
+
+    Private Sub btnImportAptGates_Click(sender As Object, e As EventArgs) Handles btnImportAptGates.Click
+        If CurAirport Is Nothing Then
+            Dim msgRet As MsgBoxResult = MsgBox("No airport selected. Irrelevant to update any taxiways from a XML file", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No airport")
+            ICAO_Folder = Nothing
+            Return
+        End If
+        ICAO_Folder = CurAirport.ICAO_Code
+        IFRFolder = "\IFR GPS Data"
+        Dim dlgres As MsgBoxResult = MsgBox("Do you want to Import Airport Gates data from a folder ?" & vbCrLf & vbCrLf &
+                                            "You need to select a folder containing flight1.cfg and flight1.bgl. in the folder" & vbCrLf &
+                                            "...getting all Airport Gates data to update every entry without any name.", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Import from a folder ?")
+        If dlgres = MsgBoxResult.Yes Then
+            MaxFolder = SelectMaxFolder()
+            If Not MaxFolder Is Nothing Then
+                If CurFileType = "FOLDER" Then
+                    If Directory.Exists(MaxFolder) Then
+                        ReadAndModifyAirportTaxiways()
+                    Else
+                        MsgBox("Sorry, No Selected FTW File found of Airport", CType(&H40000, MsgBoxStyle), Nothing)
+                    End If
+                Else
+                    ' For gates only the configuration file is required, while the taxiway imports
+                    ' also require the BGL file.
+                    If Not File.Exists(MaxFolder & CFGFileName) Then
+                        Dim dlgRet As MsgBoxResult = MsgBox("Sorry, No Airport Gates data found in folder : " & vbCrLf & "Please check there are both flight1.cfg and flight1.bgl files in the same folder as the scenery.cfg file. Aborting.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No Taxiways data found in file")
+                    Else
+                        ImportSceneryData()
+                    End If
+                End If
+            End If
+        End If
+
+    End Sub
+End Class

@@ -1,0 +1,625 @@
+Option Explicit On
+
+Imports System.IO
+Imports System.Speech.AudioFormat
+
+Imports NAudio
+Imports System.Threading
+Imports NAudio.Wave
+
+Imports System.Runtime.InteropServices
+Imports System.Speech.Synthesis
+Imports System.Xml
+
+Partial Public Module modGlobalSpeech
+
+#Region "Public Declarations"
+
+#Region "General Declarations"
+
+#End Region
+
+#Region "PTT pressed tone declarations"
+
+#End Region
+
+#Region "Audio Muting and Interrupting Declarations"
+
+    ''' <summary>
+    ''' Counts nested interrupts; chatter plays only while it is below 1.
+    ''' </summary>
+    Public Property gAudioInterruptCount As Int32
+
+#End Region
+
+#Region "Background Chatter Play Routines"
+
+#End Region
+
+#End Region
+
+#Region "Private Declarations"
+
+    Private c03a038a2c428feedb95564774a2215a1 As WaveStream
+    Private cbda2934e95f26a903d1aeb2259ab6030 As nAudioLoopStream
+    Private c15dcbc17f778a049f1ab938b4e7c9197 As Wave.WaveChannel32
+    Private ce8ea35e4ff66abc5475fd5997c7e3417 As Wave.WaveOutEvent
+
+    'Chatter Specific Regions
+    Private cc27efbc8d44155fae51d56b8d5fcad37 As Boolean
+    Private c48906df77df1be3cd2ed9bc48368300d As Boolean
+
+    Private c0fe273a5ed7c084500bfa856775e0603 As Boolean
+    Private c63f48c72d4d15c15d9bc80fefe529ed8 As Boolean
+
+    Private ce99b1b856003367a5f099906a14e4482 As Boolean
+
+    Private c87a094c079ecc79dc4c621e9508200b4 As String
+    Private cb8d6324420ab39d2894f54eeb6e83628 As List(Of String)
+    Private c02a14076d1460276a3bf3d4b396e7bf7 As Object
+#End Region
+
+#Region "BackGround Chatter Play Routines"
+
+    ''' <summary>
+    ''' Reloads the folder's file list and places the index on the last file played, falling back to
+    ''' 0 when that file is gone.
+    ''' </summary>
+    Private Sub RandomChatterFromCirDirOnce()
+
+        Try
+
+            ' An empty folder setting does nothing; a missing folder or chatter switched off exits
+            ' without touching playback.
+            If Not String.IsNullOrEmpty(c87a094c079ecc79dc4c621e9508200b4) Then
+                If gPlayChatter Then
+                    If Not IO.Directory.Exists(c87a094c079ecc79dc4c621e9508200b4) Then
+                        Exit Sub
+                    End If
+                Else
+                    Exit Sub
+                End If
+
+                'we may try and play the same chatter file twice right at startup; therefore ...
+                cb8d6324420ab39d2894f54eeb6e83628.Clear()
+
+                cc0e4b1adf55c61698b4fcb23d79944cb()
+
+                c02a14076d1460276a3bf3d4b396e7bf7 = 0
+
+                If cb8d6324420ab39d2894f54eeb6e83628.Count > 0 Then
+
+                    ' The key is the chatter folder and the stored value is only the file name,
+                    ' matching what GetNextRandomChatterFile writes.
+                    Dim lastChatterFileFullPath As String = modP2ADataGlobal.gChatterDataMgr.GetValue("LastChatterPlayed-" & c87a094c079ecc79dc4c621e9508200b4, "")
+
+                    Dim lastPTChatterFileFullPath As String
+
+                    If Not String.IsNullOrEmpty(lastChatterFileFullPath) Then
+                        lastPTChatterFileFullPath = c87a094c079ecc79dc4c621e9508200b4 & "\" & lastChatterFileFullPath
+
+                        ' IndexOf gives -1 when the remembered file is no longer in the folder;
+                        ' the range check below resets that to 0.
+                        Dim chatterPlayIndex As Int32 = cb8d6324420ab39d2894f54eeb6e83628.IndexOf(lastPTChatterFileFullPath)
+                        c02a14076d1460276a3bf3d4b396e7bf7 = chatterPlayIndex
+                    Else
+                        c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                    End If
+
+                    If c02a14076d1460276a3bf3d4b396e7bf7 >= cb8d6324420ab39d2894f54eeb6e83628.Count OrElse c02a14076d1460276a3bf3d4b396e7bf7 < 0 Then
+                        c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                    End If
+
+                    ca7f22c9239ea4b514b59443700170819()
+                Else
+                    PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+                End If
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Error w/RandomChatterFromCirDirOnce-Method")
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+
+#Region "PlayChatterNAudioLoopStream"
+
+    Private Sub PlayChatterOnceNAudioLoopStream(AudioFilePath As String)
+
+        Try
+
+            If Not String.IsNullOrEmpty(AudioFilePath) Then
+                If gPlayChatter Then
+                    If Not IO.File.Exists(AudioFilePath) Then
+                        StopPlayChatter()
+                        Exit Sub
+                    End If
+
+                    ' The extension test ignores case; anything other than MP3 or WAV stops the
+                    ' current chatter.
+                    If Not {".MP3", ".WAV"}.Contains(System.IO.Path.GetExtension(AudioFilePath).ToUpper()) Then 'deterimine if audio file is an unsupported type first
+                        StopPlayChatter()
+                        Exit Sub
+                    End If
+                Else
+                    StopPlayChatter()
+                    Exit Sub
+                End If
+            Else
+                StopPlayChatter()
+                Exit Sub
+            End If
+
+            ' The flag stays True while a file is loading, so a call that arrives during the load
+            ' does nothing.
+            If Not c0fe273a5ed7c084500bfa856775e0603 Then
+                c0fe273a5ed7c084500bfa856775e0603 = True
+
+                Try
+                    StopPlayChatter()
+
+                    If System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".WAV" Then
+                        c03a038a2c428feedb95564774a2215a1 = New WaveFileReader(AudioFilePath)
+
+                    ElseIf System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".MP3" Then
+                        c03a038a2c428feedb95564774a2215a1 = New Wave.Mp3FileReader(AudioFilePath)
+                    End If
+
+                    cbda2934e95f26a903d1aeb2259ab6030 = New nAudioLoopStream(c03a038a2c428feedb95564774a2215a1)
+                    ' Chatter level is the master volume scaled by the 0 to 100 chatter setting.
+                    ' Example: 0.8 * 50 / 100 = 0.4.
+                    cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
+
+                    cc27efbc8d44155fae51d56b8d5fcad37 = True
+                    c48906df77df1be3cd2ed9bc48368300d = False
+
+                    'naudio loop adjustment
+                    If ce8ea35e4ff66abc5475fd5997c7e3417 Is Nothing Then
+                        ce8ea35e4ff66abc5475fd5997c7e3417 = New Wave.WaveOutEvent()
+                    End If
+
+                    If gSpeechOutputDeviceIndex < DirectSoundOut.Devices.Count Then
+                        ' Index 0 maps to device -1, the default wave mapper; index 1 maps to wave
+                        ' device 0. An index at or past the count leaves DeviceNumber as it was.
+                        ce8ea35e4ff66abc5475fd5997c7e3417.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
+                    End If
+
+                    ce8ea35e4ff66abc5475fd5997c7e3417.Init(cbda2934e95f26a903d1aeb2259ab6030)
+
+                    c63f48c72d4d15c15d9bc80fefe529ed8 = True
+
+                    ce99b1b856003367a5f099906a14e4482 = False
+                Catch ex As Exception
+                    Trace.WriteLine("Error w/PlayChatterOnceNAudioLoopStream-Method")
+                    Trace.WriteLine(ex.ToString)
+                End Try
+
+                c0fe273a5ed7c084500bfa856775e0603 = False
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Error w/PlayChatterNAudioLoopOnceStrean-Method")
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+
+#End Region
+
+#Region "PlayChatterNAudioWaveChannel32"
+    ''' <summary>
+    ''' Loads a chatter file and plays it once, stopping any earlier chatter first.
+    ''' </summary>
+    Private Sub PlayChatterOnceNAudioWaveChannel32(AudioFilePath As String)
+
+        Try
+            If Not String.IsNullOrEmpty(AudioFilePath) Then
+                If gPlayChatter Then
+                    If Not IO.File.Exists(AudioFilePath) Then
+                        StopNAudioWaveChannel32PlayChatter()
+                        Exit Sub
+                    End If
+
+                    If Not {".MP3", ".WAV"}.Contains(System.IO.Path.GetExtension(AudioFilePath).ToUpper()) Then
+                        StopNAudioWaveChannel32PlayChatter() 'not a chatter file extension so return
+                        Exit Sub
+                    End If
+                Else
+                    StopNAudioWaveChannel32PlayChatter()
+                    Exit Sub
+                End If
+            Else
+                StopNAudioWaveChannel32PlayChatter()
+                Exit Sub
+            End If
+
+            ' Chatter is not loaded while the radio stack is missing or not operative.
+            If modSimGlobal.gRadioStack Is Nothing OrElse Not modSimGlobal.gRadioStack.IsOperative Then Return
+
+            ' The flag stays True while a file is loading, so a call that arrives during the load
+            ' does nothing.
+            If Not c0fe273a5ed7c084500bfa856775e0603 Then
+                c0fe273a5ed7c084500bfa856775e0603 = True
+
+                Try
+                    StopNAudioWaveChannel32PlayChatter()
+                    If System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".WAV" Then
+                        c03a038a2c428feedb95564774a2215a1 = New WaveFileReader(AudioFilePath)
+
+                    ElseIf System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".MP3" Then
+                        c03a038a2c428feedb95564774a2215a1 = New Wave.Mp3FileReader(AudioFilePath)
+                    Else
+                        Exit Sub
+                    End If
+
+                    c15dcbc17f778a049f1ab938b4e7c9197 = New WaveChannel32(c03a038a2c428feedb95564774a2215a1)
+                    ' Without zero padding the stream ends at the end of the file, so
+                    ' PlaybackStopped is raised and the next chatter file can follow; with padding
+                    ' it would return silence forever.
+                    c15dcbc17f778a049f1ab938b4e7c9197.PadWithZeroes = False
+                    c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+
+                    c48906df77df1be3cd2ed9bc48368300d = True
+                    cc27efbc8d44155fae51d56b8d5fcad37 = False
+
+                    If ce8ea35e4ff66abc5475fd5997c7e3417 Is Nothing Then
+                        ce8ea35e4ff66abc5475fd5997c7e3417 = New Wave.WaveOutEvent()
+                    End If
+
+                    If gSpeechOutputDeviceIndex < DirectSoundOut.Devices.Count Then
+                        ce8ea35e4ff66abc5475fd5997c7e3417.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
+                    End If
+
+                    ' Removing before adding keeps the handler attached at most once to this
+                    ' output.
+                    RemoveHandler ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
+                    AddHandler ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
+                    ce8ea35e4ff66abc5475fd5997c7e3417.Init(c15dcbc17f778a049f1ab938b4e7c9197)
+
+                    c63f48c72d4d15c15d9bc80fefe529ed8 = True
+
+                    ce99b1b856003367a5f099906a14e4482 = False
+                Catch ex As Exception
+                    Trace.WriteLine("Error w/PlayChatterNAudioWaveChannel23-Method" & ex.ToString)
+                End Try
+
+                c0fe273a5ed7c084500bfa856775e0603 = False
+
+                ' While an interrupt is pending the output stays initialised but silent;
+                ' UnInterruptAudio starts it once the count drops back to zero.
+                If gAudioInterruptCount < 1 Then
+                    ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+                End If
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Error w/PlayChatterNAudioWaveChannel23-Method")
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+
+#End Region
+
+#End Region
+
+#Region "Audio Files Play Routines"
+
+    ''' <summary>
+    ''' Advances to the next chatter file, in random or sequential order, and records it as the last
+    ''' one played.
+    ''' </summary>
+    Private Sub GetNextRandomChatterFile()
+
+        Try
+            If gRandomizeChatterOrder Then
+                ' In random order the file just played is removed, so no file repeats until the
+                ' list runs out.
+                If c02a14076d1460276a3bf3d4b396e7bf7 > -1 Then
+                    If c02a14076d1460276a3bf3d4b396e7bf7 < cb8d6324420ab39d2894f54eeb6e83628.Count Then
+                        cb8d6324420ab39d2894f54eeb6e83628.RemoveAt(CInt(c02a14076d1460276a3bf3d4b396e7bf7))
+                    End If
+                End If
+
+                ' Once every entry has been removed, the list is rebuilt the same way as at
+                ' startup after Clear.
+                If cb8d6324420ab39d2894f54eeb6e83628.Count = 0 Then cc0e4b1adf55c61698b4fcb23d79944cb()
+
+                ' The upper bound is exclusive, so the index is always a valid position when the
+                ' list is not empty.
+                c02a14076d1460276a3bf3d4b396e7bf7 = New Random().Next(0, cb8d6324420ab39d2894f54eeb6e83628.Count)
+            Else
+                ' The index is held As Object, so this addition and the comparisons below are
+                ' late-bound; it holds an Int32 here.
+                c02a14076d1460276a3bf3d4b396e7bf7 += 1
+
+                If c02a14076d1460276a3bf3d4b396e7bf7 >= cb8d6324420ab39d2894f54eeb6e83628.Count OrElse c02a14076d1460276a3bf3d4b396e7bf7 < 0 Then
+                    c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                End If
+            End If
+
+            If cb8d6324420ab39d2894f54eeb6e83628.Count > 0 Then
+                If c02a14076d1460276a3bf3d4b396e7bf7 < cb8d6324420ab39d2894f54eeb6e83628.Count Then
+                    Dim chatterDirSpec = IO.Path.GetDirectoryName(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
+                    Dim chatterFileSpec = IO.Path.GetFileName(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
+                    ' Remembers only the file name under the folder key, so the next start can
+                    ' resume from it.
+                    modP2ADataGlobal.gChatterDataMgr.SetValue("LastChatterPlayed-" & chatterDirSpec, chatterFileSpec, True)
+
+                    PlayChatterOnceNAudioWaveChannel32(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
+                Else
+                    PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+                End If
+            Else
+                PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Error w/modP2A.GetNextRandomChatterFile-Method")
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+
+#End Region
+
+#Region "Audio Muting and AudioInterrupt Private Methods"
+
+    Private Sub StopPlayChatter()
+
+        Try
+            ' Only one of these two flags is True at a time; each play method sets its own and
+            ' clears the other.
+            If cc27efbc8d44155fae51d56b8d5fcad37 Then
+                StopNAudioLoopStreamPlayChatter()
+            ElseIf c48906df77df1be3cd2ed9bc48368300d Then
+                StopNAudioWaveChannel32PlayChatter()
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("Error w/StopNaudioLoopPlayChatter-Method")
+            Trace.WriteLine(ex.ToString)
+        End Try
+
+    End Sub
+
+    Public Sub MuteAudio()
+
+        gAudioIsMuted = True
+
+        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Pause()
+        End If
+
+    End Sub
+
+    Public Sub UnmuteAudio()
+
+        gAudioIsMuted = False
+
+        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
+            ' Unmuting does not override a pending interrupt.
+            If {PlaybackState.Paused, PlaybackState.Stopped}.Contains(ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackState) Then
+                If gAudioInterruptCount < 1 Then
+                    ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Public Sub InterruptAudio()
+
+        ' Interrupts nest: each call adds one and pauses the output.
+        gAudioInterruptCount += 1
+        Trace.WriteLine("gAudioInterruptCount = " & CStr(gAudioInterruptCount) & " InterruptAudio at " & Now.ToLongTimeString())
+
+        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Pause()
+            Trace.WriteLine("Audio paused at " & Now.ToLongTimeString())
+        End If
+
+    End Sub
+
+    Public Sub UnInterruptAudio()
+
+        ' The count never goes below zero, so an unmatched release is ignored; two InterruptAudio
+        ' calls need two releases.
+        If gAudioInterruptCount > 0 Then
+            gAudioInterruptCount -= 1
+        End If
+
+        Trace.WriteLine("gAudioInterruptCount = " & CStr(gAudioInterruptCount) & " UnInterruptAudio at " & Now.ToLongTimeString())
+
+        ' Playback resumes only when every interrupt is released, audio is not muted and the
+        ' output is not already playing.
+        If gAudioInterruptCount < 1 AndAlso Not gAudioIsMuted AndAlso ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing AndAlso ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackState <> PlaybackState.Playing Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+            Trace.WriteLine("Audio resumed at " & Now.ToLongTimeString())
+        End If
+
+    End Sub
+
+    Private Sub StopNAudioLoopStreamPlayChatter()
+
+        ce99b1b856003367a5f099906a14e4482 = True
+
+        ' The output is stopped before the reader it pulls from is disposed, and is then disposed
+        ' and cleared, so the next play creates a fresh output.
+        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Stop()
+        End If
+
+        If c03a038a2c428feedb95564774a2215a1 IsNot Nothing Then
+            c03a038a2c428feedb95564774a2215a1.Dispose()
+            c03a038a2c428feedb95564774a2215a1 = Nothing
+        End If
+
+        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
+            cbda2934e95f26a903d1aeb2259ab6030.Dispose()
+            cbda2934e95f26a903d1aeb2259ab6030 = Nothing
+        End If
+
+        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Dispose()
+            ce8ea35e4ff66abc5475fd5997c7e3417 = Nothing
+        End If
+
+    End Sub
+
+#End Region
+
+#Region "Volume Control Methods"
+
+    Public Sub VolumeUp() 'can be called from thread
+
+        ' Steps of 0.05, capped near 1.0: 0.95 becomes 1.0 and then stops rising.
+        If gVolume <= 0.95 Then gVolume += 0.05
+
+        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
+            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
+        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
+            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        End If
+
+        modP2ADataGlobal.gAppDataMgr.SetValue("MFSVolumeScale", CStr(gVolume), True)
+
+    End Sub
+
+    Public Sub RefreshChatterVolume()
+
+        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
+            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
+        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
+            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        End If
+
+    End Sub
+
+    Public Sub VolumeDown() 'can be called from thread
+
+        ' Steps of 0.05, floored near 0: 0.05 becomes 0 and then stops falling.
+        If gVolume >= 0.05 Then gVolume -= 0.05
+
+        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
+            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
+        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
+            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        End If
+
+        modP2ADataGlobal.gAppDataMgr.SetValue("MFSVolumeScale", CStr(gVolume), True)
+
+    End Sub
+
+    Private Sub PlayChatterSWL2Callback(sender As Object, e As System.EventArgs)
+
+    End Sub
+
+#End Region
+
+#Region "ChatterPlay and ClockBearingPhrase Helper Methods"
+
+    Private Sub StopNAudioWaveChannel32PlayChatter()
+
+        ce99b1b856003367a5f099906a14e4482 = True
+
+        ' The output is stopped before the reader it pulls from is disposed, and is then disposed
+        ' and cleared, so the next play creates a fresh output.
+        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Stop()
+        End If
+
+        If c03a038a2c428feedb95564774a2215a1 IsNot Nothing Then
+            c03a038a2c428feedb95564774a2215a1.Dispose()
+            c03a038a2c428feedb95564774a2215a1 = Nothing
+        End If
+
+        If c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
+            c15dcbc17f778a049f1ab938b4e7c9197.Dispose()
+            c15dcbc17f778a049f1ab938b4e7c9197 = Nothing
+        End If
+
+        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
+            ce8ea35e4ff66abc5475fd5997c7e3417.Dispose()
+            ce8ea35e4ff66abc5475fd5997c7e3417 = Nothing
+        End If
+
+    End Sub
+
+    Public Function GetClockBearingPhrase(Bearing As Int32) As String
+
+        Dim retBearing As Int32 = Bearing - gAcft.TrueHeading
+        ' One wrap only, so this assumes Bearing minus TrueHeading is no lower than -360.
+        If retBearing < 0 Then retBearing += 360
+
+        ' Thirty degrees per clock hour, rounded to even on a tie. Example: bearing 90 with
+        ' heading 30 gives 60, so 2 and "two o'clock"; a relative bearing of 15 gives 0.5, which
+        ' rounds to 0.
+        Dim phrBearing As Int32 = CInt(Math.Round(retBearing / 30, 0))
+
+        ' Anything within about 15 degrees of dead ahead rounds to 0 and reads as twelve; 345 to
+        ' 359 round to 12 directly.
+        If phrBearing = 0 Then phrBearing = 12
+
+        Return GenerateMediumNumberPhonetic(phrBearing) & " o'clock"
+
+    End Function
+
+#End Region
+
+    Public Function GetRuleWordList(GRXMLFilePath As String, RuleName As String) As List(Of String)
+
+        Dim lstRuleWord As New List(Of String)()
+
+        If IO.File.Exists(GRXMLFilePath) Then
+            Dim xmlDoc = New XmlDocument()
+            ' No external DTD or entity is resolved while the grammar file loads.
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.Load(GRXMLFilePath)
+
+            Dim xmlNodeSet As XmlNodeList = xmlDoc.GetElementsByTagName("rule")
+            ' Only the children of the first "rule" element in document order are searched; the id
+            ' match is trimmed and case-sensitive.
+            Dim rootNode As XmlNode = xmlNodeSet(0)
+
+            If rootNode IsNot Nothing Then
+                Dim keyNode As XmlNode = Nothing
+
+                For Each cnode As XmlNode In rootNode.ChildNodes
+                    If cnode.Attributes IsNot Nothing Then
+                        If cnode.Attributes("id") IsNot Nothing Then
+                            If cnode.Attributes("id").Value.Trim = RuleName Then
+                                keyNode = cnode
+                                Exit For
+                            End If
+                        End If
+                    End If
+                Next
+
+                If keyNode IsNot Nothing Then
+                    ' Words come from the children of the matched element's first child, each
+                    ' trimmed. An empty list is returned when the file, the rule or the id is not
+                    ' found.
+                    keyNode = keyNode.FirstChild
+
+                    For Each cnode As XmlNode In keyNode.ChildNodes
+                        lstRuleWord.Add(cnode.InnerText.Trim())
+                    Next
+                End If
+            End If
+        End If
+
+        Return lstRuleWord
+    End Function
+
+    Public Sub SetUpPTTPressedToneInfo()
+
+        gPlayPTTPressedTone = modP2ADataGlobal.gAppDataMgr.GetBooleanValue("PlayPTTPressedTone", False).Value
+
+        'PTT Tone Driectory first
+        If String.IsNullOrEmpty(gToneFileDir) Then gToneFileDir = System.IO.Path.GetPathRoot(Environment.SystemDirectory) & "windows\media"
+
+        gPTTPressedToneFileName = modP2ADataGlobal.gAppDataMgr.GetValue("PTTPressedToneFileName", "")
+
+        ' Defaults to 0.01 when the setting is absent.
+        gPTTPressedToneVolume = CSng(modP2ADataGlobal.gAppDataMgr.GetValue("PTTPressedToneVolume", 0.01))
+
+    End Sub
+
+End Module
