@@ -30,7 +30,7 @@ Public Class AppSettings
         End If
         n = m_XmlDoc.CreateNode(XmlNodeType.Element, name, Nothing)
         n.InnerText = value
-        Dim n2 As XmlNode = m_XmlDoc.DocumentElement.SelectSingleNode("applicationSettings").AppendChild(n)
+        Dim n2 As XmlNode = m_XmlDoc.SelectSingleNode("applicationSettings").AppendChild(n)
     End Sub
 
     Sub Load()

@@ -39,6 +39,9 @@ Public Enum ATCControllerType As Integer
     Info_FIS = 35
     Twr_Dep = 36
     Twr_FSS = 37
+    ' A centre (area) controller owning airspaces, and an arrival-only ATIS.
+    All = 38
+    Arrival_ATIS = 39
 End Enum
 
 Public Enum AircraftType As Integer

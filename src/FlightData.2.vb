@@ -17,10 +17,6 @@ Partial Public Class FlightData
     Private Shared _ATCControllers As List(Of ATCController)
     Private Shared _ARTCCControllerAirspaces As List(Of Airspace)
     Private Shared _ATISFrequencies As List(Of Single)
-    Private Shared _AirwaySegments As List(Of AirwaySegment)
-    Private Shared _VORs As List(Of VOR)
-    Private Shared _NDBs As List(Of NDB)
-    Private Shared _NavFixes As List(Of NavFix)
     Private Shared _ILSs As List(Of ILSSum)
     ''' <summary>
     ''' Added entries are detached so SaveChanges never inserts them, and deleted entries are

@@ -3,11 +3,6 @@ Imports System.Speech
 Partial Public Class FltPlan
 #Region "properties"
     Dim _defaultGrndSpeed As Single
-    ''' <summary>
-    ''' TODWaypoint is rebuilt by SetupTOD and is left out of XML serialization.
-    ''' </summary>
-    <System.Xml.Serialization.XmlIgnore>
-    Public TODWaypoint As FPWpt          'TOD waypoint for Descend ATC Instruction
 #End Region
 
 #Region "Computations"

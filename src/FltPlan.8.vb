@@ -8,13 +8,6 @@ Partial Public Class FltPlan
     Private [cType] As FlightPlanType
     Private cStatus As FlightPlanStatus
 
-    Public Property Route As List(Of FPWpt)  'planned route to the destination
-
-    Public Property DepartureAirport As Airport
-    Public Property DestinationAirport As Airport
-
-    Public Property ActiveRouteWpts As List(Of FPWpt)
-
     Public Property DescentRate As Integer
         Get
             Return cDescentRate

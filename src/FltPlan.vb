@@ -3,10 +3,10 @@ Imports System.Xml.Serialization
 Partial Public Class FltPlan
 
     'flight plan change events
-    Public Event FltPlnTypeChanged(ByVal sender As Object, ByVal e As FltPlnTypeChangedEventArgs)
-    Public Event DestinationAirportChanged(ByVal sender As Object, ByVal e As DestinationAirportChangedEventArgs)
-    Public Event DepartureAirportChanged(ByVal sender As Object, ByVal e As DepartureAirportChangedEventArgs)
-    Public Event FltPlanChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Event FltPlnTypeChanged As FltPlnTypeChangedEventHandler
+    Public Event DestinationAirportChanged As DestinationAirportChangedEventHandler
+    Public Event DepartureAirportChanged As DepartureAirportChangedEventHandler
+    Public Event FltPlanChanged As FltPlanChangedEventHandler
 
     'basic flight plan data
     Public Property Route As List(Of FPWpt) = New List(Of FPWpt)

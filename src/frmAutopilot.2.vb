@@ -13,8 +13,6 @@ Partial Public Class frmAutoPilot
     Private LevelEngaged As Boolean
     Private FlightDirector As Object
 
-    Public Property SynchContext As WindowsFormsSynchronizationContext
-
     Public Sub UIBindingSourceAction(Of T As BindingSource)(ByVal control As T, ByVal Action As Action(Of BindingSource))
 
         ' Send blocks the caller until the delegate has run on the UI thread. SynchContext must be
@@ -292,12 +290,6 @@ Partial Public Class frmAutoPilot
         End If
 
         gRadioStack.AutopilotIASEngaged = Me.IASEngaged
-    End Sub
-
-    Private Sub btnVNAV_Click(sender As Object, e As EventArgs)
-        Me.VNAVEngaged = Not Me.VNAVEngaged
-        gRadioStack.AutoThrottleArmed = Me.VNAVEngaged
-
     End Sub
 
     Private Sub btnVSEngaged_Click(sender As Object, e As EventArgs) Handles btnVSEngaged.Click

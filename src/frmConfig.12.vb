@@ -92,7 +92,7 @@ Partial Public Class frmConfig
                 ClientEncryption.Init(sessionKey, sCryptKey)
 
                 ' we must initiate a session before making any calls
-                Dim sessionInitiated As Boolean = svc.InitiateSession(sessionKey, ClientEncryption.SessionKey.EncryptedKey)
+                Dim sessionInitiated As Boolean = svc.InitiateSession(sessionKey, ClientEncryption.SessionKey.RSAEncryptedAESKey)
 
                 Dim lv As New P2ALicMgr.LicenseValidator
                 lv.ProdCode = gSimName
@@ -103,7 +103,7 @@ Partial Public Class frmConfig
                 lv.Comment = "" 'leave blank
                 ' The request and the reply are both encrypted with the session set up above, so
                 ' this call must come after InitiateSession.
-                Dim objLicStatus As P2ALicMgr.RegistrationStatus = ClientEncryption.DecryptObjectBytes(Of P2ALicMgr.RegistrationStatus)(svc.UserDeactivateLicenseKey(ClientEncryption.SessionKey.SessionId, ClientEncryption.EncryptObject(Of P2ALicMgr.LicenseValidator)(lv)))
+                Dim objLicStatus As P2ALicMgr.RegistrationStatus = ClientEncryption.DecryptObjectBytes(Of P2ALicMgr.RegistrationStatus)(svc.UserDeactivateLicenseKey(ClientEncryption.SessionKey.guid, ClientEncryption.EncryptObject(Of P2ALicMgr.LicenseValidator)(lv)))
 
                 Dim sMsg As String = ""
                 Select Case objLicStatus

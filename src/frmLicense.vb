@@ -50,7 +50,7 @@ Public Class frmLicense
                     MachineId = Guid.NewGuid
                     Dim key As String = client.GetEncryptKey(MachineId)
                     ClientEncryption.Init(MachineId, key)
-                    client.InitiateSession(MachineId, ClientEncryption.SessionKey.Key)
+                    client.InitiateSession(MachineId, ClientEncryption.SessionKey.RSAEncryptedAESKey)
                     Return True
                 End If
             Catch ex As Exception

@@ -13,8 +13,6 @@ Imports NAudio.Wave
 Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 
-    Private Property ucMap1 As ucMap
-
     Private uc_fltpln As ucFltPln
 
     Private frmConfig As frmConfig

@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Public Property CurAirport As Airport
-
 #Region "Import/Export XML"
 
     Private Shared Function ImportXMLData(pSplitLines As List(Of String)) As List(Of String())

@@ -96,6 +96,7 @@ Partial Public Class frmTaxiwayGateMnt
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
+    Private _curAirport As Airport
     Public Property CurAirport As Airport
         Get
             Return _curAirport

@@ -8,7 +8,6 @@ Imports NAudio.Wave
 Partial Public Module modGlobalSpeech
 
     Private cInterruptCount As Integer
-    Public Property gSpeechExchangeQueue As List(Of SpeechExchange)
 
 #Region "ATIS Stuff"
 
@@ -236,7 +235,6 @@ getout:
 
 #Region "Audio interruptions"
 
-    Public Property gAudioInterruptCount As Integer
 
 #End Region
 

@@ -10,12 +10,11 @@ Partial Public Module modGlobalSpeech
     Private gSynthWaveOutIdle As Boolean = False
     Private gVoxAuthKey As String = ""
 
-    Public Event PublishRequestReceived(Phrase As String, TxtColor As Color)
+    Public Event PublishRequestReceived As PublishRequestReceivedEventHandler
 
     ' ========================== All directly speech related stuff
 
     Public gATCListener As ATCListener
-    Public Property gAudioInterruptCount As Integer
     Public Property gRecentSayItPhrases As New List(Of GrammarData)
     Public Property gSpeechExchangeQueue As New List(Of SpeechExchange)   ' All speech goes though the speech queue!
     Public gLastTransmissions As New Dictionary(Of String, String)

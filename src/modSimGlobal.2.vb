@@ -7,12 +7,6 @@ Imports System.Threading.Thread
 
 Partial Public Module modSimGlobal
 
-    Public Property gNewGroundTraffic As List(Of simAIAcft)
-    Public Property gRemovedGroundTraffic As List(Of simAIAcft)
-
-    Public Property gNewAirborneTraffic As List(Of simAIAcft)
-    Public Property gRemovedAirborneTraffic As List(Of simAIAcft)
-
     Private tmpAITraffic_Airborne As List(Of simAIAcft)
     Private tmpAITraffic As List(Of simAIAcft)
 

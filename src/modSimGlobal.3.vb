@@ -8,14 +8,6 @@ Partial Public Module modSimGlobal
 #Region "------------------------- AI TRAFFIC MANAGEMENT --------------------------------------------------------------------------------------"
     Private gAIAirborneACFS As List(Of simAIAcft)
     Private gAIGroundACFS As List(Of simAIAcft)
-    ''' <summary>
-    ''' The events carry no arguments, so handlers read these four properties, which hold the
-    ''' results of the latest scan.
-    ''' </summary>
-    Public Property gNewGroundTraffic As List(Of simAIAcft)
-    Public Property gRemovedGroundTraffic As List(Of simAIAcft)
-    Public Property gNewAirborneTraffic As List(Of simAIAcft)
-    Public Property gRemovedAirborneTraffic As List(Of simAIAcft)
 
     Public Sub RefreshAITrafficXP()
         If Not (gSim.MonitorAITraffic OrElse ForceAITrafficRefresh) Then Exit Sub

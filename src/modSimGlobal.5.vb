@@ -111,14 +111,6 @@ Partial Public Module modSimGlobal
     End Function
 
 
-    Public Enum DirectToResult
-        InvalidInput
-        NoTODPositionChange
-        NewTODAndDescentRate
-        Disapproved
-
-    End Enum
-
     ''' <summary>
     ''' A Disapproved result returns before CurFPL is reassigned, so the caller's plan keeps only
     ''' the NavAid removal below.

@@ -7,6 +7,7 @@ Partial Public Module modSimGlobal
         Approved
         NewTOD
         NewDescentRate
+        NoTODPositionChange
         NewTODAndDescentRate
         Disapproved
         InvalidInput

@@ -137,7 +137,6 @@ Partial Module modSimGlobal
     Public Property gRemovedAirborneTraffic As New List(Of simAIAcft)
 
 
-    Public ForceAITrafficRefresh As Boolean = False
 
     ''' <summary>
     ''' Clears the lists in place instead of replacing them. This is so references held elsewhere

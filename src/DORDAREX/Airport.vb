@@ -1,10 +1,8 @@
 Imports P2A2021
-Namespace Global.DORDAREX
 
 Partial Public Class Airport
 
     Private mActiveApproachPlan As ApproachPlan
-    Friend PreferredApprType As String
     Private mActiveSTARPlan As STARPlan
 
     ''' <summary>
@@ -223,7 +221,7 @@ SkipSTARCheck:
                                 End If
                                 ' This identifier is not used as the previous waypoint; the one
                                 ' before it is used, or none.
-                                If Not PrevWpt Is Nothing AndAlso PrevWpt.Identifier = CALRETECTxtCode("@#[*41*]#@") Then
+                                If Not PrevWpt Is Nothing AndAlso PrevWpt.Identifier = P2ATxtCode("@#[*41*]#@") Then
                                     If FP.ActiveRouteWpts.Count > 1 Then
                                         PrevWpt = FP.ActiveRouteWpts(FP.ActiveRouteWpts.Count - 2)
                                     Else
@@ -479,4 +477,3 @@ SkipSTARCheck:
 
 End Class
 
-End Namespace

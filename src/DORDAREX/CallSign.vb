@@ -1,8 +1,6 @@
 Imports P2A2021
 Imports System.Xml.Serialization
-Imports DORDAREX
 
-Namespace Global.DORDAREX
 Public Class CallSign
 
 
@@ -74,7 +72,7 @@ Public Class CallSign
     Public Sub SetCall_SignFromAirlineCode(tCode As String)
         ' Takes the first airline whose ICAO_Code matches tCode exactly. If none match, Call_Sign
         ' stays unchanged.
-        Dim c = modCALRETECDataGlobal.Airlines.Where(Function(a) a.ICAO_Code = tCode) _
+        Dim c = modP2ADataGlobal.Airlines.Where(Function(a) a.ICAO_Code = tCode) _
             .Select(Function(a) a).FirstOrDefault
         If c IsNot Nothing Then
             Me.Call_Sign = c.CallSign
@@ -216,4 +214,3 @@ Public Class CallSign
     End Property
 
 End Class
-End Namespace

@@ -1,5 +1,4 @@
 Imports P2A2021
-Namespace Global.DORDAREX
 Partial Public Class Controller
     Public Function GetVectorStartPosition() As GeoPoint
 
@@ -409,4 +408,3 @@ Partial Public Class Controller
     End Sub
 
 End Class
-End Namespace

@@ -1,19 +1,15 @@
 Imports P2A2021
-Imports DORDAREX.A
+Imports A
 
-Namespace Global.DORDAREX
 Partial Public Class Controller
 
 
-	Private c215f5fd218d660cbcc721af2ddce1d2e As Boolean
 	Private c4d1486a6bbdbb68be7402dca4cd8c43d As Single
 	Private cdf12a09453d3cfeda2fe21cbb1d3c80a As Object
 	Private c558e57478a05d72ce085f9cc7f36b927 As Object
 	Private cf044233b12f33d8af5d0e4db81d9633b As Date
 	Private c4a08dc5ea8bce0d8a4e20f14a572a608 As Single
-	Private c240fccd27d1107d3bcf0ac9111b87b95 As Single
 	Private c0fe5ec304b8247c346c4b73b601bf564 As Single
-	Private c4680617d32b7439c40c7d47b0d6d5e90 As Single
 
 
 #Region "OnTrigger proc"
@@ -378,4 +374,3 @@ Partial Public Class Controller
 	End Sub
 
 End Class
-End Namespace

@@ -1,7 +1,6 @@
 Imports P2A2021
 Imports System.ComponentModel
 Imports System.Xml.Serialization
-Namespace Global.DORDAREX
 ''' <summary>
 ''' One instrument approach. TERP_Legs are split at MissedApproachStartIndex: legs before it form
 ''' the final approach, and legs from one before it onward form the missed approach. With 8 legs and
@@ -715,4 +714,3 @@ Public Class FINALApproach
     Private _LastPosition As GeoPoint
 
 End Class
-End Namespace

@@ -15,7 +15,6 @@ Imports System.Runtime.CompilerServices
 Imports GMap.NET
 
 
-Namespace Global.DORDAREX
 Partial Public Class FlightData
 
 
@@ -23,10 +22,10 @@ Partial Public Class FlightData
     Public Shared InitProgress As Integer
 
 
-    Private Shared _DB_Base As CALRETECDataModelContainer
+    Private Shared _DB_Base As P2ADataModelContainer
     Public Shared BaseDB_ConnectionString As String
 
-    Public Shared ReadOnly Property DB_Base As CALRETECDataModelContainer
+    Public Shared ReadOnly Property DB_Base As P2ADataModelContainer
         Get
             ' Created on first access. On failure a message box is shown and Nothing is returned.
             ' The field stays Nothing, so the next access tries again.
@@ -35,7 +34,7 @@ Partial Public Class FlightData
                     'Base_DBserver connection
                     Trace.WriteLine("Creating Base DB Connection...")
                     BaseDB_ConnectionString = CreateLocalDBConnectionString("CALRETECDataV2021", "")
-                    _DB_Base = New CALRETECDataModelContainer(BaseDB_ConnectionString)
+                    _DB_Base = New P2ADataModelContainer(BaseDB_ConnectionString)
                     ' With automatic change detection off, SaveChanges does not pick up edits to
                     ' tracked entities unless changes are detected first. Add still registers new
                     ' entities.
@@ -52,15 +51,15 @@ Partial Public Class FlightData
     End Property
 
     Public Shared DynoDB_Connectionstring As String
-    Private Shared _db_dyno As CALRETECDataModelContainer
+    Private Shared _db_dyno As P2ADataModelContainer
 
-    Public Shared ReadOnly Property DB_Dyno As CALRETECDataModelContainer
+    Public Shared ReadOnly Property DB_Dyno As P2ADataModelContainer
         Get
             If _db_dyno Is Nothing Then
                 Try
                     Trace.WriteLine("Creating Dyno DB Connection...")
                     DynoDB_Connectionstring = CreateLocalDBConnectionString("CALRETECDataV2021Dyno", "")
-                    _db_dyno = New CALRETECDataModelContainer(DynoDB_Connectionstring)
+                    _db_dyno = New P2ADataModelContainer(DynoDB_Connectionstring)
                     _db_dyno.Database.CommandTimeout = 30
 
                 Catch ex As Exception
@@ -79,9 +78,7 @@ Partial Public Class FlightData
     End Property
 
     Private Shared bAirportsLoaded As Boolean
-    Private Shared _Airports As List(Of Airport)
     Private Shared bATCControllersLoaded As Boolean
-    Private Shared _ATCControllers As List(Of ATCController)
     Private Shared _Airspaces As List(Of Airspace)
     Private Shared bAirspacesloaded As Boolean
     Private Shared _SingleValues As List(Of Single)
@@ -97,7 +94,7 @@ Partial Public Class FlightData
         Dim BoundaryPoints As New List(Of BoundaryPoint)
         Dim AirspaceATCControllers As New List(Of AirspaceATCController)
 
-        Dim dbcontext As New CALRETECDataModelContainer(CreateLocalDBConnectionString())
+        Dim dbcontext As New P2ADataModelContainer(CreateLocalDBConnectionString())
         ' Loading controllers with both includes can exceed the 30 second default used elsewhere.
         dbcontext.Database.CommandTimeout = 120
         Dim _ATCC = (From atcc In dbcontext.ATCControllers.Include("Airspaces").Include("BoundaryPoints")
@@ -253,4 +250,3 @@ Partial Public Class FlightData
 
 End Class
 
-End Namespace

@@ -5,7 +5,6 @@ Imports System.Math
 Imports System.Net.Mail
 
 
-Namespace Global.DORDAREX
 Partial Public Class FltPlan
 
 #Region "Private Functions"
@@ -16,7 +15,7 @@ Partial Public Class FltPlan
     ''' </summary>
     ''' <param name="STAR"></param>
     ''' <returns></returns>
-    Private Function GetFinalAPPRTransitions(STAR As DORDAREX.STARPlan) As List(Of APPRTransition)
+    Private Function GetFinalAPPRTransitions(STAR As STARPlan) As List(Of APPRTransition)
 
         Dim aptList As List(Of APPRTransition)
 
@@ -71,7 +70,7 @@ Partial Public Class FltPlan
     ''' <param name="Appr"></param>
     ''' <param name="STAR"></param>
     ''' <remarks>sets the ActiveAPPRTransition of Appr</remarks>
-    Private Sub ResolveFinalAPPRTransition(ByRef Appr As FINALApproach, STAR As DORDAREX.STARPlan)
+    Private Sub ResolveFinalAPPRTransition(ByRef Appr As FINALApproach, STAR As STARPlan)
         Dim aptList As List(Of APPRTransition) = GetFinalAPPRTransitions(STAR)
         Dim activeTran = (From apt In aptList
                     Where apt.Active).FirstOrDefault
@@ -87,7 +86,7 @@ Partial Public Class FltPlan
     ''' </summary>
     ''' <param name="Appr"></param>
     ''' <param name="STAR"></param>
-    Private Function GetActiveAPPRTransition(Appr As FINALApproach, STAR As DORDAREX.STARPlan) As APPRTransition
+    Private Function GetActiveAPPRTransition(Appr As FINALApproach, STAR As STARPlan) As APPRTransition
         Dim aptList As List(Of APPRTransition) = GetFinalAPPRTransitions(STAR)
         Return (From apt In aptList
                     Where apt.Active).FirstOrDefault
@@ -134,7 +133,7 @@ Partial Public Class FltPlan
     ''' <param name="ApprIdentifier"></param>
     ''' <param name="ApprType"></param>
     ''' <returns></returns>
-    Private Function ConfirmFinalApproach(STAR As DORDAREX.STARPlan, ApprIdentifier As String, ApprType As ApproachType) As FINALApproach
+    Private Function ConfirmFinalApproach(STAR As STARPlan, ApprIdentifier As String, ApprType As ApproachType) As FINALApproach
 
         Dim returnAppr As FINALApproach
 
@@ -633,4 +632,3 @@ Partial Public Class FltPlan
 
 End Class
 
-End Namespace

@@ -1,9 +1,8 @@
 Imports P2A2021
 Imports System.Xml
 Imports System.IO
-Imports DORDAREX.Geo
+Imports P2A2021.Geo
 
-Namespace Global.DORDAREX
 Partial Public Class FltPlan
 
     ''' <summary>
@@ -96,7 +95,7 @@ Partial Public Class FltPlan
                     Trace.WriteLine(ex.ToString)
                 End Try
                 ' Only the SID and STAR lookups are gated by this flag.
-                If modCALRETECGlobals.gExportSIDSTARWaypoints Then
+                If modP2AGlobals.gExportSIDSTARWaypoints Then
                     'Attempt to get SID script
                     Dim firstSidWpt = (From x In completewaypointList Where x.GetElementsByTagName("ATCWaypointType")(0).InnerText = "Departure" Select x).ToList
                     ' SID waypoints are those typed "Departure". The SID name comes from the first
@@ -196,7 +195,7 @@ Partial Public Class FltPlan
                 End If
                 ' The approach lookup above runs whatever this flag holds, so its waypoints are
                 ' already gone from wptList. Clearing the plan here does not put them back.
-                If Not modCALRETECGlobals.gExportSIDSTARWaypoints Then
+                If Not modP2AGlobals.gExportSIDSTARWaypoints Then
                     ActiveApproachPlan = Nothing
                 End If
 
@@ -403,4 +402,3 @@ Partial Public Class FltPlan
     End Sub
 
 End Class
-End Namespace

@@ -1,10 +1,8 @@
 Imports P2A2021
 Imports System.Math
 
-Namespace Global.DORDAREX
 Partial Public Class FltPlan
     Private iClimbFPM As Integer
-    Public TOCWaypoint As FPWpt
 
     Public Sub CalculateClimb()
         Dim wpts As New List(Of FPWpt)
@@ -177,4 +175,3 @@ Partial Public Class FltPlan
     End Sub
 
 End Class
-End Namespace

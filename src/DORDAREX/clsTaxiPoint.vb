@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
 Imports System.Xml.Serialization
 
-Namespace Global.DORDAREX
 ''' <summary>
 ''' Flat copy of a TaxiPoint without its paths or Airport object, used for saving and reloading.
 ''' </summary>
@@ -163,4 +162,3 @@ Public Class TaxiPoint
 
 End Class
 
-End Namespace

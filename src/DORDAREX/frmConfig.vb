@@ -1,14 +1,8 @@
 Imports P2A2021
 Imports System.Threading
 
-Namespace Global.DORDAREX
 Partial Public Class frmConfig
     Inherits System.Windows.Forms.Form
-
-    Friend WithEvents btnRefreshSpeechOutputDevices As System.Windows.Forms.Button
-
-    Public Event MiniKeyCodeChanged As MiniKeyCodeChangedEventHandler
-    Public Event ShowAssignedFreqChanged As ShowAssignedFreqChangedEventHandler
 
     Public Property SynchContext As WindowsFormsSynchronizationContext
 
@@ -31,10 +25,10 @@ Partial Public Class frmConfig
         calretecUpdateMonitor.Load()
         ' These handlers tie this form to program-wide events, so edits made elsewhere (weather
         ' source, call sign) are shown again here through LoadWxSettings and LoadCallSign.
-        AddHandler modCALRETECEventGlobal.SpeechOutputKeyPressed, AddressOf SpeechOutputKeyPressed
-        AddHandler modCALRETECEventGlobal.CopilotRespondToRadioButtonPressed, AddressOf CopilotRespondToRadioBtn_Checked
-        AddHandler modCALRETECGlobals.gUpdatedWeatherSource, AddressOf gUpdatedWeatherSource_Handler
-        AddHandler modCALRETECEventGlobal.gCallSignChanged, AddressOf gCallSignChanged_Handler
+        AddHandler modP2AEventGlobal.SpeechOutputKeyPressed, AddressOf SpeechOutputKeyPressed
+        AddHandler modP2AEventGlobal.CopilotRespondToRadioButtonPressed, AddressOf CopilotRespondToRadioBtn_Checked
+        AddHandler modP2AGlobals.gUpdatedWeatherSource, AddressOf gUpdatedWeatherSource_Handler
+        AddHandler modP2AEventGlobal.gCallSignChanged, AddressOf gCallSignChanged_Handler
 
         txtXPHostIPAddress.Text = gXPIPAddress
         chkUseXP115Traffic.Checked = gUseXP115Traffic
@@ -244,7 +238,7 @@ Partial Public Class frmConfig
         chkLoadClearedFltPln.Checked = gLoadClearedFltPln
         chkExportClearedFltPln.Checked = gExportClearedFltPln
         chkUseXPlane11Format.Checked = gUseXPlane11Format
-        chkCALRETECProvidesATIS.Checked = gCALRETECProvidesATIS
+        chkP2AProvidesATIS.Checked = gP2AProvidesATIS
         chkDisplayNextATCWaypoint.Checked = gDisplayNextATCWpt
         chkDestinationOnlyTaxiReadbacks.Checked = gDestinationOnlyTaxiReadbacks
         chkEasyClearanceReadback.Checked = gEasyClearanceReadback
@@ -252,7 +246,7 @@ Partial Public Class frmConfig
         chkInfoActsAsTower.Checked = gInfoActsAsTower
         chkFSSActsAsTower.Checked = gFSSActsAsTower
         chkShowGrammarHelp.Checked = gShowInlineGrammarHelp
-        chkMatchSIMRwy.Checked = modCALRETECDataGlobal.gMatchSIMRwy
+        chkMatchSIMRwy.Checked = modP2ADataGlobal.gMatchSIMRwy
         chkReverseComChannels.Checked = gReverseComChannels
 
         chkUseDecimal.Checked = gUseDecimalInsteadOfPoint
@@ -378,4 +372,3 @@ Partial Public Class frmConfig
         gAppDataMgr.SetValue(NameOf(gIFRPatternAGL), CStr(gIFRPatternAGL), True)
     End Sub
 End Class
-End Namespace

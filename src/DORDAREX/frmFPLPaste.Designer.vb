@@ -1,5 +1,4 @@
 Imports P2A2021
-Namespace Global.DORDAREX
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class frmFPLPaste
     Inherits System.Windows.Forms.Form
@@ -314,4 +313,3 @@ Partial Class frmFPLPaste
     Friend WithEvents chkSimBriefImportCallSign As CheckBox
     Friend WithEvents chkHidePilotId As CheckBox
 End Class
-End Namespace

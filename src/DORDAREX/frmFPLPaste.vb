@@ -1,7 +1,6 @@
 Imports P2A2021
 Imports System.Xml
 
-Namespace Global.DORDAREX
 Public Class frmFPLPaste
 
     Private Sub frmFPLPaste_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -490,4 +489,3 @@ SkipToNext:
         Call gAppDataMgr.SetBooleanValue(KEY_FPLPasteOptions_SimBriefImportCallSign, Me.chkSimBriefImportCallSign.Checked, True)
     End Sub
 End Class
-End Namespace

@@ -5,13 +5,8 @@ Imports System.Speech.Recognition
 Imports NAudio.CoreAudioApi
 Imports System.Threading.Thread
 
-Namespace Global.DORDAREX
 Partial Public Class frmGrammarHelper
     Inherits System.Windows.Forms.Form
-
-    Friend WithEvents BtnPractice As Button
-    Friend WithEvents txtPracticeSpeech As TextBox
-    Friend WithEvents PageSetupDialog1 As PageSetupDialog
 
     Private mPrintFormat As RTBPrintControl
     Private mCurrentPosition As Integer
@@ -20,7 +15,6 @@ Partial Public Class frmGrammarHelper
     Private recognizeRejected As Boolean
 
     Private userInputs As List(Of SpeechInteraction)
-    Private WithEvents RecoEng As SpeechRecognitionEngine
     Private RouteConfirmationGrammar As Grammar
     Private loaded As Boolean
     Private mContinuousListening As Boolean
@@ -311,4 +305,3 @@ Partial Public Class frmGrammarHelper
     End Sub
 
 End Class
-End Namespace

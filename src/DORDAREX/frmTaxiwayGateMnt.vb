@@ -9,7 +9,6 @@ Imports GMap.NET.WindowsForms.ToolTips
 
 #End Region
 
-Namespace Global.DORDAREX
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
@@ -19,7 +18,7 @@ Partial Public Class frmTaxiwayGateMnt
     Dim GMap1DBOverlay As GMapOverlay
     Dim GMap1MarkersOverlay As GMapOverlay
 
-    Friend GMAPdb As CALRETECDataModelContainer
+    Friend GMAPdb As P2ADataModelContainer
     Private GMap1PosPrev As PointLatLng
     Private _curtooltip As GMapMarker
     Private MouseDownPnt As GPoint
@@ -32,12 +31,6 @@ Partial Public Class frmTaxiwayGateMnt
     Private CurATCC As ATCController
     Private CurGMapTextRectangle As GMapTextRectangle
     Private CurGates As List(Of Gate)
-
-    Friend WithEvents GMap1 As GMapControl
-    Friend WithEvents bsARTCCtlrs As BindingSource
-    Friend WithEvents dgvARTCCCtlrs As DataGridView
-
-    Public Property CurAirport As Airport
 
 #End Region
 
@@ -260,4 +253,3 @@ Partial Public Class frmTaxiwayGateMnt
 #End Region
 
 End Class
-End Namespace

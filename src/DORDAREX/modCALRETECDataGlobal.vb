@@ -1,10 +1,9 @@
 Imports P2A2021
 Imports System.Data.SqlClient
-Imports CALRETECCore
-Imports DORDAREX.CALRETECDataContext
+Imports P2ACore
+Imports P2ADataContext
 
-Namespace Global.DORDAREX
-Partial Public Module modCALRETECDataGlobal
+Partial Public Module modP2ADataGlobal
     ''' <summary>
     ''' Builds the flight-plan waypoints for every leg of the transition. All legs but the last are
     ''' handled in the loop. The last leg is handled after it, using the final approach where
@@ -181,4 +180,3 @@ Partial Public Module modCALRETECDataGlobal
 
 
 End Module
-End Namespace

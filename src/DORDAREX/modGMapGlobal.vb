@@ -4,7 +4,6 @@ Imports GMap.NET.WindowsForms
 Imports GMap.NET.WindowsForms.Markers
 Imports GMap.NET.MapProviders
 
-Namespace Global.DORDAREX
 Module modGMapGlobal
 
     ''' <summary>
@@ -1138,4 +1137,3 @@ Module modGMapGlobal
     Public Delegate Sub GMapZoomAndCenterRoutesInvoker(GMap As GMap.NET.WindowsForms.GMapControl, RouteOverlayName As String)
 
 End Module
-End Namespace

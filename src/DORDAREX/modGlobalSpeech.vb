@@ -15,13 +15,8 @@ Imports Microsoft.VisualBasic
 Imports Microsoft.Win32
 Imports NAudio.Wave
 
-Namespace Global.DORDAREX
 Partial Public Module modGlobalSpeech
 
-    Public gATCListener As ATCListener
-    Public gPlayChatter As Boolean
-    Public gChatterOption As String
-    Public gDefaultChatterRegion As String
 
     Public Sub LoadControllerAudio()
 
@@ -348,4 +343,3 @@ Partial Public Module modGlobalSpeech
 
 
 End Module
-End Namespace

@@ -4,14 +4,7 @@ Option Explicit On
 Imports P2A2021
 Imports FSUIPC
 
-Namespace Global.DORDAREX
 Partial Public Module modSimGlobal
-    Public gAcft As simAcft
-
-    Public gSim As CALRETECSimulatorFSUIPC
-
-    Public gAITrafficRefreshInProgress As Boolean
-
     Public Sub RefreshAITrafficP3D()
         Dim TrafficList As List(Of FSUIPC.AIPlaneInfo)
         Dim AirborneTrafficList As List(Of FSUIPC.AIPlaneInfo)
@@ -164,11 +157,6 @@ Partial Public Module modSimGlobal
         End Try
     End Sub
 
-    Public Event gAIGroundTrafficAdded As gAIGroundTrafficAddedEventHandler
-    Public Event gAIAirborneTrafficAdded As gAIAirborneTrafficAddedEventHandler
-    Public Event gAIGroundTrafficRemoved As gAIGroundTrafficRemovedEventHandler
-    Public Event gAIAirborneTrafficRemoved As gAIAirborneTrafficRemovedEventHandler
-
     Private mAIAirborneTraffic As List(Of simAIAcft)
     Private mAIGroundTraffic As List(Of simAIAcft)
 
@@ -179,4 +167,3 @@ Partial Public Module modSimGlobal
     Public ForceAITrafficRefresh As Boolean
 
 End Module
-End Namespace

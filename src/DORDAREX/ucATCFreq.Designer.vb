@@ -1,5 +1,4 @@
 Imports P2A2021
-Namespace Global.DORDAREX
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ucATCFreq
     Inherits System.Windows.Forms.UserControl
@@ -82,4 +81,3 @@ Partial Class ucATCFreq
     Friend WithEvents lblFreq As System.Windows.Forms.Label
     Friend WithEvents bsATCCtlr As System.Windows.Forms.BindingSource
 End Class
-End Namespace

@@ -1,7 +1,6 @@
 Imports P2A2021
 Imports System.ComponentModel
 
-Namespace Global.DORDAREX
 Public Class ucATCFreq
 
     Public Sub New(Ctlr As ATCController)
@@ -53,4 +52,3 @@ Public Class ucATCFreq
         RaiseEvent Clicked(Me, e)
     End Sub
 End Class
-End Namespace

@@ -1,28 +1,13 @@
 Imports P2A2021
 Imports System.ComponentModel
 
-Namespace Global.DORDAREX
 Partial Public Class ucFltPln
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents btnFPLValidate As System.Windows.Forms.Button
-    Friend WithEvents btnFPLFile As System.Windows.Forms.Button
-    Friend WithEvents bsRoute As System.Windows.Forms.BindingSource
-    Friend WithEvents bsFltPln As System.Windows.Forms.BindingSource
-    Friend WithEvents dgvFltPln As System.Windows.Forms.DataGridView
-    Friend WithEvents IdentifierDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ViaDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents TrackStringDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents TrackDistanceDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents TargetSpeedStringDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents TrackETEStringDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents AltitudeConstraintStringDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents TargetAltitudeDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
 
     Public Property SynchContext As System.Windows.Forms.WindowsFormsSynchronizationContext
-    Public dlgNumPad1 As DORDAREX.dlgNumPad
-    Private frmWptOptions As DORDAREX.frmWptOptions
-    Private frmAirwaySelect As DORDAREX.frmAirwaySelect
+    Private frmWptOptions As frmWptOptions
+    Private frmAirwaySelect As frmAirwaySelect
     Private dgvCellStyleNormal As System.Windows.Forms.DataGridViewCellStyle
     Private dgvCellStyleBold As System.Windows.Forms.DataGridViewCellStyle
     Private gFPLNextWaypoint As FPWpt
@@ -317,4 +302,3 @@ Partial Public Class ucFltPln
     End Sub
 
 End Class
-End Namespace

@@ -9,7 +9,6 @@ Imports System.IO
 Imports System.Drawing.Drawing2D
 Imports System.Threading
 
-Namespace Global.DORDAREX
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class ucMap
     Inherits System.Windows.Forms.UserControl
@@ -61,16 +60,6 @@ Partial Public Class ucMap
     Friend WithEvents btnWx As Button
     Friend WithEvents btnCenterAcft As Button
     Friend WithEvents btnCenterApt As Button
-    Friend WithEvents btnShowAppr As Button
-    Friend WithEvents myToolTips As ToolTip
-    Friend WithEvents btnLOIFRMap As Button
-    Friend WithEvents btnShowAirborneTraffic As Button
-    Friend WithEvents bkgndRefreshAITrafficDisplay As System.ComponentModel.BackgroundWorker
-    Friend WithEvents splitMain As SplitContainer
-    Friend WithEvents btnShowGndTraffic As Button
-    Friend WithEvents btnHideShowHeader As Button
-    Friend WithEvents UcMapInfo1 As ucMapInfo
-    Friend WithEvents btnShowAirspace As Button
 
     ''' <summary>
     ''' Shared, so every ucMap instance reads and writes this same value.
@@ -152,9 +141,7 @@ Partial Public Class ucMap
     Private RoutePoints As New List(Of PointLatLng)
 
     Private m_TextBoxSearchControl As ucFreqDisplay
-    Public Event InfoObjectChanged As InfoObjectChangedEventHandler
 
-    Private _flightPlan As FltPlan
     Private _syncContext As WindowsFormsSynchronizationContext
 
     Private _bMapInitialized As Boolean
@@ -227,4 +214,3 @@ Partial Public Class ucMap
     End Sub
 
 End Class
-End Namespace

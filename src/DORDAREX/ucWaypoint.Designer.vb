@@ -1,5 +1,4 @@
 Imports P2A2021
-Namespace Global.DORDAREX
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ucWaypoint
     Inherits System.Windows.Forms.UserControl
@@ -162,7 +161,7 @@ Partial Class ucWaypoint
         '
         'bsFPWpt
         '
-        Me.bsFPWpt.DataSource = GetType(DORDAREX.FPWpt)
+        Me.bsFPWpt.DataSource = GetType(FPWpt)
         '
         'lblName
         '
@@ -309,7 +308,7 @@ Partial Class ucWaypoint
         '
         'UcWaypointBindingSource
         '
-        Me.UcWaypointBindingSource.DataSource = GetType(DORDAREX.ucWaypoint)
+        Me.UcWaypointBindingSource.DataSource = GetType(ucWaypoint)
         '
         'ucWaypoint
         '
@@ -353,4 +352,3 @@ Partial Class ucWaypoint
     Friend WithEvents Label4 As Label
     Friend WithEvents lblPlanGS As Label
 End Class
-End Namespace

@@ -1,7 +1,6 @@
 Imports P2A2021
 Imports System.ComponentModel
 
-Namespace Global.DORDAREX
 Public Class ucWaypoint
 
     Public Event IconClicked(ByVal sender As Object, ByVal e As EventArgs)
@@ -343,4 +342,3 @@ Public Class ucWaypoint
     End Sub
 
 End Class
-End Namespace
