@@ -56,7 +56,7 @@ Public Class ATCListener
     Dim mChangingGrammars As Boolean
 
     Dim mTransmitting As Boolean
-    Dim rRadioStack As Radios
+    Dim rRadioStack As simRadioStack
 
     Dim mLastRecoText As String
     Dim mLastRejectedText As String

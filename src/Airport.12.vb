@@ -5,8 +5,8 @@ Imports System.Data.Entity.Core.Objects
 Partial Public Class Airport
 
 #Region "Attributes"
-    Private mLandingRunways As List(Of Runway)
-    Private mTakeoffRunways As List(Of Runway)
+    Private mLandingRunways As New List(Of Runway)
+    Private mTakeoffRunways As New List(Of Runway)
     Private mLastUpdate As DateTime
 #End Region
 

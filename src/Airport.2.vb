@@ -62,7 +62,7 @@ Partial Public Class Airport
             Return _BaseApt
         End Get
     End Property
-    Public ReadOnly Property DistanceTo(Pos As GeoPoint) As Single
+    Default Public ReadOnly Property DistanceTo(Pos As GeoPoint) As Single
         Get
             If Position IsNot Nothing AndAlso Position.Latitude IsNot Nothing AndAlso Position.Longitude IsNot Nothing AndAlso Pos IsNot Nothing AndAlso Pos.Latitude IsNot Nothing AndAlso Pos.Longitude IsNot Nothing Then
                 Return Geo.GetDistanceNM(Position, Pos)

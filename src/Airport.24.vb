@@ -11,7 +11,7 @@ Partial Public Class Airport
         ' assigned.
         gATC.AssignedSID = Nothing
 
-        If FltPlan IsNot Nothing AndAlso FltPlan.Type = ePlanType.IFR Then
+        If FltPlan IsNot Nothing AndAlso FltPlan.Type = FlightPlanType.IFR Then
 
             If FltPlan.DepartureAirport Is Nothing Then Exit Sub
 

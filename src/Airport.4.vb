@@ -271,7 +271,7 @@ Partial Public Class Airport
         End If
         Dim FINALApprs As List(Of FINALApproach) = (From A In FINALApproaches Where A.Runway IsNot Nothing AndAlso A.Runway.Name = RWName Select A).ToList
         Dim buff As New List(Of ApproachPlan)
-        For Each A In FINALApprs
+        For Each A As FINALApproach In FINALApprs
             Dim appP As New ApproachPlan(A)
             appP.Init(LastWpt, False)
             buff.Add(appP)

@@ -1,4 +1,4 @@
-Public Class AirwaySegment
+Partial Public Class AirwaySegment
     Public Property Id As Integer
     Public Property Type As AirwayType?
     Public Property UserModified As Boolean?

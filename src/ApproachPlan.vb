@@ -516,7 +516,7 @@ Public Class ApproachPlan
       ElseIf gATC IsNot Nothing AndAlso gATC.AssignedSTAR IsNot Nothing AndAlso gATC.AssignedSTAR.ActiveWaypoints.Count > 0 Then
         PlanAlt = gATC.AssignedSTAR.ActiveWaypoints.Last.TargetAltitude
       ElseIf pFP IsNot Nothing Then
-        If pFP.Status >= FlightPhase.InitClimb Then
+        If pFP.Status >= FlightPlanStatus.Flying Then
           If pFP.ActiveSTARPlan IsNot Nothing AndAlso pFP.ActiveSTARPlan.ActiveWaypoints.Last.ManualTermination Then
             PlanAlt = pFP.ActiveSTARPlan.ActiveWaypoints.Last.TargetAltitude
           ElseIf pFP.TODWaypoint IsNot Nothing Then

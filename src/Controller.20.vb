@@ -15,11 +15,11 @@ Partial Public Class Controller
     ''' <summary>
     ''' Subjects still waiting for a read-back. An empty dictionary means all read-backs are done.
     ''' </summary>
-    Private _SubjectsRead As Dictionary(Of String, String)
+    Private _SubjectsRead As New Dictionary(Of String, String)
     ''' <summary>
     ''' The value issued for each subject, kept so that later read-backs are compared against it.
     ''' </summary>
-    Private _SubjectsConverted As Dictionary(Of String, String)
+    Private _SubjectsConverted As New Dictionary(Of String, String)
     Private _LastReadBack As String
 
 #Region "First Read Back Handling"

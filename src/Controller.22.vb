@@ -22,8 +22,8 @@ Partial Public Class Controller
     ''' Both are keyed by PhraseSubject keys. Authorized holds correction text awaiting a readback,
     ''' and unauthorized holds the last frequency or value heard or issued.
     ''' </summary>
-    Dim lastAuthorizedFrequeqncies As Dictionary(Of String, String)
-    Dim lastUnauthorizedFrequeqncies As Dictionary(Of String, String)
+    Dim lastAuthorizedFrequeqncies As New Dictionary(Of String, String)
+    Dim lastUnauthorizedFrequeqncies As New Dictionary(Of String, String)
 
 #Region "Common Sub Routines"
     ''' <summary>

@@ -133,11 +133,11 @@ Partial Public Class Controller
                 ' VFR flight states, and a freshly initialized flight with no plan or a VFR plan,
                 ' take the VFR path. The plan is then forced to VFR.
                 If {FlightState.EnRouteVFR, FlightState.EnRouteVFRFlightFollow, FlightState.DepartureVFR, FlightState.DepartureVFRFlightFollowing, FlightState.VFRArrival, FlightState.VFRFlightFollowArrival}.Contains(gATCFlt.State.State) OrElse
-       (gATCFlt.State.State = FlightState.Initialized AndAlso (gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlan.FlightPlanType.VFR)) Then
+       (gATCFlt.State.State = FlightState.Initialized AndAlso (gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlanType.VFR)) Then
                     If gATCFlightPlan Is Nothing Then
                         gATCFlightPlan = New FltPlan With {.DestinationAirport = Airport, .Type = FlightPlanType.VFR}
                     End If
-                    gATCFlightPlan.Type = FlightPlan.FlightPlanType.VFR
+                    gATCFlightPlan.Type = FlightPlanType.VFR
                     'ignore IFR IAFs and such but ensure VFR is set up here
                     If req IsNot Nothing AndAlso Not String.IsNullOrEmpty(req.Value) Then 'see what this requests; if not something recognized, set it up for a VFR arrival
                         'set it up for a VFR arrival by default 

@@ -11,7 +11,7 @@ Partial Public Class Controller
     ''' ReplyPhrase. With no "Rwy" value it uses this controller's own airport. An unknown airport
     ''' ends the request with an apology and leaves Instructions unchanged.
     ''' </summary>
-    Private Sub AssignRunwaySpeech(ByRef ReplyPhrase As String, ByVal Interaction As Classes.SpeechInteraction, ByRef Instructions As String)
+    Private Sub AssignRunwaySpeech(ByRef ReplyPhrase As String, ByVal Interaction As SpeechInteraction, ByRef Instructions As String)
 
         System.Diagnostics.Trace.WriteLine("AssignRunway " & Now.ToLongTimeString)
 
@@ -51,7 +51,7 @@ Partial Public Class Controller
     ''' Returns spoken text only; nothing is sent to the pilot from here. Weather may come from a
     ''' different airport, but the runway named is always the requested airport's.
     ''' </summary>
-    Private Function AssignRunway(ByVal AirportObj As Classes.Airport) As String
+    Private Function AssignRunway(ByVal AirportObj As Airport) As String
 
         System.Diagnostics.Trace.WriteLine("AssignRunway2 " & Now.ToLongTimeString)
 
@@ -131,7 +131,7 @@ Partial Public Class Controller
     ''' ATC1 handles departure runway requests from the ground. TWR handles arrival runway requests
     ''' while airborne. Any other addressee is ignored.
     ''' </summary>
-    Private Sub AssignDepartureRunway(ByRef ReplyPhrase As String, ByVal Interaction As Classes.SpeechInteraction, ByRef Instructions As String)
+    Private Sub AssignDepartureRunway(ByRef ReplyPhrase As String, ByVal Interaction As SpeechInteraction, ByRef Instructions As String)
 
         Dim RwyName As String = ""
         Dim s As PhraseSubject
@@ -196,7 +196,7 @@ Partial Public Class Controller
 
                 ' With no ATC plan, or a VFR plan, the spoken runway is forced as the departure
                 ' runway. The flight plan is not rebuilt.
-                If gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = Classes.FlightPlanType.VFR Then
+                If gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlanType.VFR Then
                     gForceDepRwy = True
                     Ap.UserSelectedDepRwy = Ap.GetRunway(RwyName)
 
@@ -298,7 +298,7 @@ Partial Public Class Controller
                     End If
 
                     If Not Ap Is Nothing Then
-                        If gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = Classes.FlightPlanType.VFR Then
+                        If gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlanType.VFR Then
                             gForceArrRwy = True
                             Ap.UserSelectedArrRwy = Ap.GetRunway(RwyName)
 

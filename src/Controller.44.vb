@@ -1,6 +1,5 @@
 Imports System.Math
 Imports clsUtility.clsUtility
-Imports Equin.ApplicationFramework.BindingListView
 Imports GMap.NET
 Imports GMap.NET.WindowsForms
 Imports GMap.NET.WindowsForms.Markers

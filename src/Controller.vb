@@ -7,10 +7,10 @@ Imports System.IO
 Partial Public Class Controller
 
     ''' <summary>
-    ''' Only its entry count is read here, so it must be assigned before a call without an
-    ''' interaction type arrives.
+    ''' Subjects still waiting for a read-back; a call without an interaction type counts as a
+    ''' read-back while it holds entries.
     ''' </summary>
-    Private c56db43fdc24f5ba9c0f76761693f2764 As Dictionary(Of String, String)
+    Private c56db43fdc24f5ba9c0f76761693f2764 As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' Answers one recognised pilot call. It settles which controller replies, requires a simulator

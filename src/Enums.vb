@@ -119,6 +119,8 @@ Public Enum AirwaySegmentDirection As Integer
     Both = 0
     Forward = 1
     Backward = 2
+    ' The order is given by the named from and to fixes.
+    Explicit = 3
 End Enum
 
 ''' <summary>
@@ -129,6 +131,8 @@ Public Enum AirwayType As Integer
     Victor = 1
     Jet = 2
     Both = 3
+    ' Low-altitude airways are the Victor airways.
+    Low = 1
 End Enum
 
 ''' <summary>
@@ -151,6 +155,11 @@ Public Enum AltitudeConstraint As Integer
     ATC_AboveAltitude = 6
     ATC_BelowAltitude = 7
     ATC_BetweenAlt1AndAlt2 = 8
+    ' Other names of the same limits.
+    NoConstraint = 0
+    AtOrAboveAltitude1 = 2
+    AtOrBelowAltitude1 = 3
+    UserSet_Above_Below = 13
 End Enum
 
 Public Enum AltitudeType As Integer
@@ -184,6 +193,25 @@ Public Enum ApproachType As Integer
     VFRPattern = 20
     VFROverheadPattern = 21
     VisualStraightIn = 22
+    ' Names of the navigation-data approach categories. Where one names a kind above it shares its
+    ' number; the others follow from 30 up. None and NULL mean no type.
+    None = 0
+    NULL = 0
+    VORDME = 2
+    LOCBackcourse = 1
+    RNAV_GPS = 8
+    NDBDME = 9
+    ChartedVisualFlightProcedure = 30
+    CopterRNAV = 31
+    ILSorLOCTypeApproaches = 32
+    GLOBALNAVIGATIONSATELLITESYSTEM = 33
+    VORorTACAndDMEorTACA = 34
+    VORRNAV = 35
+    DMERNAV = 36
+    NDBandorNDBandDME = 37
+    NDBorNDBDMERNAV = 38
+    PARALLELVORApproaches = 39
+    RNP = 40
 End Enum
 
 Public Enum CallSignType As Integer
@@ -307,6 +335,13 @@ Public Enum FPWaypointType As Integer
     TERP_Leg = 14
     NavFix = 15
     VFRPatternPoint = 16
+    TOC = 17
+    ActiveLeg = 18
+    MissedApproachStep = 19
+    NamedNavAidVorVdme = 20
+    NamedUserWpt = 21
+    NavAid = 22
+    SimpleWaypoint = 23
 End Enum
 
 Public Enum FPWptOwnerType As Integer
@@ -317,6 +352,15 @@ Public Enum FPWptOwnerType As Integer
     Temporary = 4
     DepartureAirport = 5
     DestinationAirport = 6
+    Approach = 3
+    Unknown = 7
+    Airport = 8
+    Airway = 9
+    FinalApproachSeg = 10
+    MissedApproach = 11
+    Original = 12
+    ROUTE_DISTANCE = 13
+    STAR_TRNS = 14
 End Enum
 
 Public Enum FlightPlanStatus As Integer
@@ -333,6 +377,9 @@ End Enum
 Public Enum FlightPlanType As Integer
     IFR = 0
     VFR = 1
+    DomesticUS = 2
+    Enroute = 3
+    VFRGPSCrossCountry = 4
 End Enum
 
 ''' <summary>
@@ -604,6 +651,13 @@ Public Enum NavFixType As Integer
     UserDefined = 1
     Airport = 10
     Localizer = 11
+    NDB_DME = 12
+    VORDME = 13
+    VORTAC = 14
+    ' Points that are only procedure leg ends or lat/long positions.
+    LatLonWpt = 15
+    TF_Leg = 16
+    DF_Leg = 17
 End Enum
 
 Public Enum NavaidType As Integer
@@ -670,6 +724,8 @@ Public Enum STARSegmentType As Integer
     RNAVEnrouteTransition = 4
     RNAVCommonRoute = 5
     RNAVRunwayTransition = 6
+    CF = 7
+    CT = 8
 End Enum
 
 Public Enum SidType As Integer
@@ -708,6 +764,9 @@ End Enum
 Public Enum SpeedConstraint As Integer
     NoRestriction = 0
     AllAircraft = 1
+    NoConstraint = 0
+    None = 0
+    AtOrBelow = 2
 End Enum
 
 ''' <summary>

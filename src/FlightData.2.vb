@@ -304,7 +304,7 @@ EndWhile:
         Get
             If _ARTCCControllerAirspaces Is Nothing Then
                 Try
-                    Dim l = DB_Base.Airspaces.ToList()
+                    Dim l = DB_Base.Airspaces.Include("BoundaryPoints").Include("ATCControllers").ToList()
                     ' Keeps only airspaces whose ParentICAO is "ZAU" or whose name starts with one
                     ' of the listed prefixes.
                     Call l.RemoveAll(Function(a) _

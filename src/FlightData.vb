@@ -50,8 +50,7 @@ Partial Public Class FlightData
             RaiseEvent InitProgressChanged()
             Try
 
-                ' Company is loaded eagerly so airports stay usable apart from the context.
-                tmpAirports = DB_Dyno.Airports.Include("Company").ToList
+                tmpAirports = DB_Dyno.Airports.ToList
 
                 System.Diagnostics.Trace.WriteLine("Airport - CurrentCycle")
 
@@ -62,7 +61,7 @@ Partial Public Class FlightData
 
                 If gOnlyDisplayAIRACDataAirports = False Then
                     Dim gNonAIRACAirports As String
-                    Dim baseAirports = DB_Base.Airports.Include("Company").ToList
+                    Dim baseAirports = DB_Base.Airports.ToList
                     InitProgress = 15
                     RaiseEvent InitProgressChanged()
                     gAirportStringsCurrentCycle = tmpAirports.Select(Function(ap) ap.Country).Distinct.ToList
@@ -96,7 +95,6 @@ Partial Public Class FlightData
                     RaiseEvent InitProgressChanged()
                     gAirportCountriesCurrentCycle = Airports.Select(Function(ap) ap.Country).ToList
 
-                    Airports.ForEach(Sub(ap) AirportsCurrentCycle.Add(ap))
                     AirportsCurrentCycle.AddRange(Airports)
                 End If
             Catch ex As Exception
@@ -117,7 +115,7 @@ Partial Public Class FlightData
             ' 137.0 is not. Controllers of type All come only from the base database.
             ATCControllersCurrentCycle = DB_Dyno.ATCControllers.Where(Function(ctlr) ctlr.Frequency >= 118 AndAlso ctlr.Frequency < 137 AndAlso ctlr.Type <> ATCControllerType.All
                                                             ).Select(Function(ctlr) ctlr).ToList
-            Dim hhh = DB_Base.Airspaces.Include("Object_Classifications").Include("Volumes").ToList
+            Dim hhh = DB_Base.Airspaces.Include("BoundaryPoints").ToList
 
             ' Airspaces without any classification are discarded.
             Dim kkkk = hhh.RemoveAll(Function(sp) sp.Classifications.Count = 0)
@@ -151,16 +149,16 @@ Partial Public Class FlightData
             ReadAirlineCodes()
 
             'NAVDATA
-            NavFixes = DB_Dyno.NavFixes.ToList
+            _NavFixes = DB_Dyno.NavFixes.ToList
 
-            VORs = DB_Dyno.VORs.ToList
+            _VORs = DB_Dyno.VORs.ToList
 
-            NDBs = DB_Dyno.NDBs.ToList
+            _NDBs = DB_Dyno.NDBs.ToList
 
             InitProgress = 80
             RaiseEvent InitProgressChanged()
             'Airways
-            AirwaySegments = DB_Dyno.AirwaySegments.Include("Begin_Fix").Include("End_Fix").ToList
+            _AirwaySegments = DB_Dyno.AirwaySegments.Include("NavFix1").Include("NavFix2").ToList
 
             InitProgress = 85
             RaiseEvent InitProgressChanged()

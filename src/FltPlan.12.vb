@@ -317,14 +317,14 @@ Partial Public Class FltPlan
             DestinationAirport = FlightData.GetAirport(DestinationAirportICAOCode, True, True)
 
             ' A SID name in the second slot is removed so it is not read as a waypoint.
-            Dim tSID As SIDPlan = FlightData.GetSID(tWptList.Item(1), DepartureAirport)
+            Dim tSID As SID = FlightData.GetSID(tWptList.Item(1), DepartureAirport)
             If tSID IsNot Nothing Then
                 tWptList.RemoveAt(1)
             End If
 
             ' A STAR name in the second-to-last slot is removed only when no fix with that
             ' identifier is found near the destination.
-            Dim tSTAR As STARPlan = FlightData.GetSTAR(tWptList.Item(tWptList.Count - 2), DestinationAirport)
+            Dim tSTAR As STAR = FlightData.GetSTAR(tWptList.Item(tWptList.Count - 2), DestinationAirport)
             If tSTAR IsNot Nothing Then
                 Dim tSearchFController = FlightData.GetNearestNavFix(tWptList.Item(tWptList.Count - 2).Trim.ToUpper, DestinationAirport.Position)
 

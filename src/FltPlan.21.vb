@@ -175,7 +175,7 @@ Partial Public Class FltPlan
                     Dim CleanStr As String
                     ' The identifier is kept only when a nav fix with that identifier is found
                     ' near the position. Otherwise the entry is written like a user-defined point.
-                    If Me.FlightData.GetNearestNavFix(W.Identifier,
+                    If FlightData.GetNearestNavFix(W.Identifier,
                                                 W.Position) IsNot Nothing Then
                         msb.AppendLine(mHStr("1A000900") & W.Identifier & mHStr("1F0010") & VIA & mHStr("1F0010") _
                                    & CStr(W.TargetAltitude) _
@@ -196,7 +196,7 @@ Partial Public Class FltPlan
                 ' The line prefix follows the type of the nav fix that is found. If no fix is
                 ' found, the entry is not written.
                 Case FPWaypointType.TERP_Leg
-                    Dim W1 As NavFix = Me.FlightData.GetNearestNavFix(W.Identifier, W.Position)
+                    Dim W1 As NavFix = FlightData.GetNearestNavFix(W.Identifier, W.Position)
                     If W1 IsNot Nothing Then
                         If W1.Type = NavFixType.Airport Then
                             msb.AppendLine(mHStr("1A001300") & W.Identifier & mHStr("1F0010") & VIA & mHStr("1F0010") _

@@ -42,9 +42,9 @@ Partial Public Class FltPlan
                 ' Target is the middle of the band rounded down to 100 ft, e.g. 8000/6000 gives
                 ' 7000 and 7500/6000 gives 6700. tWpt is the same object as EndWpt, so this writes
                 ' EndWpt.TargetAltitude.
-                Dim altband = EndWpt.FirstAltitude - EndWpt.SecondAltitude
+                Dim altband = EndWpt.FirstAltitude.Value - EndWpt.SecondAltitude.Value
                 Dim altSteps = altband / 200
-                tWpt.TargetAltitude = CInt(Math.Truncate(altSteps) * 100 + EndWpt.SecondAltitude)
+                tWpt.TargetAltitude = CInt(Math.Truncate(altSteps) * 100 + EndWpt.SecondAltitude.Value)
             Else
                 If EndWpt.FirstAltitude IsNot Nothing Then EndWpt.TargetAltitude = EndWpt.FirstAltitude
             End If
@@ -260,7 +260,7 @@ ComplexCase:
                     ' identifier further back is not used again.
                     If lstarWpts.Count > 0 Then
                         If ClbWpts(Idx).Identifier = lstarWpts.Last.Identifier Then
-                            lastStarAppralt = Math.Max(HeightstoRespect, Math.Max(lastStarAppralt, Math.Max(lstarWpts.Last.FirstAltitude, ClbWpts(Idx + 1).TargetAltitude)))
+                            lastStarAppralt = Math.Max(HeightstoRespect, Math.Max(lastStarAppralt, Math.Max(lstarWpts.Last.FirstAltitude.Value, ClbWpts(Idx + 1).TargetAltitude)))
                             lstarWpts.RemoveAt(lstarWpts.Count - 1)
                             If TODWaypoint IsNot Nothing Then
                                 lastStarAppralt = Math.Max(TODWaypoint.TargetAltitude, lastStarAppralt)
@@ -317,7 +317,7 @@ ComplexCase:
                         If ClbWpts(Idx).TargetSpeed > 0 Then TargetSpeed = Math.Min(TargetSpeed, ClbWpts(Idx).TargetSpeed)
 
                         If ClbWpts(Idx).SpeedConstraint = SpeedConstraint.AllAircraft Then
-                            ClbWpts(Idx).TargetSpeed = Math.Min(TargetSpeed, ClbWpts(Idx).FirstSpeed)
+                            ClbWpts(Idx).TargetSpeed = Math.Min(TargetSpeed, ClbWpts(Idx).FirstSpeed.Value)
                         Else
                             If ClbWpts(Idx).SecondSpeed IsNot Nothing Then
                                 If ClbWpts(Idx).SecondSpeed > 0 Then
@@ -335,7 +335,7 @@ ComplexCase:
 
 SpeedCalculated1:
                         If ClbWpts(Idx + 1).SpeedConstraint = SpeedConstraint.AllAircraft Then
-                            ClbWpts(Idx + 1).TargetSpeed = Math.Min(TargetSpeed, ClbWpts(Idx + 1).FirstSpeed)
+                            ClbWpts(Idx + 1).TargetSpeed = Math.Min(TargetSpeed, ClbWpts(Idx + 1).FirstSpeed.Value)
                         Else
                             If ClbWpts(Idx + 1).SecondSpeed IsNot Nothing Then
                                 If ClbWpts(Idx + 1).SecondSpeed > 0 Then
@@ -404,7 +404,7 @@ SpeedCalculated2:
 
                                 Dim DescentSpeed As Single = PlanGrndSpeed
                                 If ClbWpts(Idx).SpeedConstraint = SpeedConstraint.AllAircraft Then
-                                    DescentSpeed = Math.Min(ClbWpts(Idx).FirstSpeed, PlanGrndSpeed)
+                                    DescentSpeed = Math.Min(ClbWpts(Idx).FirstSpeed.Value, PlanGrndSpeed)
                                 End If
 
                                 ' With zero time the TOD sits on the next waypoint itself.
@@ -538,7 +538,7 @@ SpeedCalculated2:
                                                      AltitudeConstraint.ATC_AboveAltitude
                                                     ClbWpts(Idx + 2).TargetAltitude = Math.Max(ClbWpts(Idx + 2).TargetAltitude,
                                                                                                Math.Max(newAlt,
-                                                                                                        ClbWpts(Idx + 2).FirstAltitude))
+                                                                                                        ClbWpts(Idx + 2).FirstAltitude.Value))
                                                 Case AltitudeConstraint.AtAltitude1,
                                                      AltitudeConstraint.ATC_AtAltitude
                                                     ClbWpts(Idx + 2).TargetAltitude = ClbWpts(Idx + 2).FirstAltitude
@@ -546,13 +546,13 @@ SpeedCalculated2:
                                                 Case AltitudeConstraint.BelowAltitude1,
                                                      AltitudeConstraint.ATC_BelowAltitude
                                                     ClbWpts(Idx + 2).TargetAltitude = Math.Min(ClbWpts(Idx + 2).TargetAltitude,
-                                                                                               Math.Min(newAlt, ClbWpts(Idx + 2).FirstAltitude))
+                                                                                               Math.Min(newAlt, ClbWpts(Idx + 2).FirstAltitude.Value))
                                                     ' A below limit does not push the target under the
                                                     ' following waypoint's target, capped at the limit.
                                                     If Idx < ClbWpts.Count - 3 Then
                                                         ClbWpts(Idx + 2).TargetAltitude = Math.Max(ClbWpts(Idx + 2).TargetAltitude,
                                                                                                    Math.Min(ClbWpts(Idx + 3).TargetAltitude,
-                                                                                                            ClbWpts(Idx + 2).FirstAltitude))
+                                                                                                            ClbWpts(Idx + 2).FirstAltitude.Value))
                                                     End If
                                                 Case AltitudeConstraint.BetweenAlt1AndAlt2,
                                                      AltitudeConstraint.ATC_BetweenAlt1AndAlt2
@@ -607,7 +607,7 @@ SpeedCalculated2:
                                     If {AltitudeConstraint.BelowAltitude1,
                                         AltitudeConstraint.AtAltitude1,
                                         AltitudeConstraint.BetweenAlt1AndAlt2}.Contains(ClbWpts(Idx).AltitudeConstraint) Then
-                                        ClbWpts(Idx).TargetAltitude = Math.Min(ClbWpts(Idx).FirstAltitude,
+                                        ClbWpts(Idx).TargetAltitude = Math.Min(ClbWpts(Idx).FirstAltitude.Value,
                                                                            ClbWpts(Idx).TargetAltitude)
                                     End If
                                 End If
@@ -631,7 +631,7 @@ SpeedCalculated2:
                                             If ClbWpts(Idx).OwnerType = FPWptOwnerType.STAR OrElse ClbWpts(Idx).OwnerType = FPWptOwnerType.SID Then
                                                 If ClbWpts(Idx).TargetAltitude > ClbWpts(Idx).FirstAltitude Then
                                                     If Not gIgnoreBearingBasedAltitudes Then
-                                                        ClbWpts(Idx).TargetAltitude = CalculateBearingBasedAltitude(ClbWpts(Idx).FirstAltitude, RouteBearing, Type = FlightPlanType.VFR)
+                                                        ClbWpts(Idx).TargetAltitude = CalculateBearingBasedAltitude(ClbWpts(Idx).FirstAltitude, RouteBearing, Type = FlightPlanType.VFR, False)
                                                     Else
                                                         ClbWpts(Idx).TargetAltitude = ClbWpts(Idx).FirstAltitude
                                                     End If
@@ -646,7 +646,7 @@ SpeedCalculated2:
                                             Else
                                                 If ClbWpts(Idx).TargetAltitude > ClbWpts(Idx).SecondAltitude Then
                                                     If Not gIgnoreBearingBasedAltitudes Then
-                                                        ClbWpts(Idx).TargetAltitude = CalculateBearingBasedAltitude(ClbWpts(Idx).SecondAltitude, RouteBearing, Type = FlightPlanType.VFR)
+                                                        ClbWpts(Idx).TargetAltitude = CalculateBearingBasedAltitude(ClbWpts(Idx).SecondAltitude, RouteBearing, Type = FlightPlanType.VFR, False)
                                                     Else
                                                         ClbWpts(Idx).TargetAltitude = ClbWpts(Idx).SecondAltitude
                                                     End If

@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 Imports HelperFunctions.Geomagnetism
+Imports P2A2021.Geo
 
 Partial Public Class FltPlan
 

@@ -99,7 +99,7 @@ Public Class GPSStateMachine
     ''' Adds each trigger for State without removing duplicates. ActiveTriggers only picks the new
     ''' triggers up on the next state change.
     ''' </summary>
-    Public Sub CheckTriggers(State As GPSState, Triggers() As GPSTrigger)
+    Public Sub CheckTriggers(State As GPSState, ParamArray Triggers() As GPSTrigger)
 
         For Each tri In Triggers
             Dim Trig As New GPSStateTrigger

@@ -532,7 +532,7 @@ Public Class Geo
         Dim ang = TurnToBearingDegrees(Heading, Bearing)
         ' Forces the sign to match the requested turn. A right turn of 20 becomes left −340, a
         ' left −20 becomes right 340, and 0 stays 0 either way.
-        If turnDir = modP2AEnums.TurnDirection.TurnLeft Then
+        If turnDir = TurnDirection.TurnLeft Then
             If ang <= 0 Then
                 Return ang
             Else
@@ -697,7 +697,7 @@ Public Class Geo
                 fArcEndRad -= DegreesOfArcBetweenPts
                 If fArcEndRad < 0 Then fArcEndRad += 360
                 Dim OrthoPtNextPos As GeoPoint = GetLatLonOfRadialDistanceNM(CtrPos, fArcEndRad, radiusNM)
-                lstArcRte.Add(OrthoPtNextPos)
+                OrthoPtNextPos.IsArc = True : lstArcRte.Add(OrthoPtNextPos)
             Next
             lstArcRte.Add(toPt)
         Else
@@ -709,7 +709,7 @@ Public Class Geo
                 fArcEndRad += DegreesOfArcBetweenPts
                 If fArcEndRad > 360 Then fArcEndRad -= 360
                 Dim OrthoPtNextPos As GeoPoint = GetLatLonOfRadialDistanceNM(CtrPos, fArcEndRad, radiusNM)
-                lstArcRte.Add(OrthoPtNextPos)
+                OrthoPtNextPos.IsArc = True : lstArcRte.Add(OrthoPtNextPos)
             Next
             lstArcRte.Add(toPt)
         End If
@@ -736,7 +736,7 @@ Public Class Geo
                 arcStartRad += DegreesOfArcBetweenPts
             End If
             Dim OrthoPtNextPos As GeoPoint = GetLatLonOfRadialDistanceNM(CtrPos, CSng(arcStartRad), radiusNM)
-            lstArcRte.Add(OrthoPtNextPos)
+            OrthoPtNextPos.IsArc = True : lstArcRte.Add(OrthoPtNextPos)
         Next
         Return lstArcRte
     End Function
@@ -943,7 +943,7 @@ Public Class Geo
         Dim blnWithinLat As Boolean = (Pos.Latitude < RectLatLon.Bottom AndAlso Pos.Latitude > RectLatLon.Top)
         Return (blnWithinLat AndAlso blnWithinLng)
     End Function
-    Shared Function Dist2Rad(ByVal DistUnits As modP2AEnums.DistanceUnits) As Double
+    Shared Function Dist2Rad(ByVal DistUnits As DistanceUnits) As Double
         Select Case DistUnits
             ' The NM factor is the same as in NMToRadians. Unknown units give -1.
             Case DistanceUnits.NM : Return 0.0002908882086657216

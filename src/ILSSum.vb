@@ -22,9 +22,9 @@ Public Class ILSSum
             ' and the query runs again on the next read.
             If _ILS Is Nothing Then
                 If baseDBContext = True Then
-                    _ILS = (From g In DB_Base.ILSs Where g IsNot Nothing AndAlso g.Id = Id).Select(Function(L) L).FirstOrDefault
+                    _ILS = (From g In FlightData.DB_Base.ILSs Where g IsNot Nothing AndAlso g.Id = Id).Select(Function(L) L).FirstOrDefault
                 Else
-                    _ILS = (From g In DB_Dyno.ILSs Where g IsNot Nothing AndAlso g.Id = Id).Select(Function(L) L).FirstOrDefault
+                    _ILS = (From g In FlightData.DB_Dyno.ILSs Where g IsNot Nothing AndAlso g.Id = Id).Select(Function(L) L).FirstOrDefault
                 End If
 
             End If

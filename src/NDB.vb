@@ -9,7 +9,7 @@ Imports System.Linq
 ''' A non-directional radio beacon, with position, frequency, range and a name cleaned up for
 ''' speech.
 ''' </summary>
-Public Class NDB
+Partial Public Class NDB
 
     Public Property Id As Integer
     Public Property Name As String

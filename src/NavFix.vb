@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic.CompilerServices
 ''' Every new fix gets an empty position and empty segment sets, so the coordinate setters and
 ''' collection access don't meet null on a fresh object.
 ''' </summary>
-Public Class NavFix
+Partial Public Class NavFix
     Public Sub New()
         Me.Position = New GeoPoint
         Me.AirwaySegments1 = New HashSet(Of AirwaySegment)

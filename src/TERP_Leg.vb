@@ -87,7 +87,7 @@ Public Class TERP_Leg
     End Property
     Dim _GeoPosition As GeoPoint
 
-    Public ReadOnly Property DistanceTo(ByVal Pos As GeoPoint) As Single
+    Default Public ReadOnly Property DistanceTo(ByVal Pos As GeoPoint) As Single
         Get
             ' Any missing coordinate gives Single.MaxValue, so such legs sort last by distance.
             If Me.Position Is Nothing Then Return Single.MaxValue

@@ -2,7 +2,7 @@
 ''' Equality and hashing rely only on Frequency and Identifier, so two beacons with both equal count
 ''' as one in hash sets.
 ''' </summary>
-Public Class VOR
+Partial Public Class VOR
 
     Public Property Id As Integer
     Public Property Name As String

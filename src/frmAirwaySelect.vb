@@ -45,7 +45,8 @@ Public Class frmAirwaySelect
             Me.DialogResult = DialogResult.OK
         End If
         RaiseEvent ButtonClicked(sender, e)
-        Me.Hide()
+        ' Setting DialogResult ends ShowDialog; a form shown modeless is hidden.
+        If Not Me.Modal Then Me.Hide()
     End Sub
 
     Private Sub frmAirwaySelect_Shown(sender As Object, e As EventArgs) Handles Me.Shown

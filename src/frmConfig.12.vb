@@ -3,8 +3,6 @@ Partial Public Class frmConfig
 
     Private mAppSettings As AppSettings
 
-    Public Delegate Sub MiniKeyCodeChangedEventHandler(ByVal MiniKeyCode As System.Windows.Forms.Keys, ByVal MiniKeyMod As System.Windows.Forms.Keys)
-    Public Delegate Sub ShowAssignedFreqChangedEventHandler(ByVal ShowFreq As Boolean)
 
 #Region "XP11.5"
 

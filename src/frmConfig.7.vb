@@ -238,91 +238,91 @@ Partial Public Class frmConfig
     ''' </summary>
     Private Sub numAppVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numAppVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c4f6a96a8d89b2cf674925edd519cb325(Me, New EventArgs())
+            numAppVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numATCVol1_KeyDown(sender As Object, e As KeyEventArgs) Handles numATCVol1.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c10a4f951698a7a69969aeb61110284d0(Me, New EventArgs())
+            numATCVol1_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numATCVol2_KeyDown(sender As Object, e As KeyEventArgs) Handles numATCVol2.KeyDown
         If e.KeyCode = Keys.Enter Then
-            caba8f5fa8e661436201e8624688a749d(Me, New EventArgs())
+            numATCVol2_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numATCVol3_KeyDown(sender As Object, e As KeyEventArgs) Handles numATCVol3.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c5e8489f99de1a4f0a3a338a125344f83(Me, New EventArgs())
+            numATCVol3_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numATCVol4_KeyDown(sender As Object, e As KeyEventArgs) Handles numATCVol4.KeyDown
         If e.KeyCode = Keys.Enter Then
-            cbb4592aa1a0d2b4e2c7e6e8ced1936cd(Me, New EventArgs())
+            numATCVol4_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numATISVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numATISVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c99070b541b07109fc131b7f50966b30b(Me, New EventArgs())
+            numATISVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numClrDelVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numClrDelVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c2c4bd13eca7adb3923090dac2c274050(Me, New EventArgs())
+            numClrDelVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numDepVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numDepVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            cd29567c3cc7a619fbca0b8869a4594e8(Me, New EventArgs())
+            numDepVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numDestGndVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numDestGndVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            ca21a5a2e9acf9c2aff6c7fd5d47b1b0b(Me, New EventArgs())
+            numDestGndVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numDestTwrVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numDestTwrVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            cd439faa39445e9a44aba190d7bca7ae3(Me, New EventArgs())
+            numDestTwrVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numFSSVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numFSSVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            ce85df9f5d0cf58e0282897c471de441a(Me, New EventArgs())
+            numFSSVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numGndVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numGndVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            cb3401594ebc3107a0bea0fd958b136b2(Me, New EventArgs())
+            numGndVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numPilotVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numPilotVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c28fd94da9853755a31a046d848b14693(Me, New EventArgs())
+            numPilotVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numTwrVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numTwrVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            cbfbda0dce0c113705fa92a07cf0f9c44(Me, New EventArgs())
+            numTwrVol_Validated(Me, New EventArgs())
         End If
     End Sub
 
     Private Sub numUnicomVol_KeyDown(sender As Object, e As KeyEventArgs) Handles numUnicomVol.KeyDown
         If e.KeyCode = Keys.Enter Then
-            c4d299a15bfc87fefb31d696d6f92b5b2(Me, New EventArgs())
+            numUnicomVol_Validated(Me, New EventArgs())
         End If
     End Sub
 

@@ -26,6 +26,8 @@ Partial Public Class frmConfig
     ''' events needs no null check. Listeners attach with AddHandler, or with Handles on a
     ''' WithEvents reference to this form.
     ''' </summary>
+    Public Delegate Sub MiniKeyCodeChangedEventHandler(ByVal MiniKeyCode As System.Windows.Forms.Keys, ByVal MiniKeyMod As System.Windows.Forms.Keys)
+    Public Delegate Sub ShowAssignedFreqChangedEventHandler(ByVal ShowFreq As Boolean)
     Public Event MiniKeyCodeChanged As MiniKeyCodeChangedEventHandler
     Public Event ShowAssignedFreqChanged As ShowAssignedFreqChangedEventHandler
 

@@ -20,7 +20,7 @@ Partial Public Class frmGrammarHelper
         End If
         ' If the typed airport is not found, the default is looked up and also written back to the
         ' text box, so the form shows the airport actually used.
-        Dim deptAirport As FlightData.Airport = GetAirport(txtDepartICAO.Text, True, True)
+        Dim deptAirport As Airport = FlightData.GetAirport(txtDepartICAO.Text, True, True)
         If deptAirport Is Nothing Then
             txtDepartICAO.Text = My.Resources.DefaultDepartureAirport
             deptAirport = GetAirport(My.Resources.DefaultDepartureAirport, False, True)
@@ -28,7 +28,7 @@ Partial Public Class frmGrammarHelper
         If String.IsNullOrEmpty(txtArrivalICAO.Text) Then
             txtArrivalICAO.Text = My.Resources.DefaultArrivalAirport
         End If
-        Dim arrivalAirport As FlightData.Airport = GetAirport(txtArrivalICAO.Text, True, True)
+        Dim arrivalAirport As Airport = FlightData.GetAirport(txtArrivalICAO.Text, True, True)
         If arrivalAirport Is Nothing Then
             txtArrivalICAO.Text = My.Resources.DefaultDepartureAirport
             arrivalAirport = GetAirport(My.Resources.DefaultDepartureAirport, False, True)

@@ -84,7 +84,7 @@ Partial Public Class frmGrammarMgr
             }
             Dim FlLevels As New SrgsRule("Flight_Levels")
             Dim FLOneOf = New SrgsOneOf()
-            For Each A In GivenFLTCHGs
+            For Each A As String In GivenFLTCHGs
                 Dim GivenFltchgItem As New SrgsItem(A)
                 FLOneOf.Add(GivenFltchgItem)
             Next

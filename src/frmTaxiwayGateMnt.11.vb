@@ -119,7 +119,7 @@ Partial Public Class frmTaxiwayGateMnt
 
             If gClearTaxiways = False Then
 
-                Airports = (From apt In gDataModel.Airports.Include("Gates") Where apt.UserModified = True Select apt).ToList
+                Airports = (From apt In c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Include("Gates") Where apt.UserModified = True Select apt).ToList
             End If
 
             GateTotal = File.ReadAllLines(jsonPackagesFile).Count
@@ -143,7 +143,7 @@ Partial Public Class frmTaxiwayGateMnt
                 ' again only when the code changes.
                 If lastAirportIcao <> line(0) Then
                     lastAirportIcao = line(0)
-                    currApt = GetAirport(line(0))
+                    currApt = FlightData.GetAirport(line(0))
                 End If
                 If MyReader.LineNumber Mod reportProgInc = 0 Then
                     GateProcessed = CInt(MyReader.LineNumber)
@@ -216,13 +216,13 @@ Partial Public Class frmTaxiwayGateMnt
             ' 95% marks the end of parsing; the database delete and bulk insert follow.
             bkgWorker.ReportProgress(95)
             Try
-                If gDataModel.Database.Connection.State <> ConnectionState.Open Then gDataModel.Database.Connection.Open()
+                If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
 
-                Dim rowsAffected = gDataModel.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gate', RESEED, 0)")
+                Dim rowsAffected = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gate', RESEED, 0)")
 
                 ' Every gate row is removed; newGates is the complete replacement set.
-                gDataModel.Database.ExecuteSqlCommand("DELETE FROM Gate")
-                Dim connectionString = gDataModel.Database.Connection.ConnectionString
+                c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DELETE FROM Gate")
+                Dim connectionString = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
 
                 BulkInsertWithAutoIncrementId(connectionString, "Gates", newGates)
 

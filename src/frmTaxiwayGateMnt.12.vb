@@ -159,14 +159,14 @@ Partial Public Class frmTaxiwayGateMnt
 
                 ' The removal and the additions are only tracked by the context. Nothing in this
                 ' method saves them.
-                Dim gatesForCurrentAirport = (From g In mContext.Gates
+                Dim gatesForCurrentAirport = (From g In c66196d167ec480b5a0ee30c3b1a39dc1.Gates
                                               Where g.Airport.ICAO_Code = curICAOCode
                                               Select g).ToList
 
-                mContext.Gates.RemoveRange(gatesForCurrentAirport)
+                c66196d167ec480b5a0ee30c3b1a39dc1.Gates.RemoveRange(gatesForCurrentAirport)
 
                 For Each thisGate In lstGates
-                    mContext.Gates.Add(thisGate)
+                    c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Add(thisGate)
                 Next
                 mNumGatesProcessed = lstGates.Count
                 worker.ReportProgress(100)

@@ -72,7 +72,7 @@ Partial Public Class frmTaxiwayGateMnt
                 iModulo = miRecsScanned / 100
                 If iModulo = 0 Then iModulo = miRecsScanned
 
-                Dim connectionString As String = dbProxy.Database.Connection.ConnectionString
+                Dim connectionString As String = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
 
                 miRecsProcessed = 0
                 bw.ReportProgress(0)

@@ -140,7 +140,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                                     If airportNode IsNot Nothing Then
 
-                                        Dim newAirport As Airport = cda378039ff4fbd47201192fe1e32c411(strLastIcao, iAirportId, iNextRunway, iNextILS, airportNode)
+                                        Dim newAirport As Airport = ScrapeAirportFromAIP(strLastIcao, iAirportId, iNextRunway, iNextILS, airportNode)
                                         currentAirport = newAirport
 
                                         lstNewAirports.Add(newAirport)
@@ -499,13 +499,13 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub bkgwkrReadAllTaxiways_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAllTaxiways.ProgressChanged
 
-        c39bc3ca4d246dec111300fbd88ff7b43(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(164021) & e.ProgressPercentage, lblTaxiwayPercentDone)
+        SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(164021) & e.ProgressPercentage, lblTaxiwayPercentDone)
 
         ' The label prefix depends on the flag set at the start of the import routine.
         If c71f634978447462856a7238ac2a526f4 Then
-            c39bc3ca4d246dec111300fbd88ff7b43(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170023) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170023) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
         Else
-            c39bc3ca4d246dec111300fbd88ff7b43(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170042) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170042) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
         End If
 
     End Sub

@@ -240,13 +240,13 @@ Partial Public Class frmTaxiwayGateMnt
         Dim worker =
             DirectCast(sender, BackgroundWorker)
         c4505d51a6006772f7f2dbc07c8c9fd75(worker)
-        c302ef5dcaa7c7c8cb61a1397079355b6(worker, CurAirport)
+        BackGroundTaxiways(worker, CurAirport)
         gTaxiMntImportInProgress = False
     End Sub
 
     Private Sub c6c9bba1e804e64a8b9f445fb51692826(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
-        c39bc3ca4d246dec111300fbd88ff7b43("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
-        c39bc3ca4d246dec111300fbd88ff7b43("Taxiways processed:" & CInt(c8e17e7d602d88266333b8f4caa9f5bad), lblTaxiwaysProcessed)
+        SetText("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
+        SetText("Taxiways processed:" & CInt(c8e17e7d602d88266333b8f4caa9f5bad), lblTaxiwaysProcessed)
     End Sub
 
     Private Sub c6ba1f665bf26b7bda637b2a946d656d1(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAllTaxiways.RunWorkerCompleted
@@ -273,7 +273,7 @@ Partial Public Class frmTaxiwayGateMnt
             cec1fb074531ac9162c047c26e17173a7()
             tabsMain.SelectedTab = tabMap
         End If
-        cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.Default, Me)
+        SetCursor(Cursors.Default, Me)
 
     End Sub
 

@@ -8,8 +8,6 @@ Imports P2A2021.ConflictNodeController
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private caace9188be1846f6188e8cd39dde1823 As System.ComponentModel.IContainer
-
     Private c3f24f64882024f9932bc3e585ffb5fae As New GeoPoint
 
     Private c9c908feb411aeaf92c4fa60ad4373dd5 As Boolean = False
@@ -56,7 +54,7 @@ Partial Public Class frmTaxiwayGateMnt
     Dim c493c5f54c3ee641c62584d091c01eff9 = GoogleSatelliteMapProvider.Instance
 
     Public Sub New()
-        c43d262e7412f31719fb9a8592ccf1069()
+        InitializeComponent()
     End Sub
 
     'Form overrides dispose to clean up the component list.
@@ -66,8 +64,8 @@ Partial Public Class frmTaxiwayGateMnt
         Try
             ' False means a finalizer call, where other managed objects must not be touched.
             If disposing Then
-                If caace9188be1846f6188e8cd39dde1823 IsNot Nothing Then
-                    caace9188be1846f6188e8cd39dde1823.Dispose()
+                If components IsNot Nothing Then
+                    components.Dispose()
                 End If
             End If
         Finally

@@ -88,7 +88,7 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Before the import tab is used, pending changes are either saved or rolled back,
                 ' so the context holds no changes.
                 If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
-                    cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.WaitCursor, Me)
+                    SetCursor(Cursors.WaitCursor, Me)
                     If MsgBox("There are unsaved changes. Save them before importing scenery?", MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground + CType(&H40000, MsgBoxStyle), "Taxiway and Gate Maintenance") = MsgBoxResult.Yes Then
                         ' If SaveChanges throws, the cursor reset below is skipped and the wait
                         ' cursor stays.
@@ -96,7 +96,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Else
                         FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
                     End If
-                    cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.Default, Me)
+                    SetCursor(Cursors.Default, Me)
                 End If
             End If
         Catch ex As Exception

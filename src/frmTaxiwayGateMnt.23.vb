@@ -49,7 +49,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' 3, 5, 8 and 10. With a step below 1 every remainder is 0, so it fires on every
             ' entry.
             If (mnGatesProcessed Mod taxiwayProgress) < 1 Then
-                Dim gtsSaved = m_dataCtx.SaveChanges()
+                Dim gtsSaved = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
                 ' The Double is rounded to Integer on the way in. With a step of 2.5, entry 3
                 ' reports 1 and entry 250 reports 100.
                 actv_bwLayout.ReportProgress(mnGatesProcessed / taxiwayProgress)
@@ -226,7 +226,7 @@ Partial Public Class frmTaxiwayGateMnt
                     ' until RunWorkerCompleted saves.
                     RemoveExistingAircraftGroundPoints(actv_sICAO)
                     For Each tmpGate As Gate In lstGates
-                        m_dataCtx.Gates.Add(tmpGate)
+                        c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Add(tmpGate)
                     Next
                     mnGatesProcessed = lstGates.Count
                     actv_BWObj.ReportProgress(100)
@@ -259,9 +259,9 @@ Partial Public Class frmTaxiwayGateMnt
             gTaxiMntImportInProgress = False
 
             'Changes are not saved at this point!
-            Dim rowsaffected = m_dataCtx.Database.ExecuteSqlCommand("DELETE FROM Gate WHERE AircraftType IS NULL AND Id IN (Select Min(Id) FROM Gate GROUP BY Position, AirportID, Name, Type, SignCode, SignName, PushBack, PlashedSnowDepth, FloodDepth, Width, Radius, Height, AircraftType, SpecificPlane, PltFullName, PltTitle, PltNbr)")
+            Dim rowsaffected = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DELETE FROM Gate WHERE AircraftType IS NULL AND Id IN (Select Min(Id) FROM Gate GROUP BY Position, AirportID, Name, Type, SignCode, SignName, PushBack, PlashedSnowDepth, FloodDepth, Width, Radius, Height, AircraftType, SpecificPlane, PltFullName, PltTitle, PltNbr)")
             ' This writes all pending context changes, including the gates added in DoWork.
-            Dim shitload = m_dataCtx.SaveChanges()
+            Dim shitload = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
             Dim p = MsgBox("Gate Processing Completed." & vbCr & "Switching to map for verification.", 0 + 65536 + 262144, vbNullString)
             Call RefreshGMap()
             If Not CurAirport Is Nothing Then

@@ -101,7 +101,7 @@ Partial Public Class frmTaxiwayGateMnt
             c07d3c0ba9162627ceb598253c1b7d193 = CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath)
             bsTaxiPaths.Position = bsTaxiPaths.IndexOf(c07d3c0ba9162627ceb598253c1b7d193)
             Dim gpt As New GeoPoint With {.GMapPoint = c87497b80a228da3b9020d8a3c6e23e0d}
-            Dim newPoint As TaxiPoint = c775d0b1482693380cd6e475ef478149f(CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath), gpt, TaxiPointType.Normal)
+            Dim newPoint As TaxiPoint = AddNewTaxiPoint(CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath), gpt, TaxiPointType.Normal)
         End If
     End Sub
 
@@ -191,10 +191,10 @@ Partial Public Class frmTaxiwayGateMnt
                 c4e8812407f97655a01a5139bd33b5d43 = False
                 ce70a851d766b9a9ef6a80468c56c05b6 = False
                 ' The wait cursor covers both calls that follow.
-                cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.WaitCursor, Me)
+                SetCursor(Cursors.WaitCursor, Me)
                 cd9fc13ca5832ef784d984c9cb5380725()
                 cec1fb074531ac9162c047c26e17173a7()
-                cc6649185a2856f487b7c14a1ac9ae4d4(Cursors.Default, Me)
+                SetCursor(Cursors.Default, Me)
             Catch ex As Exception
                 Trace.WriteLine("" & ex.ToString())
                 Trace.WriteLine(ex.ToString())

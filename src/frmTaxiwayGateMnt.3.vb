@@ -84,8 +84,8 @@ Partial Public Class frmTaxiwayGateMnt
             If CurAirport IsNot Nothing Then
                 cur_icao = CurAirport.ICAO_Code
             End If
-            BaseDBContext.Dispose()
-            BaseDBContext = New DAO.P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+            c66196d167ec480b5a0ee30c3b1a39dc1.Dispose()
+            c66196d167ec480b5a0ee30c3b1a39dc1 = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
 
             If Not String.IsNullOrEmpty(cur_icao) Then
                 CurAirport = FetchAptFromSQL(cur_icao)
@@ -204,7 +204,7 @@ Partial Public Class frmTaxiwayGateMnt
 
 
             ' The save-or-discard prompt is skipped when the form is being reopened.
-            If BaseDBContext.ChangeTracker.HasChanges AndAlso
+            If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges AndAlso
                     Not gTaxiMntReopen Then
                 ' The dialog result is OK whenever there were changes, whether the user saves or
                 ' discards them.
@@ -214,9 +214,9 @@ Partial Public Class frmTaxiwayGateMnt
                 If MsgBox(My.Resources.frmMainYourModifyTaxiDB,
                           MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground + CType(&H40000, MsgBoxStyle),
                           My.Resources.MsgBoxCaptionUserInput) = MsgBoxResult.Yes Then
-                    BaseDBContext.SaveChangesAsync()
+                    c66196d167ec480b5a0ee30c3b1a39dc1.SaveChangesAsync()
                 Else
-                    FlightData.RollBackChanges(BaseDBContext)
+                    FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
                 End If
                 SetCursor(Cursors.Default, Me)
             End If
@@ -280,7 +280,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' ToList takes a snapshot, so airports marked modified later do not appear until the form
         ' loads again.
-        bsModifiedAirports.DataSource = (From a In BaseDBContext.Airports
+        bsModifiedAirports.DataSource = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
                                  Order By a.ICAO_Code
                                  Where a.UserModified = True
                                  Select a).ToList
@@ -348,7 +348,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' Returns Nothing when no airport has this code. Assigning that to CurAirport resets the
         ' form.
-        FetchAptFromSQL = (From a In BaseDBContext.Airports
+        FetchAptFromSQL = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
                            Where a.ICAO_Code = ICAO
                            Select a).FirstOrDefault
 

@@ -132,7 +132,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                 ' Runways with Id 0 in the tracked data are copied onto the current airport. They
                 ' start with both Landing and Takeoff set.
-                For Each a In (From rw In ap.Runways
+                For Each a As Runway In (From rw In ap.Runways
                                Where rw.Id = 0).ToList
                     Dim rwC As Runway = New Runway With {
                         .Airport_Id = Me.CurAirport.Id,
@@ -166,12 +166,12 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Pending edits are saved or rolled back before another airport is loaded, so they
                 ' are not left in the context. A failure here is only traced, and the new airport
                 ' still loads.
-                If dataset.ChangeTracker.HasChanges() Then
+                If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
                     SetMouseCursor(Cursors.WaitCursor, Me)
                     If MsgBox("Have changes - save first?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Unsaved Changes") = vbYes Then
-                        dataset.SaveChanges()
+                        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
                     Else
-                        FlightData.RollBackChanges(dataset)
+                        FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
                     End If
                     SetMouseCursor(Cursors.Default, Me)
                 End If
@@ -180,7 +180,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Diagnostics.Trace.WriteLine("Save by Enter: " & ex.ToString)
             End Try
 
-            Me.CurAirport = GetAirport(Me.txtICAO.Text)
+            Me.CurAirport = FlightData.GetAirport(Me.txtICAO.Text)
             ' The airport is not in the local data, so it is built as a copy from the base
             ' tracking database. After saving, it is fetched again so CurAirport is the stored
             ' instance.
@@ -289,9 +289,9 @@ Partial Public Class frmTaxiwayGateMnt
                         newAp.Gates.Add(newGt)
                     Next
 
-                    Me.dataset.Airports.Add(newAp)
-                    dataset.SaveChanges()
-                    Me.CurAirport = GetAirport(Me.txtICAO.Text)
+                    Me.c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Add(newAp)
+                    c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                    Me.CurAirport = FlightData.GetAirport(Me.txtICAO.Text)
                 End If
 
             End If
@@ -358,12 +358,12 @@ Partial Public Class frmTaxiwayGateMnt
             End If
         End If
 
-        If dataset.ChangeTracker.HasChanges() Then
-            dataset.SaveChanges()
+        If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
+            c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
 
             If CurAirport IsNot Nothing Then
                 CurAirport.UserModified = True
-                Dim a = GetAirport(CurAirport.ICAO_Code)
+                Dim a = FlightData.GetAirport(CurAirport.ICAO_Code)
                 ' Copies the landing, takeoff and modified flags onto the instance that GetAirport
                 ' returns, matching runways by Id. Runways without a match are left alone.
                 For Each rw In CurAirport.Runways
@@ -381,7 +381,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' Clearing the DataSource first forces the list box to rebind to the new query result.
             Me.bsModifiedAirports.DataSource = Nothing
             Me.bsModifiedAirports.DataSource =
-                (From ap In dataset.Airports
+                (From ap In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
                  Order By ap.ICAO_Code
                  Where ap.UserModified = True
                  Select ap).ToList

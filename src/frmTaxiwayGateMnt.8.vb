@@ -110,7 +110,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If tp.TaxiPaths.Count < 2 Then
                     bsTaxiPoints.Remove(tp)
                     CurAirport.TaxiPoints.Remove(tp)
-                    dbContainer.TaxiPoints.Remove(tp)
+                    c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Remove(tp)
                 Else
                     tp.TaxiPaths.Remove(SelPath)
                 End If
@@ -118,7 +118,7 @@ Partial Public Class frmTaxiwayGateMnt
 
             bsTaxiPaths.Remove(SelPath)
             CurAirport.TaxiPaths.Remove(SelPath)
-            dbContainer.TaxiPaths.Remove(SelPath)
+            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Remove(SelPath)
 
             bsTaxiPoints.EndEdit()
             bsTaxiPaths.EndEdit()

@@ -415,7 +415,7 @@ Partial Public Class frmTaxiwayGateMnt
             For Each checkedItem In Me.chklbGateAirlines.CheckedIndices
                 Me.chklbGateAirlines.SetItemChecked(checkedItem, False)
             Next
-            For Each a In g.AssignedAirlines
+            For Each a As Airline In g.AssignedAirlines
                 ' IndexOf matches by Equals. Assigned airlines that are not in the favourite list
                 ' return -1 and stay unshown.
                 Dim idx As Integer = Me.chklbGateAirlines.Items.IndexOf(a)

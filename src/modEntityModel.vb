@@ -7,7 +7,7 @@ Partial Public Class Airport
     Public Delegate Sub PropertyChangedEventHandler(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
 
 End Class
-Public Class Airspace
+Partial Public Class Airspace
 
     ''' <summary>
     ''' Collections start empty, so a new instance never has Nothing here.
@@ -138,7 +138,7 @@ Public Class Airspace
     End Function
 
 End Class
-Public Class Airway
+Partial Public Class Airway
     Sub New()
         Me.AirwaySegments = New HashSet(Of AirwaySegment)
     End Sub

@@ -289,7 +289,7 @@ Partial Public Module modP2ADataGlobal
         Dim DM = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
         Dim ATCCs = DM.ATCControllers.ToList
 
-        For Each A In DM.Airspaces.Include("ATCControllers")
+        For Each A As Airspace In DM.Airspaces.Include("ATCControllers")
             Dim ARTCC = A.ATCControllers.FirstOrDefault
             If ARTCC Is Nothing Then Continue For
             Dim CurControllers = ATCCs.Where(Function(x) x.Type = ATCControllerType.Center AndAlso x.Frequency IsNot Nothing AndAlso x.Code <> ARTCC.Code).Select(Function(x) x).ToList

@@ -7,8 +7,8 @@ Imports System.Threading.Thread
 
 Partial Public Module modSimGlobal
 
-    Private tmpAITraffic_Airborne As List(Of simAIAcft)
-    Private tmpAITraffic As List(Of simAIAcft)
+    Private tmpAITraffic_Airborne As New List(Of simAIAcft)
+    Private tmpAITraffic As New List(Of simAIAcft)
 
     Public Sub RefreshAITrafficMSFS()
 

@@ -6,8 +6,8 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Module modSimGlobal
 
 #Region "------------------------- AI TRAFFIC MANAGEMENT --------------------------------------------------------------------------------------"
-    Private gAIAirborneACFS As List(Of simAIAcft)
-    Private gAIGroundACFS As List(Of simAIAcft)
+    Private gAIAirborneACFS As New List(Of simAIAcft)
+    Private gAIGroundACFS As New List(Of simAIAcft)
 
     Public Sub RefreshAITrafficXP()
         If Not (gSim.MonitorAITraffic OrElse ForceAITrafficRefresh) Then Exit Sub

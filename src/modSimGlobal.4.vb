@@ -8,8 +8,8 @@ Imports P2A2021.P2A_XPLink
 
 Partial Public Module modSimGlobal
 
-    Private gTrafficApproachingThisRunway As List(Of simAIAcft)
-    Private gTrafficApproachingFromOp As List(Of simAIAcft)
+    Private gTrafficApproachingThisRunway As New List(Of simAIAcft)
+    Private gTrafficApproachingFromOp As New List(Of simAIAcft)
 
     Public Sub RefreshAITrafficXP115()
 

@@ -9,8 +9,8 @@ Imports NAudio.Wave
 
 Partial Public Module modSimGlobal
 
-    Private _gTrafficOnTakeoff As List(Of simAIAcft)
-    Private _gTrafficOverRwy As List(Of simAIAcft)
+    Private _gTrafficOnTakeoff As New List(Of simAIAcft)
+    Private _gTrafficOverRwy As New List(Of simAIAcft)
 
     ''' <summary>
     ''' A Nothing runway empties the takeoff-leg list. Otherwise the flag is raised only around this
@@ -204,7 +204,7 @@ Partial Public Module modSimGlobal
                             ' Index 0 is kept. With DirectWptIndex 4, entries 1 to 4 are removed.
                             TmpWpts = TempFPL.Route.GetRange(1, DirectWptIndex)
                         End If
-                        Dim wptrem As Integer = TempFPL.RemoveWaypoints(TmpWpts)
+                        TempFPL.RemoveWaypoints(TmpWpts)
                     End If
                     DirectWpt = DirectToWpt
                     TempFPL.InsertWaypoint(1, DirectWpt)
@@ -250,7 +250,7 @@ Partial Public Module modSimGlobal
         End If
         Dim tmpiDX As Integer = 0
         If TmpWpts IsNot Nothing AndAlso TmpWpts.Count > 0 Then
-            Dim WptRem As Integer = TempFPL.RemoveWaypoints(TmpWpts)
+            TempFPL.RemoveWaypoints(TmpWpts)
         End If
 
         ' The current position is inserted just before the direct waypoint, so the new leg starts

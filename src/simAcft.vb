@@ -508,12 +508,12 @@ Public Class simAcft
             If gSim Is Nothing Then Return 0
             Dim ret As Integer = 0
             If gUnitsOfMeasure = 0 OrElse gUnitsOfMeasure = InternationalUnitValue.Metric_Feet Then
-                ' Each unit of KohlsmanMillibars below 1013 adds 30 ft (9.144 m for metric). The
-                ' result is rounded to the nearest hundred. For example, 5000 with 1003 gives
-                ' 5300.
-                ret = ActualAltitudeMSL + (30 * (1013 - gSim.KohlsmanMillibars))
+                ' Each millibar of the altimeter setting (KohlsmanMillibars is mb * 16) below 1013
+                ' adds 30 ft (9.144 m for metric). The result is rounded to the nearest hundred.
+                ' For example, 5000 with 1003 gives 5300.
+                ret = ActualAltitudeMSL + (30 * (1013 - gSim.KohlsmanMillibars / 16.0F))
             Else
-                ret = ActualAltitudeMSL + (9.144 * (1013 - gSim.KohlsmanMillibars))
+                ret = ActualAltitudeMSL + (9.144 * (1013 - gSim.KohlsmanMillibars / 16.0F))
             End If
             Return CInt(Math.Round(ret / 100.0, 0) * 100.0)
         End Get

@@ -62,8 +62,8 @@ Partial Public Class ucMap
             ' Handlers come off before Tag is cleared, because the Tag is the only way to reach
             ' the aircraft here. Left in place, they would keep calling into this control for a
             ' marker that is no longer on the map.
-            RemoveHandler CType(_item.Tag, simAIAcft).AITrafficPositionChanged, AddressOf AITrafficPositionChanged
-            RemoveHandler CType(_item.Tag, simAIAcft).AITrafficAirborneChanged, AddressOf AITrafficAirborneChanged
+            RemoveHandler CType(_item.Tag, simAIAcft).AITrafficPositionChanged, AddressOf UpdateAITrafficMarkerPosition
+            RemoveHandler CType(_item.Tag, simAIAcft).AITrafficAirborneChanged, AddressOf UpdateMarkerWithBestBmp
             _item.Tag = Nothing
         Next
         ' An empty removal list removes nothing, but the map is still refreshed and updated.
@@ -93,8 +93,8 @@ Partial Public Class ucMap
             GMapAddMarkerToOverlay(GMap1, gOverlayAiAcft, _Marker)
 
             ' Subscribe to all events that would require a marker update
-            AddHandler _AiAcft.AITrafficPositionChanged, AddressOf AITrafficPositionChanged
-            AddHandler _AiAcft.AITrafficAirborneChanged, AddressOf AITrafficAirborneChanged
+            AddHandler _AiAcft.AITrafficPositionChanged, AddressOf UpdateAITrafficMarkerPosition
+            AddHandler _AiAcft.AITrafficAirborneChanged, AddressOf UpdateMarkerWithBestBmp
 
         Next
         UIAction(GMap1, Sub() GMap1.Refresh())
@@ -118,8 +118,8 @@ Partial Public Class ucMap
             UIAction(GMap1, Sub() GMap1.Refresh())
             For Each _item As GMapMarker In _RemoveList
                 GMapRemoveMarkerFromOverlay(GMap1, gOverlayAiAcft, _item)
-                RemoveHandler CType(_item.Tag, simAIAcft).AITrafficPositionChanged, AddressOf AITrafficPositionChanged
-                RemoveHandler CType(_item.Tag, simAIAcft).AITrafficAirborneChanged, AddressOf AITrafficAirborneChanged
+                RemoveHandler CType(_item.Tag, simAIAcft).AITrafficPositionChanged, AddressOf UpdateAITrafficMarkerPosition
+                RemoveHandler CType(_item.Tag, simAIAcft).AITrafficAirborneChanged, AddressOf UpdateMarkerWithBestBmp
                 _item.Tag = Nothing
             Next
             _RemoveList = Nothing

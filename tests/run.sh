@@ -5,6 +5,8 @@ set -e
 cd "$(dirname "$0")/.."
 dotnet build P2A2021.sln -nologo -v q -c Release
 export MONO_IOMAP=all
+# the program keeps its settings under the user's application-data folder: the tests use a fresh one
+export XDG_CONFIG_HOME=$(mktemp -d)
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 XML=$(mktemp)
 RUN="mono $RUNNER tests/bin/Release/net48/P2A2021.Tests.dll -noshadow -parallel none -xml $XML"

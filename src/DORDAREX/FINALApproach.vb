@@ -1,6 +1,7 @@
 Imports P2A2021
 Imports System.ComponentModel
 Imports System.Xml.Serialization
+Imports P2A2021.Geo
 ''' <summary>
 ''' One instrument approach. TERP_Legs are split at MissedApproachStartIndex: legs before it form
 ''' the final approach, and legs from one before it onward form the missed approach. With 8 legs and

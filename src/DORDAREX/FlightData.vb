@@ -23,7 +23,7 @@ Partial Public Class FlightData
 
 
     Private Shared _DB_Base As P2ADataModelContainer
-    Public Shared BaseDB_ConnectionString As String
+    Public Shared BaseDB_ConnectionString As String = CreateLocalDBConnectionString(BaseDBFileName, DataModelName)
 
     Public Shared ReadOnly Property DB_Base As P2ADataModelContainer
         Get
@@ -33,7 +33,7 @@ Partial Public Class FlightData
                 Try
                     'Base_DBserver connection
                     Trace.WriteLine("Creating Base DB Connection...")
-                    BaseDB_ConnectionString = CreateLocalDBConnectionString("CALRETECDataV2021", "")
+                    BaseDB_ConnectionString = CreateLocalDBConnectionString(BaseDBFileName, DataModelName)
                     _DB_Base = New P2ADataModelContainer(BaseDB_ConnectionString)
                     ' With automatic change detection off, SaveChanges does not pick up edits to
                     ' tracked entities unless changes are detected first. Add still registers new
@@ -50,7 +50,7 @@ Partial Public Class FlightData
         End Get
     End Property
 
-    Public Shared DynoDB_Connectionstring As String
+    Public Shared DynoDB_Connectionstring As String = CreateLocalDBConnectionString(DynoDBFileName, DataModelName)
     Private Shared _db_dyno As P2ADataModelContainer
 
     Public Shared ReadOnly Property DB_Dyno As P2ADataModelContainer
@@ -58,7 +58,7 @@ Partial Public Class FlightData
             If _db_dyno Is Nothing Then
                 Try
                     Trace.WriteLine("Creating Dyno DB Connection...")
-                    DynoDB_Connectionstring = CreateLocalDBConnectionString("CALRETECDataV2021Dyno", "")
+                    DynoDB_Connectionstring = CreateLocalDBConnectionString(DynoDBFileName, DataModelName)
                     _db_dyno = New P2ADataModelContainer(DynoDB_Connectionstring)
                     _db_dyno.Database.CommandTimeout = 30
 
@@ -94,7 +94,7 @@ Partial Public Class FlightData
         Dim BoundaryPoints As New List(Of BoundaryPoint)
         Dim AirspaceATCControllers As New List(Of AirspaceATCController)
 
-        Dim dbcontext As New P2ADataModelContainer(CreateLocalDBConnectionString())
+        Dim dbcontext As New P2ADataModelContainer(CreateLocalDBConnectionString(BaseDBFileName, DataModelName))
         ' Loading controllers with both includes can exceed the 30 second default used elsewhere.
         dbcontext.Database.CommandTimeout = 120
         Dim _ATCC = (From atcc In dbcontext.ATCControllers.Include("Airspaces").Include("BoundaryPoints")

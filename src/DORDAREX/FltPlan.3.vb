@@ -175,7 +175,7 @@ Partial Public Class FltPlan
                     End If
                     ' The runway string and approach type must both match exactly. Otherwise
                     ' ActiveApproachPlan is left as it was.
-                    Dim finalAppr = (From appr In DestinationAirport.FINALApproaches Where appr.Runway = apprRunway AndAlso appr.ApproachType = approachType Select appr).FirstOrDefault
+                    Dim finalAppr = (From appr In DestinationAirport.FINALApproaches Where appr.RunwayName = apprRunway AndAlso appr.ApproachType = approachType Select appr).FirstOrDefault
                     If finalAppr IsNot Nothing Then
                         ' Picks the first transition for that runway whose name is also a route
                         ' waypoint id. With none, an empty transition name is passed.

@@ -96,11 +96,11 @@ Partial Public Class FltPlan
                 Else 'Site Constraints
                     Select Case wpts(i).AltitudeConstraint
                         Case AltitudeConstraint.AboveAltitude1, AltitudeConstraint.ATC_AboveAltitude
-                            wpts(i).TargetAltitude = Max(wpts(i).TargetAltitude, wpts(i).FirstAltitude)
+                            wpts(i).TargetAltitude = Max(wpts(i).TargetAltitude, wpts(i).FirstAltitude.Value)
                         Case AltitudeConstraint.AtAltitude1, AltitudeConstraint.ATC_AtAltitude
                             wpts(i).TargetAltitude = wpts(i).FirstAltitude
                         Case AltitudeConstraint.BelowAltitude1, AltitudeConstraint.ATC_BelowAltitude
-                            wpts(i).TargetAltitude = Min(wpts(i).TargetAltitude, wpts(i).FirstAltitude)
+                            wpts(i).TargetAltitude = Min(wpts(i).TargetAltitude, wpts(i).FirstAltitude.Value)
                         Case AltitudeConstraint.BetweenAlt1AndAlt2, AltitudeConstraint.ATC_BetweenAlt1AndAlt2
                             ' For SID and STAR, FirstAltitude is the upper bound and
                             ' SecondAltitude the lower; enroute it is the reverse.
@@ -161,15 +161,15 @@ Partial Public Class FltPlan
                     Case AltitudeConstraint.NoRestriction
                         wpts(x).TargetAltitude = wpts(x - 1).TargetAltitude + iDist
                     Case AltitudeConstraint.AboveAltitude1, AltitudeConstraint.ATC_AboveAltitude
-                        wpts(x).TargetAltitude = Max(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude)
+                        wpts(x).TargetAltitude = Max(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude.Value)
                     Case AltitudeConstraint.AtAltitude1, AltitudeConstraint.BelowAltitude1, AltitudeConstraint.ATC_AtAltitude, AltitudeConstraint.ATC_BelowAltitude
-                        wpts(x).TargetAltitude = Math.Min(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude)
+                        wpts(x).TargetAltitude = Math.Min(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude.Value)
                     Case AltitudeConstraint.BetweenAlt1AndAlt2, AltitudeConstraint.ATC_BetweenAlt1AndAlt2
-                        wpts(x).TargetAltitude = Min(wpts(x).SecondAltitude, Max(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude))
+                        wpts(x).TargetAltitude = Min(wpts(x).SecondAltitude.Value, Max(wpts(x - 1).TargetAltitude + iDist, wpts(x).FirstAltitude.Value))
                 End Select
                 wpts(x).TargetAltitude = Round(Round(wpts(x).TargetAltitude / 100, 0) * 100)
                 ' The rounded altitude is capped by the next at-or-below restriction ahead.
-                If nextConstraint IsNot Nothing Then wpts(x).TargetAltitude = Min(nextConstraint.FirstAltitude, wpts(x).TargetAltitude)
+                If nextConstraint IsNot Nothing Then wpts(x).TargetAltitude = Min(nextConstraint.FirstAltitude.Value, wpts(x).TargetAltitude)
             Next
         End If
     End Sub

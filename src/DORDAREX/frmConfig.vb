@@ -22,7 +22,7 @@ Partial Public Class frmConfig
 
     Private Sub frmConfig_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        calretecUpdateMonitor.Load()
+        p2aUpdateMonitor.Load()
         ' These handlers tie this form to program-wide events, so edits made elsewhere (weather
         ' source, call sign) are shown again here through LoadWxSettings and LoadCallSign.
         AddHandler modP2AEventGlobal.SpeechOutputKeyPressed, AddressOf SpeechOutputKeyPressed
@@ -34,8 +34,8 @@ Partial Public Class frmConfig
         chkUseXP115Traffic.Checked = gUseXP115Traffic
         lblXP115RootDir.Text = gXP115RootDir
         bsATCRandomVoices.DataSource = gATCVoices.Voices
-        lblHardwareId.Text = calretecUpdateMonitor.GetProperty(calretecUpdateMonitor.kHardwareValue).Trim
-        lblLicenseKey.Text = calretecUpdateMonitor.GetProperty(calretecUpdateMonitor.kLicenseKeyValue)
+        lblHardwareId.Text = p2aUpdateMonitor.GetProperty(p2aUpdateMonitor.kHardwareValue).Trim
+        lblLicenseKey.Text = p2aUpdateMonitor.GetProperty(p2aUpdateMonitor.kLicenseKeyValue)
         chkStayCenteredWhenZooming.Checked = gStayCenteredOnZoom
         chkRandomizeChatterOrder.Checked = gRandomizeChatterOrder
         chkPlayChatter.Checked = gPlayChatter

@@ -195,7 +195,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Dim asp = a.Airspaces(0)
                 ' ToList loads all controllers with their airport links, and the Where then runs
                 ' in memory against the first airspace.
-                bsARTCCtlrs.DataSource = (From b In GMAPdb.ATCControllers.Include(Function(d) d.ControllingAirportATCControllers).ToList
+                bsARTCCtlrs.DataSource = (From b In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.Include(Function(d) d.ControllingAirportATCControllers).ToList
                                          Where b.Airspaces.Contains(asp)).Select(Function(f) f).ToList
                 dgvARTCCCtlrs.DataSource = bsARTCCtlrs
                 bsARTCCtlrs.ResetBindings(False)

@@ -1,7 +1,7 @@
 Imports P2A2021
 Imports System.Data.SqlClient
 Imports P2ACore
-Imports P2ADataContext
+Imports P2A2021.P2ADataContext
 
 Partial Public Module modP2ADataGlobal
     ''' <summary>

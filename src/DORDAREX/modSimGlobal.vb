@@ -157,8 +157,8 @@ Partial Public Module modSimGlobal
         End Try
     End Sub
 
-    Private mAIAirborneTraffic As List(Of simAIAcft)
-    Private mAIGroundTraffic As List(Of simAIAcft)
+    Private mAIAirborneTraffic As New List(Of simAIAcft)
+    Private mAIGroundTraffic As New List(Of simAIAcft)
 
     ''' <summary>
     ''' This flag lets refresh and events run while monitoring is off. Nothing in this module resets

@@ -1,1815 +1,3723 @@
-Namespace My.Resources
-
-    '''<summary>
-    '''  A strongly-typed resource class, for looking up localized strings, etc.
-    '''</summary>
-    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"), _
-     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
-    Friend NotInheritable Class Resources
-
-        Private Shared resourceMan As Global.System.Resources.ResourceManager
-
-        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
-
-        Friend Sub New()
-        End Sub
-
-        '''<summary>
-        '''  Returns the cached ResourceManager instance used by this class.
-        '''</summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
-            Get
-                If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Pilot2ATC_2021.Resources", GetType(Resources).Assembly)
-                    resourceMan = temp
-                End If
-                Return resourceMan
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Overrides the current thread's CurrentUICulture property for all
-        '''  resource lookups using this strongly typed resource class.
-        '''</summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
-            Get
-                Return resourceCulture
-            End Get
-            Set(ByVal value As Global.System.Globalization.CultureInfo)
-                resourceCulture = value
-            End Set
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property accept() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("accept", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property accept1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("accept1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AcftRwy32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AcftRwy32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property add() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("add", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property add1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("add1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property add11() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("add11", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property add2() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("add2", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneBlue16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneBlue16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneBlue32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneBlue32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneBlue321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneBlue321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGold16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGold16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGold161() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGold161", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGold16Rotated() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGold16Rotated", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGold32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGold32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGold321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGold321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneGoldCircled16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneGoldCircled16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneLtBlue16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneLtBlue16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneRed16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneRed16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneRed32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneRed32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneRed321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneRed321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property airplaneYellow2() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("airplaneYellow2", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportLongRWMagenta() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportLongRWMagenta1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportLongRWMagenta24() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta24", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportMultiLongRWBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportMultiLongRWBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportMultiLongRWBlueWhite() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlueWhite", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRMultiRWBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRMultiRWBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRMultiRWLiteBlue161() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWLiteBlue161", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRMultiRWLiteBlue1611() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWLiteBlue1611", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRSingleRWMagenta() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRSingleRWMagenta", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property AirportVFRSingleRWMagenta1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("AirportVFRSingleRWMagenta1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_cascade() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_cascade", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_form_add() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_form_add", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_form_magnify() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_form_magnify", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_form_magnify20() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_form_magnify20", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_get() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_get", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_lightning() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_lightning", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_lightning20() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_lightning20", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_put() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_put", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_put1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_put1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_side_contract() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_side_contract", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property application_side_expand() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("application_side_expand", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property ApproachPtn() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("ApproachPtn", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Apt32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Apt32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrow_down() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrow_down", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrow_left() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrow_left", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrow_redo() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrow_redo", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrow_right() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrow_right", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrow_up() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrow_up", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property arrowshapes_right_open_arrow() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("arrowshapes_right_open_arrow", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property asterisk_yellow() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("asterisk_yellow", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property asterisk_yellow12() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("asterisk_yellow12", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property btnInsertNew() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("btnInsertNew", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property btnInsertNew1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("btnInsertNew1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property btnUndo() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("btnUndo", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property btnUndo1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("btnUndo1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property cancel() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("cancel", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property cancel1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("cancel1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property chart_line() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("chart_line", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Charts16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Charts16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Charts161() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Charts161", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Charts32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Charts32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Checkmark16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Checkmark16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Checkmark161() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Checkmark161", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Checkmark32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Checkmark32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property CompassRose120() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("CompassRose120", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property CompassRose1201() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("CompassRose1201", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property connect() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("connect", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property connect32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("connect32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property connect321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("connect321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property control_pause_blue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("control_pause_blue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property control_pause_blue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("control_pause_blue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property database() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("database", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property database_edit() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("database_edit", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property delete() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("delete", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property delete1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("delete1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite3211() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite3211", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite32Thin() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite32Thin", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DirectToWhite32Thin1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DirectToWhite32Thin1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property disconnect() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("disconnect", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property disconnect32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("disconnect32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property disk() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("disk", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DiskLoad() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DiskLoad", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DiskLoad1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DiskLoad1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property diskOpen() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("diskOpen", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property diskOpen1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("diskOpen1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property diskOpen16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("diskOpen16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DiskSave() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DiskSave", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DiskSave1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DiskSave1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DiskSave16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DiskSave16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DownArrow16TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DownArrow16TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property DownArrow16TransLtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("DownArrow16TransLtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property email_go() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("email_go", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property folder_explore() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("folder_explore", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property folder_find() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("folder_find", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property folder_open() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("folder_open", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Freq16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Freq16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Freq32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Freq32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property HondaJet22() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("HondaJet22", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property HondaJet221() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("HondaJet221", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Gold() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Gold", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Gold1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Gold1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Gray() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Gray", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Gray1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Gray1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Green() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Green", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Green1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Green1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Red() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Red", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Indicator_Red1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Indicator_Red1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property lc_arrowshapes_right_arrow() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("lc_arrowshapes_right_arrow", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property LeftArrow16TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("LeftArrow16TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property LeftArrow16TransLtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("LeftArrow16TransLtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property magifier_zoom_out() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("magifier_zoom_out", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property magnifier() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("magnifier", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property magnifier_zoom_in() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("magnifier_zoom_in", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property magnifier1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("magnifier1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property MinusTrans16White() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("MinusTrans16White", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property ModernCockpit() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("ModernCockpit", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property ModernCockpit1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("ModernCockpit1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property NDBBlue16LtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("NDBBlue16LtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property NDBBlue16LtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("NDBBlue16LtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property NDBBlue32New() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("NDBBlue32New", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property NDBBlue32New1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("NDBBlue32New1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property NDBWhiteBlue16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("NDBWhiteBlue16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property P2ALogo() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("P2ALogo", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property P2ALogo2_64a() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("P2ALogo2_64a", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property page_white_put() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("page_white_put", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property pencil() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("pencil", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property pencil1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("pencil1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property PlusTrans16White() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("PlusTrans16White", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property RightArrow16TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property RightArrow16TransLtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property RightArrow16TransLtBlue2() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue2", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Rwy32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Rwy32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property RwyCircled16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("RwyCircled16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_add() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_add", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_add1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_add1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_delete() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_delete", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_delete1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_delete1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_mute() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_mute", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property sound_mute1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("sound_mute1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow16_LtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow16_LtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow16_LtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow16_LtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow16TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow16TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow18TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow18TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow3D() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow3D", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property SwapArrow3D1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("SwapArrow3D1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Taxi() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Taxi", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Taxi1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Taxi1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property TaxiRoute() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("TaxiRoute", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property transmit() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("transmit", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property UpArrow16Trans() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("UpArrow16Trans", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property UpArrow16Trans1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("UpArrow16Trans1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property UpArrow16TransLtBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("UpArrow16TransLtBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property UpArrow16TransLtBlue1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("UpArrow16TransLtBlue1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VOR16Blue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VOR16Blue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VOR32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VOR32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VOR321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VOR321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORTACBlue() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORTACBlue", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORTACLiteBlue16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORTACLiteBlue16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORTACLiteBlue32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORTACLiteBlue32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORTACOutline32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORTACOutline32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORTACOutline321() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORTACOutline321", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORwithCompassRose120() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORwithCompassRose120", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property VORwithCompassRose1201() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("VORwithCompassRose1201", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property world_go() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("world_go", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property wrench() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("wrench", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property wrench1() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("wrench1", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property Wx32() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("Wx32", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property XDelete() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("XDelete", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property XDeleteTrans16() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("XDeleteTrans16", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-
-        '''<summary>
-        '''  Looks up a localized resource of type System.Drawing.Bitmap.
-        '''</summary>
-        Friend Shared ReadOnly Property XTransparentCircle() As System.Drawing.Bitmap
-            Get
-                Dim obj As Object = ResourceManager.GetObject("XTransparentCircle", resourceCulture)
-                Return CType(obj, System.Drawing.Bitmap)
-            End Get
-        End Property
-    End Class
-End Namespace
+'------------------------------------------------------------------------------
+    ' <auto-generated>
+    '     This code was generated by a tool.
+    '
+    '     Changes to this file may cause incorrect behavior and will be lost if
+    '     the code is regenerated.
+    ' </auto-generated>
+    '------------------------------------------------------------------------------
+
+    Option Strict On
+    Option Explicit On
+
+    Imports System
+
+    Namespace My.Resources
+
+        'This class was auto-generated by the StronglyTypedResourceBuilder
+        'class via a tool like ResGen or Visual Studio.
+        'To add or remove a member, edit your .ResX file then rerun ResGen
+        'with the /str option, or rebuild your VS project.
+        '''<summary>
+        '''  A strongly-typed resource class, for looking up localized strings, etc.
+        '''</summary>
+        <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+         Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+        Friend Module Resources
+
+            Private resourceMan As Global.System.Resources.ResourceManager
+
+            Private resourceCulture As Global.System.Globalization.CultureInfo
+
+            '''<summary>
+            '''  Returns the cached ResourceManager instance used by this class.
+            '''</summary>
+            <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+            Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+                Get
+                    If Object.ReferenceEquals(resourceMan, Nothing) Then
+                        Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("P2A2021.Resources", GetType(Resources).Assembly)
+                        resourceMan = temp
+                    End If
+                    Return resourceMan
+                End Get
+            End Property
+
+            '''<summary>
+            '''  Overrides the current thread's CurrentUICulture property for all
+            '''  resource lookups using this strongly typed resource class.
+            '''</summary>
+            <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+            Friend Property Culture() As Global.System.Globalization.CultureInfo
+                Get
+                    Return resourceCulture
+                End Get
+                Set
+                    resourceCulture = value
+                End Set
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property accept() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("accept", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property accept1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("accept1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AcftRwy32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AcftRwy32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property add() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("add", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property add1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("add1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property add11() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("add11", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property add2() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("add2", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneBlue16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneBlue16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneBlue32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneBlue32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneBlue321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneBlue321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGold16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGold16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGold161() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGold161", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGold16Rotated() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGold16Rotated", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGold32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGold32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGold321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGold321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneGoldCircled16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneGoldCircled16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneLtBlue16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneLtBlue16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneRed16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneRed16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneRed32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneRed32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneRed321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneRed321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property airplaneYellow2() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("airplaneYellow2", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportLongRWMagenta() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportLongRWMagenta1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportLongRWMagenta24() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportLongRWMagenta24", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportMultiLongRWBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportMultiLongRWBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportMultiLongRWBlueWhite() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportMultiLongRWBlueWhite", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRMultiRWBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRMultiRWBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRMultiRWLiteBlue161() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWLiteBlue161", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRMultiRWLiteBlue1611() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRMultiRWLiteBlue1611", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRSingleRWMagenta() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRSingleRWMagenta", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property AirportVFRSingleRWMagenta1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("AirportVFRSingleRWMagenta1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Fly VFR from .
+            '''</summary>
+            Friend ReadOnly Property Am_fling_VFR_From() As String
+                Get
+                    Return ResourceManager.GetString("Am_fling_VFR_From", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_cascade() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_cascade", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_form_add() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_form_add", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_form_magnify() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_form_magnify", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_form_magnify20() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_form_magnify20", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_get() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_get", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_lightning() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_lightning", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_lightning20() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_lightning20", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_put() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_put", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_put1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_put1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_side_contract() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_side_contract", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property application_side_expand() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("application_side_expand", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property ApproachPtn() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("ApproachPtn", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Apt32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Apt32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrow_down() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrow_down", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrow_left() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrow_left", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrow_redo() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrow_redo", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrow_right() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrow_right", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrow_up() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrow_up", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property arrowshapes_right_open_arrow() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("arrowshapes_right_open_arrow", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to asphalt.
+            '''</summary>
+            Friend ReadOnly Property asph() As String
+                Get
+                    Return ResourceManager.GetString("asph", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property asterisk_yellow() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("asterisk_yellow", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property asterisk_yellow12() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("asterisk_yellow12", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  at .
+            '''</summary>
+            Friend ReadOnly Property [At]() As String
+                Get
+                    Return ResourceManager.GetString("At", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Negative, climb and maintain .
+            '''</summary>
+            Friend ReadOnly Property AtcCallsign() As String
+                Get
+                    Return ResourceManager.GetString("AtcCallsign", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to not available.
+            '''</summary>
+            Friend ReadOnly Property AtcNotAvailable() As String
+                Get
+                    Return ResourceManager.GetString("AtcNotAvailable", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Bearing.
+            '''</summary>
+            Friend ReadOnly Property Bearing() As String
+                Get
+                    Return ResourceManager.GetString("Bearing", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to bituminous.
+            '''</summary>
+            Friend ReadOnly Property bitu() As String
+                Get
+                    Return ResourceManager.GetString("bitu", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to brick.
+            '''</summary>
+            Friend ReadOnly Property bric() As String
+                Get
+                    Return ResourceManager.GetString("bric", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property btnInsertNew() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("btnInsertNew", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property btnInsertNew1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("btnInsertNew1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property btnUndo() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("btnUndo", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property btnUndo1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("btnUndo1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property cancel() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("cancel", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property cancel1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("cancel1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property chart_line() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("chart_line", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Charts16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Charts16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Charts161() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Charts161", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Charts32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Charts32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Checkmark16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Checkmark16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Checkmark161() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Checkmark161", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Checkmark32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Checkmark32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gMiniJoystickBtnEnabled.
+            '''</summary>
+            Friend ReadOnly Property ChkMiniJoyBtnEnabled() As String
+                Get
+                    Return ResourceManager.GetString("ChkMiniJoyBtnEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gPlayChatterHotKeyEnabled.
+            '''</summary>
+            Friend ReadOnly Property ChkPlayChatterHotKeyEnabled() As String
+                Get
+                    Return ResourceManager.GetString("ChkPlayChatterHotKeyEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItHotKeyEnabled.
+            '''</summary>
+            Friend ReadOnly Property ChkSayItHotKeyEnabled() As String
+                Get
+                    Return ResourceManager.GetString("ChkSayItHotKeyEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItJoystickBtnEnabled.
+            '''</summary>
+            Friend ReadOnly Property chkSayItJoyBtnEnabled() As String
+                Get
+                    Return ResourceManager.GetString("chkSayItJoyBtnEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpchAsstHotKeyEnabled.
+            '''</summary>
+            Friend ReadOnly Property ChkSpchAsstHotKeyEnabled() As String
+                Get
+                    Return ResourceManager.GetString("ChkSpchAsstHotKeyEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpeechOutputHotKeyEnabled.
+            '''</summary>
+            Friend ReadOnly Property ChkSpeechOutputHotKeyEnabled() As String
+                Get
+                    Return ResourceManager.GetString("ChkSpeechOutputHotKeyEnabled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to city.
+            '''</summary>
+            Friend ReadOnly Property city() As String
+                Get
+                    Return ResourceManager.GetString("city", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to clay.
+            '''</summary>
+            Friend ReadOnly Property clay() As String
+                Get
+                    Return ResourceManager.GetString("clay", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Do you really want to close the program?.
+            '''</summary>
+            Friend ReadOnly Property ClosingWarning() As String
+                Get
+                    Return ResourceManager.GetString("ClosingWarning", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to SayIt.
+            '''</summary>
+            Friend ReadOnly Property cmbTargetNameSayIt() As String
+                Get
+                    Return ResourceManager.GetString("cmbTargetNameSayIt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to SpchAsst.
+            '''</summary>
+            Friend ReadOnly Property cmbTargetNameSpchAsst() As String
+                Get
+                    Return ResourceManager.GetString("cmbTargetNameSpchAsst", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to SpeechOutput.
+            '''</summary>
+            Friend ReadOnly Property cmbTargetNameSpeechOutput() As String
+                Get
+                    Return ResourceManager.GetString("cmbTargetNameSpeechOutput", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to , .
+            '''</summary>
+            Friend ReadOnly Property [Comma]() As String
+                Get
+                    Return ResourceManager.GetString("Comma", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property CompassRose120() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("CompassRose120", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property CompassRose1201() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("CompassRose1201", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to concrete.
+            '''</summary>
+            Friend ReadOnly Property Concrete() As String
+                Get
+                    Return ResourceManager.GetString("Concrete", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property connect() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("connect", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property connect32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("connect32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property connect321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("connect321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Contact .
+            '''</summary>
+            Friend ReadOnly Property Contact() As String
+                Get
+                    Return ResourceManager.GetString("Contact", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property control_pause_blue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("control_pause_blue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property control_pause_blue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("control_pause_blue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to coral.
+            '''</summary>
+            Friend ReadOnly Property coral() As String
+                Get
+                    Return ResourceManager.GetString("coral", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Could you repeat your current airport ICAO code?.
+            '''</summary>
+            Friend ReadOnly Property Could_you_repeat_your_current_airport_ICAO_code() As String
+                Get
+                    Return ResourceManager.GetString("Could_you_repeat_your_current_airport_ICAO_code", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to country.
+            '''</summary>
+            Friend ReadOnly Property country() As String
+                Get
+                    Return ResourceManager.GetString("country", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property database() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("database", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property database_edit() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("database_edit", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Error writing/reading taxiways: .
+            '''</summary>
+            Friend ReadOnly Property dbgWriteReadTaxiwayError() As String
+                Get
+                    Return ResourceManager.GetString("dbgWriteReadTaxiwayError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to KPDX.
+            '''</summary>
+            Friend ReadOnly Property DefaultArrivalAirport() As String
+                Get
+                    Return ResourceManager.GetString("DefaultArrivalAirport", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to KSEA.
+            '''</summary>
+            Friend ReadOnly Property DefaultDepartureAirport() As String
+                Get
+                    Return ResourceManager.GetString("DefaultDepartureAirport", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property delete() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("delete", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property delete1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("delete1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite3211() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite3211", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite32Thin() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite32Thin", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DirectToWhite32Thin1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DirectToWhite32Thin1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property disconnect() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("disconnect", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property disconnect32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("disconnect32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property disk() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("disk", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DiskLoad() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DiskLoad", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DiskLoad1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DiskLoad1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property diskOpen() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("diskOpen", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property diskOpen1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("diskOpen1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property diskOpen16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("diskOpen16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DiskSave() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DiskSave", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DiskSave1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DiskSave1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DiskSave16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DiskSave16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DownArrow16TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DownArrow16TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property DownArrow16TransLtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("DownArrow16TransLtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to elevation.
+            '''</summary>
+            Friend ReadOnly Property elevation() As String
+                Get
+                    Return ResourceManager.GetString("elevation", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property email_go() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("email_go", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Flight data update finished..
+            '''</summary>
+            Friend ReadOnly Property FlightDataUpdateEndMsg() As String
+                Get
+                    Return ResourceManager.GetString("FlightDataUpdateEndMsg", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to [flightplan].
+            '''</summary>
+            Friend ReadOnly Property FlightPlanFS9Header() As String
+                Get
+                    Return ResourceManager.GetString("FlightPlanFS9Header", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property folder_explore() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("folder_explore", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property folder_find() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("folder_find", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property folder_open() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("folder_open", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Freq16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Freq16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Freq32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Freq32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to FrequencyMHz.
+            '''</summary>
+            Friend ReadOnly Property FrequencyMHz() As String
+                Get
+                    Return ResourceManager.GetString("FrequencyMHz", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Error on closing the airport form: .
+            '''</summary>
+            Friend ReadOnly Property frmMainErrorOnAirportFormClose() As String
+                Get
+                    Return ResourceManager.GetString("frmMainErrorOnAirportFormClose", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Failed to refresh the database context: .
+            '''</summary>
+            Friend ReadOnly Property frmMainFailedRefreshDBContext() As String
+                Get
+                    Return ResourceManager.GetString("frmMainFailedRefreshDBContext", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Left dimension.
+            '''</summary>
+            Friend ReadOnly Property frmMainLeftDimension() As String
+                Get
+                    Return ResourceManager.GetString("frmMainLeftDimension", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to At least one runway must be marked for landing and one for t....
+            '''</summary>
+            Friend ReadOnly Property frmMainNeedLandTakeoffRwy() As String
+                Get
+                    Return ResourceManager.GetString("frmMainNeedLandTakeoffRwy", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to There are no more changes to undo..
+            '''</summary>
+            Friend ReadOnly Property frmMainNoMoreChanges() As String
+                Get
+                    Return ResourceManager.GetString("frmMainNoMoreChanges", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to You have modified the taxiway database. Do you want to save ....
+            '''</summary>
+            Friend ReadOnly Property frmMainYourModifyTaxiDB() As String
+                Get
+                    Return ResourceManager.GetString("frmMainYourModifyTaxiDB", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Getting current altimeter at .
+            '''</summary>
+            Friend ReadOnly Property GettingCurrentAltimeter() As String
+                Get
+                    Return ResourceManager.GetString("GettingCurrentAltimeter", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to grass.
+            '''</summary>
+            Friend ReadOnly Property Grass() As String
+                Get
+                    Return ResourceManager.GetString("Grass", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gravel.
+            '''</summary>
+            Friend ReadOnly Property grave() As String
+                Get
+                    Return ResourceManager.GetString("grave", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Ground on .
+            '''</summary>
+            Friend ReadOnly Property Ground_Numbers() As String
+                Get
+                    Return ResourceManager.GetString("Ground_Numbers", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property HondaJet22() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("HondaJet22", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property HondaJet221() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("HondaJet221", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Gold() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Gold", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Gold1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Gold1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Gray() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Gray", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Gray1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Gray1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Green() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Green", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Green1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Green1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Red() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Red", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Indicator_Red1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Indicator_Red1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to That airport is not in my database: .
+            '''</summary>
+            Friend ReadOnly Property Is_not_in_my_database() As String
+                Get
+                    Return ResourceManager.GetString("Is_not_in_my_database", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to latitude.
+            '''</summary>
+            Friend ReadOnly Property latitude() As String
+                Get
+                    Return ResourceManager.GetString("latitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Lines processed: .
+            '''</summary>
+            Friend ReadOnly Property lblReadCSVLinesProcessed() As String
+                Get
+                    Return ResourceManager.GetString("lblReadCSVLinesProcessed", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Percent done: .
+            '''</summary>
+            Friend ReadOnly Property lblReadCSVPercentDone() As String
+                Get
+                    Return ResourceManager.GetString("lblReadCSVPercentDone", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property lc_arrowshapes_right_arrow() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("lc_arrowshapes_right_arrow", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property LeftArrow16TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("LeftArrow16TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property LeftArrow16TransLtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("LeftArrow16TransLtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Speech: DoSpokenCommandDescendSpokenAltitude at .
+            '''</summary>
+            Friend ReadOnly Property Logger_Speech_DoSpokenCommandDescendSpokenAltitude() As String
+                Get
+                    Return ResourceManager.GetString("Logger_Speech_DoSpokenCommandDescendSpokenAltitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Speech: DoSpokenCommandDescendToFL at .
+            '''</summary>
+            Friend ReadOnly Property Logger_Speech_DoSpokenCommandDescendToFL() As String
+                Get
+                    Return ResourceManager.GetString("Logger_Speech_DoSpokenCommandDescendToFL", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to longitude.
+            '''</summary>
+            Friend ReadOnly Property longitude() As String
+                Get
+                    Return ResourceManager.GetString("longitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to macadam.
+            '''</summary>
+            Friend ReadOnly Property macadam() As String
+                Get
+                    Return ResourceManager.GetString("macadam", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property magifier_zoom_out() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("magifier_zoom_out", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property magnifier() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("magnifier", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property magnifier1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("magnifier1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property magnifier_zoom_in() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("magnifier_zoom_in", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to magvar.
+            '''</summary>
+            Friend ReadOnly Property magvar() As String
+                Get
+                    Return ResourceManager.GetString("magvar", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Maintain: checking maintain read-back at .
+            '''</summary>
+            Friend ReadOnly Property MaintainCheckingMaintainReadBack() As String
+                Get
+                    Return ResourceManager.GetString("MaintainCheckingMaintainReadBack", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gMiniBtnNum.
+            '''</summary>
+            Friend ReadOnly Property MiniBtnNum() As String
+                Get
+                    Return ResourceManager.GetString("MiniBtnNum", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gMiniJoyName.
+            '''</summary>
+            Friend ReadOnly Property MiniJoyName() As String
+                Get
+                    Return ResourceManager.GetString("MiniJoyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gMiniJoyNum.
+            '''</summary>
+            Friend ReadOnly Property MiniJoyNum() As String
+                Get
+                    Return ResourceManager.GetString("MiniJoyNum", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property MinusTrans16White() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("MinusTrans16White", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property ModernCockpit() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("ModernCockpit", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property ModernCockpit1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("ModernCockpit1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to PlayChatter.
+            '''</summary>
+            Friend ReadOnly Property mPlayChatter() As String
+                Get
+                    Return ResourceManager.GetString("mPlayChatter", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to SayIt.
+            '''</summary>
+            Friend ReadOnly Property mSayIt() As String
+                Get
+                    Return ResourceManager.GetString("mSayIt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Airport Database.
+            '''</summary>
+            Friend ReadOnly Property msgAppNameDB() As String
+                Get
+                    Return ResourceManager.GetString("msgAppNameDB", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Altimeter .
+            '''</summary>
+            Friend ReadOnly Property msgAtcAltimeter() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcAltimeter", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Checking flight level read-back at .
+            '''</summary>
+            Friend ReadOnly Property msgAtcChkFl() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcChkFl", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Fly heading .
+            '''</summary>
+            Friend ReadOnly Property msgAtcFlyHeading() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcFlyHeading", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Maintain .
+            '''</summary>
+            Friend ReadOnly Property msgAtcMaintainFL() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcMaintainFL", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  is not the correct unit for that request..
+            '''</summary>
+            Friend ReadOnly Property msgAtcNotCorrectUnit() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcNotCorrectUnit", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  .
+            '''</summary>
+            Friend ReadOnly Property msgAtcObjDelm() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcObjDelm", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  QNH .
+            '''</summary>
+            Friend ReadOnly Property msgAtcQnh() As String
+                Get
+                    Return ResourceManager.GetString("msgAtcQnh", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Error.
+            '''</summary>
+            Friend ReadOnly Property MsgBoxCaptionError() As String
+                Get
+                    Return ResourceManager.GetString("MsgBoxCaptionError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to User Input.
+            '''</summary>
+            Friend ReadOnly Property MsgBoxCaptionUserInput() As String
+                Get
+                    Return ResourceManager.GetString("MsgBoxCaptionUserInput", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Cannot determine the simulator.
+            '''</summary>
+            Friend ReadOnly Property msgCantDetermineSim() As String
+                Get
+                    Return ResourceManager.GetString("msgCantDetermineSim", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Checking first read-back at .
+            '''</summary>
+            Friend ReadOnly Property msgCheckingFirstReadBack() As String
+                Get
+                    Return ResourceManager.GetString("msgCheckingFirstReadBack", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Checking heading read-back, assigned heading .
+            '''</summary>
+            Friend ReadOnly Property msgCheckingHeadingReadBack() As String
+                Get
+                    Return ResourceManager.GetString("msgCheckingHeadingReadBack", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Export canceled, no changes were made to .
+            '''</summary>
+            Friend ReadOnly Property msgExportCanceledNoChanges() As String
+                Get
+                    Return ResourceManager.GetString("msgExportCanceledNoChanges", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Export complete to .
+            '''</summary>
+            Friend ReadOnly Property msgExportCompleteTo() As String
+                Get
+                    Return ResourceManager.GetString("msgExportCompleteTo", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The selected file is not an earth centers XML file..
+            '''</summary>
+            Friend ReadOnly Property msgFileNameIsNotEarthCenterXML() As String
+                Get
+                    Return ResourceManager.GetString("msgFileNameIsNotEarthCenterXML", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  or .
+            '''</summary>
+            Friend ReadOnly Property msgFltNumOr() As String
+                Get
+                    Return ResourceManager.GetString("msgFltNumOr", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Gates import canceled, no changes were made from .
+            '''</summary>
+            Friend ReadOnly Property msgGatesImportCanceledNoChanges() As String
+                Get
+                    Return ResourceManager.GetString("msgGatesImportCanceledNoChanges", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Gates import complete from .
+            '''</summary>
+            Friend ReadOnly Property msgGatesImportCompleteFrom() As String
+                Get
+                    Return ResourceManager.GetString("msgGatesImportCompleteFrom", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Gates percent done: .
+            '''</summary>
+            Friend ReadOnly Property msgGatesPercentDone() As String
+                Get
+                    Return ResourceManager.GetString("msgGatesPercentDone", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Getting spoken assigned altitude .
+            '''</summary>
+            Friend ReadOnly Property msgGetSpokenAssignedAlt() As String
+                Get
+                    Return ResourceManager.GetString("msgGetSpokenAssignedAlt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The import file was not found..
+            '''</summary>
+            Friend ReadOnly Property msgImportFileNotFound() As String
+                Get
+                    Return ResourceManager.GetString("msgImportFileNotFound", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to X-Plane users need the xpDBEditor to read airport data. Do y....
+            '''</summary>
+            Friend ReadOnly Property msgInstallX_Plane4DBEditor() As String
+                Get
+                    Return ResourceManager.GetString("msgInstallX_Plane4DBEditor", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The xpDBEditor could not be installed..
+            '''</summary>
+            Friend ReadOnly Property msgInstallX_PlaneDBError() As String
+                Get
+                    Return ResourceManager.GetString("msgInstallX_PlaneDBError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The simulator in use could not be identified. Please check t....
+            '''</summary>
+            Friend ReadOnly Property msgInvalidSimID() As String
+                Get
+                    Return ResourceManager.GetString("msgInvalidSimID", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The MSFS export path cannot be determined. Please check the ....
+            '''</summary>
+            Friend ReadOnly Property msgMSFSExportPathCantBeDeterminedCheckIniFile() As String
+                Get
+                    Return ResourceManager.GetString("msgMSFSExportPathCantBeDeterminedCheckIniFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to No airport is selected..
+            '''</summary>
+            Friend ReadOnly Property msgNoSelectedAirport() As String
+                Get
+                    Return ResourceManager.GetString("msgNoSelectedAirport", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to No folder is selected..
+            '''</summary>
+            Friend ReadOnly Property msgNoSelectedFolder() As String
+                Get
+                    Return ResourceManager.GetString("msgNoSelectedFolder", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The Prepar3D files were not found in the root folder. Please....
+            '''</summary>
+            Friend ReadOnly Property msgP3DFilesError() As String
+                Get
+                    Return ResourceManager.GetString("msgP3DFilesError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The Prepar3D materials definition file was not found..
+            '''</summary>
+            Friend ReadOnly Property msgP3DMaterialsFileNotFound() As String
+                Get
+                    Return ResourceManager.GetString("msgP3DMaterialsFileNotFound", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Percent done: .
+            '''</summary>
+            Friend ReadOnly Property msgPercentDone() As String
+                Get
+                    Return ResourceManager.GetString("msgPercentDone", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Reading all taxiways was canceled..
+            '''</summary>
+            Friend ReadOnly Property msgReadAllTaxiwaysCanceled() As String
+                Get
+                    Return ResourceManager.GetString("msgReadAllTaxiwaysCanceled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Reading all taxiways will replace the taxiway data of every ....
+            '''</summary>
+            Friend ReadOnly Property msgReadAllTaxiwaysMayLoseData() As String
+                Get
+                    Return ResourceManager.GetString("msgReadAllTaxiwaysMayLoseData", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Taxiway maintenance canceled..
+            '''</summary>
+            Friend ReadOnly Property msgTaxiMntCancel() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiMntCancel", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The gates CSV file could not be read..
+            '''</summary>
+            Friend ReadOnly Property msgTaxiMntCsvReadError() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiMntCsvReadError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to CSV Read Error.
+            '''</summary>
+            Friend ReadOnly Property msgTaxiMntCsvReadErrorTitle() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiMntCsvReadErrorTitle", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to The backup export failed. Continue anyway?.
+            '''</summary>
+            Friend ReadOnly Property msgTaxiMntExportBackupFail() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiMntExportBackupFail", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Backup Failed.
+            '''</summary>
+            Friend ReadOnly Property msgTaxiMntExportBackupFailTitle() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiMntExportBackupFailTitle", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to This airport has been modified; its gates cannot be edited b....
+            '''</summary>
+            Friend ReadOnly Property msgTaxiNoGateMntlEditOnModifiedApt() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiNoGateMntlEditOnModifiedApt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Modified Airport.
+            '''</summary>
+            Friend ReadOnly Property msgTaxiNoGateMntlEditOnModifiedAptTitle() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiNoGateMntlEditOnModifiedAptTitle", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Taxiways export canceled, no changes were made to .
+            '''</summary>
+            Friend ReadOnly Property msgTaxiwaysExportCanceledNoChanges() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiwaysExportCanceledNoChanges", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Taxiways export complete to .
+            '''</summary>
+            Friend ReadOnly Property msgTaxiwaysExportCompleteTo() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiwaysExportCompleteTo", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Taxiways import canceled, no changes were made from .
+            '''</summary>
+            Friend ReadOnly Property msgTaxiwaysImportCanceledNoChanges() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiwaysImportCanceledNoChanges", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Taxiways import complete from .
+            '''</summary>
+            Friend ReadOnly Property msgTaxiwaysImportCompleteFrom() As String
+                Get
+                    Return ResourceManager.GetString("msgTaxiwaysImportCompleteFrom", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to This will reload the gates of all airports. Continue?.
+            '''</summary>
+            Friend ReadOnly Property msgThisWillReloadGatesFromAllAirports() As String
+                Get
+                    Return ResourceManager.GetString("msgThisWillReloadGatesFromAllAirports", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to This will replace the airlines associated with every gate..
+            '''</summary>
+            Friend ReadOnly Property msgThisWillReplaceTheAirlinesAssociatedWithEveryGate() As String
+                Get
+                    Return ResourceManager.GetString("msgThisWillReplaceTheAirlinesAssociatedWithEveryGate", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to name.
+            '''</summary>
+            Friend ReadOnly Property [name]() As String
+                Get
+                    Return ResourceManager.GetString("name", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property NDBBlue16LtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("NDBBlue16LtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property NDBBlue16LtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("NDBBlue16LtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property NDBBlue32New() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("NDBBlue32New", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property NDBBlue32New1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("NDBBlue32New1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property NDBWhiteBlue16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("NDBWhiteBlue16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to oil treated.
+            '''</summary>
+            Friend ReadOnly Property oil_treated() As String
+                Get
+                    Return ResourceManager.GetString("oil_treated", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  on the frequency .
+            '''</summary>
+            Friend ReadOnly Property on_the_frequency() As String
+                Get
+                    Return ResourceManager.GetString("on_the_frequency", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to . On the ground, contact ground control..
+            '''</summary>
+            Friend ReadOnly Property On_the_ground_contact() As String
+                Get
+                    Return ResourceManager.GetString("On_the_ground_contact", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property P2ALogo() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("P2ALogo", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property P2ALogo2_64a() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("P2ALogo2_64a", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to P2AMain_SplitMain_Splitter_Value.
+            '''</summary>
+            Friend ReadOnly Property P2AMain_SplitMain_Splitter_Value() As String
+                Get
+                    Return ResourceManager.GetString("P2AMain_SplitMain_Splitter_Value", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to P2AMain_splitPhraseBuilder_Splitter_Value.
+            '''</summary>
+            Friend ReadOnly Property P2AMain_splitPhraseBuilder_Splitter_Value() As String
+                Get
+                    Return ResourceManager.GetString("P2AMain_splitPhraseBuilder_Splitter_Value", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to P2AMain_splitPhrases_Splitter_Value.
+            '''</summary>
+            Friend ReadOnly Property P2AMain_splitPhrases_Splitter_Value() As String
+                Get
+                    Return ResourceManager.GetString("P2AMain_splitPhrases_Splitter_Value", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property page_white_put() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("page_white_put", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvFormHeight.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvFormHeight() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvFormHeight", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvFormScreenName.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvFormScreenName() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvFormScreenName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvFormWidth.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvFormWidth() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvFormWidth", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvFormX.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvFormX() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvFormX", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvFormY.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvFormY() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvFormY", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ConvWidth.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ConvWidth() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ConvWidth", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_FirstMonName.
+            '''</summary>
+            Friend ReadOnly Property ParmData_FirstMonName() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_FirstMonName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_MainSplitter.
+            '''</summary>
+            Friend ReadOnly Property ParmData_MainSplitter() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_MainSplitter", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_MainX.
+            '''</summary>
+            Friend ReadOnly Property ParmData_MainX() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_MainX", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_MainX_BottomSplitterDist.
+            '''</summary>
+            Friend ReadOnly Property ParmData_MainX_BottomSplitterDist() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_MainX_BottomSplitterDist", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_MainX_LeftRightSplitterDist.
+            '''</summary>
+            Friend ReadOnly Property ParmData_MainX_LeftRightSplitterDist() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_MainX_LeftRightSplitterDist", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_MainY.
+            '''</summary>
+            Friend ReadOnly Property ParmData_MainY() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_MainY", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ParentFormBottom.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ParentFormBottom() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ParentFormBottom", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ParentFormLeft.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ParentFormLeft() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ParentFormLeft", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ParentFormTop.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ParentFormTop() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ParentFormTop", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ParentFormX.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ParentFormX() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ParentFormX", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ParentFormY.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ParentFormY() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ParentFormY", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ShrinkerBottom.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ShrinkerBottom() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ShrinkerBottom", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ParmData_ShrinkerLeft.
+            '''</summary>
+            Friend ReadOnly Property ParmData_ShrinkerLeft() As String
+                Get
+                    Return ResourceManager.GetString("ParmData_ShrinkerLeft", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Pattern.
+            '''</summary>
+            Friend ReadOnly Property Pattern() As String
+                Get
+                    Return ResourceManager.GetString("Pattern", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to PatternAltitude.
+            '''</summary>
+            Friend ReadOnly Property PatternAltitude() As String
+                Get
+                    Return ResourceManager.GetString("PatternAltitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to PatternDirection.
+            '''</summary>
+            Friend ReadOnly Property PatternDirection() As String
+                Get
+                    Return ResourceManager.GetString("PatternDirection", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property pencil() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("pencil", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property pencil1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("pencil1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to [indistract].
+            '''</summary>
+            Friend ReadOnly Property Pilot_ResponsePrefix() As String
+                Get
+                    Return ResourceManager.GetString("Pilot_ResponsePrefix", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to planks.
+            '''</summary>
+            Friend ReadOnly Property planks() As String
+                Get
+                    Return ResourceManager.GetString("planks", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gPlayChatterKeyCode.
+            '''</summary>
+            Friend ReadOnly Property PlayChatterKeyCode() As String
+                Get
+                    Return ResourceManager.GetString("PlayChatterKeyCode", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gPlayChatterKeyMod.
+            '''</summary>
+            Friend ReadOnly Property PlayChatterKeyMod() As String
+                Get
+                    Return ResourceManager.GetString("PlayChatterKeyMod", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gPlayChatterKeyName.
+            '''</summary>
+            Friend ReadOnly Property PlayChatterKeyName() As String
+                Get
+                    Return ResourceManager.GetString("PlayChatterKeyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property PlusTrans16White() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("PlusTrans16White", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to , this is .
+            '''</summary>
+            Friend ReadOnly Property prefixUser() As String
+                Get
+                    Return ResourceManager.GetString("prefixUser", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property RightArrow16TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property RightArrow16TransLtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property RightArrow16TransLtBlue2() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("RightArrow16TransLtBlue2", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to RunwayHeading.
+            '''</summary>
+            Friend ReadOnly Property RunwayHeading() As String
+                Get
+                    Return ResourceManager.GetString("RunwayHeading", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to RunwayLatitude.
+            '''</summary>
+            Friend ReadOnly Property RunwayLatitude() As String
+                Get
+                    Return ResourceManager.GetString("RunwayLatitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to RunwayLength.
+            '''</summary>
+            Friend ReadOnly Property RunwayLength() As String
+                Get
+                    Return ResourceManager.GetString("RunwayLength", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to RunwayLongitude.
+            '''</summary>
+            Friend ReadOnly Property RunwayLongitude() As String
+                Get
+                    Return ResourceManager.GetString("RunwayLongitude", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to runway.
+            '''</summary>
+            Friend ReadOnly Property runwayname() As String
+                Get
+                    Return ResourceManager.GetString("runwayname", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Rwy32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Rwy32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property RwyCircled16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("RwyCircled16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to sand.
+            '''</summary>
+            Friend ReadOnly Property sand() As String
+                Get
+                    Return ResourceManager.GetString("sand", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Altimeter .
+            '''</summary>
+            Friend ReadOnly Property SayAlternate() As String
+                Get
+                    Return ResourceManager.GetString("SayAlternate", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItBtnNum.
+            '''</summary>
+            Friend ReadOnly Property SayItBtnNum() As String
+                Get
+                    Return ResourceManager.GetString("SayItBtnNum", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItJoyName.
+            '''</summary>
+            Friend ReadOnly Property SayItJoyName() As String
+                Get
+                    Return ResourceManager.GetString("SayItJoyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItJoyNum.
+            '''</summary>
+            Friend ReadOnly Property SayItJoyNum() As String
+                Get
+                    Return ResourceManager.GetString("SayItJoyNum", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItKeyCode.
+            '''</summary>
+            Friend ReadOnly Property SayItKeyCode() As String
+                Get
+                    Return ResourceManager.GetString("SayItKeyCode", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItKeyMod.
+            '''</summary>
+            Friend ReadOnly Property SayItKeyMod() As String
+                Get
+                    Return ResourceManager.GetString("SayItKeyMod", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSayItKeyName.
+            '''</summary>
+            Friend ReadOnly Property SayItKeyName() As String
+                Get
+                    Return ResourceManager.GetString("SayItKeyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to snow.
+            '''</summary>
+            Friend ReadOnly Property semi() As String
+                Get
+                    Return ResourceManager.GetString("semi", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to ice.
+            '''</summary>
+            Friend ReadOnly Property semi_prepared() As String
+                Get
+                    Return ResourceManager.GetString("semi_prepared", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Contact tower on .
+            '''</summary>
+            Friend ReadOnly Property SentenceTransferFrequencyTo() As String
+                Get
+                    Return ResourceManager.GetString("SentenceTransferFrequencyTo", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to shale.
+            '''</summary>
+            Friend ReadOnly Property shale() As String
+                Get
+                    Return ResourceManager.GetString("shale", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Sorry, say again your callsign..
+            '''</summary>
+            Friend ReadOnly Property Sorry_say_again_callsign() As String
+                Get
+                    Return ResourceManager.GetString("Sorry_say_again_callsign", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_add() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_add", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_add1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_add1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_delete() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_delete", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_delete1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_delete1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_mute() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_mute", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property sound_mute1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("sound_mute1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpchAsstKeyCode.
+            '''</summary>
+            Friend ReadOnly Property SpchAsstKeyCode() As String
+                Get
+                    Return ResourceManager.GetString("SpchAsstKeyCode", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpchAsstKeyMod.
+            '''</summary>
+            Friend ReadOnly Property SpchAsstKeyMod() As String
+                Get
+                    Return ResourceManager.GetString("SpchAsstKeyMod", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpchAsstKeyName.
+            '''</summary>
+            Friend ReadOnly Property SpchAsstKeyName() As String
+                Get
+                    Return ResourceManager.GetString("SpchAsstKeyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpeechOutputKeyCode.
+            '''</summary>
+            Friend ReadOnly Property SpeechOutputKeyCode() As String
+                Get
+                    Return ResourceManager.GetString("SpeechOutputKeyCode", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpeechOutputKeyMod.
+            '''</summary>
+            Friend ReadOnly Property SpeechOutputKeyMod() As String
+                Get
+                    Return ResourceManager.GetString("SpeechOutputKeyMod", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to gSpeechOutputKeyName.
+            '''</summary>
+            Friend ReadOnly Property SpeechOutputKeyName() As String
+                Get
+                    Return ResourceManager.GetString("SpeechOutputKeyName", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  knots for traffic..
+            '''</summary>
+            Friend ReadOnly Property SPPhraseIsTrafficFasterSlowerThanSent() As String
+                Get
+                    Return ResourceManager.GetString("SPPhraseIsTrafficFasterSlowerThanSent", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  squawk .
+            '''</summary>
+            Friend ReadOnly Property Squak_Numbers() As String
+                Get
+                    Return ResourceManager.GetString("Squak_Numbers", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to state.
+            '''</summary>
+            Friend ReadOnly Property [state]() As String
+                Get
+                    Return ResourceManager.GetString("state", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  When able, call the tower at .
+            '''</summary>
+            Friend ReadOnly Property StatementCallingtheTower() As String
+                Get
+                    Return ResourceManager.GetString("StatementCallingtheTower", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to , contact tower..
+            '''</summary>
+            Friend ReadOnly Property StatementCallTower() As String
+                Get
+                    Return ResourceManager.GetString("StatementCallTower", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Contact tower on .
+            '''</summary>
+            Friend ReadOnly Property StatementCallTowerOn() As String
+                Get
+                    Return ResourceManager.GetString("StatementCallTowerOn", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Cleared for the approach, runway .
+            '''</summary>
+            Friend ReadOnly Property StatementCleared() As String
+                Get
+                    Return ResourceManager.GetString("StatementCleared", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to , monitor .
+            '''</summary>
+            Friend ReadOnly Property StatementMonitor() As String
+                Get
+                    Return ResourceManager.GetString("StatementMonitor", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  traffic pattern .
+            '''</summary>
+            Friend ReadOnly Property StatementPattern() As String
+                Get
+                    Return ResourceManager.GetString("StatementPattern", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to steel mat.
+            '''</summary>
+            Friend ReadOnly Property stee() As String
+                Get
+                    Return ResourceManager.GetString("stee", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Flight Services.
+            '''</summary>
+            Friend ReadOnly Property str777FlightServices() As String
+                Get
+                    Return ResourceManager.GetString("str777FlightServices", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \Data.
+            '''</summary>
+            Friend ReadOnly Property strDefaultDataDir() As String
+                Get
+                    Return ResourceManager.GetString("strDefaultDataDir", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to earthcenters.xml.
+            '''</summary>
+            Friend ReadOnly Property strEarthCentersFile() As String
+                Get
+                    Return ResourceManager.GetString("strEarthCentersFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to _Gates.csv.
+            '''</summary>
+            Friend ReadOnly Property strGatesCsvFileExt() As String
+                Get
+                    Return ResourceManager.GetString("strGatesCsvFileExt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \ImportExport\.
+            '''</summary>
+            Friend ReadOnly Property strImportExportFilePath() As String
+                Get
+                    Return ResourceManager.GetString("strImportExportFilePath", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to , expect .
+            '''</summary>
+            Friend ReadOnly Property StringExpecting() As String
+                Get
+                    Return ResourceManager.GetString("StringExpecting", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Turn to .
+            '''</summary>
+            Friend ReadOnly Property StringTurnTo() As String
+                Get
+                    Return ResourceManager.GetString("StringTurnTo", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \Effects\fx_1.fx.
+            '''</summary>
+            Friend ReadOnly Property strP3DEffectsFile() As String
+                Get
+                    Return ResourceManager.GetString("strP3DEffectsFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \Materials\MaterialsDef.xml.
+            '''</summary>
+            Friend ReadOnly Property strP3DMaterialsDefFile() As String
+                Get
+                    Return ResourceManager.GetString("strP3DMaterialsDefFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \scenery.cfg.
+            '''</summary>
+            Friend ReadOnly Property strP3DSceneryConfigFile() As String
+                Get
+                    Return ResourceManager.GetString("strP3DSceneryConfigFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to XML files (*.xml)|*.xml|All files (*.*)|*.*.
+            '''</summary>
+            Friend ReadOnly Property strxmlFiles() As String
+                Get
+                    Return ResourceManager.GetString("strxmlFiles", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \xpDBEditor.exe.
+            '''</summary>
+            Friend ReadOnly Property strXPDBEditorExe() As String
+                Get
+                    Return ResourceManager.GetString("strXPDBEditorExe", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to \Installers\xpDBEditorSetup.exe.
+            '''</summary>
+            Friend ReadOnly Property strXPDBEditorInstaller() As String
+                Get
+                    Return ResourceManager.GetString("strXPDBEditorInstaller", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to SurfaceProperties.
+            '''</summary>
+            Friend ReadOnly Property SurfaceProperties() As String
+                Get
+                    Return ResourceManager.GetString("SurfaceProperties", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow16_LtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow16_LtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow16_LtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow16_LtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow16TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow16TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow18TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow18TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow3D() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow3D", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property SwapArrow3D1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("SwapArrow3D1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Switching to ground..
+            '''</summary>
+            Friend ReadOnly Property Switching_to() As String
+                Get
+                    Return ResourceManager.GetString("Switching_to", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to  Take off at runway .
+            '''</summary>
+            Friend ReadOnly Property Take_off_at() As String
+                Get
+                    Return ResourceManager.GetString("Take_off_at", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to TakeOff.
+            '''</summary>
+            Friend ReadOnly Property TakeOff() As String
+                Get
+                    Return ResourceManager.GetString("TakeOff", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to tarmac.
+            '''</summary>
+            Friend ReadOnly Property tarmac() As String
+                Get
+                    Return ResourceManager.GetString("tarmac", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Taxi() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Taxi", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Taxi1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Taxi1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property TaxiRoute() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("TaxiRoute", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to This is .
+            '''</summary>
+            Friend ReadOnly Property This_is() As String
+                Get
+                    Return ResourceManager.GetString("This_is", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Tower on .
+            '''</summary>
+            Friend ReadOnly Property Tower_Numbers() As String
+                Get
+                    Return ResourceManager.GetString("Tower_Numbers", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property transmit() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("transmit", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to File Not Found.
+            '''</summary>
+            Friend ReadOnly Property ttlFileNotFound() As String
+                Get
+                    Return ResourceManager.GetString("ttlFileNotFound", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Import Gates From All Airports.
+            '''</summary>
+            Friend ReadOnly Property ttlImportGatesFromAllAirports() As String
+                Get
+                    Return ResourceManager.GetString("ttlImportGatesFromAllAirports", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Invalid File.
+            '''</summary>
+            Friend ReadOnly Property ttlInvalidFile() As String
+                Get
+                    Return ResourceManager.GetString("ttlInvalidFile", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Read All Taxiways Canceled.
+            '''</summary>
+            Friend ReadOnly Property ttlReadAllTaxiwayCanceled() As String
+                Get
+                    Return ResourceManager.GetString("ttlReadAllTaxiwayCanceled", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Read All Taxiways.
+            '''</summary>
+            Friend ReadOnly Property ttlReadAllTaxiwayProcessing() As String
+                Get
+                    Return ResourceManager.GetString("ttlReadAllTaxiwayProcessing", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Simulator Files Error.
+            '''</summary>
+            Friend ReadOnly Property ttlSimFilesError() As String
+                Get
+                    Return ResourceManager.GetString("ttlSimFilesError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Warning.
+            '''</summary>
+            Friend ReadOnly Property ttlWarning() As String
+                Get
+                    Return ResourceManager.GetString("ttlWarning", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to X-Plane Database Error.
+            '''</summary>
+            Friend ReadOnly Property ttlX_PlaneDBError() As String
+                Get
+                    Return ResourceManager.GetString("ttlX_PlaneDBError", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to X-Plane Database.
+            '''</summary>
+            Friend ReadOnly Property ttlX_PlaneDBPrompt() As String
+                Get
+                    Return ResourceManager.GetString("ttlX_PlaneDBPrompt", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to unprepared.
+            '''</summary>
+            Friend ReadOnly Property unpr() As String
+                Get
+                    Return ResourceManager.GetString("unpr", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property UpArrow16Trans() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("UpArrow16Trans", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property UpArrow16Trans1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("UpArrow16Trans1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property UpArrow16TransLtBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("UpArrow16TransLtBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property UpArrow16TransLtBlue1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("UpArrow16TransLtBlue1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to value.
+            '''</summary>
+            Friend ReadOnly Property [value]() As String
+                Get
+                    Return ResourceManager.GetString("value", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to VFR flight requests VFR flight following at .
+            '''</summary>
+            Friend ReadOnly Property VFR_Flight_Requests_VFR_Filght_Follo() As String
+                Get
+                    Return ResourceManager.GetString("VFR_Flight_Requests_VFR_Filght_Follo", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to VFR read back at .
+            '''</summary>
+            Friend ReadOnly Property VFR_Read_Back____() As String
+                Get
+                    Return ResourceManager.GetString("VFR_Read_Back____", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Readback correct. .
+            '''</summary>
+            Friend ReadOnly Property VFR_ReadbackCorrect() As String
+                Get
+                    Return ResourceManager.GetString("VFR_ReadbackCorrect", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to Readback incorrect. .
+            '''</summary>
+            Friend ReadOnly Property VFR_ReadbackErrors() As String
+                Get
+                    Return ResourceManager.GetString("VFR_ReadbackErrors", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VOR16Blue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VOR16Blue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VOR32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VOR32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VOR321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VOR321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORTACBlue() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORTACBlue", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORTACLiteBlue16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORTACLiteBlue16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORTACLiteBlue32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORTACLiteBlue32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORTACOutline32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORTACOutline32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORTACOutline321() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORTACOutline321", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORwithCompassRose120() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORwithCompassRose120", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property VORwithCompassRose1201() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("VORwithCompassRose1201", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to water.
+            '''</summary>
+            Friend ReadOnly Property Water_Runway() As String
+                Get
+                    Return ResourceManager.GetString("Water_Runway", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized string similar to What airport are you departing from?.
+            '''</summary>
+            Friend ReadOnly Property What_airport_are_you_departing_from() As String
+                Get
+                    Return ResourceManager.GetString("What_airport_are_you_departing_from", resourceCulture)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property world_go() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("world_go", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property wrench() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("wrench", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property wrench1() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("wrench1", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property Wx32() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("Wx32", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property XDelete() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("XDelete", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property XDeleteTrans16() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("XDeleteTrans16", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+    
+            '''<summary>
+            '''  Looks up a localized resource of type System.Drawing.Bitmap.
+            '''</summary>
+            Friend ReadOnly Property XTransparentCircle() As System.Drawing.Bitmap
+                Get
+                    Dim obj As Object = ResourceManager.GetObject("XTransparentCircle", resourceCulture)
+                    Return CType(obj,System.Drawing.Bitmap)
+                End Get
+            End Property
+        End Module
+    End Namespace
+    

@@ -1,0 +1,42 @@
+' Other names under which single pieces of the program call the one hidden string table
+' (A.StringTable.Lookup, same offsets). Each forwards to it; nothing is decoded here.
+
+Friend NotInheritable Class EncodedStrings
+    Friend Shared Function GetString(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
+
+Friend NotInheritable Class SRVariable
+    Friend Shared Function Item(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
+
+Friend NotInheritable Class Demangler
+    Friend Shared Function Secret_Map(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
+
+Friend NotInheritable Class EncryptedStrings
+    Friend Shared Function [Get](index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
+
+Friend NotInheritable Class StringDecoder
+    Friend Shared Function GetString(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
+
+Partial Public Module modGlobalSpeech
+    Private Function GetResString(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+
+    Private Function LoadResString(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Module

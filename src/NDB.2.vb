@@ -1,0 +1,32 @@
+''' <summary>Other names the look-ups use for an NDB's stored values.</summary>
+Partial Public Class NDB
+    Public ReadOnly Property Location As GeoPoint
+        Get
+            Return Position
+        End Get
+    End Property
+
+    Public ReadOnly Property CODE As String
+        Get
+            Return Identifier
+        End Get
+    End Property
+
+    Public ReadOnly Property ICAO_Code As String
+        Get
+            Return Identifier
+        End Get
+    End Property
+
+    Public ReadOnly Property CNTRY_CODE As String
+        Get
+            Return CountryCode
+        End Get
+    End Property
+
+    Public ReadOnly Property Source As String
+        Get
+            Return P2ADataModel.CIFP_DATASOURCE
+        End Get
+    End Property
+End Class

@@ -1,0 +1,20 @@
+''' <summary>Other names the look-ups use for a VOR's stored values.</summary>
+Partial Public Class VOR
+    Public ReadOnly Property Location As GeoPoint
+        Get
+            Return Position
+        End Get
+    End Property
+
+    Public ReadOnly Property ICAO_Code As String
+        Get
+            Return Identifier
+        End Get
+    End Property
+
+    Public ReadOnly Property Source As String
+        Get
+            Return P2ADataModel.CIFP_DATASOURCE
+        End Get
+    End Property
+End Class

@@ -1,0 +1,113 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' More of the flight-plan panel: the names of the waypoint actions, the settings keys and numpad
+''' titles, and the handlers the panel joins to the plan, the waypoint options and the airway
+''' dialog.
+''' </summary>
+Partial Public Class ucFltPln
+
+    ' Waypoint actions (names of the waypoint-options buttons).
+    Private Const VIA_ As String = "btnLoadAirway"
+    Private Const DCT_ As String = "btnRemoveAirway"
+    Private Const DEL_ As String = "btnRemove"
+    Private Const MAP_ As String = "btnShowOnMap"
+    ' Actions of the airway dialog: load (add) or unload (remove) an airway.
+    Private Const VALIDATE_ As String = "LOAD"
+    Private Const FILE_ As String = "UNLOAD"
+
+    ' Numpad titles, which tell what an entry sets.
+    Private Const c_Flight_Plan_Cruise_Altitude As String = "Flight Plan Cruise Altitude"
+    Private Const c_Flight_Plan_Ground_Speed As String = "Flight Plan Ground Speed"
+    Private Const c_Flight_Plan_Descent_Rate As String = "Flight Plan Descent Rate"
+    Private Const c_Flight_Plan_Climb_Rate As String = "Flight Plan Climb Rate"
+    Private Const c_WP_At_Altitude1 As String = "Waypoint At Altitude"
+    ' Settings keys (the ones the panel's Load reads).
+    Private Const c_FltPlnCruiseAltitude As String = "FltPlnCruiseAlt"
+    Private Const c_FPlnGS As String = "FPlnGS"
+    Private Const c_FPlnDescentRate As String = "FPlnDescentRate"
+    Private Const c_FPlnClimbRate As String = "FPlnClimbRate"
+
+    ''' <summary>
+    ''' The GPS plan changed: the plan and its route lists are shown again.
+    ''' </summary>
+    Private Sub OnGPSFPLChanged(ByVal FltPlan As FltPlan, ByVal e As PropertyChangedEventArgs)
+        UIBindingSourceAction(bsFltPln, Sub(BS As BindingSource) BS.ResetCurrentItem())
+        UIBindingSourceAction(bsRoute, Sub(BS As BindingSource) BS.ResetBindings(False))
+    End Sub
+
+    ''' <summary>
+    ''' Another plan became the GPS plan: it is shown.
+    ''' </summary>
+    Private Sub OnFltPlanChanged(ByVal NewFltPlan As FltPlan)
+        If NewFltPlan Is Nothing Then Exit Sub
+        OnFlightPlanChanged(NewFltPlan, New PropertyChangedEventArgs(""))
+        UIBindingSourceAction(bsRoute, Sub(BS As BindingSource) BS.ResetBindings(False))
+    End Sub
+
+    Private Sub OnWaypointOptionsButtonClicked(ByVal sender As Button, ByVal e As EventArgs)
+        FPLAction_Click(sender, e)
+    End Sub
+
+    Private Sub OnAirwaySelectButtonClicked(ByVal sender As Button, ByVal e As EventArgs)
+        AirwaySelect_Closing(sender, e)
+    End Sub
+
+    Private Sub OnDlgNumPadVisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
+        NumPad1_DialogEndValueChanged(sender, e)
+    End Sub
+
+    Private Sub RefreshBindingSource(ByVal BS As BindingSource)
+        BS.ResetBindings(False)
+    End Sub
+
+    ''' <summary>
+    ''' Scrolls the route grid so the active row is at the top.
+    ''' </summary>
+    Private Sub SetFirstDisplayedScrolling(ByVal C As Control)
+        Dim dgv = CType(C, DataGridView)
+        If bsRoute.Position >= 0 AndAlso bsRoute.Position < dgv.RowCount Then dgv.FirstDisplayedScrollingRowIndex = bsRoute.Position
+    End Sub
+
+    ''' <summary>
+    ''' Shows the plan buttons as done (lime) or open (white).
+    ''' </summary>
+    Private Sub UpdateFPLButtons(ByVal Done As Boolean)
+        Dim c As Color = If(Done, Color.Lime, Color.White)
+        UIAction(btnFPLValidate, Sub(ctl As Control) ctl.ForeColor = c)
+        UIAction(btnFPLFile, Sub(ctl As Control) ctl.ForeColor = c)
+    End Sub
+
+    ''' <summary>
+    ''' Takes the SID, STAR and approach off the current plan (ATC or the recommendation then gives
+    ''' new ones); with Announce the change is announced.
+    ''' </summary>
+    Private Sub unloadProcs(ByVal Announce As Boolean)
+        Dim fp As FltPlan = TryCast(bsFltPln.Current, FltPlan)
+        If fp Is Nothing Then Exit Sub
+        fp.ActiveSIDPlan = Nothing
+        fp.SetActiveSTARPlan(Nothing)
+        fp.ActiveApproachPlan = Nothing
+        If Announce Then gOnGPSFlightPlanChanged(fp)
+    End Sub
+
+    ''' <summary>
+    ''' Connects the waypoint to the next one: by an airway chosen in the airway dialog (VIA_) or
+    ''' direct (DCT_).
+    ''' </summary>
+    Private Sub AddUserWaypoint(ByVal Wpt As FPWpt, ByVal Action As String)
+        If Wpt Is Nothing Then Exit Sub
+        Select Case Action
+            Case VIA_
+                If _frmAirwaySelect Is Nothing OrElse _frmAirwaySelect.IsDisposed Then _frmAirwaySelect = New frmAirwaySelect
+                _frmAirwaySelect.Action = VALIDATE_
+                _frmAirwaySelect.FromWaypoint = Wpt
+                _frmAirwaySelect.ShowDialog(Me)
+            Case DCT_
+                Wpt.Via = FltPlan.DCT
+                Dim fp As FltPlan = TryCast(bsFltPln.Current, FltPlan)
+                If fp IsNot Nothing Then fp.BuildFPRoute(False)
+        End Select
+    End Sub
+
+End Class
