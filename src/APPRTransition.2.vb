@@ -42,6 +42,33 @@ Partial Public Class APPRTransition
     ''' <summary>
     ''' A transition named after a fix; the others (no name, "ALL", vectors) are random ones.
     ''' </summary>
+    ''' <summary>
+    ''' NM from Pos to the transition's first fix plus the transition's length (its length alone
+    ''' when Pos or the fix has no position).
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property TotalDistance(ByVal Pos As GeoPoint) As Single
+        Get
+            Dim d As Single = TotalDistance
+            If Pos Is Nothing OrElse Pos.IsEmpty OrElse TERP_Legs Is Nothing OrElse TERP_Legs.Count = 0 Then Return d
+            Dim first = TERP_Legs.OrderBy(Function(l) l.Id).First
+            If first.Position Is Nothing OrElse first.Position.IsEmpty Then Return d
+            Return d + Pos.DistanceTo(first.Position)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The fix where the transition is joined from the route (its stored fix, else its first leg).
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property ExitFix As String
+        Get
+            If Not String.IsNullOrEmpty(TransitionFixICAO) Then Return TransitionFixICAO
+            If TERP_Legs Is Nothing OrElse TERP_Legs.Count = 0 Then Return ""
+            Return TERP_Legs.OrderBy(Function(l) l.Id).First.Identifier
+        End Get
+    End Property
+
     <NotMapped>
     Public ReadOnly Property Named As Boolean
         Get

@@ -266,7 +266,7 @@ Partial Public Class Airport
             End If
             ' Values above 180 come back negative. Heading 350 with wind from 10 gives 340,
             ' returned as -20. With no weather the result is 0.
-            Dim dif As Single = Math.Abs(Rwy.Heading - WX.WindDirection)
+            Dim dif As Single = Math.Abs(Rwy.Heading.Value - WX.WindDirection)
             If (dif) > 180 Then
                 dif -= 360
             ElseIf dif < 0 Then
@@ -299,7 +299,7 @@ Partial Public Class Airport
             Dim Head As Runway
 
             Head = vRunways.ElementAtOrDefault(0) 'init fix
-            Dim dif As Integer = Math.Abs(Head.Heading - AptWindDir)
+            Dim dif As Integer = Math.Abs(Head.Heading.Value - AptWindDir)
 
             For Each Rwy In vRunways
                 Dim dif2 As Single = Rwy.Heading - AptWindDir

@@ -189,7 +189,7 @@ Partial Public Class Airport
         If FP IsNot Nothing Then
             ' Name throws if no arrival runway could be chosen.
             SetPreferredApprType(IFRArrivalRunway.Name)
-            Call SetUpForArrival(FP, c431b2755f1272888eae946347cb9afd7, True, gATCAssignsSTARs, IFRArrivalRunway, ForceRequest)
+            Call AssignRunwayApproachAndSTAR(FP, c431b2755f1272888eae946347cb9afd7, True, gATCAssignsSTARs, IFRArrivalRunway, ForceRequest)
             Me.AirportOperationsType = FlightPlanType.IFR
             Me.AirportIFRArrivalOperationsSetupComplete = True
         End If
@@ -211,9 +211,9 @@ Partial Public Class Airport
         gForceArrRwy = True
         If gATC.AssignedSTAR IsNot Nothing AndAlso
         gATCFlt.State.State = FlightState.EnRouteIFR Then
-            Call SetUpForArrival(FP, "", True, True, UserSelectedArrRwy, gForceArrRwy)
+            Call AssignRunwayApproachAndSTAR(FP, "", True, True, UserSelectedArrRwy, gForceArrRwy)
         Else
-            Call SetUpForArrival(FP, "", False, False, UserSelectedArrRwy, gForceArrRwy)
+            Call AssignRunwayApproachAndSTAR(FP, "", False, False, UserSelectedArrRwy, gForceArrRwy)
         End If
         ' The plan ends with the airport's recommended approach and STAR, whatever the plan held
         ' before.

@@ -93,7 +93,7 @@ Partial Public Class Airport
             Return Nothing
         End If
 
-        If pFirstGuess.InitialFix Is Nothing Then pFirstGuess.SetActiveApproachRoute(Nothing)
+        If pFirstGuess.InitialFix Is Nothing Then pFirstGuess.SetActiveApproachRoute(DirectCast(Nothing, APPRTransition))
 
         ' Try to find a transition on the new approach equivalent of the former one
         Dim pTrans As APPRTransition = Nothing

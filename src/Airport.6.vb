@@ -101,7 +101,7 @@ Partial Public Class Airport
                     'Need to decide which transition is assigned according to the lastrouteWpt.
                     AssignedApproach.ActiveAPPRTransition = Nothing
                     If AssignedApproach.InitialFix Is Nothing Then
-                        AssignedApproach.SetActiveApproachRoute(Nothing)
+                        AssignedApproach.SetActiveApproachRoute(DirectCast(Nothing, APPRTransition))
                     End If
 
                     ' An explicit transition name takes precedence over the waypoint. If the name

@@ -88,6 +88,20 @@ Partial Public Class FINALApproach
         End Get
     End Property
 
+    ''' <summary>
+    ''' Position of the approach's initial fix (its first leg with a position).
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property InitialFixPos As GeoPoint
+        Get
+            If InitialFix IsNot Nothing AndAlso InitialFix.Position IsNot Nothing Then Return InitialFix.Position
+            If TERP_Legs Is Nothing Then Return Nothing
+            Dim first = TERP_Legs.OrderBy(Function(l) l.Id).FirstOrDefault(Function(l) l.Position IsNot Nothing)
+            If first Is Nothing Then Return Nothing
+            Return first.Position
+        End Get
+    End Property
+
     <NotMapped>
     Public ReadOnly Property FullIdentifier As String
         Get

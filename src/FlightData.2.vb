@@ -332,11 +332,11 @@ EndWhile:
     ''' </summary>
     Public Shared Function GetNearestATCController(CtlrType As ATCControllerType, Pos As GeoPoint, MaxRangeNM As Integer) As ATCController
         Dim q = From a In ATCControllers
-                Where a.ControllerType = CtlrType AndAlso P2A2021.Utilities.Math.CalcDistanceBetween(a.ControllerPosition, Pos) <= MaxRangeNM
+                Where a.ControllerType = CtlrType AndAlso Geo.GetDistanceNM(a.ControllerPosition, Pos) <= MaxRangeNM
                 Select a
         Dim l = q.ToList()
         Dim r = (From a In l
-                 Order By P2A2021.Utilities.Math.CalcDistanceBetween(a.ControllerPosition, Pos)).FirstOrDefault()
+                 Order By Geo.GetDistanceNM(a.ControllerPosition, Pos)).FirstOrDefault()
         Return r
 
     End Function

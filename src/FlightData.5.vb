@@ -1,4 +1,4 @@
-Imports P2ADataModel
+Imports P2A2021.P2ADataModel
 Partial Public Class FlightData
 
 	''' <summary>

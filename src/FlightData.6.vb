@@ -23,7 +23,7 @@ Partial Public Class FlightData
         If w Is Nothing OrElse w.Altimeter = 0 Then
             If gAcft IsNot Nothing Then
                 Return gAcft.AltimeterSetting
-            ElseIf gUnitsOfMeasure = UnitsOfMeasure.Imperial Then
+            ElseIf gUnitsOfMeasure = InternationalUnitValue.US Then
                 Return 29.92
             Else
                 Return 1013
@@ -32,7 +32,7 @@ Partial Public Class FlightData
         End If
 
         ' The unit setting picks the field: Altimeter for Imperial, QNH for everything else.
-        If gUnitsOfMeasure = UnitsOfMeasure.Imperial Then
+        If gUnitsOfMeasure = InternationalUnitValue.US Then
             Return w.Altimeter
         Else
             Return w.QNH

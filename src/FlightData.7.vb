@@ -71,9 +71,9 @@ Partial Public Class FlightData
     Public Function GetAirportByName(name As String, Optional CntryCode As String = "") As Airport
         If String.IsNullOrEmpty(CntryCode) Then
             ' When several airports share a name, the one nearest FS_Position wins.
-            Return Airports.Where(Function(A) A.Name = name).Select(Function(A) A).OrderBy(Function(A) CalculateDistanceBetween2Pts_InNM(FS_Position, A.RefPt.Position)).FirstOrDefault
+            Return Airports.Where(Function(A) A.Name = name).Select(Function(A) A).OrderBy(Function(A) Geo.GetDistanceNM(gAcft.Position, A.Position)).FirstOrDefault
         Else
-            Return Airports.Where(Function(A) A.Name = name AndAlso A.CountryCode = CntryCode).Select(Function(A) A).OrderBy(Function(A) CalculateDistanceBetween2Pts_InNM(FS_Position, A.RefPt.Position)).FirstOrDefault
+            Return Airports.Where(Function(A) A.Name = name AndAlso A.CountryCode = CntryCode).Select(Function(A) A).OrderBy(Function(A) Geo.GetDistanceNM(gAcft.Position, A.Position)).FirstOrDefault
         End If
     End Function
     Public Shared Function GetAirport(ICAOCode As String, CntryCode As String) As Airport
@@ -147,10 +147,10 @@ Partial Public Class FlightData
         If OrderByRange Then
             ' The limit is inclusive, so an airport at exactly MaxRangeNM is kept. Returns an
             ' empty list when nothing is in range.
-            ApList = Airports.Where(Function(A) A.RefPt.Position.LatLng_GMap.DistanceTo(Position) <= MaxRangeNM).Select(Function(A) A).OrderBy(Function(A) A.RefPt.Position.LatLng_GMap.DistanceTo(Position)).ToList
+            ApList = Airports.Where(Function(A) A.Position.DistanceTo(Position) <= MaxRangeNM).Select(Function(A) A).OrderBy(Function(A) A.Position.DistanceTo(Position)).ToList
         Else
             ' The unordered branch keeps the order of Airports.
-            ApList = (From P In Airports Where P.RefPt.Position.LatLng_GMap.DistanceTo(Position) <= MaxRangeNM Select P).ToList
+            ApList = (From P In Airports Where P.Position.DistanceTo(Position) <= MaxRangeNM Select P).ToList
         End If
         Return ApList
     End Function

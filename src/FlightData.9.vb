@@ -12,6 +12,8 @@ Partial Public Class FlightData
     Public Const BaseDBName As String = "P2A2021Lib_Base"
     ''' <summary>The current AIRAC cycle: airports, controllers, navaids, airways and procedures.</summary>
     Public Const DynoDBName As String = "P2A2021Lib_Dyno"
+    ''' <summary>Radius (NM) around each point of a route within which airports are listed beside the route.</summary>
+    Private Const NormalAPchanges As Single = 10
 
     ''' <summary>The data folder (gDataDirectory, else Data beside the program).</summary>
     Public Shared ReadOnly Property DataFolder As String

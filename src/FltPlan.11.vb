@@ -69,9 +69,9 @@ Partial Public Class FltPlan
                                 ' auto-loaded and the GPS plan has no approach. During a runway
                                 ' change with auto-load on, no setup call is made.
                                 If Not gAutoLoadRecommendedProcedures AndAlso gGPSFlightPlan.ActiveApproachPlan Is Nothing Then
-                                    SetUpIFRArrivalAsync(Not gATCAssignsSTARs, False, "")
+                                    gATCListener.ATCController.SetUpIFRArrivalAsync(Not gATCAssignsSTARs, False, "")
                                 ElseIf Not gArrivalRunwayChanging Then
-                                    SetUpIFRArrivalAsync(Not gATCAssignsSTARs, True, "")
+                                    gATCListener.ATCController.SetUpIFRArrivalAsync(Not gATCAssignsSTARs, True, "")
                                 End If
 
                                 ' Fallback order: the plan's approach, then the airport's

@@ -166,7 +166,7 @@ Partial Public Class FltPlan
             ' With a zero bearing, no alert is shown.
             If Me.RouteBearing <> 0 Then
                 BACAFT = modP2ADataGlobal.CalculateBearingBasedAltitude(AtOrBelowAlt.Max, Me.RouteBearing, Me.Type = FlightPlanType.VFR, True)
-                MessageBox.Show(Me, "ALTITUDE RESTRICTION ALERT!" & BACAFT & " feet is the minimum OPTIMAL Cruise altitude for this route." & vbNewLine &
+                MessageBox.Show("ALTITUDE RESTRICTION ALERT!" & BACAFT & " feet is the minimum OPTIMAL Cruise altitude for this route." & vbNewLine &
                                "However one of the star restrictions does not enable that altitude to be reached!" & vbNewLine &
                                vbNewLine &
                                "Should targeted TOD altitudes be adjusted before adding a STAR and/or restarting the flight to ensure correct descents?",

@@ -1264,7 +1264,7 @@ Public Class Geo
         Dim Q = ((B * B) - (4 * A * D))
         Dim QR As Double = Math.Sqrt(Q)
         Dim Y1 = (-B + QR) / (2 * A)
-        If Y1 < Math.Min(lineStart.Latitude, lineEnd.Latitude) OrElse Y1 > Math.Max(lineStart.Latitude, lineEnd.Latitude) Then
+        If Y1 < Math.Min(lineStart.Latitude.Value, lineEnd.Latitude.Value) OrElse Y1 > Math.Max(lineStart.Latitude.Value, lineEnd.Latitude.Value) Then
             Y1 = (-B - QR) / (2 * A)
         End If
         Dim X1 = (U * Y1) + C

@@ -96,6 +96,58 @@ Partial Public Class GeoPoint
     Public Function GetDistanceFrom(ByVal Pos As GeoPoint) As Single
         Return DistanceTo(Pos)
     End Function
+    ''' <summary>
+    ''' The point as a PointF in map order, the longitude in X and the latitude in Y (as the map's
+    ''' view rectangles are built); 0,0 for a missing coordinate.
+    ''' </summary>
+    Public Function ToPointF() As PointF
+        Return New PointF(Longitude.GetValueOrDefault(0), Latitude.GetValueOrDefault(0))
+    End Function
+
+    Public Function DistanceBetweenNM(ByVal Pos As GeoPoint) As Single
+        Return DistanceTo(Pos)
+    End Function
+
+    ''' <summary>
+    ''' Distance in NM to Pos on the WGS-84 ellipsoid (Vincenty's inverse formula); falls back to
+    ''' the great-circle distance when the iteration does not settle (nearly opposite points).
+    ''' Single.MaxValue when a point is missing.
+    ''' </summary>
+    Public Function Vincenty(ByVal Pos As GeoPoint) As Single
+        If Pos Is Nothing OrElse Pos.IsEmpty OrElse IsEmpty Then Return Single.MaxValue
+        Const a As Double = 6378137.0, f As Double = 1 / 298.257223563
+        Dim b As Double = a * (1 - f)
+        Dim L = Geo.Deg2Rad(Pos.Longitude.Value - Longitude.Value)
+        Dim U1 = Math.Atan((1 - f) * Math.Tan(Geo.Deg2Rad(Latitude.Value)))
+        Dim U2 = Math.Atan((1 - f) * Math.Tan(Geo.Deg2Rad(Pos.Latitude.Value)))
+        Dim sinU1 = Math.Sin(U1), cosU1 = Math.Cos(U1), sinU2 = Math.Sin(U2), cosU2 = Math.Cos(U2)
+        Dim lambda = L, lambdaP As Double
+        Dim sinSigma, cosSigma, sigma, cosSqAlpha, cos2SigmaM As Double
+        Dim iter As Integer = 0
+        Do
+            Dim sinLambda = Math.Sin(lambda), cosLambda = Math.Cos(lambda)
+            sinSigma = Math.Sqrt((cosU2 * sinLambda) ^ 2 + (cosU1 * sinU2 - sinU1 * cosU2 * cosLambda) ^ 2)
+            If sinSigma = 0 Then Return 0
+            cosSigma = sinU1 * sinU2 + cosU1 * cosU2 * cosLambda
+            sigma = Math.Atan2(sinSigma, cosSigma)
+            Dim sinAlpha = cosU1 * cosU2 * sinLambda / sinSigma
+            cosSqAlpha = 1 - sinAlpha ^ 2
+            cos2SigmaM = If(cosSqAlpha <> 0, cosSigma - 2 * sinU1 * sinU2 / cosSqAlpha, 0)
+            Dim C = f / 16 * cosSqAlpha * (4 + f * (4 - 3 * cosSqAlpha))
+            lambdaP = lambda
+            lambda = L + (1 - C) * f * sinAlpha * (sigma + C * sinSigma * (cos2SigmaM + C * cosSigma * (-1 + 2 * cos2SigmaM ^ 2)))
+            iter += 1
+        Loop While Math.Abs(lambda - lambdaP) > 0.000000000001 AndAlso iter < 200
+        If iter >= 200 Then Return DistanceTo(Pos)
+        Dim uSq = cosSqAlpha * (a * a - b * b) / (b * b)
+        Dim AA = 1 + uSq / 16384 * (4096 + uSq * (-768 + uSq * (320 - 175 * uSq)))
+        Dim BB = uSq / 1024 * (256 + uSq * (-128 + uSq * (74 - 47 * uSq)))
+        Dim deltaSigma = BB * sinSigma * (cos2SigmaM + BB / 4 * (cosSigma * (-1 + 2 * cos2SigmaM ^ 2) -
+                         BB / 6 * cos2SigmaM * (-3 + 4 * sinSigma ^ 2) * (-3 + 4 * cos2SigmaM ^ 2)))
+        Dim metres = b * AA * (sigma - deltaSigma)
+        Return CSng(metres / 1852.0)
+    End Function
+
     Public Function GetDistanceBetweenPoints(ByVal Pos As GeoPoint) As Single
         Return DistanceTo(Pos)
     End Function

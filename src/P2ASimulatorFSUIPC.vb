@@ -11,6 +11,7 @@ Imports FSUIPC
 ''' here and raised as this object's events.
 ''' </summary>
 Public Class P2ASimulatorFSUIPC
+    Inherits SimStatus
     Implements INotifyPropertyChanged
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
@@ -92,11 +93,15 @@ Public Class P2ASimulatorFSUIPC
         End Get
     End Property
 
-    ''' <summary>True while FSUIPC is open and the last read succeeded.</summary>
-    Public ReadOnly Property IsConnected As Boolean
+    ''' <summary>True while FSUIPC is open and the last read succeeded; set False when the
+    ''' session is torn down.</summary>
+    Public Overrides Property IsConnected As Boolean
         Get
             Return mConnected AndAlso FSUIPCConnection.IsOpen
         End Get
+        Set(value As Boolean)
+            mConnected = value AndAlso FSUIPCConnection.IsOpen
+        End Set
     End Property
     Private mConnected As Boolean
 
@@ -138,7 +143,6 @@ Public Class P2ASimulatorFSUIPC
         DeactivatePlayChatterKey()
         DeactivateSpchAsstKey()
         DeactivateXPDRKey()
-        DeactivateSpeechOutputKey()
         If mJoystick IsNot Nothing AndAlso mJoystick.aTimer IsNot Nothing Then mJoystick.aTimer.Stop()
         mConnected = False
         SIMWeather.IsConnectedToSim = False
@@ -251,14 +255,8 @@ Public Class P2ASimulatorFSUIPC
     End Property
     Private mUserPaused As Boolean
 
-    Public Property MonitorAITraffic As Boolean
-
-    ''' <summary>Title colour of the COM/NAV buttons: white while the radios have power, else gray.</summary>
-    Public ReadOnly Property ComNavBtnColor As Color
-        Get
-            Return If(gRadioStack IsNot Nothing AndAlso gRadioStack.IsOperative, Color.White, Color.Gray)
-        End Get
-    End Property
+    ''' <summary>Refresh the AI traffic lists (and raise their events) once a second while connected.</summary>
+    Public Property MonitorAITraffic As Boolean = True
 
     ''' <summary>The pilot chose to ignore the transponder (ATC does not ask to squawk).</summary>
     Public Property bIgnoreTransponderSetting As Boolean

@@ -63,11 +63,52 @@ Partial Public Class SID
     ''' <summary>
     ''' All segments of this SID (same name) at the airport.
     ''' </summary>
-    <NotMapped>
-    Public ReadOnly Property FullSID As List(Of SID)
+    Private ReadOnly Property Segments As List(Of SID)
         Get
             If Airport Is Nothing OrElse Airport.SIDs Is Nothing Then Return New List(Of SID) From {Me}
             Return Airport.SIDs.Where(Function(s) s.Name = Name).ToList
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The whole SID for each runway it serves: the joined legs (FullSIDTERP_Legs) named by the
+    ''' runway transition.
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property FullSID As List(Of NamedLegList)
+        Get
+            Dim ret As New List(Of NamedLegList)
+            For Each s In Segments.Where(Function(x) x.SIDSegmentType.HasValue AndAlso
+                    {P2A2021.SIDSegmentType.RunwayTransition, P2A2021.SIDSegmentType.RNAVRunwayTransition}.Contains(x.SIDSegmentType.Value))
+                Dim l As New NamedLegList With {.Name = s.TransitionName}
+                l.AddRange(s(s.TransitionName))
+                ret.Add(l)
+            Next
+            Return ret
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Last leg of an en-route transition segment (where it leaves for the route); Nothing for
+    ''' the other segment kinds.
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property EnrouteTransitionWpt As TERP_Leg
+        Get
+            If String.IsNullOrEmpty(EnrouteTransName) Then Return Nothing
+            Return TransitionWaypoint
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Legs of this SID's common route(s), in order.
+    ''' </summary>
+    <NotMapped>
+    Public ReadOnly Property CommonLegs As List(Of TERP_Leg)
+        Get
+            Return Segments.Where(Function(x) x.SIDSegmentType.HasValue AndAlso
+                    {P2A2021.SIDSegmentType.CommonRoute, P2A2021.SIDSegmentType.RNAVCommonRoute}.Contains(x.SIDSegmentType.Value)).
+                SelectMany(Function(x) x.TERP_Legs.OrderBy(Function(l) l.Id)).ToList
         End Get
     End Property
 
@@ -79,7 +120,7 @@ Partial Public Class SID
     Public ReadOnly Property RunwaysServed As List(Of String)
         Get
             Dim ret As New List(Of String)
-            For Each s In FullSID.Where(Function(x) x.SIDSegmentType.HasValue)
+            For Each s In Segments.Where(Function(x) x.SIDSegmentType.HasValue)
                 Select Case s.SIDSegmentType.Value
                     Case P2A2021.SIDSegmentType.RunwayTransition, P2A2021.SIDSegmentType.RNAVRunwayTransition
                         If Not String.IsNullOrEmpty(s.TransitionName) Then
@@ -101,4 +142,12 @@ Partial Public Class SID
         End Get
     End Property
 
+End Class
+
+''' <summary>
+''' A list of procedure legs with a name (the runway or transition it is for).
+''' </summary>
+Public Class NamedLegList
+    Inherits List(Of TERP_Leg)
+    Public Property Name As String
 End Class

@@ -149,6 +149,13 @@ Partial Public Class STAR
         End Get
     End Property
 
+    <NotMapped>
+    Public ReadOnly Property MAXAlt As Integer
+        Get
+            Return HighAltitude
+        End Get
+    End Property
+
     ''' <summary>
     ''' At-or-above (and at) altitude limits on the legs, as STARPlan gives them.
     ''' </summary>

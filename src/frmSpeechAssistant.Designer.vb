@@ -48,6 +48,8 @@ Partial Class frmSpeechAssistant
         Me.splitMain.Dock = System.Windows.Forms.DockStyle.Fill
         Me.splitMain.Location = New System.Drawing.Point(0, 0)
         Me.splitMain.Name = "splitMain"
+        Me.splitMain.Panel1MinSize = 0
+        Me.splitMain.Panel2MinSize = 0
         Me.splitMain.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.splitMain.Panel1.Controls.Add(Me.splitPhrases)
         Me.splitMain.Panel2.Controls.Add(Me.splitPhraseBuilder)
@@ -60,6 +62,8 @@ Partial Class frmSpeechAssistant
         Me.splitPhrases.Dock = System.Windows.Forms.DockStyle.Fill
         Me.splitPhrases.Location = New System.Drawing.Point(0, 0)
         Me.splitPhrases.Name = "splitPhrases"
+        Me.splitPhrases.Panel1MinSize = 0
+        Me.splitPhrases.Panel2MinSize = 0
         Me.splitPhrases.Panel1.Controls.Add(Me.lbPhraseTypes)
         Me.splitPhrases.Panel2.Controls.Add(Me.lbPhrases)
         Me.splitPhrases.Size = New System.Drawing.Size(484, 260)
@@ -89,6 +93,8 @@ Partial Class frmSpeechAssistant
         Me.splitPhraseBuilder.Dock = System.Windows.Forms.DockStyle.Fill
         Me.splitPhraseBuilder.Location = New System.Drawing.Point(0, 0)
         Me.splitPhraseBuilder.Name = "splitPhraseBuilder"
+        Me.splitPhraseBuilder.Panel1MinSize = 0
+        Me.splitPhraseBuilder.Panel2MinSize = 0
         Me.splitPhraseBuilder.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.splitPhraseBuilder.Panel1.Controls.Add(Me.txtPhrase)
         Me.splitPhraseBuilder.Panel2.Controls.Add(Me.txtConversation)

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The speech assistant as a separate window (the main window's docked assistant panel is the
 ''' other form). The main window sizes and places it and restores its three splitters (splitMain,
-''' splitPhrases, splitPhraseBuilder) from the saved layout. Closing only hides it, so the main
-''' window can show it again.
+''' splitPhrases, splitPhraseBuilder) from the saved layout; a distance of 0 collapses a pane.
+''' Closing only hides it, so the main window can show it again.
 ''' </summary>
 Public Class frmSpeechAssistant
 

@@ -55,6 +55,6 @@ End Enum
 ''' <summary>
 ''' Prefix of the via of waypoints that mark the aircraft's own position in a route.
 ''' </summary>
-Public Module modGlobal
+Public NotInheritable Class modGlobal
     Public Const AIRCRAFT As String = "AIRCRAFT"
-End Module
+End Class

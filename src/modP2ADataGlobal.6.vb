@@ -321,7 +321,7 @@ Partial Public Module modP2ADataGlobal
             End If
 
             '   Otherwise take a frequency from a controller of the same ICAO
-            Dim BestController = ATCCs.Where(Function(x) x.ICAO IsNot Nothing AndAlso x.ICAO = ARTCC.ICAO AndAlso x.Frequency IsNot Nothing AndAlso x.Freq > 0).OrderBy(Function(x) x.Freq).Select(Function(x) x).DistinctBy(Function(x) x.Frequency).OrderBy(Function(x) x.Freq).LastOrDefault
+            Dim BestController = ATCCs.Where(Function(x) x.ICAO IsNot Nothing AndAlso x.ICAO = ARTCC.ICAO AndAlso x.Frequency IsNot Nothing AndAlso x.Freq > 0).OrderBy(Function(x) x.Freq).Select(Function(x) x).GroupBy(Function(x) x.Frequency).Select(Function(g) g.First).OrderBy(Function(x) x.Freq).LastOrDefault
             If BestController IsNot Nothing Then ARTCC.Frequency = BestController.Freq
         Next
 

@@ -179,7 +179,7 @@ Partial Public Class FltPlan
                     If finalAppr IsNot Nothing Then
                         ' Picks the first transition for that runway whose name is also a route
                         ' waypoint id. With none, an empty transition name is passed.
-                        Dim apprTransition = (From trans In DestinationAirport.APPRTransitions Where trans.Runway = finalAppr.Runway AndAlso routeWptIds.Contains(trans.Name) Select trans).FirstOrDefault
+                        Dim apprTransition = (From trans In DestinationAirport.APPRTransitions Where trans.Runway Is finalAppr.Runway AndAlso routeWptIds.Contains(trans.Name) Select trans).FirstOrDefault
                         If apprTransition IsNot Nothing Then
                             ActiveApproachPlan = DestinationAirport.GetApproachPlan(CStr(approachType), apprRunway, apprTransition.Name)
                         Else

@@ -72,6 +72,7 @@ Namespace FSUIPC
         ''' take them, then reads every offset of the group.</summary>
         Public Shared Sub Process(groupName As String)
             If Not _open Then Throw New FSUIPCException("FSUIPC Error #9: FSUIPC_ERR_NOTOPEN. The connection to FSUIPC is not open.")
+            If Not SimulatedSim.Available Then Throw New FSUIPCException("FSUIPC Error #13: FSUIPC_ERR_SENDMSG. The simulator is no longer running.")
             Dim g = If(groupName, "")
             SyncLock Offsets
                 SimulatedSim.Encode()

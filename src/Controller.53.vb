@@ -1,0 +1,1737 @@
+' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.52 for the core).
+Partial Public Class Controller
+
+    Private Function AFSSControllers() As String
+        Return " afsscontrollers"
+    End Function
+
+    Private Const ALTIMETER As String = "ALTIMETER"
+
+    Private Const ALTITUDE As String = "ALTITUDE"
+
+    Private Sub APP_CTL_CREW_CONFIRMATION(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "app ctl crew confirmation. "
+    End Sub
+
+    Private Sub APP_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "app ctl init farewell. "
+    End Sub
+
+    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, ByRef p4 As String)
+        p1 &= "atcaltitude spoken readback correct. "
+    End Sub
+
+    Private Const ATCClearedForDepartureWhenReadBack As String = "ATCClearedForDepartureWhenReadBack"
+
+    Private Const ATCClearedForwithInTheRestrictions As String = "ATCClearedForwithInTheRestrictions"
+
+    Public Class ATCFlightStatus
+        Public Const kHandoffTrigger As String = "kHandoffTrigger"
+        Public Const kOffCourseTrigger As String = "kOffCourseTrigger"
+        Public Const kVisualApproachrequested As String = "kVisualApproachrequested"
+    End Class
+
+    Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "atcground control clears to move acft to. "
+    End Sub
+
+    Private Sub ATCIsNumberOneForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "atcis number one for takeoff. "
+    End Sub
+
+    Private Sub ATCLinedUpAndWaitingForDeparture(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "atclined up and waiting for departure. "
+    End Sub
+
+    Private Sub ATC_NOT_AVAIL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "atc not avail. "
+    End Sub
+
+    Private Const ATIS As String = "ATIS"
+
+    Private Const AcftTune As String = "AcftTune"
+
+    Public Class AcselsTriggers
+        Public Const NumberOneForDeparture As String = "NumberOneForDeparture"
+    End Class
+
+    Private Sub AddReadbackError(p1 As String, ByRef p2 As String)
+    End Sub
+
+    Private Sub AddRequestToLog(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub AddShortFlightRemark(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "add short flight remark. "
+    End Sub
+
+    Private Sub AddSpokenValue(p1 As String, ByRef p2 As String)
+    End Sub
+
+    Private Sub AddTransmissionText(ByRef p1 As String, p2 As String)
+        p1 &= "add transmission text. "
+    End Sub
+
+    Private Sub AdviseAtcFreq(p1 As String, p2 As Single)
+    End Sub
+
+    Private Function AircraftCallsign(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " aircraft callsign"
+    End Function
+
+    Private Const AndSpace As String = " and space "
+
+    Private Const Approach As String = "Approach"
+
+    Private Sub ApproachRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "approach request. "
+    End Sub
+
+    Private Sub Approach_LNAV(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "approach lnav. "
+    End Sub
+
+    Private Sub Arrival_IFR(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival ifr. "
+    End Sub
+
+    Private Sub Arrival_ILS(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival ils. "
+    End Sub
+
+    Private Sub Arrival_NDB(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival ndb. "
+    End Sub
+
+    Private Sub Arrival_VFROverheadPatternApproach(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival vfroverhead pattern approach. "
+    End Sub
+
+    Private Sub Arrival_VFRPattern(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival vfrpattern. "
+    End Sub
+
+    Private Sub Arrival_VOR(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival vor. "
+    End Sub
+
+    Private Sub Arrival_Visual(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "arrival visual. "
+    End Sub
+
+    Private Const AssignController As String = " assign controller "
+
+    Private Const AssignControllerCPDLC As String = " assign controller cpdlc "
+
+    Private Sub AssignFrequencyToObject(p1 As String, p2 As Single)
+    End Sub
+
+    Private Sub AssignIFRSquawkCode(p1 As Boolean)
+    End Sub
+
+    Private Sub AssignSquawkCode(p1 As Boolean)
+    End Sub
+
+    Private Const AtFacilityIsNotAvailable As String = " at facility is not available "
+
+    Private Function AuthorizeTakeoffStr(p1 As Boolean) As String
+        Return " authorize takeoff str"
+    End Function
+
+    Private Const BlockFrequency As String = " block frequency "
+
+    Private Const BlockRunway As String = " block runway "
+
+    Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "callsigninstrument landing clearance4 atc. "
+    End Sub
+
+    Private Const CFAltHoldAtFixDueToTraffic As String = "CFAltHoldAtFixDueToTraffic"
+
+    Private Const CLEARED_FOR_APPROACH As String = "CLEARED_FOR_APPROACH"
+
+    Private Const CLEARED_FOR_APPROACH_NEXT_REPORTING As String = "CLEARED_FOR_APPROACH_NEXT_REPORTING"
+
+    Private Const CONDITIONS As String = "CONDITIONS"
+
+    Private Const CONTINUE_PER_THE_APPROACH As String = " continue per the approach "
+
+    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+        p1 &= "ctafheading spoken readback correct. "
+    End Sub
+
+    Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl approach landing instructions. "
+    End Sub
+
+    Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl ctower control. "
+    End Sub
+
+    Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl init farewell. "
+    End Sub
+
+    Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl ready for departure. "
+    End Sub
+
+    Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl ready for immediate departure. "
+    End Sub
+
+    Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "ctower ctl take a break. "
+    End Sub
+
+    Private Const CallSignIn As String = "CallSignIn"
+
+    Private Const CallsignInstrumentApproach As String = "CallsignInstrumentApproach"
+
+    Private Const CallsignLandingClearance As String = "CallsignLandingClearance"
+
+    Private Const CallsignPilotDestination As String = "CallsignPilotDestination"
+
+    Private Const CallsignRightBase As String = "CallsignRightBase"
+
+    Private Const CallsignRunway As String = "CallsignRunway"
+
+    Private Const Cancel As String = "Cancel"
+
+    Private Sub ChangeCommFreq(ByRef p1 As String, p2 As String)
+        p1 &= "change comm freq. "
+    End Sub
+
+    Private Sub ChangedApproachTransitionInstruction(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "changed approach transition instruction. "
+    End Sub
+
+    Private Sub CheckAcftForATCClearedForDeparture()
+    End Sub
+
+    Private Function CheckAltimeterEntry(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " check altimeter entry"
+    End Function
+
+    Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection)
+        p1 &= "check assigned heading. "
+    End Sub
+
+    Private Sub CheckDirectToAirport(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "check direct to airport. "
+    End Sub
+
+    Private Function CheckHandledTrigger(p1 As Object, p2 As Object) As Boolean
+        Return False
+    End Function
+
+    Private Function CheckInFlightLevel(p1 As Boolean, p2 As Object, p3 As Boolean) As String
+        Return " check in flight level"
+    End Function
+
+    Private Const CheckResults As String = "CheckResults"
+
+    Private Function CheckServiceAvailability(p1 As Boolean) As String
+        Return " check service availability"
+    End Function
+
+    Private Sub CheckSquawk(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "check squawk. "
+    End Sub
+
+    Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+        p1 &= "check vfrflight plan vectors. "
+    End Sub
+
+    Private Sub ClearForArrival(p1 As Airport, p2 As String, p3 As Object)
+    End Sub
+
+    Private Function ClearedLandingMsg(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " cleared landing msg"
+    End Function
+
+    Private Function ClearedToLand(p1 As Boolean, p2 As Airport, Optional p3 As Boolean = False) As String
+        Return " cleared to land"
+    End Function
+
+    Private Const ClimbOut As String = "ClimbOut"
+
+    Private Sub ClimbOutReport(ByRef p1 As String, p2 As SpeechInteraction)
+        p1 &= "climb out report. "
+    End Sub
+
+    Private Function ClosingPhrase(p1 As Boolean) As String
+        Return " closing phrase"
+    End Function
+
+    Private Sub ComTransmit(p1 As String, p2 As String)
+    End Sub
+
+    Private Const CommandFinalApproachName As String = "CommandFinalApproachName"
+
+    Public Class ConditionType
+        Public Const RadarContact As String = "RadarContact"
+    End Class
+
+    Private Sub ConfirmPosition(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "confirm position. "
+    End Sub
+
+    Private Sub ContactFAF(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "contact faf. "
+    End Sub
+
+    Private Function ContactTowerForTakeoffClearance(p1 As Boolean, p2 As Object, p3 As Boolean) As String
+        Return " contact tower for takeoff clearance"
+    End Function
+
+    Private Function ControlTypeToString(p1 As Boolean) As String
+        Return " control type to string"
+    End Function
+
+    Private Const ControllerCallsign As String = "ControllerCallsign"
+
+    Private Function ControllerIsApproach() As Boolean
+        Return False
+    End Function
+
+    Public Class ControllerRequestFreq
+        Public Const Clear As String = "Clear"
+    End Class
+
+    Private Sub CorrectSubjectValue(p1 As String, p2 As String)
+    End Sub
+
+    Private Function CreateClearedVFRFlightSayKey(p1 As Boolean, Optional p2 As Airport = Nothing, Optional p3 As Boolean = False) As String
+        Return " create cleared vfrflight say key"
+    End Function
+
+    Private Function CurrentAirportName(p1 As Boolean) As String
+        Return " current airport name"
+    End Function
+
+    Private Function CurrentAltimeterSetting(p1 As Boolean, p2 As Object, p3 As Boolean) As String
+        Return " current altimeter setting"
+    End Function
+
+    Private Function CurrentPrevious() As String
+        Return " current previous"
+    End Function
+
+    Private Const DCT_Wpt As String = "DCT_Wpt"
+
+    Private Sub DeleteReadbackError(p1 As String)
+    End Sub
+
+    Private Sub DeleteSpokenValue(p1 As String)
+    End Sub
+
+    Private Sub DispatchCallToDisplayGModel(ByRef p1 As String, p2 As String)
+        p1 &= "dispatch call to display gmodel. "
+    End Sub
+
+    Private Function DoAcknowledgement(p1 As Object, p2 As Object) As Boolean
+        Return False
+    End Function
+
+    Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Airport, p4 As Boolean)
+        p1 &= "do cleared4 straight in approach. "
+    End Sub
+
+    Private Sub DoHoldInstructions(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "do hold instructions. "
+    End Sub
+
+    Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+        p1 &= "do ndb approach. "
+    End Sub
+
+    Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection) As Integer
+        Return " do vector for spacing step down"
+    End Function
+
+    Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean, p6 As Boolean)
+        p1 &= "do visual approach. "
+    End Sub
+
+    Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+        p1 &= "do vor approach. "
+    End Sub
+
+    Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+        p1 &= "do vor dme approach. "
+    End Sub
+
+    Private Const DotSpace As String = " dot space "
+
+    Public Class DynamicFlightTriggerType
+        Public Const GoAroundAscendingToMinimumAltitude As String = "GoAroundAscendingToMinimumAltitude"
+    End Class
+
+    Public Class DynamicTriggerStr
+        Public Const ClimbTOAltitude As String = "ClimbTOAltitude"
+        Public Const ManItemTakeoffNorth As String = "ManItemTakeoffNorth"
+    End Class
+
+    Private Sub EnteringApproach(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "entering approach. "
+    End Sub
+
+    Private Const ExitCircuit As String = "ExitCircuit"
+
+    Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean)
+        p1 &= "exit circuit report. "
+    End Sub
+
+    Private Sub ExportFlightPlanInProgress()
+    End Sub
+
+    Private Function ExtractApproachType(p1 As SpeechInteraction) As String
+        Return " extract approach type"
+    End Function
+
+    Private Function ExtractRunwayName(p1 As SpeechInteraction) As String
+        Return " extract runway name"
+    End Function
+
+    Private Const FAWypoint As String = "FAWypoint"
+
+    Private Sub FSDisplayName(p1 As String, p2 As String)
+    End Sub
+
+    Private Const Final As String = "Final"
+
+    Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean)
+        p1 &= "final report. "
+    End Sub
+
+    Private Function FindTaxiRoute(p1 As Object, p2 As Object, p3 As Object, p4 As Object) As String
+        Return " find taxi route"
+    End Function
+
+    Private Sub FinishTakeoffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+        p1 &= "finish takeoff clearance. "
+    End Sub
+
+    Private Sub FlightOnCenter(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "flight on center. "
+    End Sub
+
+    Private Sub FlightOnGround(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "flight on ground. "
+    End Sub
+
+    Private Sub FlightOnPNI(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "flight on pni. "
+    End Sub
+
+    Private Sub FlightOnTWR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "flight on twr. "
+    End Sub
+
+    Private Sub FlightOnUnicom(ByRef p1 As String, p2 As SpeechInteraction)
+        p1 &= "flight on unicom. "
+    End Sub
+
+    Public Class FlightStateConditions
+        Public Const Departing As String = "Departing"
+    End Class
+
+    Private Sub FlightSwap(p1 As Object, p2 As Object)
+    End Sub
+
+    Private Function FlightSwapValue(p1 As Object) As String
+        Return " flight swap value"
+    End Function
+
+    Private Const FlyRunwayHeading As String = " fly runway heading "
+
+    Private Const FlyRunwayHeadingCPDLC As String = " fly runway heading cpdlc "
+
+    Private Const Frequency As String = "Frequency"
+
+    Private Function FrequencyHandoffInstructions(p1 As Boolean) As String
+        Return " frequency handoff instructions"
+    End Function
+
+    Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "gctl ctl loaded instructions. "
+    End Sub
+
+    Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "gctl ctl parking on final. "
+    End Sub
+
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "gctl ctl shutdown delivery. "
+    End Sub
+
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "gctl ctl shutdown delivery cargo. "
+    End Sub
+
+    Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "gctl ctl taxi instructions. "
+    End Sub
+
+    Private Function GetATCValue(p1 As String) As String
+        Return " get atcvalue"
+    End Function
+
+    Private Function GetATISCode(p1 As Object) As String
+        Return " get atiscode"
+    End Function
+
+    Private Function GetAllowDescentText(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get allow descent text"
+    End Function
+
+    Private Function GetAltimeterPhrase(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get altimeter phrase"
+    End Function
+
+    Private Const GetArrivalCategorys As String = "GetArrivalCategorys"
+
+    Private Function GetClosingPhrase() As String
+        Return " get closing phrase"
+    End Function
+
+    Private Function GetContactInstructions(p1 As Boolean) As String
+        Return " get contact instructions"
+    End Function
+
+    Private Function GetControllerContactPhrase(p1 As Boolean) As String
+        Return " get controller contact phrase"
+    End Function
+
+    Private Function GetControllerIFRFreq(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get controller ifrfreq"
+    End Function
+
+    Private Const GetDepartureRunways As String = "GetDepartureRunways"
+
+    Private Function GetICAOCodes(p1 As Object) As String
+        Return " get icaocodes"
+    End Function
+
+    Private Const GetIFRArrivalProcedures As String = "GetIFRArrivalProcedures"
+
+    Private Const GetIFRDepartureProcedures As String = "GetIFRDepartureProcedures"
+
+    Private Function GetLandingInstructions(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get landing instructions"
+    End Function
+
+    Private Function GetPatternEntryInstructions(p1 As Object, p2 As Object) As String
+        Return " get pattern entry instructions"
+    End Function
+
+    Private Const GetRandomRunwayDirection As String = "GetRandomRunwayDirection"
+
+    Private Function GetReadbackCallsign(p1 As Boolean) As String
+        Return " get readback callsign"
+    End Function
+
+    Private Function GetRequestedApproach(p1 As SpeechInteraction) As String
+        Return " get requested approach"
+    End Function
+
+    Private Function GetRequestedRunway(p1 As SpeechInteraction) As String
+        Return " get requested runway"
+    End Function
+
+    Private Function GetRunwayNumberFromSpeech(p1 As SpeechInteraction) As String
+        Return " get runway number from speech"
+    End Function
+
+    Private Const GetScratchPad As String = "GetScratchPad"
+
+    Private Function GetSpokenATCFreq() As String
+        Return " get spoken atcfreq"
+    End Function
+
+    Private Const GetTrafficPattern As String = "GetTrafficPattern"
+
+    Private Function GetTransitionLevelText(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get transition level text"
+    End Function
+
+    Private Const GetVFRFlightFollowing As String = "GetVFRFlightFollowing"
+
+    Private Const GetVisaulFliteRules As String = "GetVisaulFliteRules"
+
+    Private Function GetWeatherPhrase(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " get weather phrase"
+    End Function
+
+    Public Class GlobalSpeech
+        Public Const ATIS As String = "ATIS"
+        Public Const ICAO As String = "ICAO"
+        Public Const SQUAWK As String = "SQUAWK"
+        Public Const SQUAWK_CODE As String = "SQUAWK_CODE"
+    End Class
+
+    Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+        p1 &= "go ahead for departure from runway. "
+    End Sub
+
+    Private Sub HandleGetInformationRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "handle get information request. "
+    End Sub
+
+    Private Sub HandleNoComController(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "handle no com controller. "
+    End Sub
+
+    Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection)
+        p1 &= "handle trigger turn to heading. "
+    End Sub
+
+    Public Class HandledTrigger
+        Public Const DirectDestinations As String = "DirectDestinations"
+        Public Const DirectToSTAR As String = "DirectToSTAR"
+        Public Const LandingRequestMade As String = "LandingRequestMade"
+        Public Const LandingRequestTimer As String = "LandingRequestTimer"
+    End Class
+
+    Private HandoffFreq As Single
+
+    Private Function HandoffToPreviouslyAssignedController(p1 As Boolean) As String
+        Return " handoff to previously assigned controller"
+    End Function
+
+    Private Sub HoldPointTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "hold point take off clearance. "
+    End Sub
+
+    Private Const HoldingShort As String = "HoldingShort"
+
+    Private Const IFR_ARRIVAL_CAN_CONTACT_TOWER As String = "IFR_ARRIVAL_CAN_CONTACT_TOWER"
+
+    Private Const IFR_VFR As String = "IFR_VFR"
+
+    Private Const INPUTVAR_ASSIGNEDALTITUDE As String = "INPUTVAR_ASSIGNEDALTITUDE"
+
+    Private Sub IdentifyNextAircraftToDepart(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "identify next aircraft to depart. "
+    End Sub
+
+    Private Const Inbound As String = "Inbound"
+
+    Private Sub InboundPopup(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "inbound popup. "
+    End Sub
+
+    Private Sub Instruct_Approach_Clearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "instruct approach clearance. "
+    End Sub
+
+    Private Function IntentionCommand(p1 As Boolean) As String
+        Return " intention command"
+    End Function
+
+    Private Const Intentions As String = "Intentions"
+
+    ' TODO addressof IsExcludedRouteWaypoint
+
+    ' TODO addressof IsSIDVectorWaypoint
+
+    Private Const JoinCircuit As String = "JoinCircuit"
+
+    Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean, ByRef p4 As String)
+        p1 &= "join circuit report. "
+    End Sub
+
+    Private Const JoinWithSpaces As String = " join with spaces "
+
+    Private Const Land As String = "Land"
+
+    Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, Optional p4 As Boolean = False, Optional p5 As Boolean = False, Optional ByRef p6 As String = Nothing)
+        p1 &= "landing msg. "
+    End Sub
+
+    Private Sub LandingRoll(ByRef p1 As String, p2 As Object, ByRef p3 As String)
+        p1 &= "landing roll. "
+    End Sub
+
+    Private LastCommandedHeading As Integer
+
+    Private LastNewAssignedHeading As Integer
+
+    Private Sub LineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+        p1 &= "line up and wait. "
+    End Sub
+
+    Private Sub LineUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "line up on runway. "
+    End Sub
+
+    Private Sub LineUpTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "line up take off clearance. "
+    End Sub
+
+    Private Const LinedUp As String = "LinedUp"
+
+    Private Sub LinedUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "lined up on runway. "
+    End Sub
+
+    Private Sub LocalCircuitExit(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "local circuit exit. "
+    End Sub
+
+    Private Const LocalCircuitsExit As String = "LocalCircuitsExit"
+
+    Public Class LongHandledTriggerType
+        Public Const DescendToDesiredAltitudeAfterLeavingMinControllerAssignedAltitude As String = "DescendToDesiredAltitudeAfterLeavingMinControllerAssignedAltitude"
+    End Class
+
+    Private Const MESSAGE_AIRCRAFT_ON_FINAL_WITH_APPR_MODE As String = "MESSAGE_AIRCRAFT_ON_FINAL_WITH_APPR_MODE"
+
+    Private Const MESSAGE_CLIMB_ALT As String = "MESSAGE_CLIMB_ALT"
+
+    Private Const MESSAGE_INTERCEPT_ARPT_FINAL As String = "MESSAGE_INTERCEPT_ARPT_FINAL"
+
+    Private Const MESSAGE_ON_FINAL_1 As String = "MESSAGE_ON_FINAL_1"
+
+    Private Const MESSAGE_RUNWAY As String = "MESSAGE_RUNWAY"
+
+    Private Const MESSAGE_RUNWAY_COUNTER As String = "MESSAGE_RUNWAY_COUNTER"
+
+    Private Const MESSAGE_VECTORS_TO_FINAL As String = "MESSAGE_VECTORS_TO_FINAL"
+
+    Private Function MakeCallout(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " make callout"
+    End Function
+
+    Private Const NEVER_SATISFIED_PHASE_OF_FLIGHT As String = "NEVER_SATISFIED_PHASE_OF_FLIGHT"
+
+    Private Const NOTIFY_CLEARED_DIRECT_TO As String = "NOTIFY_CLEARED_DIRECT_TO"
+
+    Private Const NOTIFY_CLEARED_DOWN_TO_ALTITUDE As String = "NOTIFY_CLEARED_DOWN_TO_ALTITUDE"
+
+    Private Const NOTIFY_DIRECT_TO_AIRPORT As String = "NOTIFY_DIRECT_TO_AIRPORT"
+
+    Private Const NOTIFY_ENTERED_MY_AIRSPACE As String = "NOTIFY_ENTERED_MY_AIRSPACE"
+
+    Private Const NOTIFY_HANDOFF_TO_TOWER As String = "NOTIFY_HANDOFF_TO_TOWER"
+
+    Private Const NOTIFY_REACHED_APPROACH_RADIUS As String = "NOTIFY_REACHED_APPROACH_RADIUS"
+
+    Private Const NOTIFY_READY_TO_LAND As String = "NOTIFY_READY_TO_LAND"
+
+    Private Function NameTower(p1 As Boolean) As String
+        Return " name tower"
+    End Function
+
+    Private Sub NoApproachAssignedInstruction(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "no approach assigned instruction. "
+    End Sub
+
+    Private Const NoAvailableControllersCPDLC As String = "NoAvailableControllersCPDLC"
+
+    Private Const NoAvailableControllersSpeech As String = " no available controllers speech "
+
+    Private Function NoTowerAdvisory() As String
+        Return " no tower advisory"
+    End Function
+
+    ' TODO addressof OnControllerVolumeChanged
+
+    Private Const Overhead As String = "Overhead"
+
+    Private Const POSITION_REQUEST As String = "POSITION_REQUEST"
+
+    Public Class Parameters
+        Public Const CallInSight As String = "CallInSight"
+    End Class
+
+    Private Const Passing As String = "Passing"
+
+    Private Const PercentageSayAgain As String = " percentage say again "
+
+    Private Const Position As String = "Position"
+
+    Private Sub PositionReport(ByRef p1 As String, p2 As SpeechInteraction)
+        p1 &= "position report. "
+    End Sub
+
+    Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Boolean, p5 As Boolean, p6 As TurnDirection) As String
+        Return " prepare to descend"
+    End Function
+
+    Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+        p1 &= "process approach transition descent. "
+    End Sub
+
+    Private Function ProcessMETARCloudConditions(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+        Return " process metarcloud conditions"
+    End Function
+
+    Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+        p1 &= "process starcrossing descent. "
+    End Sub
+
+    Private Sub ProcessSTARDescentRequest(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "process stardescent request. "
+    End Sub
+
+    Private Sub ProcessTowerHandoff(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "process tower handoff. "
+    End Sub
+
+    Private Sub PronunciationCorrect(p1 As String, ByRef p2 As String)
+    End Sub
+
+    Private Sub PublishGateInstruction(p1 As String, ByRef p2 As String)
+    End Sub
+
+    Private Sub PublishInstruction(p1 As String, ByRef p2 As String)
+    End Sub
+
+    Private Const QUESTION As String = "QUESTION"
+
+    Private Const REQFIX_AIRCRAFT As String = "REQFIX_AIRCRAFT"
+
+    Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "requestcurrent conditions at arrival airport. "
+    End Sub
+
+    Private Const REQUEST_ALTIMETER As String = "REQUEST_ALTIMETER"
+
+    Private Const REQUEST_RWY_NUMBER As String = "REQUEST_RWY_NUMBER"
+
+    Private Sub RadarAtpHandler(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "radar atp handler. "
+    End Sub
+
+    Private Const RadarContact As String = "RadarContact"
+
+    Private Sub ReadBackFlightAssignmentsVFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "read back flight assignments vfr. "
+    End Sub
+
+    Private Sub ReadbackApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback approach. "
+    End Sub
+
+    Private Sub ReadbackDirectTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback direct to. "
+    End Sub
+
+    Private Sub ReadbackFrequency(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback frequency. "
+    End Sub
+
+    Private Sub ReadbackHeading(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback heading. "
+    End Sub
+
+    Private Sub ReadbackSound()
+    End Sub
+
+    Private Sub ReadbackSpeed(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback speed. "
+    End Sub
+
+    Private Sub ReadbackSquawk(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "readback squawk. "
+    End Sub
+
+    Private Const ReadyForDeparture As String = "ReadyForDeparture"
+
+    Private Sub RefreshControllerState()
+    End Sub
+
+    Private Sub RemoveATCValue(p1 As String)
+    End Sub
+
+    Public Class Report
+        Public Const Altitude As String = "Altitude"
+        Public Const Arrival As String = "Arrival"
+    End Class
+
+    Private Const ReportAtDescentPoint As String = "ReportAtDescentPoint"
+
+    Private Sub ReportEstablishedOnLocalizer(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "report established on localizer. "
+    End Sub
+
+    Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "report initial descent at same alert altitude. "
+    End Sub
+
+    Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+        p1 &= "report overhead. "
+    End Sub
+
+    Public Class Request
+        Public Const ReportAtAltitude As String = "ReportAtAltitude"
+    End Class
+
+    Private RequestAirport As Single
+
+    Private Sub RequestCPDLCMessage(ByRef p1 As String, p2 As String)
+        p1 &= "request cpdlcmessage. "
+    End Sub
+
+    Private Sub RequestSubject(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "request subject. "
+    End Sub
+
+    Private Sub ResetCallSign(ByRef p1 As String, p2 As String)
+        p1 &= "reset call sign. "
+    End Sub
+
+    Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "reset to taxiing to clear takeoff after line up and wait. "
+    End Sub
+
+    Public Class ResourceStringsEng
+        Public Const ATCNoFlightPlan As String = "ATCNoFlightPlan"
+        Public Const ArmPTTCommand As String = "ArmPTTCommand"
+        Public Const GenericTest As String = "GenericTest"
+        Public Const HandledTriggerPrefix As String = "HandledTriggerPrefix"
+        Public Const HoldShortLanguage As String = "HoldShortLanguage"
+        Public Const PlanStateDoesNotPermitTransfer As String = "PlanStateDoesNotPermitTransfer"
+    End Class
+
+    Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond altitude. "
+    End Sub
+
+    Private Sub RespondCancelIFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond cancel ifr. "
+    End Sub
+
+    Private Sub RespondCheckIn(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond check in. "
+    End Sub
+
+    Private Sub RespondClearedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond cleared approach. "
+    End Sub
+
+    Private Sub RespondClearedToLand(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond cleared to land. "
+    End Sub
+
+    Private Sub RespondFlightFollowing(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond flight following. "
+    End Sub
+
+    Private Sub RespondHold(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond hold. "
+    End Sub
+
+    Private Sub RespondHoldShort(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond hold short. "
+    End Sub
+
+    Private Sub RespondInitialContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond initial contact. "
+    End Sub
+
+    Private Sub RespondLandingRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond landing request. "
+    End Sub
+
+    Private Sub RespondMissedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond missed approach. "
+    End Sub
+
+    Private Sub RespondPushback(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond pushback. "
+    End Sub
+
+    Private Sub RespondRadarCheckYourRadarContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond radar check your radar contact. "
+    End Sub
+
+    Private Sub RespondReadyForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond ready for takeoff. "
+    End Sub
+
+    Private Sub RespondReportingLanding(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond reporting landing. "
+    End Sub
+
+    Private Sub RespondStartEngines(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond start engines. "
+    End Sub
+
+    Private Sub RespondWeatherRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "respond weather request. "
+    End Sub
+
+    Private Sub ResumeOwnNorm(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "resume own norm. "
+    End Sub
+
+    Private Const RoMCPDLC As String = " ro mcpdlc "
+
+    Private Function Router(p1 As Boolean) As String
+        Return " router"
+    End Function
+
+    Public Class SIPhraseSubjectName
+        Public Const callsign As String = "callsign"
+        Public Const runway As String = "runway"
+    End Class
+
+    Private Const SQUAWK As String = "SQUAWK"
+
+    Private Const SQUAWK_CODE As String = "SQUAWK_CODE"
+
+    Private Const SQUAWK_REQUEST As String = "SQUAWK_REQUEST"
+
+    Private Const STARTag As String = "STARTag"
+
+    Private Sub SayAgain(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "say again. "
+    End Sub
+
+    Private Sub SayAircraftSignOfAndSetListeningPause(p1 As String, p2 As Single)
+    End Sub
+
+    Private Const SayInSequence As String = " say in sequence "
+
+    Private Function SaySomethingMoreIdle(p1 As String) As String
+        Return " say something more idle"
+    End Function
+
+    Private Sub ScriptHook(p1 As String, p2 As String)
+    End Sub
+
+    ' TODO addressof SelectSIDWaypoint
+
+    Private Sub SendTaxi(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "send taxi. "
+    End Sub
+
+    Private Sub SendTaxiToRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "send taxi to runway. "
+    End Sub
+
+    Private Sub SendToAtc(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "send to atc. "
+    End Sub
+
+    Private Sub SetATCValue(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetFlightSwapValue(ByRef p1 As String, p2 As String)
+        p1 &= "set flight swap value. "
+    End Sub
+
+    Private Sub SetFlightVar(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetFreqParameter(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetProcessDataPair(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetReadbackValue(ByRef p1 As String, p2 As String)
+        p1 &= "set readback value. "
+    End Sub
+
+    Private Sub SetSpeechVariable(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetSubject(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub SetUpArrivalStrings(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "set up arrival strings. "
+    End Sub
+
+    Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+        p1 &= "set up contact approach. "
+    End Sub
+
+    Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean)
+        p1 &= "set up gpsapproach. "
+    End Sub
+
+    Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, p4 As Boolean, p5 As Boolean)
+        p1 &= "set up rnavapproach. "
+    End Sub
+
+    Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+        p1 &= "set up vfrapproach. "
+    End Sub
+
+    Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+        p1 &= "set up vorapproach. "
+    End Sub
+
+    Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean, p6 As Boolean)
+        p1 &= "set up visual approach. "
+    End Sub
+
+    Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+        p1 &= "setup intermediate direction. "
+    End Sub
+
+    Private Function SignOffPhrase(p1 As Boolean) As String
+        Return " sign off phrase"
+    End Function
+
+    Public Class SimVersion
+        Public Const Prepar3D_V5 As String = "Prepar3D_V5"
+        Public Const XPlane_11 As String = "XPlane_11"
+    End Class
+
+    Private Const Simtype As String = "Simtype"
+
+    Private Sub SimtypeRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "simtype request. "
+    End Sub
+
+    Private Function SpeakSTARClearance() As String
+        Return " speak starclearance"
+    End Function
+
+    Public Class SpeechInteractionItem
+        Public Const Airport As String = "Airport"
+        Public Const IntendedLeg As String = "IntendedLeg"
+        Public Const Intention As String = "Intention"
+        Public Const Runway As String = "Runway"
+        Public Const landing As String = "landing"
+    End Class
+
+    Public Class SpeechSubjects
+        Public Const ATCClimbToCruiseClearanceGiven As String = "ATCClimbToCruiseClearanceGiven"
+        Public Const Altitude As String = "Altitude"
+        Public Const FlightLevel As String = "FlightLevel"
+        Public Const STARName As String = "STARName"
+    End Class
+
+    Private Function SpokenCallsign(p1 As Boolean) As String
+        Return " spoken callsign"
+    End Function
+
+    Private Function SpokenRunwayToRunwayName(p1 As String, p2 As Boolean) As Boolean
+        Return False
+    End Function
+
+    Private Function SpokenSignOff(p1 As Boolean) As String
+        Return " spoken sign off"
+    End Function
+
+    Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = "Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE"
+
+    Private Sub StartPushRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "start push request. "
+    End Sub
+
+    Private Const StartUp As String = "StartUp"
+
+    Private Const SubjectAltitude As String = "SubjectAltitude"
+
+    Private Sub SubstituteSubject(ByRef p1 As String, p2 As String)
+        p1 &= "substitute subject. "
+    End Sub
+
+    Private Const TIME_REQUEST As String = "TIME_REQUEST"
+
+    Private Const TakeOff As String = "TakeOff"
+
+    Private Const TakeOff2 As String = "TakeOff2"
+
+    Private Sub TakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction)
+        p1 &= "take off clearance. "
+    End Sub
+
+    Private Sub TakeOffReport(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "take off report. "
+    End Sub
+
+    Private Const Takeoff1 As String = "Takeoff1"
+
+    Private Const Taxi As String = "Taxi"
+
+    Private Sub TaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "taxi request. "
+    End Sub
+
+    Private Sub Taxi_Instr_Rwy(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "taxi instr rwy. "
+    End Sub
+
+    Private Const ToAirport As String = "ToAirport"
+
+    Private Sub Transfer(p1 As String, p2 As String)
+    End Sub
+
+    Private Sub TransferPilotTo(ByRef p1 As String, p2 As Single)
+        p1 &= "transfer pilot to. "
+    End Sub
+
+    Public Class Trigger
+        Public Const IFRDepartureDelievry As String = "IFRDepartureDelievry"
+    End Class
+
+    Private Sub TriggerDynamicFlightTrigger(p1 As Object, p2 As String)
+    End Sub
+
+    Public Class UnitsOfMeasure
+        Public Const eEnglish As String = "eEnglish"
+    End Class
+
+    Private Function UntilPassingFinalApproachFixPhrase() As String
+        Return " until passing final approach fix phrase"
+    End Function
+
+    Private Sub UpdateGlobalSpeechVariable(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "update global speech variable. "
+    End Sub
+
+    Private Sub UpdateICAOCodes(ByRef p1 As String)
+        p1 &= "update icaocodes. "
+    End Sub
+
+    Private Sub UpdatePhrase(p1 As String, p2 As Object)
+    End Sub
+
+    Private Sub UpdatePhraseSubject(p1 As String, p2 As String)
+    End Sub
+
+    Private Const VFR As String = "VFR"
+
+    Private Sub VFRContactAtSuffix(p1 As Boolean)
+    End Sub
+
+    Private Const VFRFromto As String = "VFRFromto"
+
+    Private Function VFRShouldFlightFollow() As String
+        Return " vfrshould flight follow"
+    End Function
+
+    Private Function VFRStayOnTower(p1 As Boolean) As String
+        Return " vfrstay on tower"
+    End Function
+
+    Private Sub VFRTaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "vfrtaxi request. "
+    End Sub
+
+    Private Const VISIBILITY As String = "VISIBILITY"
+
+    Private Const VORTACWptID As String = "VORTACWptID"
+
+    Private Function ValidTriggerStates(p1 As Object) As String
+        Return " valid trigger states"
+    End Function
+
+    Private Sub ValidatePushFrequencies(ByRef p1 As String, p2 As Single)
+        p1 &= "validate push frequencies. "
+    End Sub
+
+    Private Const WEATHER_REQUEST As String = "WEATHER_REQUEST"
+
+    Private Const WIND As String = "WIND"
+
+    Private Const WTJP_BRIEFING As String = "WTJP_BRIEFING"
+
+    Private Const WptMAWP As String = "WptMAWP"
+
+    Private Const WptVectorAfterMAWP As String = "WptVectorAfterMAWP"
+
+    Private Const WptVectorToFinal As String = "WptVectorToFinal"
+
+    Public Class acftFile
+        Public Const Clear As String = "Clear"
+    End Class
+
+    Public Class acftFolder
+        Public Const Clear As String = "Clear"
+    End Class
+
+    Private blnSuppressVICALT As Boolean
+
+    Private Sub c042052e56fbfe354efe2cd432bfa1b89(p1 As Object, p2 As String)
+    End Sub
+
+    Private Const cTrace As String = " c trace "
+
+    Private Function checkenrouteflightinstructions(p1 As Object, p2 As Object) As String
+        Return " checkenrouteflightinstructions"
+    End Function
+
+    Private cmdAirport As Airport
+
+    Private Const fcontrollercleared As String = "fcontrollercleared"
+
+    Private Const gATCApprClearedTo As String = " appr cleared to "
+
+    Private Const gATCDescendAndMaintain As String = " descend and maintain "
+
+    Private Const gATCDescent As String = " descent "
+
+    Private Const gATCFlightCall As String = " flight call "
+
+    Private Const gATCForSequencing As String = " for sequencing "
+
+    Private Const gATCMaintain As String = "gATCMaintain"
+
+    Private Const gATCMayContinue As String = "gATCMayContinue"
+
+    Private Const gATCMessageNull As String = "gATCMessageNull"
+
+    Private Const gATCNasTransitionRoute As String = " nas transition route "
+
+    Private Const gATCOn As String = " on "
+
+    Private Const gATCPleaseHoldShort As String = "gATCPleaseHoldShort"
+
+    Private Const gATCRoute As String = " route "
+
+    Private Const gATCRwy As String = " rwy "
+
+    Private Const gATCSaDacL As String = "gATCSaDacL"
+
+    Private Const gATCUntil As String = " until "
+
+    Private Const gAcftSquawksModeC As String = "gAcftSquawksModeC"
+
+    Public Class gArrRunwEx
+        Public Const SpokenName As String = "SpokenName"
+    End Class
+
+    Private Const gChar As String = " char "
+
+    Private Const gFPTrimChar As String = "gFPTrimChar"
+
+    Private Const gNoFinalApproachFound As String = "gNoFinalApproachFound"
+
+    Private Const gPreDefVectorFAF As String = "gPreDefVectorFAF"
+
+    Private Const gPreDefVectorMAP As String = "gPreDefVectorMAP"
+
+    Private Function gabv(p1 As String) As String
+        Return " gabv"
+    End Function
+
+    Private Const gsCommandClearedForTakeoff As String = "gsCommandClearedForTakeoff"
+
+    Private Const gsCommandDescendToAndMaintain As String = "gsCommandDescendToAndMaintain"
+
+    Private Const gsCommandHold As String = "gsCommandHold"
+
+    Private Const gsCommandHoldShort As String = "gsCommandHoldShort"
+
+    Private Const gsCommandMissedApproach As String = "gsCommandMissedApproach"
+
+    Private Const gsCommandPushback As String = "gsCommandPushback"
+
+    Private Const gsCommandStartEngines As String = "gsCommandStartEngines"
+
+    Private Const gsCommandTaxi As String = "gsCommandTaxi"
+
+    Private Const gsCommandTaxiToRunway As String = "gsCommandTaxiToRunway"
+
+    Private Const gsPhraseTypeAltitude As String = "gsPhraseTypeAltitude"
+
+    Private Const gsPhraseTypeApproach As String = "gsPhraseTypeApproach"
+
+    Private Const gsPhraseTypeAreaFacility As String = "gsPhraseTypeAreaFacility"
+
+    Private Const gsPhraseTypeBelow As String = "gsPhraseTypeBelow"
+
+    Private Const gsPhraseTypeCancelIFR As String = "gsPhraseTypeCancelIFR"
+
+    Private Const gsPhraseTypeChangeFrequency As String = "gsPhraseTypeChangeFrequency"
+
+    Private Const gsPhraseTypeCheckingIn As String = "gsPhraseTypeCheckingIn"
+
+    Private Const gsPhraseTypeClearanceType As String = "gsPhraseTypeClearanceType"
+
+    Private Const gsPhraseTypeCleared As String = "gsPhraseTypeCleared"
+
+    Private Const gsPhraseTypeContact As String = "gsPhraseTypeContact"
+
+    Private Const gsPhraseTypeContactFrequency As String = "gsPhraseTypeContactFrequency"
+
+    Private Const gsPhraseTypeDirectTo As String = "gsPhraseTypeDirectTo"
+
+    Private Const gsPhraseTypeFAF As String = "gsPhraseTypeFAF"
+
+    Private Const gsPhraseTypeFix As String = "gsPhraseTypeFix"
+
+    Private Const gsPhraseTypeFlightFollowing As String = "gsPhraseTypeFlightFollowing"
+
+    Private Const gsPhraseTypeFrequency As String = "gsPhraseTypeFrequency"
+
+    Private Const gsPhraseTypeHeading As String = "gsPhraseTypeHeading"
+
+    Private Const gsPhraseTypeHold As String = "gsPhraseTypeHold"
+
+    Private Const gsPhraseTypeHoldShort As String = "gsPhraseTypeHoldShort"
+
+    Private Const gsPhraseTypeLanding As String = "gsPhraseTypeLanding"
+
+    Private Const gsPhraseTypeLocalizer As String = "gsPhraseTypeLocalizer"
+
+    Private Const gsPhraseTypeMissedApproach As String = "gsPhraseTypeMissedApproach"
+
+    Private Const gsPhraseTypeMonitor As String = "gsPhraseTypeMonitor"
+
+    Private Const gsPhraseTypeMonitorFrequency As String = "gsPhraseTypeMonitorFrequency"
+
+    Private Const gsPhraseTypeNumberArea As String = "gsPhraseTypeNumberArea"
+
+    Private Const gsPhraseTypePushback As String = "gsPhraseTypePushback"
+
+    Private Const gsPhraseTypePushbackRequest As String = "gsPhraseTypePushbackRequest"
+
+    Private Const gsPhraseTypeReady As String = "gsPhraseTypeReady"
+
+    Private Const gsPhraseTypeReadyForDeparture As String = "gsPhraseTypeReadyForDeparture"
+
+    Private Const gsPhraseTypeReadyToTaxi As String = "gsPhraseTypeReadyToTaxi"
+
+    Private Const gsPhraseTypeReportingLanding As String = "gsPhraseTypeReportingLanding"
+
+    Private Const gsPhraseTypeRequestFrequency As String = "gsPhraseTypeRequestFrequency"
+
+    Private Const gsPhraseTypeResume As String = "gsPhraseTypeResume"
+
+    Private Const gsPhraseTypeRunway As String = "gsPhraseTypeRunway"
+
+    Private Const gsPhraseTypeSpeed As String = "gsPhraseTypeSpeed"
+
+    Private Const gsPhraseTypeSquawk As String = "gsPhraseTypeSquawk"
+
+    Private Const gsPhraseTypeStartEngines As String = "gsPhraseTypeStartEngines"
+
+    Private Const gsPhraseTypeSwitchFrequency As String = "gsPhraseTypeSwitchFrequency"
+
+    Private Const gsPhraseTypeTakeoff As String = "gsPhraseTypeTakeoff"
+
+    Private Const gsPhraseTypeTaxi_To As String = "gsPhraseTypeTaxi_To"
+
+    Private Const gsPhraseTypeWeather As String = "gsPhraseTypeWeather"
+
+    Private Const gsPhraseTypeWithYou As String = "gsPhraseTypeWithYou"
+
+    Private Const gsRadarCheckIn As String = "gsRadarCheckIn"
+
+    Private Const gsRadarCheckYourRadarContact As String = "gsRadarCheckYourRadarContact"
+
+    Private Const gsRadarClearedResponse As String = "gsRadarClearedResponse"
+
+    Private Const gsRadarClearedToLand As String = "gsRadarClearedToLand"
+
+    Private Const gsRadarFlightFollowing As String = "gsRadarFlightFollowing"
+
+    Private Const gsRadarInitialContact As String = "gsRadarInitialContact"
+
+    Private Const gsRadarLandingRequest As String = "gsRadarLandingRequest"
+
+    Private Const gsRadarReadbackApproach As String = "gsRadarReadbackApproach"
+
+    Private Const gsRadarReadbackDirectTo As String = "gsRadarReadbackDirectTo"
+
+    Private Const gsRadarReadbackFrequency As String = "gsRadarReadbackFrequency"
+
+    Private Const gsRadarReadbackHeading As String = "gsRadarReadbackHeading"
+
+    Private Const gsRadarReadbackSpeed As String = "gsRadarReadbackSpeed"
+
+    Private Const gsRadarReadbackSquawk As String = "gsRadarReadbackSquawk"
+
+    Private Const gsRadarRequestFrequency As String = "gsRadarRequestFrequency"
+
+    Private Const gsRadarWeatherRequest As String = "gsRadarWeatherRequest"
+
+    Private Const gsSpokenContact As String = " contact "
+
+    Private Const gsSpokenContactNear As String = " contact near "
+
+    Private Const gsSpokenEnd As String = " end "
+
+    Private Const gsSpokenEndIFR As String = " end ifr "
+
+    Private Const gsSpokenEndVFR As String = " end vfr "
+
+    Private Const gsTextCancelKeyword As String = "gsTextCancelKeyword"
+
+    Private Const gsTextCancelReply As String = " cancel reply "
+
+    Private Const gsTextContactController As String = " contact controller "
+
+    Private Const gsTextContactFarIFR As String = " contact far ifr "
+
+    Private Const gsTextContactFarVFR As String = " contact far vfr "
+
+    Private Const gsTextContactNearIFR As String = " contact near ifr "
+
+    Private Const gsTextContactNearVFR As String = " contact near vfr "
+
+    Private Const gsTextOnFrequency As String = " on frequency "
+
+    Private Const gsTextSeparator As String = " separator "
+
+    Private Const isFollowMe As String = "isFollowMe"
+
+    Private Const kCancel As String = "kCancel"
+
+    Private Const kChangeToMsg As String = " change to msg "
+
+    Private Const kComma As String = " comma "
+
+    Private Const kControllerTowerHandoffTrigger As String = "kControllerTowerHandoffTrigger"
+
+    Private Const kDrawString As String = "kDrawString"
+
+    Private Const kExpectOn As String = " expect on "
+
+    Private Const kOffCoursePilotResponseToVector As String = " off course pilot response to vector "
+
+    Private Const kRogerFor As String = " roger for "
+
+    Private Const kRogerMsg As String = "kRogerMsg"
+
+    Private Const kTower As String = "kTower"
+
+    Private Const kkCallSign As String = " call sign "
+
+    Private Const kkRogerFor As String = " roger for "
+
+    Private mAllowDescentPending As Boolean
+
+    Private mCallSignMustBeConfirmed As Boolean
+
+    Public Class mGSST
+        Public Const SST_CallingController As String = "SST_CallingController"
+    End Class
+
+    Private mLastAnnouncedFreq As Single
+
+    Private mLastApproachRequestTime As Date
+
+    Public Class mReadbackValues
+        Public Const ContainsKey As String = "ContainsKey"
+    End Class
+
+    Private mSettingUpApproach As Boolean
+
+    Private mSpeechHandled As Boolean
+
+    Private Const mSquawkAssigned As String = "mSquawkAssigned"
+
+    Private m_LastAlarmId As Integer
+
+    Private m_LastAlarmIdx As Integer
+
+    Private m_LastVectorTime As Date
+
+    Private Const msprClearedForTakeoff As String = "msprClearedForTakeoff"
+
+    Private Const msprTakeoff As String = "msprTakeoff"
+
+    Private Const msprTurnRight As String = "msprTurnRight"
+
+    Private Sub rONReachedTOD(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r onreached tod. "
+    End Sub
+
+    Private Sub rOnArriveAtTakeoffPoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on arrive at takeoff point. "
+    End Sub
+
+    Private Sub rOnClearOfActiveRunway(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on clear of active runway. "
+    End Sub
+
+    Private Sub rOnDirectToWaitOver(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on direct to wait over. "
+    End Sub
+
+    Private Sub rOnFinalClearForTakeoff(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on final clear for takeoff. "
+    End Sub
+
+    Private Sub rOnLandingTouchdown(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on landing touchdown. "
+    End Sub
+
+    Private Sub rOnLineUpPositionClear(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on line up position clear. "
+    End Sub
+
+    Private Sub rOnNumberOneForDeparture(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on number one for departure. "
+    End Sub
+
+    Private Sub rOnReached2MileFinal(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached2 mile final. "
+    End Sub
+
+    Private Sub rOnReachedApproachDelayedDescent(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach delayed descent. "
+    End Sub
+
+    Private Sub rOnReachedApproachIAF(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach iaf. "
+    End Sub
+
+    Private Sub rOnReachedApproachInitialFix(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach initial fix. "
+    End Sub
+
+    Private Sub rOnReachedApproachRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach radius. "
+    End Sub
+
+    Private Sub rOnReachedApproachStartWpt(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach start wpt. "
+    End Sub
+
+    Private Sub rOnReachedApproachTransitionZone(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached approach transition zone. "
+    End Sub
+
+    Private Sub rOnReachedArrivalManualTermination(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached arrival manual termination. "
+    End Sub
+
+    Private Sub rOnReachedArrivalSetup(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached arrival setup. "
+    End Sub
+
+    Private Sub rOnReachedCenterRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached center radius. "
+    End Sub
+
+    Private Sub rOnReachedDepartureManualTermination(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached departure manual termination. "
+    End Sub
+
+    Private Sub rOnReachedDepartureRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached departure radius. "
+    End Sub
+
+    Private Sub rOnReachedFinalApproachZoneRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached final approach zone radius. "
+    End Sub
+
+    Private Sub rOnReachedFinalGoAroundDistance(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached final go around distance. "
+    End Sub
+
+    Private Sub rOnReachedFinalTowerRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached final tower radius. "
+    End Sub
+
+    Private Sub rOnReachedFirstApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached first approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedFirstSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached first starwaypoint. "
+    End Sub
+
+    Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached first vectored approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedFlightPlanSetupZone(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached flight plan setup zone. "
+    End Sub
+
+    Private Sub rOnReachedLastApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached last approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedLastSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached last starwaypoint. "
+    End Sub
+
+    Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached last vectored approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedNextApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached next approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedNextFltPlanWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached next flt plan waypoint. "
+    End Sub
+
+    Private Sub rOnReachedNextSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached next starwaypoint. "
+    End Sub
+
+    Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached next vectored approach waypoint. "
+    End Sub
+
+    Private Sub rOnReachedTODNextAltitude(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached todnext altitude. "
+    End Sub
+
+    Private Sub rOnReachedTowerRadius(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached tower radius. "
+    End Sub
+
+    Private Sub rOnReachedVectorStartPoint(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached vector start point. "
+    End Sub
+
+    Private Sub rOnReachedVectoredApproachTODDistance(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached vectored approach toddistance. "
+    End Sub
+
+    Private Sub rOnReachedZoneAwayFromDestination(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on reached zone away from destination. "
+    End Sub
+
+    Private Sub rOnReturnedToCourse(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on returned to course. "
+    End Sub
+
+    Private Sub rOnRunwayClearForTakeoff(ByRef p1 As String, ByRef p2 As String)
+        p1 &= "r on runway clear for takeoff. "
+    End Sub
+
+    Private Sub rReportActiveFreq(p1 As String, p2 As Single)
+    End Sub
+
+    Private Sub rResolveSpeechInteraction(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
+        p1 &= "r resolve speech interaction. "
+    End Sub
+
+    Private Function sGetSignOff(p1 As Boolean) As String
+        Return " sign off"
+    End Function
+
+    Private Const sIGNORE As String = "sIGNORE"
+
+    Private Const sprIFRDeparture As String = "sprIFRDeparture"
+
+    Private Const sprTurnLeftRightHeadingOnTakeoff As String = "sprTurnLeftRightHeadingOnTakeoff"
+
+    Private Const sprUseRunwayHeading As String = "sprUseRunwayHeading"
+
+    Private Const sprVFRDeparture As String = "sprVFRDeparture"
+
+    Private Const sprVFRRemainPattern As String = "sprVFRRemainPattern"
+
+    Private udtClearanceDeliveryAirport As Object
+
+    Public Class udtClearanceResponse
+        Public Const Clear As String = "Clear"
+    End Class
+
+    Private udtReadbackResponse As String
+
+    Public Class udtTakeoffResponse
+        Public Const Clear As String = "Clear"
+    End Class
+
+End Class
