@@ -859,7 +859,7 @@ Public Class ATC
     End Property
     Private m_AssignedAltitude As Integer
 
-    Public ReadOnly Property SpokenAssignedAltitude(tTransAlt As Integer) As String
+    Default Public ReadOnly Property SpokenAssignedAltitude(tTransAlt As Integer) As String
         Get
             ' An assigned altitude takes precedence over the enroute descent altitude. When both
             ' are 0, the property returns Nothing, not "".

@@ -237,6 +237,25 @@ Partial Public Class ATCController
 #End Region
 
 #Region "Kinds"
+    ''' <summary>Whether the controller serves as the given kind (Tower includes the combined tower kinds, and so on).</summary>
+    Default Public ReadOnly Property IsType(CtlrType As ATCControllerType) As Boolean
+        Get
+            Select Case CtlrType
+                Case ATCControllerType.Tower : Return IsTower
+                Case ATCControllerType.Ground : Return IsGround()
+                Case ATCControllerType.ClearanceDelivery : Return IsClrDel()
+                Case ATCControllerType.Approach : Return IsApproach
+                Case ATCControllerType.Departure : Return IsDeparture
+                Case ATCControllerType.Center : Return IsCenter
+                Case ATCControllerType.ATIS : Return IsATIS
+                Case ATCControllerType.FSS : Return IsFSS
+                Case ATCControllerType.UNICOM : Return IsUnicom
+                Case ATCControllerType.RadarDirector : Return IsRadarDirector
+            End Select
+            Return TypeIn(CtlrType)
+        End Get
+    End Property
+
     Private Function TypeIn(ParamArray Types() As ATCControllerType) As Boolean
         Return Type.HasValue AndAlso Types.Contains(Type.Value)
     End Function

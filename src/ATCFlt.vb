@@ -296,12 +296,15 @@ Public Class ATCFlt
     Public Property LastReportedAltitude As Single
     Public Property LastReportedHeading As Single
 
+    Private mCurrentAltimeter As Single
+
     ''' <summary>
-    ''' The altimeter ATC reports: the nearest reporting station's, or the aircraft's own setting
-    ''' when none is known.
+    ''' The altimeter ATC reports: the last one a controller gave, else the nearest reporting
+    ''' station's, or the aircraft's own setting when none is known.
     ''' </summary>
-    Public ReadOnly Property CurrentAltimeter As Single
+    Public Property CurrentAltimeter As Single
         Get
+            If mCurrentAltimeter > 0 Then Return mCurrentAltimeter
             If gAcft Is Nothing Then Return 0
             Dim a As Single = 0
             Try
@@ -311,6 +314,9 @@ Public Class ATCFlt
             If a <= 0 Then a = CurrentAcftAltimeter
             Return a
         End Get
+        Set(value As Single)
+            mCurrentAltimeter = value
+        End Set
     End Property
 
     Public ReadOnly Property CurrentAcftAltimeter As Single
@@ -506,6 +512,13 @@ Public Class ATCFlt
         End If
         Return DistanceForTurn(Heading, gAcft.GetBearingToFix(NextWaypoint.Position), GSKts)
     End Function
+
+    ''' <summary>TurnToWaypointRadius as the indexer: gATCFlt(Heading, GSKts).</summary>
+    Default Public ReadOnly Property TurnRadius(Heading As Single, GSKts As Single) As Single
+        Get
+            Return TurnToWaypointRadius(Heading, GSKts)
+        End Get
+    End Property
 
     ''' <summary>Distance in NM along the ATC route from the aircraft to the destination.</summary>
     Public ReadOnly Property DistanceToDestination As Single

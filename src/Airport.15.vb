@@ -139,7 +139,7 @@ Partial Public Class Airport
     Public ReadOnly Property AssignedAirlines As List(Of Airline)
         Get
             Dim tList As New List(Of Airline)
-            Dim tArr = From g In GateList Select g.AssignedAirlines
+            Dim tArr = From g In GateList Select GateAirlines = g.AssignedAirlines
             For Each l In tArr
                 tList.AddRange(l)
             Next

@@ -31,6 +31,37 @@ Partial Public Class Airport
     End Property
 
     ''' <summary>
+    ''' The words of the airport's name (split at spaces and punctuation), for the speech
+    ''' grammar.
+    ''' </summary>
+    Public Function GetAirportNamePhraseArray() As String()
+        If String.IsNullOrEmpty(Name) Then Return New String() {}
+        Return Name.Split({" "c, "-"c, "/"c, ","c, "."c, "("c, ")"c, "'"c}, StringSplitOptions.RemoveEmptyEntries).
+            Where(Function(w) w.Any(Function(c) Char.IsLetterOrDigit(c))).Distinct.ToArray
+    End Function
+
+    ''' <summary>
+    ''' The code the navigation data files this airport's ILSs under (its ICAO code).
+    ''' </summary>
+    Public ReadOnly Property AerodromeCode As String
+        Get
+            If ICAO_Code Is Nothing Then Return ""
+            Return ICAO_Code
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The gate kind for an aircraft size.
+    ''' </summary>
+    Private Shared Function GetGateType(ByVal Size As GroundTypeCode) As ParkingAreaType
+        Select Case Size
+            Case GroundTypeCode.Small : Return ParkingAreaType.Gate_Small
+            Case GroundTypeCode.Heavy : Return ParkingAreaType.Gate_Heavy
+            Case Else : Return ParkingAreaType.Gate_Medium
+        End Select
+    End Function
+
+    ''' <summary>
     ''' Runways open for takeoff.
     ''' </summary>
     Public ReadOnly Property TakeoffRunways As List(Of Runway)
@@ -174,3 +205,12 @@ Partial Public Class Airport
     End Function
 
 End Class
+
+''' <summary>
+''' Aircraft size classes for choosing a gate.
+''' </summary>
+Public Enum GroundTypeCode As Integer
+    Small = 0
+    Medium = 1
+    Heavy = 2
+End Enum

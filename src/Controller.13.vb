@@ -34,7 +34,7 @@ Partial Public Class Controller
 
 #Region "Clear for Approach"
             'Still proceeding to Clearance for APPR Transition?
-            If GATCFlt.State.State <> ClearedForApproach Then
+            If GATCFlt.State.State <> FlightState.ClearedForApproach Then
 
                 cAnswer = cAnswer & gAcft.GetBearingAndDistanceToAirport(gATC.AssignedApproach.Airport)
 
@@ -67,7 +67,7 @@ Partial Public Class Controller
                     cAnswer = cAnswer & " waypoint " & gATCFlightPlan.VectorStartWpt.Name
                 End If
 
-                GATCFlt.State.State = ClearedForApproach
+                GATCFlt.State.State = FlightState.ClearedForApproach
 
             End If
 #End Region
@@ -214,7 +214,7 @@ Partial Public Class Controller
 
                 End If 'ApprStart=APPR
 
-            ElseIf gATCFlightPlan.ApprStartWpt.OwnerType = STAR AndAlso
+            ElseIf gATCFlightPlan.ApprStartWpt.OwnerType = FPWptOwnerType.STAR AndAlso
                 gATCFlightPlan.ApprStartWpt.ManualTermination Then
 
                 'Manually terminated STAR waypoint
@@ -280,7 +280,7 @@ Partial Public Class Controller
 
                 'Process the contact transfers only if the corresponding frequencies
                 ' are not already used
-                If Not ATC(ATCControllerType.Tower) Then
+                If Not (ATC.Type = ATCControllerType.Tower) Then
                     If gATC.AssignTowerController(gATC.AssignedApproach.Airport) Then
                         With gATC.AssignedATCController
                             cAnswer = cAnswer & ", contact " & .TypeName & _

@@ -56,7 +56,7 @@ Partial Public Class Controller
         Else
             ' An IFR departure from this tower with a different destination gets hold instructions
             ' first. Processing then continues, so the approach phrases are appended after them.
-            If gATCFlt.State.State = FlightState.TakeoffIFR AndAlso ATC(ATCControllerType.Tower) AndAlso gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DepartureAirportICAOCode = Airport.ICAO_Code AndAlso
+            If gATCFlt.State.State = FlightState.TakeoffIFR AndAlso (ATC.Type = ATCControllerType.Tower) AndAlso gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DepartureAirportICAOCode = Airport.ICAO_Code AndAlso
    gATCFlightPlan.DepartureAirportICAOCode <> gATCFlightPlan.DestinationAirportICAOCode Then
                 DoHoldInstructions(msg, cMsg)
             End If

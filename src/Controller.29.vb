@@ -285,7 +285,7 @@ Partial Public Class Controller
                         ' This raises the altitude to field elevation plus gMinEnrouteAGL, rounded
                         ' to the nearest thousand. For example, 1200 + 1500 = 2700, which becomes
                         ' 3000.
-                        gATC.AssignedAltitude = Math.Round((gATCFlightPlan.DepartureAirport.Elevation + gMinEnrouteAGL) / 1000, 0) * 1000
+                        gATC.AssignedAltitude = Math.Round(CDbl(gATCFlightPlan.DepartureAirport.Elevation + gMinEnrouteAGL) / 1000, 0) * 1000
                     End If
                 Else
                     If gATCFlightPlan.StepClimbIncrement = 0 Then

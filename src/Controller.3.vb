@@ -114,7 +114,7 @@ Partial Public Class Controller
                             ' On the ground the controller is looked for in order: clearance
                             ' delivery, ground, tower, then the current ATC if it is a radar type.
                             ' Each step runs only while nothing has been found yet.
-                            If Not ATC(ATCControllerType.ClearanceDelivery) Then
+                            If Not (ATC.Type = ATCControllerType.ClearanceDelivery) Then
                                 If gATC.AssignClearanceDeliveryController(Airport) Then
                                     aController = gATC.AssignedATCController
                                 End If
@@ -123,7 +123,7 @@ Partial Public Class Controller
                             End If
 
                             If aController Is Nothing Then
-                                If Not ATC(ATCControllerType.Ground) Then
+                                If Not (ATC.Type = ATCControllerType.Ground) Then
                                     If gATC.AssignGroundController(Airport) Then
                                         aController = gATC.AssignedATCController
                                     End If
@@ -133,7 +133,7 @@ Partial Public Class Controller
                             End If
 
                             If aController Is Nothing Then
-                                If Not ATC(ATCControllerType.Tower) Then
+                                If Not (ATC.Type = ATCControllerType.Tower) Then
                                     If gATC.AssignTowerController(Airport) Then
                                         aController = gATC.AssignedATCController
                                     End If

@@ -169,7 +169,7 @@ Partial Public Class Controller
             gATCFlt.SetNearestActiveWaypoint()
             ' Hand off to tower if either the assigned controller or this one is a tower.
             ' Otherwise this controller takes the aircraft.
-            If gATC.AssignedATCController IsNot Nothing AndAlso (gATC.AssignedATCController(ATCControllerType.Tower) OrElse Me.ATC(ATCControllerType.Tower)) Then
+            If gATC.AssignedATCController IsNot Nothing AndAlso ((gATC.AssignedATCController.Type = ATCControllerType.Tower) OrElse (Me.ATC.Type = ATCControllerType.Tower)) Then
                 ProcessTowerHandoff(response, displayText)
             Else
                 gATC.AssignedATCController = Me.ATC

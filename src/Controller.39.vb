@@ -234,7 +234,7 @@ Partial Public Class Controller
             ' Otherwise a request carrying the assigned runway is built and passed to the ground
             ' clearance handler, and False is returned.
             Dim newsi As New SpeechInteraction With {.CallSign = si.CallSign}
-            newsi.InteractionTypes.Add(Request)
+            newsi.InteractionTypes.Add(SpeechInteractionType.Request)
             newsi.Subjects.Add(New PhraseSubject With {.Name = NameOf(SubjectAltitude), .Value = ""})
             newsi.Subjects.Add(New PhraseSubject With {.Name = NameOf(SIPhraseSubjectName.runway), .Value = gATC.SpokenAssignedRunway})
             ATCGroundControlClearsToMoveAcftTo(msg, newsi, ocResponse)

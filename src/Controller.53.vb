@@ -58,7 +58,13 @@ Partial Public Class Controller
     Private Sub AddReadbackError(p1 As String, ByRef p2 As String)
     End Sub
 
-    Private Sub AddRequestToLog(p1 As String, p2 As String)
+    ''' <summary>Requests and handoffs of this flight, oldest first, as "time name=value".</summary>
+    Public ReadOnly Property RequestLog As New List(Of String)
+
+    Private Sub AddRequestToLog(Name As String, Value As String)
+        Dim entry As String = Now.ToString("HH:mm:ss") & " " & Name & "=" & Value
+        RequestLog.Add(entry)
+        Trace.WriteLine("ATC request log: " & entry)
     End Sub
 
     Private Sub AddShortFlightRemark(ByRef p1 As String, ByRef p2 As String)
@@ -119,9 +125,9 @@ Partial Public Class Controller
         p1 &= "arrival visual. "
     End Sub
 
-    Private Const AssignController As String = " assign controller "
+    Private Const AssignController As String = "contact "
 
-    Private Const AssignControllerCPDLC As String = " assign controller cpdlc "
+    Private Const AssignControllerCPDLC As String = "CONTACT "
 
     Private Sub AssignFrequencyToObject(p1 As String, p2 As Single)
     End Sub
@@ -138,9 +144,9 @@ Partial Public Class Controller
         Return " authorize takeoff str"
     End Function
 
-    Private Const BlockFrequency As String = " block frequency "
+    Private Const BlockFrequency As String = " on "
 
-    Private Const BlockRunway As String = " block runway "
+    Private Const BlockRunway As String = " runway "
 
     Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
         p1 &= "callsigninstrument landing clearance4 atc. "
@@ -295,9 +301,7 @@ Partial Public Class Controller
         Return False
     End Function
 
-    Public Class ControllerRequestFreq
-        Public Const Clear As String = "Clear"
-    End Class
+    Private ControllerRequestFreq As New Dictionary(Of String, String)
 
     Private Sub CorrectSubjectValue(p1 As String, p2 As String)
     End Sub
@@ -405,8 +409,20 @@ Partial Public Class Controller
         p1 &= "final report. "
     End Sub
 
-    Private Function FindTaxiRoute(p1 As Object, p2 As Object, p3 As Object, p4 As Object) As String
-        Return " find taxi route"
+    ''' <summary>
+    ''' Taxi paths from the apron to the destination: the airport's taxi route between the aircraft
+    ''' position and the destination object, as a list of paths (empty when none is found).
+    ''' </summary>
+    Private Function FindTaxiRoute(ApronName As Object, ToObject As Object, ToType As Object, ToName As Object) As List(Of TaxiPath)
+        Dim result As New List(Of TaxiPath)
+        Try
+            If gAcft IsNot Nothing AndAlso gAcft.TaxiRoute IsNot Nothing AndAlso gAcft.TaxiRoute.Paths IsNot Nothing Then
+                result.AddRange(gAcft.TaxiRoute.Paths)
+            End If
+        Catch ex As Exception
+            Trace.WriteLine("FindTaxiRoute: " & ex.Message)
+        End Try
+        Return result
     End Function
 
     Private Sub FinishTakeoffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
@@ -440,8 +456,8 @@ Partial Public Class Controller
     Private Sub FlightSwap(p1 As Object, p2 As Object)
     End Sub
 
-    Private Function FlightSwapValue(p1 As Object) As String
-        Return " flight swap value"
+    Private Function FlightSwapValue(Name As String) As String
+        Return GetATCValue(Name)
     End Function
 
     Private Const FlyRunwayHeading As String = " fly runway heading "
@@ -474,8 +490,9 @@ Partial Public Class Controller
         p1 &= "gctl ctl taxi instructions. "
     End Sub
 
-    Private Function GetATCValue(p1 As String) As String
-        Return " get atcvalue"
+    Private Function GetATCValue(Name As String) As String
+        If SpeechVariables.ContainsKey(Name) Then Return SpeechVariables(Name)
+        Return ""
     End Function
 
     Private Function GetATISCode(p1 As Object) As String
@@ -564,13 +581,6 @@ Partial Public Class Controller
         Return " get weather phrase"
     End Function
 
-    Public Class GlobalSpeech
-        Public Const ATIS As String = "ATIS"
-        Public Const ICAO As String = "ICAO"
-        Public Const SQUAWK As String = "SQUAWK"
-        Public Const SQUAWK_CODE As String = "SQUAWK_CODE"
-    End Class
-
     Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
         p1 &= "go ahead for departure from runway. "
     End Sub
@@ -632,9 +642,16 @@ Partial Public Class Controller
 
     Private Const Intentions As String = "Intentions"
 
-    ' TODO addressof IsExcludedRouteWaypoint
+    ''' <summary>Route points that are not navigation fixes (top of climb/descent, vector points).</summary>
+    Private Function IsExcludedRouteWaypoint(Wpt As FPWpt) As Boolean
+        If Wpt Is Nothing OrElse String.IsNullOrEmpty(Wpt.Identifier) Then Return True
+        Return {"TOC", "TOD", "VECTORS", "MANSEQ"}.Contains(Wpt.Identifier.ToUpper) OrElse Wpt.ManualTermination
+    End Function
 
-    ' TODO addressof IsSIDVectorWaypoint
+    ''' <summary>SID waypoints that end in a vector (manual termination).</summary>
+    Private Function IsSIDVectorWaypoint(Wpt As FPWpt) As Boolean
+        Return Wpt IsNot Nothing AndAlso (Wpt.ManualTermination OrElse (Wpt.Identifier IsNot Nothing AndAlso Wpt.Identifier.ToUpper.Contains("VECTOR")))
+    End Function
 
     Private Const JoinCircuit As String = "JoinCircuit"
 
@@ -736,19 +753,18 @@ Partial Public Class Controller
         Return " no tower advisory"
     End Function
 
-    ' TODO addressof OnControllerVolumeChanged
+    ''' <summary>The controller volume setting changed: the tuned controller speaks at the new volume.</summary>
+    Private Sub OnControllerVolumeChanged()
+        If Me.ATC IsNot Nothing Then SetCurrentControllerVolume(Me.ATC)
+    End Sub
 
     Private Const Overhead As String = "Overhead"
 
     Private Const POSITION_REQUEST As String = "POSITION_REQUEST"
 
-    Public Class Parameters
-        Public Const CallInSight As String = "CallInSight"
-    End Class
-
     Private Const Passing As String = "Passing"
 
-    Private Const PercentageSayAgain As String = " percentage say again "
+    Private Const PercentageSayAgain As String = ". "
 
     Private Const Position As String = "Position"
 
@@ -843,7 +859,8 @@ Partial Public Class Controller
     Private Sub RefreshControllerState()
     End Sub
 
-    Private Sub RemoveATCValue(p1 As String)
+    Private Sub RemoveATCValue(Name As String)
+        SpeechVariables.Remove(Name)
     End Sub
 
     Public Class Report
@@ -869,7 +886,7 @@ Partial Public Class Controller
         Public Const ReportAtAltitude As String = "ReportAtAltitude"
     End Class
 
-    Private RequestAirport As Single
+    Private RequestAirport As Airport
 
     Private Sub RequestCPDLCMessage(ByRef p1 As String, p2 As String)
         p1 &= "request cpdlcmessage. "
@@ -888,12 +905,12 @@ Partial Public Class Controller
     End Sub
 
     Public Class ResourceStringsEng
-        Public Const ATCNoFlightPlan As String = "ATCNoFlightPlan"
-        Public Const ArmPTTCommand As String = "ArmPTTCommand"
-        Public Const GenericTest As String = "GenericTest"
-        Public Const HandledTriggerPrefix As String = "HandledTriggerPrefix"
-        Public Const HoldShortLanguage As String = "HoldShortLanguage"
-        Public Const PlanStateDoesNotPermitTransfer As String = "PlanStateDoesNotPermitTransfer"
+        Public Const ATCNoFlightPlan As String = "No flight plan on file. "
+        Public Const ArmPTTCommand As String = "press the push-to-talk button"
+        Public Const GenericTest As String = "Processing ATC facility change at "
+        Public Const HandledTriggerPrefix As String = "Handled: "
+        Public Const HoldShortLanguage As String = "hold short"
+        Public Const PlanStateDoesNotPermitTransfer As String = "The flight plan state does not permit a transfer. "
     End Class
 
     Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -968,7 +985,7 @@ Partial Public Class Controller
         p1 &= "resume own norm. "
     End Sub
 
-    Private Const RoMCPDLC As String = " ro mcpdlc "
+    Private Const RoMCPDLC As String = ""
 
     Private Function Router(p1 As Boolean) As String
         Return " router"
@@ -976,7 +993,7 @@ Partial Public Class Controller
 
     Public Class SIPhraseSubjectName
         Public Const callsign As String = "callsign"
-        Public Const runway As String = "runway"
+        Public Const runway As String = "RUNWAY"
     End Class
 
     Private Const SQUAWK As String = "SQUAWK"
@@ -994,7 +1011,7 @@ Partial Public Class Controller
     Private Sub SayAircraftSignOfAndSetListeningPause(p1 As String, p2 As Single)
     End Sub
 
-    Private Const SayInSequence As String = " say in sequence "
+    Private Const SayInSequence As String = ", "
 
     Private Function SaySomethingMoreIdle(p1 As String) As String
         Return " say something more idle"
@@ -1003,7 +1020,9 @@ Partial Public Class Controller
     Private Sub ScriptHook(p1 As String, p2 As String)
     End Sub
 
-    ' TODO addressof SelectSIDWaypoint
+    Private Function SelectSIDWaypoint(Wpt As FPWpt) As FPWpt
+        Return Wpt
+    End Function
 
     Private Sub SendTaxi(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
         p1 &= "send taxi. "
@@ -1033,8 +1052,8 @@ Partial Public Class Controller
     Private Sub SetProcessDataPair(p1 As String, p2 As String)
     End Sub
 
-    Private Sub SetReadbackValue(ByRef p1 As String, p2 As String)
-        p1 &= "set readback value. "
+    Private Sub SetReadbackValue(Name As String, Value As String)
+        mReadbackValues(Name) = Value
     End Sub
 
     Private Sub SetSpeechVariable(p1 As String, p2 As String)
@@ -1079,10 +1098,14 @@ Partial Public Class Controller
         Return " sign off phrase"
     End Function
 
-    Public Class SimVersion
-        Public Const Prepar3D_V5 As String = "Prepar3D_V5"
-        Public Const XPlane_11 As String = "XPlane_11"
-    End Class
+    Public Enum SimVersion
+        FSX
+        Prepar3D_V4
+        Prepar3D_V5
+        MSFS2020
+        XPlane_11
+        XPlane_12
+    End Enum
 
     Private Const Simtype As String = "Simtype"
 
@@ -1095,26 +1118,15 @@ Partial Public Class Controller
     End Function
 
     Public Class SpeechInteractionItem
-        Public Const Airport As String = "Airport"
-        Public Const IntendedLeg As String = "IntendedLeg"
-        Public Const Intention As String = "Intention"
-        Public Const Runway As String = "Runway"
+        Public Const Airport As String = "airport"
+        Public Const IntendedLeg As String = "pattern"
+        Public Const Intention As String = "landing_intention"
+        Public Const Runway As String = "RUNWAY"
         Public Const landing As String = "landing"
-    End Class
-
-    Public Class SpeechSubjects
-        Public Const ATCClimbToCruiseClearanceGiven As String = "ATCClimbToCruiseClearanceGiven"
-        Public Const Altitude As String = "Altitude"
-        Public Const FlightLevel As String = "FlightLevel"
-        Public Const STARName As String = "STARName"
     End Class
 
     Private Function SpokenCallsign(p1 As Boolean) As String
         Return " spoken callsign"
-    End Function
-
-    Private Function SpokenRunwayToRunwayName(p1 As String, p2 As Boolean) As Boolean
-        Return False
     End Function
 
     Private Function SpokenSignOff(p1 As Boolean) As String
@@ -1177,9 +1189,13 @@ Partial Public Class Controller
     Private Sub TriggerDynamicFlightTrigger(p1 As Object, p2 As String)
     End Sub
 
-    Public Class UnitsOfMeasure
-        Public Const eEnglish As String = "eEnglish"
-    End Class
+    ''' <summary>gUnitsOfMeasure values under the names some callers use.</summary>
+    Public Enum UnitsOfMeasure
+        English = InternationalUnitValue.US
+        eEnglish = InternationalUnitValue.US
+        Imperial = InternationalUnitValue.US
+        Metric = InternationalUnitValue.Metric
+    End Enum
 
     Private Function UntilPassingFinalApproachFixPhrase() As String
         Return " until passing final approach fix phrase"
@@ -1193,7 +1209,15 @@ Partial Public Class Controller
         p1 &= "update icaocodes. "
     End Sub
 
-    Private Sub UpdatePhrase(p1 As String, p2 As Object)
+    ''' <summary>
+    ''' Speech variables: the current value of each named item of the dialogue (assigned altitude,
+    ''' frequency, runway, squawk...), read back by GetATCValue and the phrase builders.
+    ''' </summary>
+    Public ReadOnly Property SpeechVariables As New Dictionary(Of String, String)
+
+    ''' <summary>Sets the current value of a speech variable, e.g. UpdatePhrase("Alt", 5000).</summary>
+    Private Sub UpdatePhrase(Name As String, Value As Object)
+        SpeechVariables(Name) = If(Value Is Nothing, "", Value.ToString)
     End Sub
 
     Private Sub UpdatePhraseSubject(p1 As String, p2 As String)
@@ -1222,8 +1246,41 @@ Partial Public Class Controller
 
     Private Const VORTACWptID As String = "VORTACWptID"
 
-    Private Function ValidTriggerStates(p1 As Object) As String
-        Return " valid trigger states"
+    ''' <summary>
+    ''' The flight states in which a controller of this type answers flight triggers: the ground
+    ''' states for delivery and ground, the runway and pattern states for towers, the airborne IFR
+    ''' states for radar controllers; UNICOM/CTAF cover ground and pattern.
+    ''' </summary>
+    Private Function ValidTriggerStates(CtlrType As ATCControllerType?) As List(Of FlightState)
+        Dim ground As FlightState() = {FlightState.FlightPlanFiled, FlightState.FlightPlanDelivered, FlightState.FlightPlanReadbackCorrect,
+                                       FlightState.TaxiOut, FlightState.TaxiUnmonitored, FlightState.WaitingToCrossRunway,
+                                       FlightState.AtDepartureRunway, FlightState.LandingRoll, FlightState.TouchAndGoLandingRoll, FlightState.TaxiIn}
+        Dim tower As FlightState() = {FlightState.AtDepartureRunway, FlightState.NumberOneForDeparture, FlightState.WaitingForLineUpPositionClear,
+                                      FlightState.ClearedToLineUpAndWait, FlightState.AtTakeoffPoint, FlightState.WaitingToCrossRunway,
+                                      FlightState.ClearedForTakeoff, FlightState.TakeoffIFR, FlightState.TakeoffVFR, FlightState.DepartureVFR,
+                                      FlightState.VFRArrival, FlightState.VFRFlightFollowArrival, FlightState.VFRVectoredArrival,
+                                      FlightState.VectoredVisualApproach, FlightState.ClearedForApproach, FlightState.ClearedForVectoredApproach,
+                                      FlightState.ClearedToLand, FlightState.ClearedTouchAndGo, FlightState.MissedApproach,
+                                      FlightState.LandingPattern, FlightState.LandingRoll, FlightState.TouchAndGoLandingRoll}
+        Dim radar As FlightState() = {FlightState.TakeoffIFR, FlightState.DepartureIFR, FlightState.DepartureVFRFlightFollowing,
+                                      FlightState.EnRouteIFR, FlightState.EnRouteVFRFlightFollow, FlightState.IFRDescent, FlightState.STARDescent,
+                                      FlightState.APPRDescent, FlightState.TODDescent, FlightState.IFRVectoredArrival, FlightState.STARArrival,
+                                      FlightState.VFRFlightFollowArrival, FlightState.VectoredVisualApproach, FlightState.VFRVectoredArrival,
+                                      FlightState.ClearedForApproach, FlightState.ClearedForVectoredApproach, FlightState.MissedApproach}
+        If Not CtlrType.HasValue Then Return New List(Of FlightState)
+        Select Case CtlrType.Value
+            Case ATCControllerType.ClearanceDelivery, ATCControllerType.Remote_ClrDel, ATCControllerType.Clr_PreTaxi,
+                 ATCControllerType.Ground, ATCControllerType.Clr_Gnd, ATCControllerType.GateControl
+                Return ground.ToList
+            Case ATCControllerType.Tower, ATCControllerType.Twr_Apr, ATCControllerType.Twr_Dep, ATCControllerType.Twr_FSS,
+                 ATCControllerType.Info_Twr, ATCControllerType.Clr_Twr
+                Return tower.ToList
+            Case ATCControllerType.Clr_Gnd_Twr, ATCControllerType.Gnd_Twr, ATCControllerType.UNICOM, ATCControllerType.CTAF,
+                 ATCControllerType.MULTICOM, ATCControllerType.Twr_Uni
+                Return ground.Union(tower).ToList
+            Case Else
+                Return radar.ToList
+        End Select
     End Function
 
     Private Sub ValidatePushFrequencies(ByRef p1 As String, p2 As Single)
@@ -1242,18 +1299,11 @@ Partial Public Class Controller
 
     Private Const WptVectorToFinal As String = "WptVectorToFinal"
 
-    Public Class acftFile
-        Public Const Clear As String = "Clear"
-    End Class
+    Private acftFile As New List(Of String)
 
-    Public Class acftFolder
-        Public Const Clear As String = "Clear"
-    End Class
+    Private acftFolder As New List(Of String)
 
     Private blnSuppressVICALT As Boolean
-
-    Private Sub c042052e56fbfe354efe2cd432bfa1b89(p1 As Object, p2 As String)
-    End Sub
 
     Private Const cTrace As String = " c trace "
 
@@ -1301,7 +1351,7 @@ Partial Public Class Controller
         Public Const SpokenName As String = "SpokenName"
     End Class
 
-    Private Const gChar As String = " char "
+    Public Const gChar As String = " "
 
     Private Const gFPTrimChar As String = "gFPTrimChar"
 
@@ -1471,11 +1521,12 @@ Partial Public Class Controller
 
     Private Const gsTextContactNearVFR As String = " contact near vfr "
 
-    Private Const gsTextOnFrequency As String = " on frequency "
+    Private Const gsTextOnFrequency As String = " on "
 
-    Private Const gsTextSeparator As String = " separator "
+    Private Const gsTextSeparator As String = ", "
 
-    Private Const isFollowMe As String = "isFollowMe"
+    ''' <summary>The next pushed exchange follows the previous one without a pause.</summary>
+    Private isFollowMe As Boolean
 
     Private Const kCancel As String = "kCancel"
 
@@ -1513,15 +1564,13 @@ Partial Public Class Controller
 
     Private mLastApproachRequestTime As Date
 
-    Public Class mReadbackValues
-        Public Const ContainsKey As String = "ContainsKey"
-    End Class
+    Private mReadbackValues As New Dictionary(Of String, String)
 
     Private mSettingUpApproach As Boolean
 
     Private mSpeechHandled As Boolean
 
-    Private Const mSquawkAssigned As String = "mSquawkAssigned"
+    Private mSquawkAssigned As Boolean
 
     Private m_LastAlarmId As Integer
 
@@ -1722,16 +1771,12 @@ Partial Public Class Controller
 
     Private Const sprVFRRemainPattern As String = "sprVFRRemainPattern"
 
-    Private udtClearanceDeliveryAirport As Object
+    Private udtClearanceDeliveryAirport As Airport
 
-    Public Class udtClearanceResponse
-        Public Const Clear As String = "Clear"
-    End Class
+    Private udtClearanceResponse As New Dictionary(Of String, String)
 
-    Private udtReadbackResponse As String
+    Private udtReadbackResponse As String = ""
 
-    Public Class udtTakeoffResponse
-        Public Const Clear As String = "Clear"
-    End Class
+    Private udtTakeoffResponse As New Dictionary(Of String, String)
 
 End Class

@@ -41,8 +41,8 @@ Partial Public Class Controller
                     GetInformationResponse(pMsg, ATC, ATIS, lSpokenAirport, Nothing)
                 Case WEATHER_REQUEST
                     GetInformationResponse(pMsg, ATC, WEATHER_REQUEST, lSpokenAirport, Nothing)
-                Case AIRPORT
-                    GetInformationResponse(pMsg, ATC, AIRPORT, "", Nothing)
+                Case GlobalSpeech.ICAO
+                    GetInformationResponse(pMsg, ATC, GlobalSpeech.ICAO, "", Nothing)
                 Case ALTITUDE
                     GetInformationResponse(pMsg, ATC, ALTITUDE, "", Nothing)
                 Case VISIBILITY

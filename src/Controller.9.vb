@@ -126,7 +126,7 @@ Partial Public Class Controller
 
                 ' SetATCCenter is called only when the current controller is not a center, and the
                 ' handoff needs it to succeed.
-                If Not ATC(ATCControllerType.Center) AndAlso gATC.SetATCCenter() Then
+                If Not (ATC.Type = ATCControllerType.Center) AndAlso gATC.SetATCCenter() Then
                     If Not climbHandled Then
                         If Not gATCFlt.State.LongHandledTriggers.Contains("ReachedNextClimbAltitude") Then
                             ' ToUpper makes the check case-insensitive, so a second climb is not

@@ -46,7 +46,7 @@ Partial Public Class Controller
                             ' destination, the assigned controller belongs elsewhere or is an
                             ' approach controller, and the aircraft is not already with a center.
                             If Me.Airport IsNot Nothing AndAlso Me.Airport.Id <> theArrivalAirport.Id AndAlso
-                                    (gATC.AssignedATCController.Airport_Id <> theArrivalAirport.Id OrElse gATC.AssignedATCController(ATCControllerType.Approach)) AndAlso
+                                    (gATC.AssignedATCController.Airport_Id <> theArrivalAirport.Id OrElse (gATC.AssignedATCController.Type = ATCControllerType.Approach)) AndAlso
                                     gATC.AssignedATCController.Type <> ATCControllerType.CenterController Then
                                 ' Approach control is tried first; a center is tried only when
                                 ' this controller is not itself a center.

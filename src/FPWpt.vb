@@ -97,7 +97,6 @@ Public Class FPWpt
         Identifier = Rwy.Name
         Name = Rwy.Name
         If Rwy.Airport IsNot Nothing Then
-            Identifier = Rwy.Airport.ICAO_Code & " " & Rwy.Name
             If Rwy.Airport.MagVar.HasValue Then MagVar = Rwy.Airport.MagVar.Value
             CountryCode = Rwy.Airport.CountryCode
         End If

@@ -96,4 +96,18 @@ Partial Public Class FlightData
         gAIRACCycle = (cycleStart.Year Mod 100).ToString("00") & nn.ToString("00")
     End Sub
 
+    Public Shared Function GetNavFixByID(Id As Integer) As NavFix
+        Return CType(GetNavFix(Id), NavFix)
+    End Function
+
+    ''' <summary>Orders the airport's controllers in the controller list by kind, then frequency; the others keep their places.</summary>
+    Public Shared Sub SortCtlrs(ICAO As String)
+        If _ATCControllers Is Nothing Then Exit Sub
+        Dim slots = Enumerable.Range(0, _ATCControllers.Count).Where(Function(i) _ATCControllers(i).AptICAO = ICAO).ToList
+        Dim sorted = slots.Select(Function(i) _ATCControllers(i)).OrderBy(Function(c) c.Category).ThenBy(Function(c) c.Freq).ToList
+        For k = 0 To slots.Count - 1
+            _ATCControllers(slots(k)) = sorted(k)
+        Next
+    End Sub
+
 End Class

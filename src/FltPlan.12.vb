@@ -577,12 +577,14 @@ Finish:
         End If
 
         tRet = Math.Abs(lat).ToString.PadLeft(2, "0")
-        If lon < 100 Then
+        If Math.Abs(lon) < 100 Then
             tRet &= Math.Abs(lon).ToString.PadLeft(2, "0")
             tRet &= BuildLatLongComponent
         Else
+            ' Longitudes of 100 and more keep only their last two digits, the letter between
+            ' marks the hundred (50, -120 gives "50N20").
             tRet &= BuildLatLongComponent
-            tRet &= Math.Abs(lon).ToString.PadLeft(2, "0")
+            tRet &= (Math.Abs(lon) - 100).ToString.PadLeft(2, "0")
         End If
 
         Return tRet

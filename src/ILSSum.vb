@@ -3,7 +3,7 @@ Imports System.Data.Entity
 
 
 
-Public Class ILSSum
+Partial Public Class ILSSum
 
     Public Property baseDBContext As Boolean
 

@@ -20,6 +20,16 @@ Public Class PhraseSubject
     Public Property Name As String = ""
     Public Property Value As String = ""
 
+    ''' <summary>The subject key under the name some callers use (same as Name).</summary>
+    Public Property Subject As String
+        Get
+            Return Name
+        End Get
+        Set(value As String)
+            Name = value
+        End Set
+    End Property
+
     Public Sub New()
     End Sub
 

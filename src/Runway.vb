@@ -379,6 +379,20 @@ Partial Public Class Runway
     End Function
 #End Region
 
+#Region "Equality"
+    ''' <summary>The same runway: the same object, or the same designation at the same airport (as loaded from either database).</summary>
+    Public Shared Operator =(a As Runway, b As Runway) As Boolean
+        If a Is b Then Return True
+        If a Is Nothing OrElse b Is Nothing Then Return False
+        Dim sameAirport = If(a.Airport IsNot Nothing AndAlso b.Airport IsNot Nothing, a.Airport.ICAO_Code = b.Airport.ICAO_Code, a.Airport_Id = b.Airport_Id)
+        Return sameAirport AndAlso String.Equals(a.Designation, b.Designation, StringComparison.OrdinalIgnoreCase)
+    End Operator
+
+    Public Shared Operator <>(a As Runway, b As Runway) As Boolean
+        Return Not a = b
+    End Operator
+#End Region
+
 #Region "Use and wind"
     ''' <summary>Closed when neither landing nor takeoff is allowed.</summary>
     Public ReadOnly Property IsClosed As Boolean

@@ -23,8 +23,7 @@ Public Module modWXGlobals
 End Module
 
 ''' <summary>
-''' The weather of airports for ATC: from the simulator while it is connected, else the station's
-''' current METAR from the aviation weather service on the internet. Reports are kept for
+''' The weather of airports for ATC, from the simulator while it is connected. Reports are kept for
 ''' gWXRefreshTime minutes; a report that differs from the one kept raises WeatherChanged, and each
 ''' refresh period ends with WeatherRefreshed.
 ''' </summary>
@@ -32,9 +31,6 @@ Public Class XPWeather
 
     Public Shared Event WeatherChanged(NewW As METAR)
     Public Shared Event WeatherRefreshed()
-
-    Private Const MetarUrl As String = "https://aviationweather.gov/api/data/metar?format=raw&ids="
-    Private Const TafUrl As String = "https://aviationweather.gov/api/data/taf?format=raw&ids="
 
     Private Shared ReadOnly mCache As New Dictionary(Of String, Tuple(Of METAR, Date))(StringComparer.OrdinalIgnoreCase)
     Private Shared mSeconds As Integer
@@ -64,10 +60,6 @@ Public Class XPWeather
             If gSim IsNot Nothing AndAlso gSim.IsConnected AndAlso SIMWeather.IsConnectedToSim Then
                 wx = New SIMWeather().GetSimWeather(ICAO)
             End If
-            If wx Is Nothing Then
-                Dim raw = Download(MetarUrl & ICAO.ToUpperInvariant())
-                If Not String.IsNullOrWhiteSpace(raw) Then wx = DecodeMETARString("", raw.Trim().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)(0))
-            End If
         Catch ex As Exception
             Trace.WriteLine("Weather for " & ICAO & " failed: " & ex.Message)
             wx = Nothing
@@ -82,14 +74,9 @@ Public Class XPWeather
         Return wx
     End Function
 
-    ''' <summary>The station's terminal forecast text, "" when none is available.</summary>
+    ''' <summary>The station's terminal forecast text; no source of forecasts is joined, so "".</summary>
     Public Shared Function GetTAF(ICAO As String) As String
-        If String.IsNullOrEmpty(ICAO) Then Return ""
-        Try
-            Return If(Download(TafUrl & ICAO.ToUpperInvariant()), "").Trim()
-        Catch ex As Exception
-            Return ""
-        End Try
+        Return ""
     End Function
 
     ''' <summary>The nearest station within RangeNM of Pos that has a report (kept or in the METAR
@@ -252,14 +239,5 @@ Public Class XPWeather
         Catch ex As ArgumentOutOfRangeException
             Return now
         End Try
-    End Function
-
-    Private Shared Function Download(url As String) As String
-        Dim req = CType(WebRequest.Create(url), HttpWebRequest)
-        req.Timeout = 5000
-        req.ReadWriteTimeout = 5000
-        Using resp = req.GetResponse(), r As New IO.StreamReader(resp.GetResponseStream())
-            Return r.ReadToEnd()
-        End Using
     End Function
 End Class

@@ -182,7 +182,8 @@ Partial Public Class frmGrammarMgr
         }
         sqlConnStr = sqlConnStrBldr.ToString
 
-        Return sqlConnStr
+        ' appSettings SqlServerDataSource points it at the SQL Server stand-in (stubs/TdsServer).
+        Return P2ATds.LocalSqlServer.RedirectGrammar(sqlConnStr)
 
     End Function
 

@@ -1,31 +1,47 @@
 ' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.52 for the core).
 Partial Public Module modGlobalSpeech
 
-    Public Const BaseID As String = " base id "
+    Public Const BaseID As String = "Chatter_"
 
     Public Const ClearedAcross As String = "ClearedAcross"
 
-    Public Const CruiseLevel As String = "CruiseLevel"
+    Public Const CruiseLevel As String = "FLIGHT LEVEL"
 
-    Public Const Currentculture As String = "Currentculture"
+    ''' <summary>Culture of the speech recognizer the pilot grammar needs, lowercase.</summary>
+    Public Const Currentculture As String = "en-us"
 
-    Public Const Feet As String = "Feet"
+    Public Const Feet As String = "FEET"
 
-    Public Class FlightType
-        Public Const IFR As String = "IFR"
-    End Class
+    ''' <summary>Flight rules under the name some callers use; same numbers as FlightPlanType.</summary>
+    Public Enum FlightType
+        IFR = FlightPlanType.IFR
+        VFR = FlightPlanType.VFR
+    End Enum
 
     Public Class Gen_Enum
-        Public Const Radio_Channel As String = "Radio_Channel"
+        ''' <summary>COM radio numbers as simRadioStack.ActiveComChannel holds them.</summary>
+        Public Enum Radio_Channel
+            COM1 = 1
+            COM2 = 2
+        End Enum
     End Class
 
-    Public Const HoursSingleLetter As String = "HoursSingleLetter"
-
-    Public Const Hundred As String = "Hundred"
-
-    Public Class ImperialMetric
-        Public Const Imperial As String = "Imperial"
+    Public Class GlobalSpeech
+        Public Const ATIS As String = "atis"
+        Public Const ICAO As String = "airport"
+        Public Const SQUAWK As String = "squawk"
+        Public Const SQUAWK_CODE As String = "squawk"
     End Class
+
+    Public Const HoursSingleLetter As String = "Z"
+
+    ' Words of a spoken altitude.
+    Public Const Hundred As String = "HUNDRED"
+
+    Public Enum ImperialMetric
+        Imperial = InternationalUnitValue.US
+        Metric = InternationalUnitValue.Metric
+    End Enum
 
     Public Function MetarNumber(p1 As Object) As String
         Return " metar number"
@@ -34,29 +50,102 @@ Partial Public Module modGlobalSpeech
     Public Sub NormalizeSpeech(p1 As Object)
     End Sub
 
+    ''' <summary>Setting keys and folder of the speech-recognition tone options.</summary>
     Public Class SpeechRecogOptionsForm
-        Public Const gPlaySpeechToneKey As String = "gPlaySpeechToneKey"
-        Public Const gSpeechRecognizedToneFileKey As String = "gSpeechRecognizedToneFileKey"
-        Public Const gSpeechRecognizedToneVolumeKey As String = "gSpeechRecognizedToneVolumeKey"
-        Public Const gToneFileDir As String = "gToneFileDir"
+        Public Const gPlaySpeechToneKey As String = "PlaySpeechTone"
+        Public Const gSpeechRecognizedToneFileKey As String = "SpeechRecognizedToneFile"
+        Public Const gSpeechRecognizedToneVolumeKey As String = "SpeechRecognizedToneVolume"
+        Public Const gToneFileDir As String = "Windows\Media\"
     End Class
 
+    ''' <summary>Subject keys of the pilot grammar (Data/PilotGrammar.grxml) under their long names.</summary>
+    Public Class SpeechSubjects
+        Public Const Altitude As String = PhraseSubject.Altitude
+        Public Const FlightLevel As String = PhraseSubject.FlightLevel
+        Public Const STARName As String = "star_name"
+        Public Const ATCControllerType As String = "controller_type"
+        Public Const ATCClimbToCruiseClearanceGiven As String = "climb_to_cruise"
+    End Class
+
+    ''' <summary>Setting keys and folder of the radio-swap tone options.</summary>
     Public Class SpeechSynthesisForm
-        Public Const gPlayComRadioSwapToneKey As String = "gPlayComRadioSwapToneKey"
-        Public Const gRadioSwapToneFileKey As String = "gRadioSwapToneFileKey"
-        Public Const gToneFileDir As String = "gToneFileDir"
+        Public Const gPlayComRadioSwapToneKey As String = "PlayComRadioSwapTone"
+        Public Const gRadioSwapToneFileKey As String = "RadioSwapToneFile"
+        Public Const gToneFileDir As String = "Windows\Media\"
     End Class
 
     Public Function SpokenNumberToDecimal(p1 As Object) As Decimal
         Return " spoken number to decimal"
     End Function
 
-    Public Function SpokenNumberToInteger(p1 As String) As Integer
-        Return " spoken number to integer"
+    ''' <summary>
+    ''' A spoken number as an integer: digit words are read one by one ("one two zero" gives 120),
+    ''' tens and teens add up ("twenty-five" gives 25), numerals pass through. "" or no number gives 0.
+    ''' </summary>
+    Public Function SpokenNumberToInteger(Spoken As String) As Integer
+        If String.IsNullOrEmpty(Spoken) Then Return 0
+        Dim digitWords As String() = {"ZERO", "ONE", "TWO", "THREE", "FOUR", "FIVE", "SIX", "SEVEN", "EIGHT", "NINE"}
+        Dim teens As String() = {"TEN", "ELEVEN", "TWELVE", "THIRTEEN", "FOURTEEN", "FIFTEEN", "SIXTEEN", "SEVENTEEN", "EIGHTEEN", "NINETEEN"}
+        Dim tens As String() = {"", "", "TWENTY", "THIRTY", "FORTY", "FIFTY", "SIXTY", "SEVENTY", "EIGHTY", "NINETY"}
+        Dim sb As New Text.StringBuilder
+        Dim pendingTens As Integer = -1
+        For Each w As String In Spoken.ToUpper.Replace("-", " ").Split({" "c, ","c}, StringSplitOptions.RemoveEmptyEntries)
+            If w = "NINER" Then w = "NINE"
+            If w = "TREE" Then w = "THREE"
+            If w = "FIFE" Then w = "FIVE"
+            Dim d As Integer = Array.IndexOf(digitWords, w)
+            If pendingTens >= 0 AndAlso d > 0 Then
+                sb.Append((pendingTens + d).ToString) : pendingTens = -1 : Continue For
+            ElseIf pendingTens >= 0 Then
+                sb.Append(pendingTens.ToString) : pendingTens = -1
+            End If
+            If d >= 0 Then
+                sb.Append(d.ToString)
+            ElseIf Array.IndexOf(teens, w) >= 0 Then
+                sb.Append((10 + Array.IndexOf(teens, w)).ToString)
+            ElseIf Array.IndexOf(tens, w) >= 2 Then
+                pendingTens = Array.IndexOf(tens, w) * 10
+            ElseIf w = "HUNDRED" Then
+                sb.Append("00")
+            ElseIf w = "THOUSAND" Then
+                sb.Append("000")
+            ElseIf IsNumeric(w) Then
+                sb.Append(w)
+            End If
+        Next
+        If pendingTens >= 0 Then sb.Append(pendingTens.ToString)
+        Dim r As Integer
+        If Integer.TryParse(sb.ToString, r) Then Return r
+        Return 0
     End Function
 
     Public Function SpokenRunwayFromRunwayName(p1 As Object) As String
         Return " spoken runway from runway name"
+    End Function
+
+    ''' <summary>
+    ''' A spoken runway ("two seven left", "runway one four right") as a runway name ("27L", "14R").
+    ''' Names are always two digits as the airport data holds them ("nine" gives 09), with or without
+    ''' Padded.
+    ''' </summary>
+    Public Function SpokenRunwayToRunwayName(Spoken As String, Optional Padded As Boolean = True) As String
+        If String.IsNullOrEmpty(Spoken) Then Return ""
+        Dim words As New List(Of String)(Spoken.ToUpper.Replace("RUNWAY", " ").Replace("-", " ").Split({" "c, ","c}, StringSplitOptions.RemoveEmptyEntries))
+        Dim side As String = ""
+        Dim digits As New Text.StringBuilder
+        For Each w As String In words
+            Select Case w
+                Case "LEFT", "L" : side = "L"
+                Case "RIGHT", "R" : side = "R"
+                Case "CENTER", "CENTRE", "C" : side = "C"
+                Case Else
+                    Dim n As Integer = SpokenNumberToInteger(w)
+                    If n > 0 OrElse w = "ZERO" OrElse w = "0" Then digits.Append(n.ToString)
+            End Select
+        Next
+        Dim num As Integer
+        If Not Integer.TryParse(digits.ToString, num) OrElse num < 1 OrElse num > 36 Then Return ""
+        Return num.ToString("00") & side
     End Function
 
     Public Sub StopAPAtis()
@@ -65,13 +154,15 @@ Partial Public Module modGlobalSpeech
     Public Sub StopATIS()
     End Sub
 
-    Public Const TelID As String = " tel id "
+    ' Setting keys of the chatter messages are BaseID & number & TelID.
+    Public Const TelID As String = "_Tel"
 
-    Public Const Thousand As String = "Thousand"
+    Public Const Thousand As String = "THOUSAND"
 
-    Public Class VFR_IFR
-        Public Const IFR As String = "IFR"
-    End Class
+    Public Enum VFR_IFR
+        IFR = FlightPlanType.IFR
+        VFR = FlightPlanType.VFR
+    End Enum
 
     Public Const _ATCATISAVRate As String = "_ATCATISAVRate"
 
@@ -133,85 +224,76 @@ Partial Public Module modGlobalSpeech
 
     Public Const _PhraseBalloon_Command As String = "_PhraseBalloon_Command"
 
-    Public Sub ca7f22c9239ea4b514b59443700170819()
-    End Sub
+    Public Const gAPP_Notation As String = "approach"
 
-    Public Function cc0e4b1adf55c61698b4fcb23d79944cb() As String
-        Return " cc0e4b1adf55c61698b4fcb23d79944cb"
-    End Function
+    ''' <summary>Name of the loaded pilot grammar; ATCListener looks it up by the literal "ATCComms".</summary>
+    Public Const gATCCommsGramName As String = "ATCComms"
 
-    Public Function cc2d290355732db1c50a5b841f5a425bb() As String
-        Return " cc2d290355732db1c50a5b841f5a425bb"
-    End Function
+    Public Const gATIS_Phrase As String = "information"
 
-    ' TODO addressof ccb570bf587200f0efe0cd0f922ab6a2d
+    Public gAllSquelchRadioSwapToneFileName As String = ""
 
-    Public Const gAPP_Notation As String = "gAPP_Notation"
+    Public Const gAppFreq_Phrase As String = "approach frequency"
 
-    Public Const gATCCommsGramName As String = "gATCCommsGramName"
+    Public Const gApproachTransitionRule As String = "ApproachTransition"
 
-    Public Const gATIS_Phrase As String = "gATIS_Phrase"
+    ' Words of a frequency handoff, as the controllers say them.
+    Public Const gArrFreq_Phrase As String = "arrival frequency"
 
-    Public Const gAllSquelchRadioSwapToneFileName As String = "gAllSquelchRadioSwapToneFileName"
+    Public Const gArrivalFrequencyRule As String = "ArrivalName"
 
-    Public Const gAppFreq_Phrase As String = "gAppFreq_Phrase"
+    Public Const gArrivalTransitionRule As String = "ArrivalTransition"
 
-    Public Const gApproachTransitionRule As String = "gApproachTransitionRule"
+    Public Const gCLR_Phrase As String = "clearance"
 
-    Public Const gArrFreq_Phrase As String = "gArrFreq_Phrase"
+    Public Const gCPTSquawkThisCodePhrase As String = "squawking"
 
-    Public Const gArrivalFrequencyRule As String = "gArrivalFrequencyRule"
+    Public Const gCPTXfrControlSquawkPhrase As String = "squawk"
 
-    Public Const gArrivalTransitionRule As String = "gArrivalTransitionRule"
+    Public Const gCTR_Phrase As String = "center"
 
-    Public Const gCLR_Phrase As String = "gCLR_Phrase"
+    Public Const gDEL_Phrase As String = "delivery"
 
-    Public Const gCPTSquawkThisCodePhrase As String = "gCPTSquawkThisCodePhrase"
+    Public Const gDepFreq_Phrase As String = "departure"
 
-    Public Const gCPTXfrControlSquawkPhrase As String = "gCPTXfrControlSquawkPhrase"
+    Public Const gDepartureNameRule As String = "DepartureName"
 
-    Public Const gCTR_Phrase As String = "gCTR_Phrase"
+    Public Const gDepartureTransitionRule As String = "DepartureTransition"
 
-    Public Const gDEL_Phrase As String = "gDEL_Phrase"
+    Public Const gFSS_Phrase As String = "radio"
 
-    Public Const gDepFreq_Phrase As String = "gDepFreq_Phrase"
+    Public Const gGND_Phrase As String = "ground"
 
-    Public Const gDepartureNameRule As String = "gDepartureNameRule"
+    Public Const gNewGrammarPhrase As String = "Speech recognition updated for the new route."
 
-    Public Const gDepartureTransitionRule As String = "gDepartureTransitionRule"
+    Public Const gNoApproachTransitionResponse As String = "no approach transition"
 
-    Public Const gFSS_Phrase As String = "gFSS_Phrase"
+    Public Const gNoSIDResponse As String = "no departure procedure"
 
-    Public Const gGND_Phrase As String = "gGND_Phrase"
+    Public Const gNoSIDTransitionResponse As String = "no departure transition"
 
-    Public Const gNewGrammarPhrase As String = "gNewGrammarPhrase"
+    Public Const gNoSTARResponse As String = "no arrival procedure"
 
-    Public Const gNoApproachTransitionResponse As String = "gNoApproachTransitionResponse"
+    Public Const gNoSTARTransitionResponse As String = "no arrival transition"
 
-    Public Const gNoSIDResponse As String = "gNoSIDResponse"
+    ' Markers in suggested phrases that are not spoken.
+    Public Const gP2AComStation As String = "<station>"
 
-    Public Const gNoSIDTransitionResponse As String = "gNoSIDTransitionResponse"
+    Public Const gP2AStationID As String = "<stationid>"
 
-    Public Const gNoSTARResponse As String = "gNoSTARResponse"
+    Public Const gRMP_Phrase As String = "ramp"
 
-    Public Const gNoSTARTransitionResponse As String = "gNoSTARTransitionResponse"
+    Public Const gSquawkThisCode As String = "squawk"
 
-    Public Const gP2AComStation As String = "gP2AComStation"
+    Public Const gTWR_Phrase As String = "tower"
 
-    Public Const gP2AStationID As String = "gP2AStationID"
+    Public Const gTchDn_Phrase As String = "after landing"
 
-    Public Const gRMP_Phrase As String = "gRMP_Phrase"
+    Public Const gTurnThisHeadingPhrase As String = "turn heading"
 
-    Public Const gSquawkThisCode As String = "gSquawkThisCode"
+    Public Const gUnicom_Phrase As String = "unicom"
 
-    Public Const gTWR_Phrase As String = "gTWR_Phrase"
-
-    Public Const gTchDn_Phrase As String = "gTchDn_Phrase"
-
-    Public Const gTurnThisHeadingPhrase As String = "gTurnThisHeadingPhrase"
-
-    Public Const gUnicom_Phrase As String = "gUnicom_Phrase"
-
-    Public Const gUserNamesRule As String = "gUserNamesRule"
+    ' Rule ids of the pilot grammar that ATCListener replaces at run time.
+    Public Const gUserNamesRule As String = "UserNames"
 
 End Module

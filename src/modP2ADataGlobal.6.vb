@@ -216,7 +216,8 @@ Partial Public Module modP2ADataGlobal
 
         sqlBuilder.IntegratedSecurity = True
 
-        Dim providerString As String = sqlBuilder.ToString
+        ' appSettings SqlServerDataSource points it at the SQL Server stand-in (stubs/TdsServer).
+        Dim providerString As String = P2ATds.LocalSqlServer.Redirect(sqlBuilder.ToString)
 
         Dim entityBuilder = New EntityConnectionStringBuilder
         'set the provider name

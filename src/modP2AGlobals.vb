@@ -167,7 +167,8 @@ Module modP2AGlobals
                         .ConnectTimeout = 90,
                         .IntegratedSecurity = True}.ToString
 
-        Return temp
+        ' appSettings SqlServerDataSource points it at the SQL Server stand-in (stubs/TdsServer).
+        Return P2ATds.LocalSqlServer.RedirectGrammar(temp)
     End Function
 #End Region
 

@@ -90,3 +90,13 @@ Public Enum TransponderModeX As Integer
     Active = 2
     Alt = 3
 End Enum
+
+''' <summary>Text values CreateDirectToFPL gives and looks for on flight-plan waypoints.</summary>
+Public Module Literal
+    ''' <summary>Name of the present-position waypoint a direct-to starts from.</summary>
+    Public Const MAN_DIRECTION As String = "MAN DIRECTION"
+    ''' <summary>Identifier of that waypoint (the one FltPlan removes as "DIRECT").</summary>
+    Public Const Direct_____ As String = "DIRECT"
+    ''' <summary>Start of the Via of STAR waypoints.</summary>
+    Public Const STAR As String = "STAR"
+End Module

@@ -17,7 +17,7 @@ Namespace P2ATds
         Public Const DataSourceKey As String = "SqlServerDataSource"
         Public Const GrammarFileKey As String = "P2AGrammarFile"
 
-        Private Shared ReadOnly GrammarFiles As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Private Shared ReadOnly Seeding As New Object
 
         ''' <summary>
         ''' The connection string with its data source set to the stand-in (SQL login instead of
@@ -37,12 +37,10 @@ Namespace P2ATds
 
         ''' <summary>As Redirect, for a grammar database: a missing one is created and seeded first.</summary>
         Public Shared Function RedirectGrammar(sqlConnStr As String) As String
-            Dim result = Redirect(sqlConnStr)
-            If result IsNot sqlConnStr Then
-                Dim mdf = New SqlConnectionStringBuilder(sqlConnStr).AttachDBFilename
-                If Not String.IsNullOrEmpty(mdf) Then EnsureGrammarDatabase(P2ASQLite.SQLiteFiles.SQLiteFileFor(mdf))
-            End If
-            Return result
+            If String.IsNullOrEmpty(ConfigurationManager.AppSettings(DataSourceKey)) Then Return sqlConnStr
+            Dim mdf = New SqlConnectionStringBuilder(sqlConnStr).AttachDBFilename
+            If Not String.IsNullOrEmpty(mdf) Then EnsureGrammarDatabase(P2ASQLite.SQLiteFiles.SQLiteFileFor(mdf))
+            Return Redirect(sqlConnStr)
         End Function
 
         ''' <summary>Starts the listener here when the data source is 127.0.0.1/localhost,port.</summary>
@@ -61,20 +59,13 @@ Namespace P2ATds
             End Try
         End Sub
 
-        Friend Shared Function IsGrammarDatabase(sqliteFile As String) As Boolean
-            SyncLock GrammarFiles
-                Return GrammarFiles.Contains(sqliteFile)
-            End SyncLock
-        End Function
-
         ''' <summary>
         ''' Creates the grammar database when its file is missing: the tables the program reads
         ''' (DriverStuff.Grammar.Value and GrammarData(ID, Grammar, DateChanged)), each holding the
         ''' pilot grammar. Without a grammar file nothing is created, and opening it fails as a missing .mdf does.
         ''' </summary>
         Public Shared Sub EnsureGrammarDatabase(sqliteFile As String)
-            SyncLock GrammarFiles
-                GrammarFiles.Add(sqliteFile)
+            SyncLock Seeding
                 If File.Exists(sqliteFile) Then Return
                 Dim grxml = GrammarFile()
                 If grxml Is Nothing Then Return

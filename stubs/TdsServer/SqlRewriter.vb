@@ -87,8 +87,9 @@ Namespace P2ATds
     End Class
 
     Friend NotInheritable Class SqlErrors
-        ''' <summary>SQL Server's error number and message for a SQLite error.</summary>
-        Public Shared Function FromSQLite(ex As SQLiteException) As Tuple(Of Integer, String)
+        ''' <summary>SQL Server's error number and message for a SQLite error (50000 and the message for others).</summary>
+        Public Shared Function FromException(ex As Exception) As Tuple(Of Integer, String)
+            If Not TypeOf ex Is SQLiteException Then Return Tuple.Create(50000, ex.Message)
             Dim lines = ex.Message.Split({ControlChars.CrLf, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
             Dim msg = lines(lines.Length - 1).Trim
             Dim m = Regex.Match(msg, "^no such table: (.+)$")

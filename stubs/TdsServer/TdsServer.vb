@@ -56,9 +56,13 @@ Namespace P2ATds
                 Catch ex As Exception
                     Return ' stopped
                 End Try
-                Dim session As New TdsSession(client, Interlocked.Increment(_spid))
-                Dim t As New Thread(AddressOf session.Run) With {.IsBackground = True, .Name = "TdsSession"}
-                t.Start()
+                Try
+                    Dim session As New TdsSession(client, Interlocked.Increment(_spid))
+                    Dim t As New Thread(AddressOf session.Run) With {.IsBackground = True, .Name = "TdsSession"}
+                    t.Start()
+                Catch ex As Exception
+                    client.Close()
+                End Try
             Loop
         End Sub
     End Class
@@ -66,8 +70,9 @@ Namespace P2ATds
     ''' <summary>One client connection: reads TDS messages and answers them.</summary>
     Friend Class TdsSession
         Private Const PktSqlBatch As Byte = &H1, PktRpc As Byte = &H3, PktReply As Byte = &H4,
-            PktAttention As Byte = &H6, PktLogin7 As Byte = &H10, PktPreLogin As Byte = &H12
+            PktAttention As Byte = &H6, PktBulkLoad As Byte = &H7, PktTransaction As Byte = &HE, PktLogin7 As Byte = &H10, PktPreLogin As Byte = &H12
         Private Const PacketSize As Integer = 4096
+        Private Const CurCmdSelect As Integer = &HC1
         Private Const ServerName As String = "127.0.0.1"
 
         Private ReadOnly _client As TcpClient
@@ -96,14 +101,18 @@ Namespace P2ATds
                         Case PktAttention
                             Dim w As New TdsWriter : w.Done(&H20, 0, 0) : Send(w)
                         Case PktRpc
-                            Send(ErrorReply(2812, 62, "Could not find stored procedure: remote procedure calls are not served here."))
+                            Send(ErrorReply(2812, "Could not find stored procedure: remote procedure calls (parameterised commands) are not served here."))
+                        Case PktBulkLoad
+                            Send(ErrorReply(4861, "Bulk load is not served here."))
+                        Case PktTransaction
+                            Send(ErrorReply(3910, "Transactions are not served here."))
                         Case Else
-                            Send(ErrorReply(50000, 1, "TDS message type " & type & " is not served here."))
+                            Send(ErrorReply(50000, "TDS message type " & type & " is not served here."))
                     End Select
                 Loop
-            Catch ex As IOException
-            Catch ex As SocketException
-            Catch ex As ObjectDisposedException
+            Catch ex As Exception
+                ' The client has gone, or sent what this listener cannot read: the connection ends,
+                ' as SQL Server ends it; the program's process goes on.
             Finally
                 If _db IsNot Nothing Then _db.Dispose()
                 _client.Close()
@@ -213,7 +222,6 @@ Namespace P2ATds
         ''' <summary>The .sqlite file that a .mdf path or database name stands for; it must exist, as an .mdf must.</summary>
         Friend Shared Function OpenDatabase(mdfOrName As String) As SQLiteConnection
             Dim file = P2ASQLite.SQLiteFiles.SQLiteFileFor(mdfOrName)
-            If Not LocalSqlServer.IsGrammarDatabase(file) Then P2ASQLite.SQLiteFiles.EnsureDatabase(file)
             Dim b As New SQLiteConnectionStringBuilder With {.DataSource = file, .FailIfMissing = True}
             Dim cn As New SQLiteConnection(b.ConnectionString)
             cn.Open()
@@ -228,7 +236,9 @@ Namespace P2ATds
             If _tdsVersion >= &H72000000UI AndAlso msg.Length >= 4 Then start = CInt(BitConverter.ToUInt32(msg, 0))
             Dim sql = Encoding.Unicode.GetString(msg, start, msg.Length - start)
             Dim w As New TdsWriter
-            Dim pending As Tuple(Of Integer, Long) = Nothing ' the last DONE, written once the next one is known
+            ' The last DONE (status, row count, command: SELECT's count is not a count of changed rows),
+            ' written once the next one is known.
+            Dim pending As Tuple(Of Integer, Long, Integer) = Nothing
             Try
                 sql = SqlRewriter.Rewrite(sql, TableNames())
                 Using cmd = _db.CreateCommand()
@@ -237,23 +247,23 @@ Namespace P2ATds
                         Do
                             If rdr.FieldCount > 0 Then
                                 Dim rows = ResultSet.Read(rdr)
-                                If pending IsNot Nothing Then w.Done(&H11, 0, pending.Item2)
+                                If pending IsNot Nothing Then w.Done(&H11, pending.Item3, pending.Item2)
                                 w.ColMetadata(rows)
                                 For Each r In rows.Rows
                                     w.Row(rows, r)
                                 Next
-                                pending = Tuple.Create(&H10, CLng(rows.Rows.Count))
+                                pending = Tuple.Create(&H10, CLng(rows.Rows.Count), CurCmdSelect)
                             End If
                         Loop While rdr.NextResult()
                         If pending Is Nothing Then
-                            pending = Tuple.Create(If(rdr.RecordsAffected >= 0, &H10, 0), CLng(Math.Max(rdr.RecordsAffected, 0)))
+                            pending = Tuple.Create(If(rdr.RecordsAffected >= 0, &H10, 0), CLng(Math.Max(rdr.RecordsAffected, 0)), 0)
                         End If
                     End Using
                 End Using
-                w.Done(pending.Item1, 0, pending.Item2)
-            Catch ex As SQLiteException
-                If pending IsNot Nothing Then w.Done(&H11, 0, pending.Item2)
-                Dim m = SqlErrors.FromSQLite(ex)
+                w.Done(pending.Item1, pending.Item3, pending.Item2)
+            Catch ex As Exception
+                If pending IsNot Nothing Then w.Done(&H11, pending.Item3, pending.Item2)
+                Dim m = SqlErrors.FromException(ex)
                 w.ErrorToken(m.Item1, 1, 16, m.Item2, ServerName)
                 w.Done(&H2, 0, 0)
             End Try
@@ -273,9 +283,9 @@ Namespace P2ATds
             Return names
         End Function
 
-        Private Function ErrorReply(number As Integer, cls As Byte, text As String) As TdsWriter
+        Private Function ErrorReply(number As Integer, text As String) As TdsWriter
             Dim w As New TdsWriter
-            w.ErrorToken(number, 1, If(cls < 11, CByte(16), cls), text, ServerName)
+            w.ErrorToken(number, 1, 16, text, ServerName)
             w.Done(&H2, 0, 0)
             Return w
         End Function

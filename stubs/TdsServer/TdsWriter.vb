@@ -47,7 +47,8 @@ Namespace P2ATds
                 rs.Rows.Add(values)
             End While
             For i = 0 To rs.Names.Count - 1
-                rs.Kinds.Add(KindOf(declared(i), rs.Rows.Select(Function(r) r(i))))
+                Dim col = i
+                rs.Kinds.Add(KindOf(declared(col), rs.Rows.Select(Function(r) r(col))))
             Next
             Return rs
         End Function
