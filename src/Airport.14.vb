@@ -51,13 +51,13 @@ Partial Public Class Airport
 
         If ParallelRunwaysOfFirst.Count = 0 Then
 
-            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.Length_m >= rwyRequiredLength Order By Math.Abs(r.Heading - Aircraft.Heading) Order By r.Number Distinct).ToList()
+            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.Length_m >= rwyRequiredLength Order By Math.Abs(r.Heading.GetValueOrDefault - If(gAcft Is Nothing, 0, gAcft.MagHeading)) Order By r.Number Distinct).ToList()
 
         End If
 
         If ParallelRunwaysOfFirst.Count = 0 Then
 
-            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.Length_m >= rwyRequiredLength Order By Math.Abs(r.Heading - Aircraft.Heading) Order By r.Number Distinct).ToList()
+            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.Length_m >= rwyRequiredLength Order By Math.Abs(r.Heading.GetValueOrDefault - If(gAcft Is Nothing, 0, gAcft.MagHeading)) Order By r.Number Distinct).ToList()
 
         End If
 
@@ -73,11 +73,11 @@ Partial Public Class Airport
 
             ' No runway is long enough, so only width counts and the heading closest to the
             ' aircraft's heading wins.
-            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.RunwayWidth >= rwyRequiredWidth Order By Math.Abs(r.Heading - Aircraft.Heading)).ToList()
+            ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.RunwayWidth >= rwyRequiredWidth Order By Math.Abs(r.Heading.GetValueOrDefault - If(gAcft Is Nothing, 0, gAcft.MagHeading))).ToList()
 
             If ParallelRunwaysOfFirst.Count = 0 Then
 
-                ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.RunwayWidth >= rwyRequiredWidth Order By Math.Abs(r.Heading - Aircraft.Heading)).ToList()
+                ParallelRunwaysOfFirst = (From r In RunwaysCompliant Where r.RunwayWidth >= rwyRequiredWidth Order By Math.Abs(r.Heading.GetValueOrDefault - If(gAcft Is Nothing, 0, gAcft.MagHeading))).ToList()
 
             End If
 

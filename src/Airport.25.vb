@@ -41,6 +41,18 @@ Partial Public Class Airport
     End Function
 
     ''' <summary>
+    ''' New weather from the weather service: when it is this airport's, it becomes the current
+    ''' weather and the active runways are chosen again for the new wind.
+    ''' </summary>
+    Private Sub WeatherChanged(ByVal NewW As METAR)
+        If NewW Is Nothing OrElse String.IsNullOrEmpty(NewW.ICAO) OrElse String.IsNullOrEmpty(ICAO_Code) Then Exit Sub
+        If Not String.Equals(NewW.ICAO, ICAO_Code, StringComparison.OrdinalIgnoreCase) Then Exit Sub
+        mCurrentWeather = NewW
+        _CurrentWeatherLastUpdate = Now
+        SetActiveRunways(False)
+    End Sub
+
+    ''' <summary>
     ''' The code the navigation data files this airport's ILSs under (its ICAO code).
     ''' </summary>
     Public ReadOnly Property AerodromeCode As String

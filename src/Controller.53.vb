@@ -17,7 +17,7 @@ Partial Public Class Controller
         p1 &= "app ctl init farewell. "
     End Sub
 
-    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, ByRef p4 As String)
+    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
         p1 &= "atcaltitude spoken readback correct. "
     End Sub
 
@@ -55,7 +55,9 @@ Partial Public Class Controller
         Public Const NumberOneForDeparture As String = "NumberOneForDeparture"
     End Class
 
-    Private Sub AddReadbackError(p1 As String, ByRef p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub AddReadbackError(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     ''' <summary>Requests and handoffs of this flight, oldest first, as "time name=value".</summary>
@@ -71,17 +73,21 @@ Partial Public Class Controller
         p1 &= "add short flight remark. "
     End Sub
 
-    Private Sub AddSpokenValue(p1 As String, ByRef p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub AddSpokenValue(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub AddTransmissionText(ByRef p1 As String, p2 As String)
+    Private Sub AddTransmissionText(ByRef p1 As String, p2 As Object)
         p1 &= "add transmission text. "
     End Sub
 
-    Private Sub AdviseAtcFreq(p1 As String, p2 As Single)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub AdviseAtcFreq(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function AircraftCallsign(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+    Private Function AircraftCallsign(p1 As Object, p2 As Object, p3 As Object) As String
         Return " aircraft callsign"
     End Function
 
@@ -129,18 +135,20 @@ Partial Public Class Controller
 
     Private Const AssignControllerCPDLC As String = "CONTACT "
 
-    Private Sub AssignFrequencyToObject(p1 As String, p2 As Single)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub AssignFrequencyToObject(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub AssignIFRSquawkCode(p1 As Boolean)
+    Private Sub AssignIFRSquawkCode(p1 As Object)
     End Sub
 
-    Private Sub AssignSquawkCode(p1 As Boolean)
+    Private Sub AssignSquawkCode(p1 As Object)
     End Sub
 
     Private Const AtFacilityIsNotAvailable As String = " at facility is not available "
 
-    Private Function AuthorizeTakeoffStr(p1 As Boolean) As String
+    Private Function AuthorizeTakeoffStr(p1 As Object) As String
         Return " authorize takeoff str"
     End Function
 
@@ -162,7 +170,7 @@ Partial Public Class Controller
 
     Private Const CONTINUE_PER_THE_APPROACH As String = " continue per the approach "
 
-    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
         p1 &= "ctafheading spoken readback correct. "
     End Sub
 
@@ -204,8 +212,9 @@ Partial Public Class Controller
 
     Private Const Cancel As String = "Cancel"
 
-    Private Sub ChangeCommFreq(ByRef p1 As String, p2 As String)
-        p1 &= "change comm freq. "
+    Private Sub ChangeCommFreq(ControllerName As String, Freq As String)
+        gAssignFreqTime = Now
+        AddRequestToLog("ChangeFreq", ControllerName & " " & Freq)
     End Sub
 
     Private Sub ChangedApproachTransitionInstruction(ByRef p1 As String, ByRef p2 As String)
@@ -215,11 +224,11 @@ Partial Public Class Controller
     Private Sub CheckAcftForATCClearedForDeparture()
     End Sub
 
-    Private Function CheckAltimeterEntry(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " check altimeter entry"
+    Private Function CheckAltimeterEntry(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return " altimeter " & gATCFlt.SpokenAltimeterSetting
     End Function
 
-    Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection)
+    Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
         p1 &= "check assigned heading. "
     End Sub
 
@@ -231,13 +240,13 @@ Partial Public Class Controller
         Return False
     End Function
 
-    Private Function CheckInFlightLevel(p1 As Boolean, p2 As Object, p3 As Boolean) As String
+    Private Function CheckInFlightLevel(p1 As Object, p2 As Object, p3 As Object) As String
         Return " check in flight level"
     End Function
 
     Private Const CheckResults As String = "CheckResults"
 
-    Private Function CheckServiceAvailability(p1 As Boolean) As String
+    Private Function CheckServiceAvailability(p1 As Object) As String
         Return " check service availability"
     End Function
 
@@ -245,19 +254,25 @@ Partial Public Class Controller
         p1 &= "check squawk. "
     End Sub
 
-    Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+    Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Object)
         p1 &= "check vfrflight plan vectors. "
     End Sub
 
-    Private Sub ClearForArrival(p1 As Airport, p2 As String, p3 As Object)
+    Private Sub ClearForArrival(p1 As Object, p2 As Object, p3 As Object)
     End Sub
 
-    Private Function ClearedLandingMsg(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " cleared landing msg"
+    Private Function ClearedLandingMsg(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = False) As String
+        Return ClearedToLand(WithWind, Apt, SetState)
     End Function
 
-    Private Function ClearedToLand(p1 As Boolean, p2 As Airport, Optional p3 As Boolean = False) As String
-        Return " cleared to land"
+    ''' <summary>The landing clearance for the assigned runway with the airport's wind.</summary>
+    Private Function ClearedToLand(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = True) As String
+        Dim a As Airport = If(Apt, Me.Airport)
+        Dim s As String = ""
+        If WithWind AndAlso a IsNot Nothing Then s &= " " & gATCFlt.SpokenWinds(a) & ","
+        s &= " runway " & gATC.SpokenAssignedRunway & ", cleared to land."
+        If SetState Then gATCFlt.State.State = FlightState.ClearedToLand
+        Return s
     End Function
 
     Private Const ClimbOut As String = "ClimbOut"
@@ -266,11 +281,13 @@ Partial Public Class Controller
         p1 &= "climb out report. "
     End Sub
 
-    Private Function ClosingPhrase(p1 As Boolean) As String
-        Return " closing phrase"
+    Private Function ClosingPhrase(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
-    Private Sub ComTransmit(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub ComTransmit(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const CommandFinalApproachName As String = "CommandFinalApproachName"
@@ -287,15 +304,21 @@ Partial Public Class Controller
         p1 &= "contact faf. "
     End Sub
 
-    Private Function ContactTowerForTakeoffClearance(p1 As Boolean, p2 As Object, p3 As Boolean) As String
+    Private Function ContactTowerForTakeoffClearance(p1 As Object, p2 As Object, p3 As Object) As String
         Return " contact tower for takeoff clearance"
     End Function
 
-    Private Function ControlTypeToString(p1 As Boolean) As String
+    Private Function ControlTypeToString(p1 As Object) As String
         Return " control type to string"
     End Function
 
-    Private Const ControllerCallsign As String = "ControllerCallsign"
+    Private ReadOnly Property ControllerCallsign As String
+        Get
+            If gATC.AssignedATCController IsNot Nothing Then Return gATC.AssignedATCController.SpokenName
+            If Me.ATC IsNot Nothing Then Return Me.ATC.SpokenName
+            Return ""
+        End Get
+    End Property
 
     Private Function ControllerIsApproach() As Boolean
         Return False
@@ -303,19 +326,24 @@ Partial Public Class Controller
 
     Private ControllerRequestFreq As New Dictionary(Of String, String)
 
-    Private Sub CorrectSubjectValue(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub CorrectSubjectValue(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function CreateClearedVFRFlightSayKey(p1 As Boolean, Optional p2 As Airport = Nothing, Optional p3 As Boolean = False) As String
+    Private Function CreateClearedVFRFlightSayKey(p1 As Object, Optional p2 As Object = Nothing, Optional p3 As Object = Nothing) As String
         Return " create cleared vfrflight say key"
     End Function
 
-    Private Function CurrentAirportName(p1 As Boolean) As String
-        Return " current airport name"
+    Private Function CurrentAirportName(Optional Brief As Boolean = False) As String
+        Dim a As Airport = Me.Airport
+        If a Is Nothing AndAlso gAcft IsNot Nothing Then a = gAcft.NearestLandAirport
+        If a Is Nothing Then Return ""
+        Return a.SpokenName
     End Function
 
-    Private Function CurrentAltimeterSetting(p1 As Boolean, p2 As Object, p3 As Boolean) As String
-        Return " current altimeter setting"
+    Private Function CurrentAltimeterSetting(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return " altimeter " & gATCFlt.SpokenAltimeterSetting
     End Function
 
     Private Function CurrentPrevious() As String
@@ -324,21 +352,24 @@ Partial Public Class Controller
 
     Private Const DCT_Wpt As String = "DCT_Wpt"
 
-    Private Sub DeleteReadbackError(p1 As String)
+    Private Sub DeleteReadbackError(Name As Object)
+        SpeechVariables.Remove(CStr(Name))
     End Sub
 
-    Private Sub DeleteSpokenValue(p1 As String)
+    Private Sub DeleteSpokenValue(Name As Object)
+        SpeechVariables.Remove(CStr(Name))
     End Sub
 
-    Private Sub DispatchCallToDisplayGModel(ByRef p1 As String, p2 As String)
-        p1 &= "dispatch call to display gmodel. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub DispatchCallToDisplayGModel(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Function DoAcknowledgement(p1 As Object, p2 As Object) As Boolean
         Return False
     End Function
 
-    Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Airport, p4 As Boolean)
+    Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "do cleared4 straight in approach. "
     End Sub
 
@@ -346,23 +377,23 @@ Partial Public Class Controller
         p1 &= "do hold instructions. "
     End Sub
 
-    Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+    Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "do ndb approach. "
     End Sub
 
-    Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection) As Integer
+    Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As Integer
         Return " do vector for spacing step down"
     End Function
 
-    Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean, p6 As Boolean)
+    Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
         p1 &= "do visual approach. "
     End Sub
 
-    Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+    Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "do vor approach. "
     End Sub
 
-    Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+    Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "do vor dme approach. "
     End Sub
 
@@ -383,7 +414,7 @@ Partial Public Class Controller
 
     Private Const ExitCircuit As String = "ExitCircuit"
 
-    Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean)
+    Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
         p1 &= "exit circuit report. "
     End Sub
 
@@ -400,12 +431,14 @@ Partial Public Class Controller
 
     Private Const FAWypoint As String = "FAWypoint"
 
-    Private Sub FSDisplayName(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub FSDisplayName(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const Final As String = "Final"
 
-    Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean)
+    Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
         p1 &= "final report. "
     End Sub
 
@@ -425,7 +458,7 @@ Partial Public Class Controller
         Return result
     End Function
 
-    Private Sub FinishTakeoffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+    Private Sub FinishTakeoffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
         p1 &= "finish takeoff clearance. "
     End Sub
 
@@ -453,7 +486,9 @@ Partial Public Class Controller
         Public Const Departing As String = "Departing"
     End Class
 
-    Private Sub FlightSwap(p1 As Object, p2 As Object)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub FlightSwap(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Function FlightSwapValue(Name As String) As String
@@ -466,7 +501,7 @@ Partial Public Class Controller
 
     Private Const Frequency As String = "Frequency"
 
-    Private Function FrequencyHandoffInstructions(p1 As Boolean) As String
+    Private Function FrequencyHandoffInstructions(p1 As Object) As String
         Return " frequency handoff instructions"
     End Function
 
@@ -499,29 +534,32 @@ Partial Public Class Controller
         Return " get atiscode"
     End Function
 
-    Private Function GetAllowDescentText(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " get allow descent text"
+    ''' <summary>"descend at pilot's discretion, maintain ..." for the assigned altitude at the airport.</summary>
+    Private Function GetAllowDescentText(Optional Immediate As Boolean = False, Optional Apt As Airport = Nothing, Optional WithAltimeter As Boolean = False) As String
+        Dim s As String = If(Immediate, " descend and maintain ", " descend at pilot's discretion, maintain ") & gATC.SpokenAssignedAltitude(TransitionAltitude)
+        If WithAltimeter AndAlso Apt IsNot Nothing Then s &= ". " & Apt.SpokenName & " altimeter " & gATCFlt.SpokenAltimeterSetting
+        Return s & "."
     End Function
 
-    Private Function GetAltimeterPhrase(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " get altimeter phrase"
+    Private Function GetAltimeterPhrase(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return ", altimeter " & gATCFlt.SpokenAltimeterSetting
     End Function
 
     Private Const GetArrivalCategorys As String = "GetArrivalCategorys"
 
-    Private Function GetClosingPhrase() As String
-        Return " get closing phrase"
+    Private Function GetClosingPhrase(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
-    Private Function GetContactInstructions(p1 As Boolean) As String
+    Private Function GetContactInstructions(p1 As Object) As String
         Return " get contact instructions"
     End Function
 
-    Private Function GetControllerContactPhrase(p1 As Boolean) As String
+    Private Function GetControllerContactPhrase(p1 As Object) As String
         Return " get controller contact phrase"
     End Function
 
-    Private Function GetControllerIFRFreq(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+    Private Function GetControllerIFRFreq(p1 As Object, p2 As Object, p3 As Object) As String
         Return " get controller ifrfreq"
     End Function
 
@@ -535,8 +573,8 @@ Partial Public Class Controller
 
     Private Const GetIFRDepartureProcedures As String = "GetIFRDepartureProcedures"
 
-    Private Function GetLandingInstructions(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " get landing instructions"
+    Private Function GetLandingInstructions(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = False) As String
+        Return ClearedToLand(WithWind, Apt, SetState)
     End Function
 
     Private Function GetPatternEntryInstructions(p1 As Object, p2 As Object) As String
@@ -545,8 +583,10 @@ Partial Public Class Controller
 
     Private Const GetRandomRunwayDirection As String = "GetRandomRunwayDirection"
 
-    Private Function GetReadbackCallsign(p1 As Boolean) As String
-        Return " get readback callsign"
+    ''' <summary>The pilot's call sign for the end of a readback ("..., November one two three alpha bravo").</summary>
+    Private Function GetReadbackCallsign(Optional Brief As Boolean = False) As String
+        If Me.ATC IsNot Nothing Then Return Me.ATC.PreferredSpokenUserCallSign
+        Return If(Brief, gATCFlt.SpokenShortCallSign, gATCFlt.SpokenCallSign)
     End Function
 
     Private Function GetRequestedApproach(p1 As SpeechInteraction) As String
@@ -569,19 +609,20 @@ Partial Public Class Controller
 
     Private Const GetTrafficPattern As String = "GetTrafficPattern"
 
-    Private Function GetTransitionLevelText(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " get transition level text"
+    Private Function GetTransitionLevelText(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return ", transition level " & GenerateAltitudePhonetic(TransitionFlightLevelAltitude, TransitionAltitude)
     End Function
 
     Private Const GetVFRFlightFollowing As String = "GetVFRFlightFollowing"
 
     Private Const GetVisaulFliteRules As String = "GetVisaulFliteRules"
 
-    Private Function GetWeatherPhrase(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " get weather phrase"
+    Private Function GetWeatherPhrase(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        If Apt Is Nothing Then Return ""
+        Return " " & Apt.SpokenName & " weather, " & gATCFlt.SpokenWinds(Apt) & ", altimeter " & gATCFlt.SpokenAltimeterSetting & "."
     End Function
 
-    Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+    Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
         p1 &= "go ahead for departure from runway. "
     End Sub
 
@@ -593,7 +634,7 @@ Partial Public Class Controller
         p1 &= "handle no com controller. "
     End Sub
 
-    Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, p4 As Boolean, p5 As Boolean, p6 As TurnDirection)
+    Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
         p1 &= "handle trigger turn to heading. "
     End Sub
 
@@ -606,7 +647,7 @@ Partial Public Class Controller
 
     Private HandoffFreq As Single
 
-    Private Function HandoffToPreviouslyAssignedController(p1 As Boolean) As String
+    Private Function HandoffToPreviouslyAssignedController(p1 As Object) As String
         Return " handoff to previously assigned controller"
     End Function
 
@@ -636,7 +677,7 @@ Partial Public Class Controller
         p1 &= "instruct approach clearance. "
     End Sub
 
-    Private Function IntentionCommand(p1 As Boolean) As String
+    Private Function IntentionCommand(p1 As Object) As String
         Return " intention command"
     End Function
 
@@ -655,7 +696,7 @@ Partial Public Class Controller
 
     Private Const JoinCircuit As String = "JoinCircuit"
 
-    Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Boolean, ByRef p4 As String)
+    Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
         p1 &= "join circuit report. "
     End Sub
 
@@ -663,11 +704,11 @@ Partial Public Class Controller
 
     Private Const Land As String = "Land"
 
-    Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Boolean, Optional p4 As Boolean = False, Optional p5 As Boolean = False, Optional ByRef p6 As String = Nothing)
+    Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Object, Optional p4 As Object = Nothing, Optional p5 As Object = Nothing, Optional p6 As Object = Nothing)
         p1 &= "landing msg. "
     End Sub
 
-    Private Sub LandingRoll(ByRef p1 As String, p2 As Object, ByRef p3 As String)
+    Private Sub LandingRoll(ByRef p1 As String, p2 As Object, p3 As Object)
         p1 &= "landing roll. "
     End Sub
 
@@ -675,7 +716,7 @@ Partial Public Class Controller
 
     Private LastNewAssignedHeading As Integer
 
-    Private Sub LineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+    Private Sub LineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
         p1 &= "line up and wait. "
     End Sub
 
@@ -717,7 +758,7 @@ Partial Public Class Controller
 
     Private Const MESSAGE_VECTORS_TO_FINAL As String = "MESSAGE_VECTORS_TO_FINAL"
 
-    Private Function MakeCallout(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
+    Private Function MakeCallout(p1 As Object, p2 As Object, p3 As Object) As String
         Return " make callout"
     End Function
 
@@ -737,7 +778,7 @@ Partial Public Class Controller
 
     Private Const NOTIFY_READY_TO_LAND As String = "NOTIFY_READY_TO_LAND"
 
-    Private Function NameTower(p1 As Boolean) As String
+    Private Function NameTower(p1 As Object) As String
         Return " name tower"
     End Function
 
@@ -772,19 +813,20 @@ Partial Public Class Controller
         p1 &= "position report. "
     End Sub
 
-    Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Boolean, p5 As Boolean, p6 As TurnDirection) As String
+    Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As String
         Return " prepare to descend"
     End Function
 
-    Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+    Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
         p1 &= "process approach transition descent. "
     End Sub
 
-    Private Function ProcessMETARCloudConditions(p1 As Boolean, p2 As Airport, p3 As Boolean) As String
-        Return " process metarcloud conditions"
+    Private Function ProcessMETARCloudConditions(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        If Apt Is Nothing OrElse Apt.CurrentWeather Is Nothing Then Return ""
+        Return ", " & SpokenSkyCondition(Apt.CurrentWeather.SkyCondition)
     End Function
 
-    Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+    Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
         p1 &= "process starcrossing descent. "
     End Sub
 
@@ -796,13 +838,17 @@ Partial Public Class Controller
         p1 &= "process tower handoff. "
     End Sub
 
-    Private Sub PronunciationCorrect(p1 As String, ByRef p2 As String)
+    Private Sub PronunciationCorrect(p1 As Object, ByRef p2 As String)
     End Sub
 
-    Private Sub PublishGateInstruction(p1 As String, ByRef p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub PublishGateInstruction(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub PublishInstruction(p1 As String, ByRef p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub PublishInstruction(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const QUESTION As String = "QUESTION"
@@ -878,7 +924,7 @@ Partial Public Class Controller
         p1 &= "report initial descent at same alert altitude. "
     End Sub
 
-    Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Boolean)
+    Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
         p1 &= "report overhead. "
     End Sub
 
@@ -888,15 +934,17 @@ Partial Public Class Controller
 
     Private RequestAirport As Airport
 
-    Private Sub RequestCPDLCMessage(ByRef p1 As String, p2 As String)
-        p1 &= "request cpdlcmessage. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub RequestCPDLCMessage(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub RequestSubject(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "request subject. "
+    ''' <summary>Asks the pilot for a missing item of the call (e.g. the SID): records the question.</summary>
+    Private Sub RequestSubject(Name As Object, Question As Object)
+        SpeechVariables("Request_" & CStr(Name)) = CStr(Question)
     End Sub
 
-    Private Sub ResetCallSign(ByRef p1 As String, p2 As String)
+    Private Sub ResetCallSign(ByRef p1 As String, p2 As Object)
         p1 &= "reset call sign. "
     End Sub
 
@@ -987,8 +1035,8 @@ Partial Public Class Controller
 
     Private Const RoMCPDLC As String = ""
 
-    Private Function Router(p1 As Boolean) As String
-        Return " router"
+    Private Function Router(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
     Public Class SIPhraseSubjectName
@@ -1008,16 +1056,20 @@ Partial Public Class Controller
         p1 &= "say again. "
     End Sub
 
-    Private Sub SayAircraftSignOfAndSetListeningPause(p1 As String, p2 As Single)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SayAircraftSignOfAndSetListeningPause(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const SayInSequence As String = ", "
 
-    Private Function SaySomethingMoreIdle(p1 As String) As String
-        Return " say something more idle"
-    End Function
+    Private Sub SaySomethingMoreIdle(Name As Object)
+        SpeechVariables.Remove(CStr(Name))
+    End Sub
 
-    Private Sub ScriptHook(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub ScriptHook(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Function SelectSIDWaypoint(Wpt As FPWpt) As FPWpt
@@ -1036,66 +1088,79 @@ Partial Public Class Controller
         p1 &= "send to atc. "
     End Sub
 
-    Private Sub SetATCValue(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetATCValue(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetFlightSwapValue(ByRef p1 As String, p2 As String)
-        p1 &= "set flight swap value. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetFlightSwapValue(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetFlightVar(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetFlightVar(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetFreqParameter(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetFreqParameter(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetProcessDataPair(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetProcessDataPair(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Sub SetReadbackValue(Name As String, Value As String)
         mReadbackValues(Name) = Value
     End Sub
 
-    Private Sub SetSpeechVariable(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetSpeechVariable(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetSubject(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SetSubject(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Sub SetUpArrivalStrings(ByRef p1 As String, ByRef p2 As String)
         p1 &= "set up arrival strings. "
     End Sub
 
-    Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+    Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "set up contact approach. "
     End Sub
 
-    Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean)
+    Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
         p1 &= "set up gpsapproach. "
     End Sub
 
-    Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, p4 As Boolean, p5 As Boolean)
+    Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
         p1 &= "set up rnavapproach. "
     End Sub
 
-    Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String)
+    Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "set up vfrapproach. "
     End Sub
 
-    Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, ByRef p3 As String, p4 As Boolean)
+    Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
         p1 &= "set up vorapproach. "
     End Sub
 
-    Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Runway, ByRef p4 As String, p5 As Boolean, p6 As Boolean)
+    Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
         p1 &= "set up visual approach. "
     End Sub
 
-    Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Boolean)
+    Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Object)
         p1 &= "setup intermediate direction. "
     End Sub
 
-    Private Function SignOffPhrase(p1 As Boolean) As String
-        Return " sign off phrase"
+    Private Function SignOffPhrase(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
     Public Enum SimVersion
@@ -1125,12 +1190,12 @@ Partial Public Class Controller
         Public Const landing As String = "landing"
     End Class
 
-    Private Function SpokenCallsign(p1 As Boolean) As String
-        Return " spoken callsign"
+    Private Function SpokenCallsign(Optional Brief As Boolean = False) As String
+        Return GetReadbackCallsign(Brief)
     End Function
 
-    Private Function SpokenSignOff(p1 As Boolean) As String
-        Return " spoken sign off"
+    Private Function SpokenSignOff(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
     Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = "Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE"
@@ -1143,8 +1208,9 @@ Partial Public Class Controller
 
     Private Const SubjectAltitude As String = "SubjectAltitude"
 
-    Private Sub SubstituteSubject(ByRef p1 As String, p2 As String)
-        p1 &= "substitute subject. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub SubstituteSubject(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const TIME_REQUEST As String = "TIME_REQUEST"
@@ -1175,18 +1241,24 @@ Partial Public Class Controller
 
     Private Const ToAirport As String = "ToAirport"
 
-    Private Sub Transfer(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub Transfer(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub TransferPilotTo(ByRef p1 As String, p2 As Single)
-        p1 &= "transfer pilot to. "
+    ''' <summary>Records the handoff to the controller on the frequency; the pilot is expected there next.</summary>
+    Private Sub TransferPilotTo(ControllerName As String, Freq As Single)
+        gAssignFreqTime = Now
+        AddRequestToLog("Transfer", ControllerName & " " & Freq.ToString("0.000"))
     End Sub
 
     Public Class Trigger
         Public Const IFRDepartureDelievry As String = "IFRDepartureDelievry"
     End Class
 
-    Private Sub TriggerDynamicFlightTrigger(p1 As Object, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub TriggerDynamicFlightTrigger(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     ''' <summary>gUnitsOfMeasure values under the names some callers use.</summary>
@@ -1201,8 +1273,9 @@ Partial Public Class Controller
         Return " until passing final approach fix phrase"
     End Function
 
-    Private Sub UpdateGlobalSpeechVariable(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "update global speech variable. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub UpdateGlobalSpeechVariable(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Sub UpdateICAOCodes(ByRef p1 As String)
@@ -1220,13 +1293,16 @@ Partial Public Class Controller
         SpeechVariables(Name) = If(Value Is Nothing, "", Value.ToString)
     End Sub
 
-    Private Sub UpdatePhraseSubject(p1 As String, p2 As String)
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub UpdatePhraseSubject(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const VFR As String = "VFR"
 
-    Private Sub VFRContactAtSuffix(p1 As Boolean)
-    End Sub
+    Private Function VFRContactAtSuffix(Optional Brief As Boolean = False) As String
+        Return If(Brief, "", ", remain VFR.")
+    End Function
 
     Private Const VFRFromto As String = "VFRFromto"
 
@@ -1234,7 +1310,7 @@ Partial Public Class Controller
         Return " vfrshould flight follow"
     End Function
 
-    Private Function VFRStayOnTower(p1 As Boolean) As String
+    Private Function VFRStayOnTower(p1 As Object) As String
         Return " vfrstay on tower"
     End Function
 
@@ -1283,8 +1359,9 @@ Partial Public Class Controller
         End Select
     End Function
 
-    Private Sub ValidatePushFrequencies(ByRef p1 As String, p2 As Single)
-        p1 &= "validate push frequencies. "
+    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
+    Private Sub ValidatePushFrequencies(Name As Object, Optional Value As Object = Nothing)
+        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
     Private Const WEATHER_REQUEST As String = "WEATHER_REQUEST"
@@ -1361,7 +1438,7 @@ Partial Public Class Controller
 
     Private Const gPreDefVectorMAP As String = "gPreDefVectorMAP"
 
-    Private Function gabv(p1 As String) As String
+    Private Function gabv(p1 As Object) As String
         Return " gabv"
     End Function
 
@@ -1584,40 +1661,61 @@ Partial Public Class Controller
 
     Private Const msprTurnRight As String = "msprTurnRight"
 
-    Private Sub rONReachedTOD(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r onreached tod. "
+    ''' <summary>Top of descent: clears the aircraft down to its descent altitude.</summary>
+    Private Sub rONReachedTOD(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.State = FlightState.TODDescent Then Return
+        gATCFlt.State.State = FlightState.TODDescent
+        Dim alt As Integer = Math.Max(gATCFlt.FlightMinAltitude, If(gATC.EnrouteDescentAltitude > 0, gATC.EnrouteDescentAltitude, gATCFlt.FlightMinAltitude))
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        CallSignStr &= "," & GetAllowDescentText(False, Nothing, False)
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub rOnArriveAtTakeoffPoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on arrive at takeoff point. "
+    Private Sub rOnArriveAtTakeoffPoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.State <> FlightState.ClearedToLineUpAndWait Then gATCFlt.State.State = FlightState.AtTakeoffPoint
     End Sub
 
-    Private Sub rOnClearOfActiveRunway(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on clear of active runway. "
+    ''' <summary>The aircraft has left the runway after landing: hand it to ground for taxi in.</summary>
+    Private Sub rOnClearOfActiveRunway(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.State = FlightState.TaxiIn
+        If gATC.AssignGroundController(Me.Airport) Then
+            CallSignStr &= ", contact ground " & gATC.SpokenAssignedFreq & "."
+            PrntStr = "Contact ground " & gATC.SpokenAssignedFreq
+        End If
     End Sub
 
     Private Sub rOnDirectToWaitOver(ByRef p1 As String, ByRef p2 As String)
         p1 &= "r on direct to wait over. "
     End Sub
 
-    Private Sub rOnFinalClearForTakeoff(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on final clear for takeoff. "
+    Private Sub rOnFinalClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        CallSignStr &= ", "
+        ClearedForTakeoff(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rOnLandingTouchdown(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on landing touchdown. "
+    Private Sub rOnLandingTouchdown(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.State = If(gATCFlt.State.State = FlightState.ClearedTouchAndGo, FlightState.TouchAndGoLandingRoll, FlightState.LandingRoll)
+        If gATCFlt.State.State = FlightState.LandingRoll AndAlso Me.Airport IsNot Nothing Then
+            CallSignStr &= ", welcome to " & Me.Airport.SpokenName & ", exit the runway when able."
+        End If
     End Sub
 
-    Private Sub rOnLineUpPositionClear(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on line up position clear. "
+    Private Sub rOnLineUpPositionClear(ByRef CallSignStr As String, ByRef PrntStr As String)
+        ClearedToLineUpAndWait(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rOnNumberOneForDeparture(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on number one for departure. "
+    Private Sub rOnNumberOneForDeparture(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        CallSignStr &= ", "
+        NumberOneForDeparture(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rOnReached2MileFinal(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached2 mile final. "
+    Private Sub rOnReached2MileFinal(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.State = FlightState.ClearedToLand OrElse Not ControllerIsTower() Then Return
+        CallSignStr &= "," & ClearedToLand(True, Me.Airport, True)
+        PrntStr = "Runway " & gATC.SpokenAssignedRunway & ", cleared to land"
     End Sub
 
     Private Sub rOnReachedApproachDelayedDescent(ByRef p1 As String, ByRef p2 As String)
@@ -1632,8 +1730,13 @@ Partial Public Class Controller
         p1 &= "r on reached approach initial fix. "
     End Sub
 
-    Private Sub rOnReachedApproachRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach radius. "
+    Private Sub rOnReachedApproachRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, If(gATCFlightPlan Is Nothing, Nothing, gATCFlightPlan.DestinationAirport))
+        If dest Is Nothing Then Return
+        If gATC.AssignApproachController(dest) Then
+            CallSignStr &= ", contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq & "." & GetATCSignoff()
+            PrntStr = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+        End If
     End Sub
 
     Private Sub rOnReachedApproachStartWpt(ByRef p1 As String, ByRef p2 As String)
@@ -1652,16 +1755,24 @@ Partial Public Class Controller
         p1 &= "r on reached arrival setup. "
     End Sub
 
-    Private Sub rOnReachedCenterRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached center radius. "
+    Private Sub rOnReachedCenterRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.SetATCCenter() AndAlso gATC.AssignedATCController IsNot Nothing Then
+            CallSignStr &= ", contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq & "." & GetATCSignoff()
+            PrntStr = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+        End If
     End Sub
 
     Private Sub rOnReachedDepartureManualTermination(ByRef p1 As String, ByRef p2 As String)
         p1 &= "r on reached departure manual termination. "
     End Sub
 
-    Private Sub rOnReachedDepartureRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached departure radius. "
+    Private Sub rOnReachedDepartureRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.State = If(gATCFlt.VFRFlightFollowingActivated AndAlso gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.VFR,
+                                 FlightState.EnRouteVFRFlightFollow, FlightState.EnRouteIFR)
+        If gATC.AssignCenterController(Me.Airport) Then
+            CallSignStr &= ", contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq & "." & GetATCSignoff()
+            PrntStr = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+        End If
     End Sub
 
     Private Sub rOnReachedFinalApproachZoneRadius(ByRef p1 As String, ByRef p2 As String)
@@ -1672,8 +1783,13 @@ Partial Public Class Controller
         p1 &= "r on reached final go around distance. "
     End Sub
 
-    Private Sub rOnReachedFinalTowerRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached final tower radius. "
+    Private Sub rOnReachedFinalTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, If(gATCFlightPlan Is Nothing, Nothing, gATCFlightPlan.DestinationAirport))
+        If dest Is Nothing OrElse ControllerIsTower() Then Return
+        If gATC.AssignTowerController(dest) Then
+            CallSignStr &= ", contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq & "." & GetATCSignoff()
+            PrntStr = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+        End If
     End Sub
 
     Private Sub rOnReachedFirstApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
@@ -1724,8 +1840,19 @@ Partial Public Class Controller
         p1 &= "r on reached todnext altitude. "
     End Sub
 
-    Private Sub rOnReachedTowerRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached tower radius. "
+    ''' <summary>Departing aircraft leaves the tower's airspace: IFR goes to departure, VFR is released.</summary>
+    Private Sub rOnReachedTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.IFR Then
+            gATCFlt.State.State = FlightState.DepartureIFR
+            If gATC.AssignDepartureController(Me.Airport) OrElse gATC.AssignCenterController(Me.Airport) Then
+                CallSignStr &= ", contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq & "." & GetATCSignoff()
+                PrntStr = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+            End If
+        Else
+            gATCFlt.State.State = If(gATCFlt.VFRFlightFollowingActivated, FlightState.DepartureVFRFlightFollowing, FlightState.DepartureVFR)
+            CallSignStr &= ", frequency change approved." & GetATCSignoff()
+            PrntStr = "Frequency change approved"
+        End If
     End Sub
 
     Private Sub rOnReachedVectorStartPoint(ByRef p1 As String, ByRef p2 As String)
@@ -1744,19 +1871,22 @@ Partial Public Class Controller
         p1 &= "r on returned to course. "
     End Sub
 
-    Private Sub rOnRunwayClearForTakeoff(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on runway clear for takeoff. "
+    Private Sub rOnRunwayClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        CallSignStr &= ", "
+        ClearedForTakeoff(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rReportActiveFreq(p1 As String, p2 As Single)
+    Private Sub rReportActiveFreq(ControllerName As String, Freq As Single)
+        UpdatePhrase(ControllerName & "Freq", Freq)
     End Sub
 
     Private Sub rResolveSpeechInteraction(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
         p1 &= "r resolve speech interaction. "
     End Sub
 
-    Private Function sGetSignOff(p1 As Boolean) As String
-        Return " sign off"
+    Private Function sGetSignOff(Optional Brief As Boolean = False) As String
+        Return GetATCSignoff(Brief)
     End Function
 
     Private Const sIGNORE As String = "sIGNORE"
@@ -1778,5 +1908,86 @@ Partial Public Class Controller
     Private udtReadbackResponse As String = ""
 
     Private udtTakeoffResponse As New Dictionary(Of String, String)
+
+    ''' <summary>
+    ''' The first frequency spoken in the sentence (or in the last ATC transmission when the sentence
+    ''' is empty), as spoken words ("one two one point niner"), or "" when there is none.
+    ''' </summary>
+    Public Function FirstFrequencyInSentence(Sentence As String) As String
+        If String.IsNullOrEmpty(Sentence) AndAlso gLastTransmissions.ContainsKey(gATCFlt.CallSign) Then Sentence = gLastTransmissions(gATCFlt.CallSign)
+        If String.IsNullOrEmpty(Sentence) Then Return ""
+        Dim words() As String = Sentence.Replace(",", " ").Replace(".", " . ").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+        For i As Integer = 0 To words.Length - 1
+            If words(i).ToLower = "point" OrElse words(i).ToLower = "decimal" Then
+                Dim st As Integer = Math.Max(0, i - 3)
+                Dim en As Integer = Math.Min(words.Length - 1, i + 3)
+                Dim sb As New List(Of String)
+                For j As Integer = st To en
+                    If j = i OrElse SpokenNumberToInteger(words(j)) > 0 OrElse words(j).ToLower = "zero" Then sb.Add(words(j))
+                Next
+                Return String.Join(" ", sb)
+            End If
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Turns the aircraft to gATC.NewAssignedHeading: appends "turn left/right heading ..." to the
+    ''' ATC text and the pilot's readback, and makes the new heading the assigned one.
+    ''' </summary>
+    Public Sub DoTurnToNewHeading(ByRef AtcText As String, ByRef PilotText As String, Optional Immediate As Boolean = False,
+                                  Optional SpeakHeading As Boolean = True, Optional Silent As Boolean = False,
+                                  Optional Direction As TurnDirection = TurnDirection.ShortestTurn)
+        Dim hdg As Integer = gATC.NewAssignedHeading
+        If hdg <= 0 OrElse gAcft Is Nothing Then Return
+        Dim dirWord As String
+        Select Case Direction
+            Case TurnDirection.TurnLeft : dirWord = "left"
+            Case TurnDirection.TurnRight : dirWord = "right"
+            Case Else
+                Dim delta As Integer = ((hdg - CInt(gAcft.MagHeading)) Mod 360 + 540) Mod 360 - 180
+                dirWord = If(delta < 0, "left", "right")
+        End Select
+        gATC.AssignedHeading = hdg
+        If Silent Then Return
+        Dim phrase As String = If(Immediate, " immediately", "") & " turn " & dirWord & If(SpeakHeading, " heading " & GenerateHeadingPhonetic(hdg), "")
+        AtcText &= phrase & "."
+        PilotText &= phrase & "."
+    End Sub
+
+    ''' <summary>Asks the pilot to report reaching the assigned altitude.</summary>
+    Public Sub ReportAlert2AlertAltitude(ByRef AtcText As String, ByRef PilotText As String, Optional Spoken As Boolean = True)
+        Dim alt As String = gATC.SpokenAssignedAltitude(TransitionAltitude)
+        If String.IsNullOrEmpty(alt) Then Return
+        AtcText &= " Report reaching " & alt & "."
+        PilotText &= " Will report reaching " & alt & "."
+    End Sub
+
+    ''' <summary>The controller's sign-off: "good day" (or "so long" when the aircraft is on the ground).</summary>
+    Public Function GetATCSignoff(Optional AtEnd As Boolean = False) As String
+        Return If(gAcft IsNot Nothing AndAlso gAcft.OnGround, " So long.", " Good day.")
+    End Function
+
+    ''' <summary>What the pilot is expected to do next in the present flight state, for the end of a transmission.</summary>
+    Public Function SayStateMessage(Optional ForRadio As Boolean = False) As String
+        Select Case gATCFlt.State.State
+            Case FlightState.VFRArrival, FlightState.VFRFlightFollowArrival, FlightState.VFRVectoredArrival, FlightState.LandingPattern
+                Return If(ForRadio, "Report entering the pattern.", " Report entering the pattern.")
+            Case FlightState.ClearedForApproach, FlightState.ClearedForVectoredApproach, FlightState.VectoredVisualApproach
+                Return If(ForRadio, "Report established.", " Report established on final.")
+            Case FlightState.ClearedToLand
+                Return " Cleared to land."
+            Case Else
+                Return ""
+        End Select
+    End Function
+
+    Private Sub c042052e56fbfe354efe2cd432bfa1b89(Name As Object, Value As Object)
+        SetSpeechVariable(Name, Value)
+    End Sub
+
+    Private Class Parameters
+        Public Const CallInSight As String = "CallInSight"
+    End Class
 
 End Class

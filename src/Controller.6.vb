@@ -183,7 +183,7 @@ Partial Public Class Controller
     End Function
 
     Private Function FlightStatesByATCRole(pATCType As ATCControllerType) As List(Of FlightState)
-        ' Only flight states whose nearest physical queue equals ATC.Owner are returned.
-        Return (From c In ControllerFlightStates Where c.nearestPhysicalQueue = ATC.Owner Select c.ControllerFlightState).ToList()
+        ' The flight states listed for this controller type.
+        Return (From c In ControllerFlightStates Where c.CtlrType = pATCType Select c.FltState).ToList()
     End Function
 End Class

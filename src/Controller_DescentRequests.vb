@@ -235,7 +235,7 @@ Partial Public Class Controller
                     Else
                         If gATC.AssignedSTAR IsNot Nothing AndAlso gATC.AssignedSTAR.ActiveWaypoints.Count > 0 Then
                             If gATCFlt.State.State = FlightState.EnRouteIFR Then
-                                Dim ss As STAR = gATC.AssignedSTAR
+                                Dim ss As STARPlan = gATC.AssignedSTAR
                                 Dim af As ApproachPlan = gATC.AssignedApproach
                                 ' The crossing fix is the first route point that belongs to the
                                 ' STAR's active waypoints.

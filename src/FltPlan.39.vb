@@ -321,6 +321,7 @@ Partial Public Class FltPlan
     ''' </summary>
     Private Sub BuildGCRWayPoints()
         If GCRLegDistance <= 0 Then Exit Sub
+        Dim added As New HashSet(Of FPWpt)
         For i As Integer = Route.Count - 1 To 1 Step -1
             Dim fromPt = Route(i - 1).Position, toPt = Route(i).Position
             If fromPt Is Nothing OrElse toPt Is Nothing OrElse fromPt.IsEmpty OrElse toPt.IsEmpty Then Continue For
@@ -335,13 +336,19 @@ Partial Public Class FltPlan
                 gw.MagVar = Route(i).MagVar
                 gw.TargetAltitude = CruiseAltitude
                 Route.Insert(i, gw)
+                added.Add(gw)
             Next
         Next
+        If added.Count = 0 Then Exit Sub
+        ' Relink, and give the new legs (those ending at or starting from a new point) their track
+        ' and length; the other legs keep theirs.
         For i As Integer = 1 To Route.Count - 1
             Route(i).PreviousWaypoint = Route(i - 1)
             Route(i - 1).SubsequentWaypoint = Route(i)
-            Route(i).TrackDistance = CSng(Geo.GetDistanceNM(Route(i - 1).Position, Route(i).Position))
-            Route(i).Track = CInt(Geo.GetMagneticCourseDegrees(Route(i - 1).Position, Route(i).Position, Route(i).MagVar))
+            If added.Contains(Route(i)) OrElse added.Contains(Route(i - 1)) Then
+                Route(i).TrackDistance = CSng(Geo.GetDistanceNM(Route(i - 1).Position, Route(i).Position))
+                Route(i).Track = CInt(Geo.GetMagneticCourseDegrees(Route(i - 1).Position, Route(i).Position, Route(i).MagVar))
+            End If
         Next
     End Sub
 

@@ -335,7 +335,7 @@ Public Class Geo
         End Try
 
     End Function
-    Shared Function GetMinSafeAltitude(ByVal StartPos As GeoPoint, ByVal EndPos As GeoPoint, ByVal MinAGL As Integer, ByVal RoundTo1000 As Boolean)
+    Shared Function GetMinSafeAltitude(ByVal StartPos As GeoPoint, ByVal EndPos As GeoPoint, ByVal MinAGL As Integer, Optional ByVal RoundTo1000 As Boolean = False)
         Dim MaxElev = GetMaxElevationAlongPath(StartPos, gAcft.GetBearingToFix(EndPos), StartPos(EndPos), 0.5, 1)
         MaxElev += MinAGL
         If RoundTo1000 Then

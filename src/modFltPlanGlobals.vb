@@ -13,6 +13,11 @@ Public Module modFltPlanGlobals
     ''' </summary>
     Public gDefaultCruiseAlt As Integer = 0
 
+    ''' <summary>
+    ''' The path the aircraft means to fly (the GPS plan's route), used to pick gates near it.
+    ''' </summary>
+    Public gPrefFlightPath As New PreferredFlightPath
+
 End Module
 
 ''' <summary>

@@ -296,4 +296,27 @@ Partial Public Module modGlobalSpeech
     ' Rule ids of the pilot grammar that ATCListener replaces at run time.
     Public Const gUserNamesRule As String = "UserNames"
 
+    ''' <summary>
+    ''' Sets the destination airport up for the arrival (runway, approach) without blocking the
+    ''' caller; True when the set-up succeeded.
+    ''' </summary>
+    Public Function SetUpArrivalAirportAsync(Apt As Airport, Plan As FltPlan, Force As Boolean, Quiet As Boolean, Reason As String, QuietSetup As Boolean, Msg As String) As Task(Of Boolean)
+        Return Task.Run(Function()
+                            If Apt Is Nothing OrElse Plan Is Nothing Then Return False
+                            Try
+                                Return Apt.SetUpForArrival(Plan, Force, Quiet, "", True, Nothing)
+                            Catch ex As Exception
+                                Trace.WriteLine("SetUpArrivalAirportAsync: " & ex.Message)
+                                Return False
+                            End Try
+                        End Function)
+    End Function
+
+    ''' <summary>The value cut (not rounded) to the given number of decimals: 29.928 with 2 gives 29.92.</summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function TruncateDecimal(Value As Decimal, Places As Integer) As Decimal
+        Dim f As Decimal = CDec(Math.Pow(10, Places))
+        Return Math.Truncate(Value * f) / f
+    End Function
+
 End Module

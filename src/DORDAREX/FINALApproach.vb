@@ -358,7 +358,7 @@ Public Class FINALApproach
                         Dim tWptList As List(Of FPWpt) = AddFPWaypoints(Trans.TERP_Legs.ToList, FPWptOwnerType.APPR, Trans.Name & "-" & FullName, Airport.MagVar, Trans.FINALApproach)
                         ' A transition ending in a procedure turn gets the first final leg
                         ' appended, so the route reaches the fix the turn returns to.
-                        If tWptList.Last.Tag = WaypointType.PI_ProcedureTurnFollowedByCourseToFix Then
+                        If tWptList.Last.Tag.Type = WaypointType.PI_ProcedureTurnFollowedByCourseToFix Then
                             If TERP_Legs.Count > 0 Then
                                 tWptList.Add(New FPWpt(TERP_Legs.First))     'FIX (INITIAL into FINAL APPROACH FIX)
                             End If
