@@ -190,7 +190,7 @@ Partial Public Class Airport
     Public Function RunwaysOrderedByDistanceToGARamp() As List(Of Runway)
 
         ' Small gates stand in for the general aviation ramp.
-        Dim GAR As List(Of TaxiPoint) = TaxiPoints.Where(Function(b) b.Type = TaxiPointType.GATE_SMALL).Select(Function(b) b).ToList
+        Dim GAR As List(Of TaxiPoint) = TaxiPoints.Where(Function(b) b.ParkType = ParkingAreaType.Gate_Small).Select(Function(b) b).ToList
 
         Dim GARTarget As GeoPoint = Nothing
 

@@ -160,10 +160,10 @@ Partial Public Class Airport
 
         Dim retValue As List(Of Runway)
 
-        If Me._IFRArrivalRunway.Count > 0 Then
+        If mLandingRunways.Count > 0 Then
             ' Each active arrival runway is swapped for its RunwayDivergentOrParallel before
             ' sorting.
-            retValue = (From r In Me._IFRArrivalRunway Where r.ActiveRunway Select r.RunwayDivergentOrParallel).ToList()
+            retValue = (From r In mLandingRunways Where r.ActiveRunway Select r.RunwayDivergentOrParallel).ToList()
 
             If retValue.Count > 0 Then
                 Return (From r In retValue Order By r.Number).ToList()

@@ -110,10 +110,10 @@ Partial Public Class Airport
 	Public ReadOnly Property GatesOfType(ByVal TypeStr As String) As List(Of Gate)
 		Get
 			Dim gList As New List(Of ParkingAreaType)
-			' Gate_Medium widens to heavy, medium and small gates, while Gate_Large maps only to
+			' Gate_Medium widens to heavy, medium and small gates, while Gate_Heavy maps only to
 			' heavy. Any other TypeStr leaves the filter empty, so the result is an empty list.
 			Select Case TypeStr
-				Case ParkingAreaType.Gate_Large
+				Case ParkingAreaType.Gate_Heavy
 					gList.Add(ParkingAreaType.Gate_Heavy)
 				Case ParkingAreaType.Gate_Medium
 					gList.AddRange({ParkingAreaType.Gate_Heavy, ParkingAreaType.Gate_Medium, ParkingAreaType.Gate_Small})
@@ -121,7 +121,7 @@ Partial Public Class Airport
 					gList.AddRange({ParkingAreaType.Ramp_GA, ParkingAreaType.Ramp_GA_Large, ParkingAreaType.Ramp_GA_Medium, ParkingAreaType.Ramp_GA_Small})
 				Case ParkingAreaType.Ramp_Cargo
 					gList.Add(ParkingAreaType.Ramp_Cargo)
-				Case ParkingAreaType.Ramp_Mil
+				Case ParkingAreaType.Ramp_Mil_Cargo, ParkingAreaType.Ramp_Mil_Combat
 					gList.AddRange({ParkingAreaType.Ramp_Mil_Cargo, ParkingAreaType.Ramp_Mil_Combat})
 				Case ParkingAreaType.Dock_GA
 					gList.Add(ParkingAreaType.Dock_GA)
@@ -298,7 +298,7 @@ Partial Public Class Airport
 	'the spoken format of the altimeter 
 	Public ReadOnly Property SpokenAltimeter As String
 		Get
-			If gUnitsOfMeasure = InternationalUnitValue.Imperial Then
+			If gUnitsOfMeasure = InternationalUnitValue.US Then
 				Return "Altimeter " + GenerateAltimeterPhonetic(Me.CurrentAltimeter)
 			Else
 				Return "Pressure " + GenerateAltimeterPhonetic(Me.CurrentQNH)

@@ -14,7 +14,7 @@ Partial Public Class Airport
         ' Select Case True takes the first case that holds. A group containing Clearance never
         ' reaches the Ground or Tower cases, even if it also holds those types.
         Select Case True
-            Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.Clearance) IsNot Nothing
+            Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.ClearanceDelivery) IsNot Nothing
                 If Ctlrs.Find(Function(e) e.Type = ATCControllerType.Ground) IsNot Nothing Then
                     ' Clearance plus Ground with a third controller but no Tower matches neither
                     ' branch, so the type stays as it was.
@@ -31,7 +31,7 @@ Partial Public Class Airport
                     Ctlrs(0).Type = ATCControllerType.Gnd_Twr
                 End If
             Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.Tower) IsNot Nothing
-                If Ctlrs.Find(Function(e) e.Type = ATCControllerType.Info) IsNot Nothing Then
+                If Ctlrs.Find(Function(e) e.Type = ATCControllerType.Information) IsNot Nothing Then
                     Ctlrs(0).Type = ATCControllerType.Info_Twr
                 ElseIf Ctlrs.Find(Function(e) e.Type = ATCControllerType.Departure) IsNot Nothing Then
                     Ctlrs(0).Type = ATCControllerType.Twr_Dep
@@ -52,8 +52,8 @@ Partial Public Class Airport
                 If Ctlrs.Find(Function(e) e.Type = ATCControllerType.Approach) IsNot Nothing Then
                     Ctlrs(0).Type = ATCControllerType.App_Dep
                 End If
-            Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.Info) IsNot Nothing
-                If Ctlrs.Find(Function(e) e.Type = ATCControllerType.FIS) IsNot Nothing Then
+            Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.Information) IsNot Nothing
+                If Ctlrs.Find(Function(e) e.Type = ATCControllerType.FSS) IsNot Nothing Then
                     Ctlrs(0).Type = ATCControllerType.Info_FIS
                 End If
             Case Ctlrs.Find(Function(e) e.Type = ATCControllerType.ATIS) IsNot Nothing

@@ -107,7 +107,7 @@ Partial Public Class Airport
         NextPt = m_NodeTo(EndPoint.Id)
 
         While path IsNot Nothing
-            If path.Type = TaxiPathType.Taxiway Then
+            If path.Type = TaxiPathType.Taxi Then
                 ' The returned paths are rescored here: a taxiway counts sixteen times its length
                 ' and a runway once. For example, a 0.5 NM taxiway scores 8 and a 0.5 NM runway
                 ' scores 0.5.
@@ -146,7 +146,7 @@ Partial Public Class Airport
                          FirstOrDefault
 
                 If v IsNot Nothing Then
-                    If path.Type = TaxiPathType.Taxiway Then
+                    If path.Type = TaxiPathType.Taxi Then
                         path.Score = path.LengthNM * 6
                     Else
                         path.Score = path.LengthNM
@@ -190,7 +190,7 @@ Partial Public Class Airport
                 Else
                     v = path.TaxiPoints(0)
                 End If
-                If path.Type = TaxiPathType.Taxiway Then
+                If path.Type = TaxiPathType.Taxi Then
                     path.Score = path.LengthNM * 6
                 Else
                     path.Score = path.LengthNM

@@ -174,7 +174,7 @@ zNo_Changed_Squawk:
 
                         If gATCFlightPlan IsNot Nothing Then
                             If gATCFlightPlan.Route.Count > 1 Then
-                                Dim turn As String = GetTurnDirection(gATC.AssignedRunway.Heading, gATCFlightPlan.Route(1).Track)
+                                Dim turn As String = GetTurnDirection(CInt(gATC.AssignedRunway.Heading), gATCFlightPlan.Route(1).Track)
                                 ' Half the pattern altitude, rounded to the nearest 100 ft: 1000
                                 ' ft gives 5 × 100 = 500. Math.Round rounds halves to even, so
                                 ' 1300 ft gives 6.5, then 6, then 600.
@@ -234,7 +234,7 @@ zNo_Changed_Squawk:
                                 firstFix = gATCFlightPlan.Route(2)
                             End If
 
-                            turnSide = GetTurnDirection(gATC.AssignedRunway.Heading, firstFix.Track)
+                            turnSide = GetTurnDirection(CInt(gATC.AssignedRunway.Heading), firstFix.Track)
                             departureHeading = firstFix.Track
 
                             If turnSide.Trim.ToLower = "left" Then

@@ -1,6 +1,6 @@
 Partial Public Class Controller
 
-    Private FlightData As Dictionary(Of String, String)
+    Private FlightCallData As New Dictionary(Of String, String)
 
 #Region "Private Methods"
     ''' <summary>
@@ -83,9 +83,9 @@ Partial Public Class Controller
                     ClearReadbacks()
                     Call CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(sMsgText, Ix, gETX)
                 Case My.UIText.CALL_LOG_ON
-                    ' Log-on gives the delivery reply only while FlightData is empty. Marking both
+                    ' Log-on gives the delivery reply only while FlightCallData is empty. Marking both
                     ' shutdown and tower control makes later contact subjects skip.
-                    If FlightData.Count = 0 AndAlso
+                    If FlightCallData.Count = 0 AndAlso
                         InitialContactComplete = False AndAlso
                         HandledCalls.Contains(My.UIText.CALL_GROUND_CONTROL_SHUTDOWN) = False Then
                         HandledCalls.Add(My.UIText.CALL_GROUND_CONTROL_SHUTDOWN)
@@ -104,7 +104,7 @@ Partial Public Class Controller
                 Case My.UIText.CALL_GROUND_CONTROL_CONTACT_VIEWS_1, My.UIText.CALL_GROUND_CONTROL_CONTACT_VIEWS_2
                     ' With no stored contact entry and no initial contact yet, this call counts as
                     ' first contact and gets delivery. Otherwise it goes to tower control.
-                    If FlightData.ContainsKey(My.UIText.CALL_GROUND_CONTROL_CONTACT_VIEWS_1) = False AndAlso
+                    If FlightCallData.ContainsKey(My.UIText.CALL_GROUND_CONTROL_CONTACT_VIEWS_1) = False AndAlso
                         InitialContactComplete = False Then
                         If HandledCalls.Contains(My.UIText.CALL_GROUND_CONTROL_SHUTDOWN) OrElse gAcft.OnGround = True Then Continue For
                         HandledCalls.Add(My.UIText.CALL_GROUND_CONTROL_SHUTDOWN)

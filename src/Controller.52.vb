@@ -166,7 +166,7 @@ Partial Public Class Controller
                                             ATCControllerType.FSS, ATCControllerType.Information, ATCControllerType.Info_FIS}
         Dim all() As ATCControllerType = ground.Concat(tower).Concat(radar).ToArray
 
-        add(all, SpeechInteractionType.Request, {SubjSayAgain, "radio_check", "service"})
+        add(all, SpeechInteractionType.Request, {SubjSayAgain})
         add(ground.Concat(tower).ToArray, SpeechInteractionType.Request, {SubjIFRClearance, SubjVFRDeparture, SubjTaxi})
         add(ground.Concat(tower).ToArray, SpeechInteractionType.Readback, {SubjFlightPlan, PhraseSubject.PhraseSubjectKeyATCSQK, SubjTaxi, "RUNWAY"})
         add(tower, SpeechInteractionType.Request, {SubjTakeoff, SubjLanding})

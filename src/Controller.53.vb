@@ -2,7 +2,7 @@
 Partial Public Class Controller
 
     Private Function AFSSControllers() As String
-        Return " afsscontrollers"
+        Return ""
     End Function
 
     Private Const ALTIMETER As String = "ALTIMETER"
@@ -10,15 +10,15 @@ Partial Public Class Controller
     Private Const ALTITUDE As String = "ALTITUDE"
 
     Private Sub APP_CTL_CREW_CONFIRMATION(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "app ctl crew confirmation. "
+        Trace.WriteLine("Controller step APP_CTL_CREW_CONFIRMATION at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub APP_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "app ctl init farewell. "
+        Trace.WriteLine("Controller step APP_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        p1 &= "atcaltitude spoken readback correct. "
+        Trace.WriteLine("Controller step ATCAltitudeSpokenReadbackCorrect at " & Now.ToLongTimeString)
     End Sub
 
     Private Const ATCClearedForDepartureWhenReadBack As String = "ATCClearedForDepartureWhenReadBack"
@@ -32,19 +32,19 @@ Partial Public Class Controller
     End Class
 
     Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "atcground control clears to move acft to. "
+        Trace.WriteLine("Controller step ATCGroundControlClearsToMoveAcftTo at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ATCIsNumberOneForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "atcis number one for takeoff. "
+        Trace.WriteLine("Controller step ATCIsNumberOneForTakeoff at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ATCLinedUpAndWaitingForDeparture(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "atclined up and waiting for departure. "
+        Trace.WriteLine("Controller step ATCLinedUpAndWaitingForDeparture at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ATC_NOT_AVAIL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "atc not avail. "
+        Trace.WriteLine("Controller step ATC_NOT_AVAIL at " & Now.ToLongTimeString)
     End Sub
 
     Private Const ATIS As String = "ATIS"
@@ -70,7 +70,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub AddShortFlightRemark(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "add short flight remark. "
+        Trace.WriteLine("Controller step AddShortFlightRemark at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -79,7 +79,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub AddTransmissionText(ByRef p1 As String, p2 As Object)
-        p1 &= "add transmission text. "
+        Trace.WriteLine("Controller step AddTransmissionText at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -88,47 +88,47 @@ Partial Public Class Controller
     End Sub
 
     Private Function AircraftCallsign(p1 As Object, p2 As Object, p3 As Object) As String
-        Return " aircraft callsign"
+        Return ""
     End Function
 
-    Private Const AndSpace As String = " and space "
+    Private Const AndSpace As String = " and "
 
     Private Const Approach As String = "Approach"
 
     Private Sub ApproachRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "approach request. "
+        Trace.WriteLine("Controller step ApproachRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Approach_LNAV(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "approach lnav. "
+        Trace.WriteLine("Controller step Approach_LNAV at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_IFR(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival ifr. "
+        Trace.WriteLine("Controller step Arrival_IFR at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_ILS(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival ils. "
+        Trace.WriteLine("Controller step Arrival_ILS at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_NDB(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival ndb. "
+        Trace.WriteLine("Controller step Arrival_NDB at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_VFROverheadPatternApproach(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival vfroverhead pattern approach. "
+        Trace.WriteLine("Controller step Arrival_VFROverheadPatternApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_VFRPattern(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival vfrpattern. "
+        Trace.WriteLine("Controller step Arrival_VFRPattern at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_VOR(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival vor. "
+        Trace.WriteLine("Controller step Arrival_VOR at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Arrival_Visual(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "arrival visual. "
+        Trace.WriteLine("Controller step Arrival_Visual at " & Now.ToLongTimeString)
     End Sub
 
     Private Const AssignController As String = "contact "
@@ -140,16 +140,21 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub AssignIFRSquawkCode(p1 As Object)
+    ''' <summary>Gives the flight a discrete IFR code unless it already has one.</summary>
+    Private Sub AssignIFRSquawkCode(Optional Force As Boolean = False)
+        If Force OrElse String.IsNullOrEmpty(gATCFlt.SquawkCode) OrElse gATCFlt.SquawkCode = gVFRSquawkCode.ToString("0000") Then
+            gATCFlt.GenerateRandomSquawkCode()
+        End If
     End Sub
 
     Private Sub AssignSquawkCode(p1 As Object)
+        Trace.WriteLine("Controller step AssignSquawkCode at " & Now.ToLongTimeString)
     End Sub
 
-    Private Const AtFacilityIsNotAvailable As String = " at facility is not available "
+    Private Const AtFacilityIsNotAvailable As String = " , service at this facility is not available."
 
     Private Function AuthorizeTakeoffStr(p1 As Object) As String
-        Return " authorize takeoff str"
+        Return ""
     End Function
 
     Private Const BlockFrequency As String = " on "
@@ -157,7 +162,7 @@ Partial Public Class Controller
     Private Const BlockRunway As String = " runway "
 
     Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "callsigninstrument landing clearance4 atc. "
+        Trace.WriteLine("Controller step CALLSIGNInstrumentLandingClearance4ATC at " & Now.ToLongTimeString)
     End Sub
 
     Private Const CFAltHoldAtFixDueToTraffic As String = "CFAltHoldAtFixDueToTraffic"
@@ -171,31 +176,31 @@ Partial Public Class Controller
     Private Const CONTINUE_PER_THE_APPROACH As String = " continue per the approach "
 
     Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        p1 &= "ctafheading spoken readback correct. "
+        Trace.WriteLine("Controller step CTAFHeadingSpokenReadbackCorrect at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl approach landing instructions. "
+        Trace.WriteLine("Controller step CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl ctower control. "
+        Trace.WriteLine("Controller step CTOWER_CTL_CTOWER_CONTROL at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl init farewell. "
+        Trace.WriteLine("Controller step CTOWER_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl ready for departure. "
+        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_DEPARTURE at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl ready for immediate departure. "
+        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "ctower ctl take a break. "
+        Trace.WriteLine("Controller step CTOWER_CTL_TAKE_A_BREAK at " & Now.ToLongTimeString)
     End Sub
 
     Private Const CallSignIn As String = "CallSignIn"
@@ -218,10 +223,11 @@ Partial Public Class Controller
     End Sub
 
     Private Sub ChangedApproachTransitionInstruction(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "changed approach transition instruction. "
+        Trace.WriteLine("Controller step ChangedApproachTransitionInstruction at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CheckAcftForATCClearedForDeparture()
+        Trace.WriteLine("Controller step CheckAcftForATCClearedForDeparture at " & Now.ToLongTimeString)
     End Sub
 
     Private Function CheckAltimeterEntry(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -229,36 +235,48 @@ Partial Public Class Controller
     End Function
 
     Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        p1 &= "check assigned heading. "
+        Trace.WriteLine("Controller step CheckAssignedHeading at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub CheckDirectToAirport(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "check direct to airport. "
+        Trace.WriteLine("Controller step CheckDirectToAirport at " & Now.ToLongTimeString)
     End Sub
 
-    Private Function CheckHandledTrigger(p1 As Object, p2 As Object) As Boolean
+    ''' <summary>True when the trigger text was already handled for this flight; marks it handled.</summary>
+    Private Function CheckHandledTrigger(ByRef TriggerText As String, ByRef HandledText As String) As Boolean
+        If String.IsNullOrEmpty(TriggerText) Then Return False
+        If gATCFlt.State.LongHandledTriggers.Contains(TriggerText) Then Return True
+        gATCFlt.State.LongHandledTriggers.Add(TriggerText)
+        HandledText = ResourceStringsEng.HandledTriggerPrefix & TriggerText
         Return False
     End Function
 
     Private Function CheckInFlightLevel(p1 As Object, p2 As Object, p3 As Object) As String
-        Return " check in flight level"
+        Return ""
     End Function
 
     Private Const CheckResults As String = "CheckResults"
 
     Private Function CheckServiceAvailability(p1 As Object) As String
-        Return " check service availability"
+        Return ""
     End Function
 
-    Private Sub CheckSquawk(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "check squawk. "
+    ''' <summary>Asks for the assigned squawk when the transponder shows another code.</summary>
+    Private Sub CheckSquawk(ByRef AtcText As String, ByRef DisplayText As String)
+        If String.IsNullOrEmpty(gATCFlt.SquawkCode) Then Return
+        If gAcft IsNot Nothing AndAlso gAcft.SquawkCode.ToString("0000") = gATCFlt.SquawkCode Then Return
+        AtcText &= " squawk " & gATCFlt.SpokenSquawkCode & "."
+        DisplayText &= " SQUAWK " & gATCFlt.SquawkCode
+        AddNeedsReadBack(PhraseSubject.PhraseSubjectKeyATCSQK, gATCFlt.SpokenSquawkCode)
+        mSquawkAssigned = True
     End Sub
 
     Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        p1 &= "check vfrflight plan vectors. "
+        Trace.WriteLine("Controller step CheckVFRFlightPlanVectors at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ClearForArrival(p1 As Object, p2 As Object, p3 As Object)
+        Trace.WriteLine("Controller step ClearForArrival at " & Now.ToLongTimeString)
     End Sub
 
     Private Function ClearedLandingMsg(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = False) As String
@@ -278,7 +296,7 @@ Partial Public Class Controller
     Private Const ClimbOut As String = "ClimbOut"
 
     Private Sub ClimbOutReport(ByRef p1 As String, p2 As SpeechInteraction)
-        p1 &= "climb out report. "
+        Trace.WriteLine("Controller step ClimbOutReport at " & Now.ToLongTimeString)
     End Sub
 
     Private Function ClosingPhrase(Optional Brief As Boolean = False) As String
@@ -297,19 +315,22 @@ Partial Public Class Controller
     End Class
 
     Private Sub ConfirmPosition(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "confirm position. "
+        Trace.WriteLine("Controller step ConfirmPosition at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ContactFAF(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "contact faf. "
+        Trace.WriteLine("Controller step ContactFAF at " & Now.ToLongTimeString)
     End Sub
 
-    Private Function ContactTowerForTakeoffClearance(p1 As Object, p2 As Object, p3 As Object) As String
-        Return " contact tower for takeoff clearance"
+    Private Function ContactTowerForTakeoffClearance(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Dim a As Airport = If(Apt, Me.Airport)
+        If a Is Nothing OrElse Not gATC.AssignTowerController(a) Then Return ""
+        Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & " when ready for departure."
     End Function
 
-    Private Function ControlTypeToString(p1 As Object) As String
-        Return " control type to string"
+    Private Function ControlTypeToString(Optional Brief As Boolean = False) As String
+        If gATC.AssignedATCController Is Nothing OrElse Not gATC.AssignedATCController.Type.HasValue Then Return ""
+        Return [Enum].GetName(GetType(ATCControllerType), gATC.AssignedATCController.Type.Value)
     End Function
 
     Private ReadOnly Property ControllerCallsign As String
@@ -321,7 +342,7 @@ Partial Public Class Controller
     End Property
 
     Private Function ControllerIsApproach() As Boolean
-        Return False
+        Return gATC.IsApproach()
     End Function
 
     Private ControllerRequestFreq As New Dictionary(Of String, String)
@@ -332,7 +353,7 @@ Partial Public Class Controller
     End Sub
 
     Private Function CreateClearedVFRFlightSayKey(p1 As Object, Optional p2 As Object = Nothing, Optional p3 As Object = Nothing) As String
-        Return " create cleared vfrflight say key"
+        Return ""
     End Function
 
     Private Function CurrentAirportName(Optional Brief As Boolean = False) As String
@@ -347,7 +368,7 @@ Partial Public Class Controller
     End Function
 
     Private Function CurrentPrevious() As String
-        Return " current previous"
+        Return ""
     End Function
 
     Private Const DCT_Wpt As String = "DCT_Wpt"
@@ -365,39 +386,43 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function DoAcknowledgement(p1 As Object, p2 As Object) As Boolean
-        Return False
+    ''' <summary>Ends the transmission with "wilco" in the pilot's answer; True when it was added.</summary>
+    Private Function DoAcknowledgement(ByRef AtcText As String, ByRef PilotText As String) As Boolean
+        If PilotText Is Nothing Then PilotText = ""
+        If PilotText.ToLower.Contains("wilco") Then Return False
+        PilotText = PilotText.TrimEnd & " Wilco."
+        Return True
     End Function
 
     Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "do cleared4 straight in approach. "
+        Trace.WriteLine("Controller step DoCleared4StraightInApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub DoHoldInstructions(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "do hold instructions. "
+        Trace.WriteLine("Controller step DoHoldInstructions at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "do ndb approach. "
+        Trace.WriteLine("Controller step DoNdbApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As Integer
-        Return " do vector for spacing step down"
+        Return ""
     End Function
 
     Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        p1 &= "do visual approach. "
+        Trace.WriteLine("Controller step DoVisualApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "do vor approach. "
+        Trace.WriteLine("Controller step DoVorApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "do vor dme approach. "
+        Trace.WriteLine("Controller step DoVorDmeApproach at " & Now.ToLongTimeString)
     End Sub
 
-    Private Const DotSpace As String = " dot space "
+    Private Const DotSpace As String = ". "
 
     Public Class DynamicFlightTriggerType
         Public Const GoAroundAscendingToMinimumAltitude As String = "GoAroundAscendingToMinimumAltitude"
@@ -409,24 +434,25 @@ Partial Public Class Controller
     End Class
 
     Private Sub EnteringApproach(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "entering approach. "
+        Trace.WriteLine("Controller step EnteringApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Const ExitCircuit As String = "ExitCircuit"
 
     Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        p1 &= "exit circuit report. "
+        Trace.WriteLine("Controller step ExitCircuitReport at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ExportFlightPlanInProgress()
+        Trace.WriteLine("Controller step ExportFlightPlanInProgress at " & Now.ToLongTimeString)
     End Sub
 
     Private Function ExtractApproachType(p1 As SpeechInteraction) As String
-        Return " extract approach type"
+        Return ""
     End Function
 
     Private Function ExtractRunwayName(p1 As SpeechInteraction) As String
-        Return " extract runway name"
+        Return ""
     End Function
 
     Private Const FAWypoint As String = "FAWypoint"
@@ -439,7 +465,7 @@ Partial Public Class Controller
     Private Const Final As String = "Final"
 
     Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        p1 &= "final report. "
+        Trace.WriteLine("Controller step FinalReport at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>
@@ -458,28 +484,38 @@ Partial Public Class Controller
         Return result
     End Function
 
-    Private Sub FinishTakeoffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        p1 &= "finish takeoff clearance. "
+    ''' <summary>
+    ''' Completes a takeoff clearance: the departure heading or the flight plan's first fix, the
+    ''' expected frequency change, and the items the pilot has to read back.
+    ''' </summary>
+    Private Sub FinishTakeoffClearance(ByRef AtcText As String, si As SpeechInteraction, ByRef DisplayText As String, Optional Silent As Boolean = False)
+        If gATC.AssignedHeading > 0 Then
+            AtcText &= ", fly heading " & GenerateHeadingPhonetic(gATC.AssignedHeading)
+            AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
+        End If
+        If gATC.AssignedRunway IsNot Nothing Then AddNeedsReadBack("RUNWAY", gATC.AssignedRunway.SpokenName)
+        gATCFlt.State.State = If(gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.VFR, FlightState.TakeoffVFR, FlightState.TakeoffIFR)
+        If Not Silent Then AtcText &= "."
     End Sub
 
     Private Sub FlightOnCenter(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "flight on center. "
+        Trace.WriteLine("Controller step FlightOnCenter at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub FlightOnGround(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "flight on ground. "
+        Trace.WriteLine("Controller step FlightOnGround at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub FlightOnPNI(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "flight on pni. "
+        Trace.WriteLine("Controller step FlightOnPNI at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub FlightOnTWR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "flight on twr. "
+        Trace.WriteLine("Controller step FlightOnTWR at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub FlightOnUnicom(ByRef p1 As String, p2 As SpeechInteraction)
-        p1 &= "flight on unicom. "
+        Trace.WriteLine("Controller step FlightOnUnicom at " & Now.ToLongTimeString)
     End Sub
 
     Public Class FlightStateConditions
@@ -497,32 +533,32 @@ Partial Public Class Controller
 
     Private Const FlyRunwayHeading As String = " fly runway heading "
 
-    Private Const FlyRunwayHeadingCPDLC As String = " fly runway heading cpdlc "
+    Private Const FlyRunwayHeadingCPDLC As String = "FLY RUNWAY HEADING "
 
     Private Const Frequency As String = "Frequency"
 
     Private Function FrequencyHandoffInstructions(p1 As Object) As String
-        Return " frequency handoff instructions"
+        Return ""
     End Function
 
     Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "gctl ctl loaded instructions. "
+        Trace.WriteLine("Controller step GCTL_CTL_LOADED_INSTRUCTIONS at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "gctl ctl parking on final. "
+        Trace.WriteLine("Controller step GCTL_CTL_PARKING_ON_FINAL at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "gctl ctl shutdown delivery. "
+        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "gctl ctl shutdown delivery cargo. "
+        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY_CARGO at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "gctl ctl taxi instructions. "
+        Trace.WriteLine("Controller step GCTL_CTL_TAXI_INSTRUCTIONS at " & Now.ToLongTimeString)
     End Sub
 
     Private Function GetATCValue(Name As String) As String
@@ -531,7 +567,7 @@ Partial Public Class Controller
     End Function
 
     Private Function GetATISCode(p1 As Object) As String
-        Return " get atiscode"
+        Return ""
     End Function
 
     ''' <summary>"descend at pilot's discretion, maintain ..." for the assigned altitude at the airport.</summary>
@@ -552,21 +588,22 @@ Partial Public Class Controller
     End Function
 
     Private Function GetContactInstructions(p1 As Object) As String
-        Return " get contact instructions"
+        Return ""
     End Function
 
     Private Function GetControllerContactPhrase(p1 As Object) As String
-        Return " get controller contact phrase"
+        Return ""
     End Function
 
-    Private Function GetControllerIFRFreq(p1 As Object, p2 As Object, p3 As Object) As String
-        Return " get controller ifrfreq"
+    Private Function GetControllerIFRFreq(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        If gATC.AssignedATCController Is Nothing Then Return ""
+        Return gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq
     End Function
 
     Private Const GetDepartureRunways As String = "GetDepartureRunways"
 
     Private Function GetICAOCodes(p1 As Object) As String
-        Return " get icaocodes"
+        Return ""
     End Function
 
     Private Const GetIFRArrivalProcedures As String = "GetIFRArrivalProcedures"
@@ -578,7 +615,7 @@ Partial Public Class Controller
     End Function
 
     Private Function GetPatternEntryInstructions(p1 As Object, p2 As Object) As String
-        Return " get pattern entry instructions"
+        Return ""
     End Function
 
     Private Const GetRandomRunwayDirection As String = "GetRandomRunwayDirection"
@@ -589,22 +626,28 @@ Partial Public Class Controller
         Return If(Brief, gATCFlt.SpokenShortCallSign, gATCFlt.SpokenCallSign)
     End Function
 
-    Private Function GetRequestedApproach(p1 As SpeechInteraction) As String
-        Return " get requested approach"
+    ''' <summary>The approach type the pilot asked for (ILS, RNAV, VOR, NDB, visual...), or "".</summary>
+    Private Function GetRequestedApproach(si As SpeechInteraction) As String
+        If si Is Nothing Then Return ""
+        Dim a As String = si.GetSubjectValue("approach")
+        If String.IsNullOrEmpty(a) Then Return ""
+        Return a.Replace(" ", "").ToUpper
     End Function
 
-    Private Function GetRequestedRunway(p1 As SpeechInteraction) As String
-        Return " get requested runway"
+    ''' <summary>The runway name the pilot asked for ("27L"), or "".</summary>
+    Private Function GetRequestedRunway(si As SpeechInteraction) As String
+        If si Is Nothing Then Return ""
+        Return SpokenRunwayToRunwayName(si.GetSubjectValue("RUNWAY"), True)
     End Function
 
     Private Function GetRunwayNumberFromSpeech(p1 As SpeechInteraction) As String
-        Return " get runway number from speech"
+        Return ""
     End Function
 
     Private Const GetScratchPad As String = "GetScratchPad"
 
     Private Function GetSpokenATCFreq() As String
-        Return " get spoken atcfreq"
+        Return ""
     End Function
 
     Private Const GetTrafficPattern As String = "GetTrafficPattern"
@@ -623,19 +666,19 @@ Partial Public Class Controller
     End Function
 
     Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        p1 &= "go ahead for departure from runway. "
+        Trace.WriteLine("Controller step GoAheadForDepartureFromRunway at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub HandleGetInformationRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "handle get information request. "
+        Trace.WriteLine("Controller step HandleGetInformationRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub HandleNoComController(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "handle no com controller. "
+        Trace.WriteLine("Controller step HandleNoComController at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        p1 &= "handle trigger turn to heading. "
+        Trace.WriteLine("Controller step HandleTriggerTurnToHeading at " & Now.ToLongTimeString)
     End Sub
 
     Public Class HandledTrigger
@@ -647,12 +690,13 @@ Partial Public Class Controller
 
     Private HandoffFreq As Single
 
-    Private Function HandoffToPreviouslyAssignedController(p1 As Object) As String
-        Return " handoff to previously assigned controller"
+    Private Function HandoffToPreviouslyAssignedController(Optional Brief As Boolean = False) As String
+        If gATC.AssignedATCController Is Nothing Then Return ""
+        Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & "."
     End Function
 
     Private Sub HoldPointTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "hold point take off clearance. "
+        Trace.WriteLine("Controller step HoldPointTakeOffClearance at " & Now.ToLongTimeString)
     End Sub
 
     Private Const HoldingShort As String = "HoldingShort"
@@ -664,21 +708,21 @@ Partial Public Class Controller
     Private Const INPUTVAR_ASSIGNEDALTITUDE As String = "INPUTVAR_ASSIGNEDALTITUDE"
 
     Private Sub IdentifyNextAircraftToDepart(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "identify next aircraft to depart. "
+        Trace.WriteLine("Controller step IdentifyNextAircraftToDepart at " & Now.ToLongTimeString)
     End Sub
 
     Private Const Inbound As String = "Inbound"
 
     Private Sub InboundPopup(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "inbound popup. "
+        Trace.WriteLine("Controller step InboundPopup at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Instruct_Approach_Clearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "instruct approach clearance. "
+        Trace.WriteLine("Controller step Instruct_Approach_Clearance at " & Now.ToLongTimeString)
     End Sub
 
     Private Function IntentionCommand(p1 As Object) As String
-        Return " intention command"
+        Return ""
     End Function
 
     Private Const Intentions As String = "Intentions"
@@ -697,45 +741,52 @@ Partial Public Class Controller
     Private Const JoinCircuit As String = "JoinCircuit"
 
     Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        p1 &= "join circuit report. "
+        Trace.WriteLine("Controller step JoinCircuitReport at " & Now.ToLongTimeString)
     End Sub
 
-    Private Const JoinWithSpaces As String = " join with spaces "
+    Private Const JoinWithSpaces As String = " "
 
     Private Const Land As String = "Land"
 
     Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Object, Optional p4 As Object = Nothing, Optional p5 As Object = Nothing, Optional p6 As Object = Nothing)
-        p1 &= "landing msg. "
+        Trace.WriteLine("Controller step LandingMsg at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub LandingRoll(ByRef p1 As String, p2 As Object, p3 As Object)
-        p1 &= "landing roll. "
+    ''' <summary>After touchdown: the landing roll state and the instruction to vacate the runway.</summary>
+    Private Sub LandingRoll(ByRef AtcText As String, si As SpeechInteraction, ByRef DisplayText As String)
+        gATCFlt.State.State = FlightState.LandingRoll
+        AtcText &= " exit the runway when able, remain this frequency."
+        DisplayText = "EXIT RUNWAY WHEN ABLE"
     End Sub
 
     Private LastCommandedHeading As Integer
 
     Private LastNewAssignedHeading As Integer
 
-    Private Sub LineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        p1 &= "line up and wait. "
+    Private Sub LineUpAndWait(ByRef AtcText As String, si As SpeechInteraction, ByRef DisplayText As String, Optional NoDelay As Boolean = False)
+        If NoDelay Then
+            NoDelayLineUpAndWait(AtcText, si, DisplayText)
+        Else
+            ClearedToLineUpAndWait(AtcText, si, DisplayText)
+        End If
     End Sub
 
-    Private Sub LineUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "line up on runway. "
+    Private Sub LineUpOnRunway(ByRef AtcText As String, si As SpeechInteraction, ByRef DisplayText As String)
+        NoDelayLineUpAndWait(AtcText, si, DisplayText)
     End Sub
 
     Private Sub LineUpTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "line up take off clearance. "
+        Trace.WriteLine("Controller step LineUpTakeOffClearance at " & Now.ToLongTimeString)
     End Sub
 
     Private Const LinedUp As String = "LinedUp"
 
     Private Sub LinedUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "lined up on runway. "
+        Trace.WriteLine("Controller step LinedUpOnRunway at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub LocalCircuitExit(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "local circuit exit. "
+        Trace.WriteLine("Controller step LocalCircuitExit at " & Now.ToLongTimeString)
     End Sub
 
     Private Const LocalCircuitsExit As String = "LocalCircuitsExit"
@@ -759,7 +810,7 @@ Partial Public Class Controller
     Private Const MESSAGE_VECTORS_TO_FINAL As String = "MESSAGE_VECTORS_TO_FINAL"
 
     Private Function MakeCallout(p1 As Object, p2 As Object, p3 As Object) As String
-        Return " make callout"
+        Return ""
     End Function
 
     Private Const NEVER_SATISFIED_PHASE_OF_FLIGHT As String = "NEVER_SATISFIED_PHASE_OF_FLIGHT"
@@ -778,20 +829,21 @@ Partial Public Class Controller
 
     Private Const NOTIFY_READY_TO_LAND As String = "NOTIFY_READY_TO_LAND"
 
-    Private Function NameTower(p1 As Object) As String
-        Return " name tower"
+    Private Function NameTower(Optional Brief As Boolean = False) As String
+        If gATC.AssignedATCController Is Nothing Then Return ""
+        Return gATC.AssignedATCController.SpokenName
     End Function
 
     Private Sub NoApproachAssignedInstruction(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "no approach assigned instruction. "
+        Trace.WriteLine("Controller step NoApproachAssignedInstruction at " & Now.ToLongTimeString)
     End Sub
 
-    Private Const NoAvailableControllersCPDLC As String = "NoAvailableControllersCPDLC"
+    Private Const NoAvailableControllersCPDLC As String = "NO CONTROLLER AVAILABLE, REMAIN THIS FREQUENCY"
 
-    Private Const NoAvailableControllersSpeech As String = " no available controllers speech "
+    Private Const NoAvailableControllersSpeech As String = "no other controller is available, remain this frequency."
 
     Private Function NoTowerAdvisory() As String
-        Return " no tower advisory"
+        Return ""
     End Function
 
     ''' <summary>The controller volume setting changed: the tuned controller speaks at the new volume.</summary>
@@ -810,15 +862,15 @@ Partial Public Class Controller
     Private Const Position As String = "Position"
 
     Private Sub PositionReport(ByRef p1 As String, p2 As SpeechInteraction)
-        p1 &= "position report. "
+        Trace.WriteLine("Controller step PositionReport at " & Now.ToLongTimeString)
     End Sub
 
     Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As String
-        Return " prepare to descend"
+        Return ""
     End Function
 
     Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        p1 &= "process approach transition descent. "
+        Trace.WriteLine("Controller step ProcessApproachTransitionDescent at " & Now.ToLongTimeString)
     End Sub
 
     Private Function ProcessMETARCloudConditions(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -827,18 +879,19 @@ Partial Public Class Controller
     End Function
 
     Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        p1 &= "process starcrossing descent. "
+        Trace.WriteLine("Controller step ProcessSTARCrossingDescent at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ProcessSTARDescentRequest(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "process stardescent request. "
+        Trace.WriteLine("Controller step ProcessSTARDescentRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ProcessTowerHandoff(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "process tower handoff. "
+        Trace.WriteLine("Controller step ProcessTowerHandoff at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub PronunciationCorrect(p1 As Object, ByRef p2 As String)
+        Trace.WriteLine("Controller step PronunciationCorrect at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -853,10 +906,10 @@ Partial Public Class Controller
 
     Private Const QUESTION As String = "QUESTION"
 
-    Private Const REQFIX_AIRCRAFT As String = "REQFIX_AIRCRAFT"
+    Private Const REQFIX_AIRCRAFT As String = " reqfix aircraft "
 
     Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "requestcurrent conditions at arrival airport. "
+        Trace.WriteLine("Controller step REQUESTCurrentConditionsAtArrivalAirport at " & Now.ToLongTimeString)
     End Sub
 
     Private Const REQUEST_ALTIMETER As String = "REQUEST_ALTIMETER"
@@ -864,45 +917,48 @@ Partial Public Class Controller
     Private Const REQUEST_RWY_NUMBER As String = "REQUEST_RWY_NUMBER"
 
     Private Sub RadarAtpHandler(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "radar atp handler. "
+        Trace.WriteLine("Controller step RadarAtpHandler at " & Now.ToLongTimeString)
     End Sub
 
     Private Const RadarContact As String = "RadarContact"
 
     Private Sub ReadBackFlightAssignmentsVFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "read back flight assignments vfr. "
+        Trace.WriteLine("Controller step ReadBackFlightAssignmentsVFR at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReadbackApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback approach. "
+        Trace.WriteLine("Controller step ReadbackApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReadbackDirectTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback direct to. "
+        Trace.WriteLine("Controller step ReadbackDirectTo at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReadbackFrequency(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback frequency. "
+        Trace.WriteLine("Controller step ReadbackFrequency at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReadbackHeading(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback heading. "
+        Trace.WriteLine("Controller step ReadbackHeading at " & Now.ToLongTimeString)
     End Sub
 
+    ''' <summary>The tone that marks a readback the controller expects.</summary>
     Private Sub ReadbackSound()
+        If gPlaySpeechTone Then PlaySpeechRecognizedTone()
     End Sub
 
     Private Sub ReadbackSpeed(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback speed. "
+        Trace.WriteLine("Controller step ReadbackSpeed at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReadbackSquawk(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "readback squawk. "
+        Trace.WriteLine("Controller step ReadbackSquawk at " & Now.ToLongTimeString)
     End Sub
 
     Private Const ReadyForDeparture As String = "ReadyForDeparture"
 
     Private Sub RefreshControllerState()
+        Trace.WriteLine("Controller step RefreshControllerState at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RemoveATCValue(Name As String)
@@ -917,15 +973,15 @@ Partial Public Class Controller
     Private Const ReportAtDescentPoint As String = "ReportAtDescentPoint"
 
     Private Sub ReportEstablishedOnLocalizer(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "report established on localizer. "
+        Trace.WriteLine("Controller step ReportEstablishedOnLocalizer at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "report initial descent at same alert altitude. "
+        Trace.WriteLine("Controller step ReportInitialDescentAtSameAlertAltitude at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        p1 &= "report overhead. "
+        Trace.WriteLine("Controller step ReportOverhead at " & Now.ToLongTimeString)
     End Sub
 
     Public Class Request
@@ -945,11 +1001,11 @@ Partial Public Class Controller
     End Sub
 
     Private Sub ResetCallSign(ByRef p1 As String, p2 As Object)
-        p1 &= "reset call sign. "
+        Trace.WriteLine("Controller step ResetCallSign at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "reset to taxiing to clear takeoff after line up and wait. "
+        Trace.WriteLine("Controller step ResetToTaxiingToClearTakeoffAfterLineUpAndWait at " & Now.ToLongTimeString)
     End Sub
 
     Public Class ResourceStringsEng
@@ -962,75 +1018,75 @@ Partial Public Class Controller
     End Class
 
     Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond altitude. "
+        Trace.WriteLine("Controller step RespondAltitude at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondCancelIFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond cancel ifr. "
+        Trace.WriteLine("Controller step RespondCancelIFR at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondCheckIn(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond check in. "
+        Trace.WriteLine("Controller step RespondCheckIn at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondClearedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond cleared approach. "
+        Trace.WriteLine("Controller step RespondClearedApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondClearedToLand(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond cleared to land. "
+        Trace.WriteLine("Controller step RespondClearedToLand at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondFlightFollowing(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond flight following. "
+        Trace.WriteLine("Controller step RespondFlightFollowing at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondHold(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond hold. "
+        Trace.WriteLine("Controller step RespondHold at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondHoldShort(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond hold short. "
+        Trace.WriteLine("Controller step RespondHoldShort at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondInitialContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond initial contact. "
+        Trace.WriteLine("Controller step RespondInitialContact at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondLandingRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond landing request. "
+        Trace.WriteLine("Controller step RespondLandingRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondMissedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond missed approach. "
+        Trace.WriteLine("Controller step RespondMissedApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondPushback(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond pushback. "
+        Trace.WriteLine("Controller step RespondPushback at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondRadarCheckYourRadarContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond radar check your radar contact. "
+        Trace.WriteLine("Controller step RespondRadarCheckYourRadarContact at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondReadyForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond ready for takeoff. "
+        Trace.WriteLine("Controller step RespondReadyForTakeoff at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondReportingLanding(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond reporting landing. "
+        Trace.WriteLine("Controller step RespondReportingLanding at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondStartEngines(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond start engines. "
+        Trace.WriteLine("Controller step RespondStartEngines at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub RespondWeatherRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "respond weather request. "
+        Trace.WriteLine("Controller step RespondWeatherRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub ResumeOwnNorm(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "resume own norm. "
+        Trace.WriteLine("Controller step ResumeOwnNorm at " & Now.ToLongTimeString)
     End Sub
 
     Private Const RoMCPDLC As String = ""
@@ -1053,7 +1109,7 @@ Partial Public Class Controller
     Private Const STARTag As String = "STARTag"
 
     Private Sub SayAgain(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "say again. "
+        Trace.WriteLine("Controller step SayAgain at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1077,15 +1133,15 @@ Partial Public Class Controller
     End Function
 
     Private Sub SendTaxi(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "send taxi. "
+        Trace.WriteLine("Controller step SendTaxi at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SendTaxiToRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "send taxi to runway. "
+        Trace.WriteLine("Controller step SendTaxiToRunway at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SendToAtc(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "send to atc. "
+        Trace.WriteLine("Controller step SendToAtc at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1128,35 +1184,35 @@ Partial Public Class Controller
     End Sub
 
     Private Sub SetUpArrivalStrings(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "set up arrival strings. "
+        Trace.WriteLine("Controller step SetUpArrivalStrings at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "set up contact approach. "
+        Trace.WriteLine("Controller step SetUpContactApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        p1 &= "set up gpsapproach. "
+        Trace.WriteLine("Controller step SetUpGPSApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        p1 &= "set up rnavapproach. "
+        Trace.WriteLine("Controller step SetUpRNAVApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "set up vfrapproach. "
+        Trace.WriteLine("Controller step SetUpVFRApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        p1 &= "set up vorapproach. "
+        Trace.WriteLine("Controller step SetUpVORApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        p1 &= "set up visual approach. "
+        Trace.WriteLine("Controller step SetUpVisualApproach at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        p1 &= "setup intermediate direction. "
+        Trace.WriteLine("Controller step SetupIntermediateDirection at " & Now.ToLongTimeString)
     End Sub
 
     Private Function SignOffPhrase(Optional Brief As Boolean = False) As String
@@ -1175,11 +1231,11 @@ Partial Public Class Controller
     Private Const Simtype As String = "Simtype"
 
     Private Sub SimtypeRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "simtype request. "
+        Trace.WriteLine("Controller step SimtypeRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Function SpeakSTARClearance() As String
-        Return " speak starclearance"
+        Return ""
     End Function
 
     Public Class SpeechInteractionItem
@@ -1198,10 +1254,10 @@ Partial Public Class Controller
         Return GetATCSignoff(Brief)
     End Function
 
-    Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = "Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE"
+    Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = " VFR services are not available."
 
     Private Sub StartPushRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "start push request. "
+        Trace.WriteLine("Controller step StartPushRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Const StartUp As String = "StartUp"
@@ -1220,11 +1276,11 @@ Partial Public Class Controller
     Private Const TakeOff2 As String = "TakeOff2"
 
     Private Sub TakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction)
-        p1 &= "take off clearance. "
+        Trace.WriteLine("Controller step TakeOffClearance at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub TakeOffReport(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "take off report. "
+        Trace.WriteLine("Controller step TakeOffReport at " & Now.ToLongTimeString)
     End Sub
 
     Private Const Takeoff1 As String = "Takeoff1"
@@ -1232,11 +1288,11 @@ Partial Public Class Controller
     Private Const Taxi As String = "Taxi"
 
     Private Sub TaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "taxi request. "
+        Trace.WriteLine("Controller step TaxiRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub Taxi_Instr_Rwy(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "taxi instr rwy. "
+        Trace.WriteLine("Controller step Taxi_Instr_Rwy at " & Now.ToLongTimeString)
     End Sub
 
     Private Const ToAirport As String = "ToAirport"
@@ -1270,7 +1326,7 @@ Partial Public Class Controller
     End Enum
 
     Private Function UntilPassingFinalApproachFixPhrase() As String
-        Return " until passing final approach fix phrase"
+        Return ""
     End Function
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1279,7 +1335,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub UpdateICAOCodes(ByRef p1 As String)
-        p1 &= "update icaocodes. "
+        Trace.WriteLine("Controller step UpdateICAOCodes at " & Now.ToLongTimeString)
     End Sub
 
     ''' <summary>
@@ -1307,15 +1363,15 @@ Partial Public Class Controller
     Private Const VFRFromto As String = "VFRFromto"
 
     Private Function VFRShouldFlightFollow() As String
-        Return " vfrshould flight follow"
+        Return ""
     End Function
 
-    Private Function VFRStayOnTower(p1 As Object) As String
-        Return " vfrstay on tower"
+    Private Function VFRStayOnTower(Optional Brief As Boolean = False) As String
+        Return If(Brief, "", "remain this frequency until clear of the class delta airspace.")
     End Function
 
     Private Sub VFRTaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "vfrtaxi request. "
+        Trace.WriteLine("Controller step VFRTaxiRequest at " & Now.ToLongTimeString)
     End Sub
 
     Private Const VISIBILITY As String = "VISIBILITY"
@@ -1382,45 +1438,45 @@ Partial Public Class Controller
 
     Private blnSuppressVICALT As Boolean
 
-    Private Const cTrace As String = " c trace "
+    Private Const cTrace As String = "ProcessSpeechRecognized at "
 
     Private Function checkenrouteflightinstructions(p1 As Object, p2 As Object) As String
-        Return " checkenrouteflightinstructions"
+        Return ""
     End Function
 
     Private cmdAirport As Airport
 
     Private Const fcontrollercleared As String = "fcontrollercleared"
 
-    Private Const gATCApprClearedTo As String = " appr cleared to "
+    Private Const gATCApprClearedTo As String = " cleared "
 
     Private Const gATCDescendAndMaintain As String = " descend and maintain "
 
-    Private Const gATCDescent As String = " descent "
+    Private Const gATCDescent As String = " arrival, descend via the arrival"
 
-    Private Const gATCFlightCall As String = " flight call "
+    Private Const gATCFlightCall As String = " cross "
 
-    Private Const gATCForSequencing As String = " for sequencing "
+    Private Const gATCForSequencing As String = " for sequencing."
 
-    Private Const gATCMaintain As String = "gATCMaintain"
+    Private Const gATCMaintain As String = " maintain "
 
-    Private Const gATCMayContinue As String = "gATCMayContinue"
+    Private Const gATCMayContinue As String = " roger, continue."
 
-    Private Const gATCMessageNull As String = "gATCMessageNull"
+    Private Const gATCMessageNull As String = "roger"
 
-    Private Const gATCNasTransitionRoute As String = " nas transition route "
+    Private Const gATCNasTransitionRoute As String = " transition"
 
     Private Const gATCOn As String = " on "
 
-    Private Const gATCPleaseHoldShort As String = "gATCPleaseHoldShort"
+    Private Const gATCPleaseHoldShort As String = " hold short "
 
-    Private Const gATCRoute As String = " route "
+    Private Const gATCRoute As String = " via "
 
-    Private Const gATCRwy As String = " rwy "
+    Private Const gATCRwy As String = " runway "
 
-    Private Const gATCSaDacL As String = "gATCSaDacL"
+    Private Const gATCSaDacL As String = " say altitude."
 
-    Private Const gATCUntil As String = " until "
+    Private Const gATCUntil As String = " until established, maintain "
 
     Private Const gAcftSquawksModeC As String = "gAcftSquawksModeC"
 
@@ -1432,14 +1488,14 @@ Partial Public Class Controller
 
     Private Const gFPTrimChar As String = "gFPTrimChar"
 
-    Private Const gNoFinalApproachFound As String = "gNoFinalApproachFound"
+    Private Const gNoFinalApproachFound As String = " no published approach for this runway, expect vectors for a visual approach."
 
     Private Const gPreDefVectorFAF As String = "gPreDefVectorFAF"
 
     Private Const gPreDefVectorMAP As String = "gPreDefVectorMAP"
 
     Private Function gabv(p1 As Object) As String
-        Return " gabv"
+        Return ""
     End Function
 
     Private Const gsCommandClearedForTakeoff As String = "gsCommandClearedForTakeoff"
@@ -1576,27 +1632,27 @@ Partial Public Class Controller
 
     Private Const gsSpokenContact As String = " contact "
 
-    Private Const gsSpokenContactNear As String = " contact near "
+    Private Const gsSpokenContactNear As String = " contact "
 
-    Private Const gsSpokenEnd As String = " end "
+    Private Const gsSpokenEnd As String = ", good day."
 
-    Private Const gsSpokenEndIFR As String = " end ifr "
+    Private Const gsSpokenEndIFR As String = ", good day."
 
-    Private Const gsSpokenEndVFR As String = " end vfr "
+    Private Const gsSpokenEndVFR As String = ", good day."
 
-    Private Const gsTextCancelKeyword As String = "gsTextCancelKeyword"
+    Private Const gsTextCancelKeyword As String = "cancel"
 
-    Private Const gsTextCancelReply As String = " cancel reply "
+    Private Const gsTextCancelReply As String = " cancellation received."
 
-    Private Const gsTextContactController As String = " contact controller "
+    Private Const gsTextContactController As String = " contact "
 
-    Private Const gsTextContactFarIFR As String = " contact far ifr "
+    Private Const gsTextContactFarIFR As String = " contact "
 
-    Private Const gsTextContactFarVFR As String = " contact far vfr "
+    Private Const gsTextContactFarVFR As String = " contact "
 
-    Private Const gsTextContactNearIFR As String = " contact near ifr "
+    Private Const gsTextContactNearIFR As String = " contact "
 
-    Private Const gsTextContactNearVFR As String = " contact near vfr "
+    Private Const gsTextContactNearVFR As String = " contact "
 
     Private Const gsTextOnFrequency As String = " on "
 
@@ -1607,27 +1663,27 @@ Partial Public Class Controller
 
     Private Const kCancel As String = "kCancel"
 
-    Private Const kChangeToMsg As String = " change to msg "
+    Private Const kChangeToMsg As String = " contact "
 
-    Private Const kComma As String = " comma "
+    Private Const kComma As String = ", "
 
     Private Const kControllerTowerHandoffTrigger As String = "kControllerTowerHandoffTrigger"
 
     Private Const kDrawString As String = "kDrawString"
 
-    Private Const kExpectOn As String = " expect on "
+    Private Const kExpectOn As String = " expect "
 
-    Private Const kOffCoursePilotResponseToVector As String = " off course pilot response to vector "
+    Private Const kOffCoursePilotResponseToVector As String = " turn heading "
 
-    Private Const kRogerFor As String = " roger for "
+    Private Const kRogerFor As String = " roger, expect "
 
-    Private Const kRogerMsg As String = "kRogerMsg"
+    Private Const kRogerMsg As String = " roger."
 
     Private Const kTower As String = "kTower"
 
-    Private Const kkCallSign As String = " call sign "
+    Private Const kkCallSign As String = " callsign"
 
-    Private Const kkRogerFor As String = " roger for "
+    Private Const kkRogerFor As String = " roger, expect "
 
     Private mAllowDescentPending As Boolean
 
@@ -1686,7 +1742,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnDirectToWaitOver(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on direct to wait over. "
+        Trace.WriteLine("Controller step rOnDirectToWaitOver at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnFinalClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1719,15 +1775,15 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedApproachDelayedDescent(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach delayed descent. "
+        Trace.WriteLine("Controller step rOnReachedApproachDelayedDescent at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedApproachIAF(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach iaf. "
+        Trace.WriteLine("Controller step rOnReachedApproachIAF at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedApproachInitialFix(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach initial fix. "
+        Trace.WriteLine("Controller step rOnReachedApproachInitialFix at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedApproachRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1740,19 +1796,29 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedApproachStartWpt(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach start wpt. "
+        Trace.WriteLine("Controller step rOnReachedApproachStartWpt at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedApproachTransitionZone(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached approach transition zone. "
+        Trace.WriteLine("Controller step rOnReachedApproachTransitionZone at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedArrivalManualTermination(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached arrival manual termination. "
+        Trace.WriteLine("Controller step rOnReachedArrivalManualTermination at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReachedArrivalSetup(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached arrival setup. "
+    ''' <summary>
+    ''' Time to set up the arrival: the destination's runway, arrival and approach are chosen (once
+    ''' per flight) and the pilot is told what to expect.
+    ''' </summary>
+    Private Sub rOnReachedArrivalSetup(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.LongHandledTriggers.Contains("ArrivalSetup") Then Return
+        gATCFlt.State.LongHandledTriggers.Add("ArrivalSetup")
+        SetUpIFRArrivalAsync(True, True)
+        If gATC.AssignedApproach IsNot Nothing AndAlso gATC.AssignedRunway IsNot Nothing Then
+            CallSignStr &= ", expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway & "."
+            PrntStr = "Expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway
+        End If
     End Sub
 
     Private Sub rOnReachedCenterRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1763,7 +1829,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedDepartureManualTermination(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached departure manual termination. "
+        Trace.WriteLine("Controller step rOnReachedDepartureManualTermination at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedDepartureRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1776,11 +1842,11 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedFinalApproachZoneRadius(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached final approach zone radius. "
+        Trace.WriteLine("Controller step rOnReachedFinalApproachZoneRadius at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedFinalGoAroundDistance(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached final go around distance. "
+        Trace.WriteLine("Controller step rOnReachedFinalGoAroundDistance at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedFinalTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1793,51 +1859,58 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedFirstApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached first approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedFirstApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedFirstSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached first starwaypoint. "
+        Trace.WriteLine("Controller step rOnReachedFirstSTARWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached first vectored approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedFirstVectoredApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedFlightPlanSetupZone(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached flight plan setup zone. "
+        Trace.WriteLine("Controller step rOnReachedFlightPlanSetupZone at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedLastApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached last approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedLastApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedLastSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached last starwaypoint. "
+        Trace.WriteLine("Controller step rOnReachedLastSTARWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached last vectored approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedLastVectoredApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedNextApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached next approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedNextApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedNextFltPlanWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached next flt plan waypoint. "
+        Trace.WriteLine("Controller step rOnReachedNextFltPlanWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedNextSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached next starwaypoint. "
+        Trace.WriteLine("Controller step rOnReachedNextSTARWaypoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached next vectored approach waypoint. "
+        Trace.WriteLine("Controller step rOnReachedNextVectoredApproachWaypoint at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReachedTODNextAltitude(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached todnext altitude. "
+    ''' <summary>The next step of the descent: down to the next altitude of the route, not below the minimum.</summary>
+    Private Sub rOnReachedTODNextAltitude(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim nextAlt As Integer = gATC.AssignedAltitude
+        If gATCFlt.NextWaypoint IsNot Nothing AndAlso gATCFlt.NextWaypoint.TargetAltitude > 0 Then nextAlt = gATCFlt.NextWaypoint.TargetAltitude
+        nextAlt = Math.Max(nextAlt, gATCFlt.FlightMinAltitude)
+        If nextAlt <= 0 OrElse nextAlt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = nextAlt
+        CallSignStr &= ", descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
     ''' <summary>Departing aircraft leaves the tower's airspace: IFR goes to departure, VFR is released.</summary>
@@ -1856,19 +1929,19 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnReachedVectorStartPoint(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached vector start point. "
+        Trace.WriteLine("Controller step rOnReachedVectorStartPoint at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedVectoredApproachTODDistance(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached vectored approach toddistance. "
+        Trace.WriteLine("Controller step rOnReachedVectoredApproachTODDistance at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReachedZoneAwayFromDestination(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on reached zone away from destination. "
+        Trace.WriteLine("Controller step rOnReachedZoneAwayFromDestination at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnReturnedToCourse(ByRef p1 As String, ByRef p2 As String)
-        p1 &= "r on returned to course. "
+        Trace.WriteLine("Controller step rOnReturnedToCourse at " & Now.ToLongTimeString)
     End Sub
 
     Private Sub rOnRunwayClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1882,22 +1955,22 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rResolveSpeechInteraction(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        p1 &= "r resolve speech interaction. "
+        Trace.WriteLine("Controller step rResolveSpeechInteraction at " & Now.ToLongTimeString)
     End Sub
 
     Private Function sGetSignOff(Optional Brief As Boolean = False) As String
         Return GetATCSignoff(Brief)
     End Function
 
-    Private Const sIGNORE As String = "sIGNORE"
+    Private Const sIGNORE As String = ""
 
-    Private Const sprIFRDeparture As String = "sprIFRDeparture"
+    Private Const sprIFRDeparture As String = " ifrdeparture "
 
     Private Const sprTurnLeftRightHeadingOnTakeoff As String = "sprTurnLeftRightHeadingOnTakeoff"
 
     Private Const sprUseRunwayHeading As String = "sprUseRunwayHeading"
 
-    Private Const sprVFRDeparture As String = "sprVFRDeparture"
+    Private Const sprVFRDeparture As String = " vfrdeparture "
 
     Private Const sprVFRRemainPattern As String = "sprVFRRemainPattern"
 

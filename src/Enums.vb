@@ -850,4 +850,14 @@ Public Enum TaxiPointType As Integer
     Unknown = 3
     Hold_Short_No_Draw = 6
     ILS_Hold_Short_No_Draw = 7
+    ' Point kinds the taxiway maintenance map colours (frmTaxiwayGateMnt AddTaxiPoints). They are
+    ' not in the data model's TaxiPointType, so no stored point has them.
+    RUNWAY_START_POSITION = 8
+    RUNWAY_END_POSITION = 9
+    PARKING_HANGAR = 10
+    TAXI_HOTSPOT_INBOUND = 11
+    TAXI_HOTSPOT_OUTBOUND = 12
+    RUNWAY_DESTINATION = 13
+    TAXI_PARKING_AREA_BEGIN = 14
+    BOARDING_RAMP_GA_SMALL = 15
 End Enum

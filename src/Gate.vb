@@ -50,13 +50,13 @@ Public Class Gate
             Select Case Type
                 Case ParkingAreaType.Dock_GA
                     Return "Dock"
-                Case ParkingAreaType.LargeAirlinerTerminal, ParkingAreaType.MediumAirlinerTerminal, ParkingAreaType.SmallAirlinerTerminal
+                Case ParkingAreaType.Gate_Heavy, ParkingAreaType.Gate_Medium, ParkingAreaType.Gate_Small
                     Return "Terminal"
                 Case ParkingAreaType.Ramp_Cargo
                     Return "Cargo"
                 Case ParkingAreaType.Ramp_GA, ParkingAreaType.Ramp_GA_Large, ParkingAreaType.Ramp_GA_Medium, ParkingAreaType.Ramp_GA_Small
                     Return "GA"
-                Case ParkingAreaType.Ramp_Mil_Cargo, ParkingAreaType.Ramp_Mil_Combo
+                Case ParkingAreaType.Ramp_Mil_Cargo, ParkingAreaType.Ramp_Mil_Combat
                     Return "Mil. Ramp"
             End Select
         End Get

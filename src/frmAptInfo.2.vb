@@ -146,10 +146,10 @@ Partial Public Class frmAptInfo
 
         ' Gates are shown in GateNameComparer order. The gate markers are rebuilt from this same
         ' list.
-        gateListView = New BindingListView(Of Gate)(Airport.GateList)
+        mcolGates = New BindingListView(Of Gate)(Airport.GateList)
         Dim gateSort As New GateNameComparer
-        gateListView.ApplySort(gateSort)
-        bsGates.DataSource = gateListView
+        mcolGates.ApplySort(gateSort)
+        bsGates.DataSource = mcolGates
 
         LoadGateMarkers()
     End Sub
@@ -262,7 +262,7 @@ Partial Public Class frmAptInfo
                 ' The Airport getter reads bsAirport.Current, so this query depends on DataSource
                 ' having been set above.
                 Dim allAirlines = (From g As Gate In Airport.GateList
-                        Select g.AirlineNames).Distinct.ToList()
+                        Select g.AssignedAirlines).Distinct.ToList()
 
                 Dim allAirlines2 = New List(Of Airline)
 
@@ -270,7 +270,7 @@ Partial Public Class frmAptInfo
                     allAirlines2.AddRange(e)
                 Next
 
-                allAirlines2 = allAirlines2.Distinct().OrderBy(Of String)(Function(x) x.Description).ToList
+                allAirlines2 = allAirlines2.Distinct().OrderBy(Of String)(Function(x) x.Name).ToList
 
                 EnableDisableGateTab()
 

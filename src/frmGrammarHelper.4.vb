@@ -413,7 +413,7 @@ Partial Public Class frmGrammarHelper
     Private Sub SingleTrainerClosed(ByVal sender As System.Object,
                                    ByVal e As System.EventArgs)
         'The practice application has ended.
-        UIAction(Of ListBox)(lbPersonalTrainingPhrases, Sub(lb) lb.Items.Clear())
+        UIAction(Of ListBox)(lbPersonalTrainingPhrases, Sub(lb) CType(lb, ListBox).Items.Clear())
 
         Dim filepath As String = gGrammarDirectory & "PersonalTraining.txt"
 
@@ -428,7 +428,7 @@ Partial Public Class frmGrammarHelper
                 Dim thisPhrase As String = filecontents(index)
                 If Not String.IsNullOrEmpty(thisPhrase) Then
 
-                    UIAction(Of ListBox)(lbPersonalTrainingPhrases, Sub(lb) lb.Items.Add(thisPhrase))
+                    UIAction(Of ListBox)(lbPersonalTrainingPhrases, Sub(lb) CType(lb, ListBox).Items.Add(thisPhrase))
 
                 End If
 

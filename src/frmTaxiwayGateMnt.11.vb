@@ -173,7 +173,7 @@ Partial Public Class frmTaxiwayGateMnt
                                 ' Airline codes run from column 8 to the first empty field;
                                 ' codes with no matching airline are skipped.
                                 If String.IsNullOrEmpty(line(airlIdx)) = True Then Exit For
-                                Dim foundAirline = Airlines.ToList.Find(Function(al) al.Code_ICAO = Trim(line(airlIdx)))
+                                Dim foundAirline = Airlines.ToList.Find(Function(al) al.ICAO_Code = Trim(line(airlIdx)))
                                 If foundAirline IsNot Nothing Then
                                     newGate.AssignedAirlines.Add(foundAirline)
                                 End If

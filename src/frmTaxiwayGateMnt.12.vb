@@ -138,7 +138,7 @@ Partial Public Class frmTaxiwayGateMnt
                         If fields.Count > 8 Then
                             For i As Integer = 8 To fields.Count - 1
                                 'Validate that the code is a defined Airline
-                                Dim curAirline = Airlines.ToList.Find(Function(a) a.AirlineCode = fields(i))
+                                Dim curAirline = Airlines.ToList.Find(Function(a) a.ICAO_Code = fields(i))
                                 If curAirline IsNot Nothing Then
                                     newGate.AssignedAirlines.Add(curAirline)
                                 End If
@@ -184,9 +184,9 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub ReadAptGatesBackgroundTaskStatusUpdate(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadAptGates.ProgressChanged
         'Update the progress labels
-        SetLabelText(My.Resources.lblReadCSVPercentDone + CStr(e.ProgressPercentage), lblGatesPercentDone)
+        SetText(My.Resources.lblReadCSVPercentDone + CStr(e.ProgressPercentage), lblGatesPercentDone)
         ' This count is written by the worker thread and read here on the UI thread.
-        SetLabelText(My.Resources.lblReadCSVLinesProcessed + CStr(mNumGatesProcessed), lblGatesProcessed)
+        SetText(My.Resources.lblReadCSVLinesProcessed + CStr(mNumGatesProcessed), lblGatesProcessed)
     End Sub
 
 End Class

@@ -174,18 +174,18 @@ Partial Public Class frmTaxiwayGateMnt
         ' 0 with nothing loaded is the start of a run, so only the bare captions are shown.
         If e.ProgressPercentage = 0 Then
             If c156923944c5b917a56d6f9638a45ced8 = 0 Then
-                SetTextPropertySafely("Taxiways: ", lblCentersPercentDone)
-                SetTextPropertySafely("Loaded: ", lblCentersDone)
+                SetText("Taxiways: ", lblCentersPercentDone)
+                SetText("Loaded: ", lblCentersDone)
                 Exit Sub
             End If
         End If
-        SetTextPropertySafely("Taxiways: " & e.ProgressPercentage, lblCentersPercentDone)
-        SetTextPropertySafely("Loaded: " & c156923944c5b917a56d6f9638a45ced8, lblCentersDone)
+        SetText("Taxiways: " & e.ProgressPercentage, lblCentersPercentDone)
+        SetText("Loaded: " & c156923944c5b917a56d6f9638a45ced8, lblCentersDone)
     End Sub
 
     Private Sub bkgwkrReadCenters_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadCenters.RunWorkerCompleted
         gTaxiMntImportInProgress = False
-        SetCursorPropertySafely(Cursors.Default, Me)
+        SetCursor(Cursors.Default, Me)
     End Sub
 
     Private Sub bkgwkrReadMakeRwysXMLAirports_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.DoWork
@@ -196,8 +196,8 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub bkgwkrReadMakeRwysXMLAirports_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.ProgressChanged
         ' The percentage is not shown here, only the processed count.
-        SetTextPropertySafely("Taxiways: ", lblTaxiwayPercentDone)
-        SetTextPropertySafely("Processed: " & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+        SetText("Taxiways: ", lblTaxiwayPercentDone)
+        SetText("Processed: " & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
     End Sub
     Private Sub bkgwkrReadMakeRwysXMLAirports_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.RunWorkerCompleted
         gTaxiMntImportInProgress = False
@@ -237,7 +237,7 @@ Partial Public Class frmTaxiwayGateMnt
         Catch ex As Exception
             ' On a failed delete the import stops here and the load below is skipped.
             Dim mr = MsgBox("Error with SQL delete: " & ex.ToString, MsgBoxStyle.Exclamation, Nothing)
-            SetCursorPropertySafely(Cursors.Default, Me)
+            SetCursor(Cursors.Default, Me)
             Exit Sub
         End Try
 
@@ -247,7 +247,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
 
         bkgwkrReadAllTaxiways_RunWorkerCompleted()
-        SetCursorPropertySafely(Cursors.Default, Me)
+        SetCursor(Cursors.Default, Me)
     End Sub
 
 End Class

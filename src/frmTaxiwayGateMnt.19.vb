@@ -260,17 +260,17 @@ Partial Public Class frmTaxiwayGateMnt
         ' removes them even when no new rows were inserted.
         c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
         MsgBox("TaxiWay Import Complete.  You will need to review the data.  Specifically, zooming in or out within the MAP tab will reposition the taxiways.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
-        cd9fc13ca5832ef784d984c9cb5380725()
+        MakeAllPaths()
         cba97596e57f25e06bc0b1db54d5b544d()
         If CurAirport IsNot Nothing Then
             ' The airport is reloaded by ICAO code so the bound lists pick up the new rows before
             ' ResetBindings.
-            CurAirport = c62b376842b305bb312c6cce400a13a98(CurAirport.ICAO_Code)
+            CurAirport = FetchAptFromSQL(CurAirport.ICAO_Code)
             txtICAO.Text = CurAirport.ICAO_Code
             bsTaxiPaths.ResetBindings(False)
             bsTaxiPoints.ResetBindings(False)
             bsGates.ResetBindings(False)
-            cec1fb074531ac9162c047c26e17173a7()
+            MakeAllPoints()
             tabsMain.SelectedTab = tabMap
         End If
         SetCursor(Cursors.Default, Me)
@@ -282,14 +282,14 @@ Partial Public Class frmTaxiwayGateMnt
         c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
         Dim savedCount As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
         Dim result As MsgBoxResult = MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
-        c025bb9440dce5023fd5c9fbff8cf613d()
+        HideGates()
         If CurAirport IsNot Nothing Then
-            CurAirport = c62b376842b305bb312c6cce400a13a98(CurAirport.ICAO_Code)
+            CurAirport = FetchAptFromSQL(CurAirport.ICAO_Code)
             txtICAO.Text = CurAirport.ICAO_Code
             bsTaxiPaths.ResetBindings(False)
             bsTaxiPoints.ResetBindings(False)
             bsGates.ResetBindings(False)
-            c1f927f1ff86e0d47883b09056555b368()
+            ShowGates()
             tabsMain.SelectedTab = tabMap
         End If
     End Sub

@@ -18,7 +18,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' One instance per form, because Random objects created in quick succession on .NET Framework
     ''' share a time-based seed and repeat values.
     ''' </summary>
-    Private cae3cc0c4e3438fd52930bdb5f6b741be As New System.Random()
+    Private mRandom As New System.Random()
 
     ''' <summary>
     ''' Each context tracks only the entities it loaded, so base and dynamic records must be saved

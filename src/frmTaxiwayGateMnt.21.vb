@@ -171,7 +171,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub chkGateAirlineFilter_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkGateAirlineFilter.CheckedChanged
         mbShowGateAirlines = chkGateAirlineFilter.Checked
         ' The checkbox state is stored so the choice is remembered next time.
-        gAppDataMgr.SetBooleanValue("", mbShowGateAirlines, True)
+        gAppDataMgr.SetBooleanValue(P2AAPPREG.FILTER_GATE_BY_AIRLINE, mbShowGateAirlines, True)
         If mbShowGateAirlines Then
             UpdateGateDisplay()
         Else
@@ -183,7 +183,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub chkGateTypeFilter_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkGateTypeFilter.CheckedChanged
         mbShowGateTypes = chkGateTypeFilter.Checked
-        gAppDataMgr.SetBooleanValue("", mbShowGateTypes, True)
+        gAppDataMgr.SetBooleanValue(P2AAPPREG.FILTER_GATE_BY_GATE_TYPE, mbShowGateTypes, True)
         If mbShowGateTypes Then
             UpdateGateDisplay()
         Else

@@ -248,8 +248,8 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub bkgwkrReadXPAptGates_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadXPAptGates.ProgressChanged
         ' BackgroundWorker raises this on the thread that started it, so the labels can be set
         ' here. mnGatesProcessed is read while the worker may still be changing it.
-        Call SetLabel("Gates Done: " & e.ProgressPercentage.ToString, lblGatesPercentDone)
-        Call SetLabel("Gates Processed: " & mnGatesProcessed.ToString, lblGatesProcessed)
+        Call SetText("Gates Done: " & e.ProgressPercentage.ToString, lblGatesPercentDone)
+        Call SetText("Gates Processed: " & mnGatesProcessed.ToString, lblGatesProcessed)
     End Sub
 
     Private Sub bkgwkrReadXPAptGates_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadXPAptGates.RunWorkerCompleted
@@ -267,7 +267,7 @@ Partial Public Class frmTaxiwayGateMnt
             If Not CurAirport Is Nothing Then
                 ' The airport is fetched again by ICAO code so the bindings below show the saved
                 ' gates.
-                CurAirport = GetInstanceOfAirportByICAOCode(CurAirport.ICAO_Code)
+                CurAirport = FetchAptFromSQL(CurAirport.ICAO_Code)
                 txtICAO.Text = CurAirport.ICAO_Code
                 bsTaxiPaths.ResetBindings(False)
                 bsTaxiPoints.ResetBindings(False)

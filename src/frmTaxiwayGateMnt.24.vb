@@ -84,31 +84,30 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    Private c1e3d5bfc6c169dd565618e14a4919d80 As GMap.NET.WindowsForms.GMapMarker
-    Private c89496b1f25236c6ad33465edbcb1b6a8 As GMap.NET.WindowsForms.GMapRoute
+    Private MouseHasEnteredAMarker As GMap.NET.WindowsForms.GMapMarker
+    Private MouseHasEnteredARoute As GMap.NET.WindowsForms.GMapRoute
     Private ce70a851d766b9a9ef6a80468c56c05b6 As Boolean
-    Private c4e8812407f97655a01a5139bd33b5d43 As Boolean
-    Private c639a2ae4eb772254b00839cf80e4d1e4 As TaxiPath
+    Private StartTaxiPath As Boolean
+    Private mcurrentTaxiPath As TaxiPath
     Private c759f841ca1ec7163929a01c530af9a74 As TaxiPoint
     Private c07d3c0ba9162627ceb598253c1b7d193 As TaxiPath
-    Private c87497b80a228da3b9020d8a3c6e23e0d As GMap.NET.PointLatLng
 
     Private Sub tsmiAddNewTaxiPoint_Click(sender As Object, e As EventArgs) Handles tsmiAddNewTaxiPoint.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing Then
+        If MouseHasEnteredARoute IsNot Nothing Then
             ' The new point's path is made current in bsTaxiPaths before it is created. The point
             ' has type Normal and sits at the position stored in
-            ' c87497b80a228da3b9020d8a3c6e23e0d.
-            c07d3c0ba9162627ceb598253c1b7d193 = CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath)
+            ' GMap1PosPrev.
+            c07d3c0ba9162627ceb598253c1b7d193 = CType(MouseHasEnteredARoute.Tag, TaxiPath)
             bsTaxiPaths.Position = bsTaxiPaths.IndexOf(c07d3c0ba9162627ceb598253c1b7d193)
-            Dim gpt As New GeoPoint With {.GMapPoint = c87497b80a228da3b9020d8a3c6e23e0d}
-            Dim newPoint As TaxiPoint = AddNewTaxiPoint(CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath), gpt, TaxiPointType.Normal)
+            Dim gpt As New GeoPoint With {.GMapPoint = GMap1PosPrev}
+            Dim newPoint As TaxiPoint = AddNewTaxiPoint(CType(MouseHasEnteredARoute.Tag, TaxiPath), gpt, TaxiPointType.Normal)
         End If
     End Sub
 
     Private Sub tsmiDeleteTaxiPath_Click(sender As Object, e As EventArgs) Handles tsmiDeleteTaxiPath.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing Then
+        If MouseHasEnteredARoute IsNot Nothing Then
             Try
-                Dim path As TaxiPath = CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath)
+                Dim path As TaxiPath = CType(MouseHasEnteredARoute.Tag, TaxiPath)
                 If path Is Nothing Then
                     Exit Sub
                 End If
@@ -132,9 +131,9 @@ Partial Public Class frmTaxiwayGateMnt
                 c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Remove(path)
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.EndEdit()
-                c89496b1f25236c6ad33465edbcb1b6a8 = Nothing
-                cd9fc13ca5832ef784d984c9cb5380725()
-                cec1fb074531ac9162c047c26e17173a7()
+                MouseHasEnteredARoute = Nothing
+                MakeAllPaths()
+                MakeAllPoints()
             Catch ex As Exception
                 Trace.WriteLine("" & ex.ToString())
                 Trace.WriteLine(ex.ToString())
@@ -143,9 +142,9 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub tsmiDeleteTaxiPoint_Click(sender As Object, e As EventArgs) Handles tsmiDeleteTaxiPoint.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
+        If MouseHasEnteredAMarker IsNot Nothing Then
             Try
-                Dim tpt As TaxiPoint = CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint)
+                Dim tpt As TaxiPoint = CType(MouseHasEnteredAMarker.Tag, TaxiPoint)
                 ' Only a point shared by two or more paths is deleted. A point on zero or one path
                 ' stays, although the edit, save and redraw steps below still run.
                 If tpt.TaxiPaths.Count > 1 Then
@@ -187,13 +186,13 @@ Partial Public Class frmTaxiwayGateMnt
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.EndEdit()
                 c66196d167ec480b5a0ee30c3b1a39dc1.SaveChangesAsync()
-                c1e3d5bfc6c169dd565618e14a4919d80 = Nothing
-                c4e8812407f97655a01a5139bd33b5d43 = False
+                MouseHasEnteredAMarker = Nothing
+                StartTaxiPath = False
                 ce70a851d766b9a9ef6a80468c56c05b6 = False
                 ' The wait cursor covers both calls that follow.
                 SetCursor(Cursors.WaitCursor, Me)
-                cd9fc13ca5832ef784d984c9cb5380725()
-                cec1fb074531ac9162c047c26e17173a7()
+                MakeAllPaths()
+                MakeAllPoints()
                 SetCursor(Cursors.Default, Me)
             Catch ex As Exception
                 Trace.WriteLine("" & ex.ToString())
@@ -203,8 +202,8 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub tsmiHoldShortPtType_Click(sender As Object, e As EventArgs) Handles tsmiHoldShortPtType.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
-            If TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
+        If MouseHasEnteredAMarker IsNot Nothing Then
+            If TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
                 ' The combo indices must line up with the item order in cbTaxiPointType: 1 Normal,
                 ' 2 Hold_Short, 4 ILS_Hold_Short, 5 Parking. Changing the item list breaks these
                 ' handlers.
@@ -212,51 +211,51 @@ Partial Public Class frmTaxiwayGateMnt
                 bsTaxiPoints.EndEdit()
                 ' Setting the enum directly after EndEdit leaves the entity with this type
                 ' whatever the combo binding pushed.
-                CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint).Type = TaxiPointType.Hold_Short
+                CType(MouseHasEnteredAMarker.Tag, TaxiPoint).Type = TaxiPointType.Hold_Short
             End If
         End If
     End Sub
 
     Private Sub tsmiILSHoldShortPtType_Click(sender As Object, e As EventArgs) Handles tsmiILSHoldShortPtType.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing AndAlso TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
+        If MouseHasEnteredAMarker IsNot Nothing AndAlso TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
             cbTaxiPointType.SelectedIndex = 4
             bsTaxiPoints.EndEdit()
-            CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint).Type = TaxiPointType.ILS_Hold_Short
+            CType(MouseHasEnteredAMarker.Tag, TaxiPoint).Type = TaxiPointType.ILS_Hold_Short
         End If
     End Sub
 
     Private Sub tsmiNormalPtType_Click(sender As Object, e As EventArgs) Handles tsmiNormalPtType.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
-            If TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
+        If MouseHasEnteredAMarker IsNot Nothing Then
+            If TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
                 cbTaxiPointType.SelectedIndex = 1
                 bsTaxiPoints.EndEdit()
-                CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint).Type = TaxiPointType.Normal
+                CType(MouseHasEnteredAMarker.Tag, TaxiPoint).Type = TaxiPointType.Normal
             End If
         End If
     End Sub
 
     Private Sub tsmiParkingPtType_Click(sender As Object, e As EventArgs) Handles tsmiParkingPtType.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
-            If TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
+        If MouseHasEnteredAMarker IsNot Nothing Then
+            If TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
                 cbTaxiPointType.SelectedIndex = 5
                 bsTaxiPoints.EndEdit()
-                CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint).Type = TaxiPointType.Parking
+                CType(MouseHasEnteredAMarker.Tag, TaxiPoint).Type = TaxiPointType.Parking
             End If
         End If
     End Sub
 
     Private Sub tsmiDeleteGate_Click(sender As Object, e As EventArgs) Handles tsmiDeleteGate.Click
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
+        If MouseHasEnteredAMarker IsNot Nothing Then
             Try
                 ' A Tag that is not a Gate makes CType throw, and the Catch below logs it.
-                Dim gt As Gate = CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, Gate)
+                Dim gt As Gate = CType(MouseHasEnteredAMarker.Tag, Gate)
                 If gt IsNot Nothing Then
                     bsGates.Remove(gt)
                     CurAirport.Gates.Remove(gt)
                 End If
                 bsGates.EndEdit()
-                c025bb9440dce5023fd5c9fbff8cf613d()
-                c1f927f1ff86e0d47883b09056555b368()
+                HideGates()
+                ShowGates()
             Catch ex As Exception
                 Trace.WriteLine("" & ex.ToString())
                 Trace.WriteLine(ex.ToString())
@@ -267,9 +266,9 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub tsmiAddPathFirstTaxiPt_Click(sender As Object, e As EventArgs) Handles tsmiAddPathFirstTaxiPt.Click
         ' The flag is reset before the point check, so it is cleared even when no point is
         ' selected.
-        c4e8812407f97655a01a5139bd33b5d43 = False
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing AndAlso TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
-            Dim tpt As TaxiPoint = CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint)
+        StartTaxiPath = False
+        If MouseHasEnteredAMarker IsNot Nothing AndAlso TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
+            Dim tpt As TaxiPoint = CType(MouseHasEnteredAMarker.Tag, TaxiPoint)
             ' The new path copies its name, surface, type, weight limit and width from a Taxi-type
             ' path at the point if there is one, otherwise from any path at the point. A point
             ' with no paths leaves the new path with defaults.
@@ -281,21 +280,21 @@ Partial Public Class frmTaxiwayGateMnt
             bsTaxiPaths.Position = bsTaxiPaths.IndexOf(basePath)
             ' AddNew keeps the path pending in bsTaxiPaths until EndEdit runs in the second-point
             ' step.
-            c639a2ae4eb772254b00839cf80e4d1e4 = CType(bsTaxiPaths.AddNew(), TaxiPath)
-            c639a2ae4eb772254b00839cf80e4d1e4.Airport = CurAirport
+            mcurrentTaxiPath = CType(bsTaxiPaths.AddNew(), TaxiPath)
+            mcurrentTaxiPath.Airport = CurAirport
             If basePath IsNot Nothing Then
-                c639a2ae4eb772254b00839cf80e4d1e4.Name = basePath.Name
-                c639a2ae4eb772254b00839cf80e4d1e4.SurfaceType = basePath.SurfaceType
-                c639a2ae4eb772254b00839cf80e4d1e4.Type = basePath.Type
-                c639a2ae4eb772254b00839cf80e4d1e4.WeightLimit = basePath.WeightLimit
-                c639a2ae4eb772254b00839cf80e4d1e4.Width = basePath.Width
+                mcurrentTaxiPath.Name = basePath.Name
+                mcurrentTaxiPath.SurfaceType = basePath.SurfaceType
+                mcurrentTaxiPath.Type = basePath.Type
+                mcurrentTaxiPath.WeightLimit = basePath.WeightLimit
+                mcurrentTaxiPath.Width = basePath.Width
             End If
             ' Both sides of the many-to-many link are set by hand, and the same is done for the
             ' second point.
-            c639a2ae4eb772254b00839cf80e4d1e4.TaxiPoints.Add(tpt)
-            tpt.TaxiPaths.Add(c639a2ae4eb772254b00839cf80e4d1e4)
+            mcurrentTaxiPath.TaxiPoints.Add(tpt)
+            tpt.TaxiPaths.Add(mcurrentTaxiPath)
             ' Clearing the marker means the second point needs a fresh selection.
-            c1e3d5bfc6c169dd565618e14a4919d80 = Nothing
+            MouseHasEnteredAMarker = Nothing
         End If
         ' The menu items switch to the second-point step even when no point was taken above.
         tsmiAddPathFirstTaxiPt.Enabled = False
@@ -305,34 +304,34 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub tsmiAddTaxiPathSecondTaxiPt_Click(sender As Object, e As EventArgs) Handles tsmiAddTaxiPathSecondTaxiPt.Click
-        c4e8812407f97655a01a5139bd33b5d43 = False
-        If c1e3d5bfc6c169dd565618e14a4919d80 IsNot Nothing Then
-            If TypeOf c1e3d5bfc6c169dd565618e14a4919d80.Tag Is TaxiPoint Then
-                Dim tpt As TaxiPoint = CType(c1e3d5bfc6c169dd565618e14a4919d80.Tag, TaxiPoint)
-                c639a2ae4eb772254b00839cf80e4d1e4.TaxiPoints.Add(tpt)
-                tpt.TaxiPaths.Add(c639a2ae4eb772254b00839cf80e4d1e4)
+        StartTaxiPath = False
+        If MouseHasEnteredAMarker IsNot Nothing Then
+            If TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
+                Dim tpt As TaxiPoint = CType(MouseHasEnteredAMarker.Tag, TaxiPoint)
+                mcurrentTaxiPath.TaxiPoints.Add(tpt)
+                tpt.TaxiPaths.Add(mcurrentTaxiPath)
                 tsmiAddPathFirstTaxiPt.Enabled = True
                 tsmiAddTaxiPathSecondTaxiPt.Enabled = False
                 AddTaxiPath_SelectFirstPoint.Enabled = True
                 AddTaxiPath_SelectSecondPoint.Enabled = False
                 ' The path joins CurAirport only here, after both of its points are set.
-                CurAirport.TaxiPaths.Add(c639a2ae4eb772254b00839cf80e4d1e4)
-                cd9fc13ca5832ef784d984c9cb5380725()
-                cec1fb074531ac9162c047c26e17173a7()
+                CurAirport.TaxiPaths.Add(mcurrentTaxiPath)
+                MakeAllPaths()
+                MakeAllPoints()
                 ' EndEdit commits the row from AddNew. ResetBindings and the position change then
                 ' select the finished path in the list.
                 bsTaxiPaths.EndEdit()
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.ResetBindings(False)
-                bsTaxiPaths.Position = bsTaxiPaths.IndexOf(c639a2ae4eb772254b00839cf80e4d1e4)
+                bsTaxiPaths.Position = bsTaxiPaths.IndexOf(mcurrentTaxiPath)
             End If
         End If
     End Sub
 
     Private Sub tsmiRenamePath_Click(sender As Object, e As EventArgs) Handles tsmiRenamePath.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing Then
+        If MouseHasEnteredARoute IsNot Nothing Then
             Try
-                Dim path As TaxiPath = CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath)
+                Dim path As TaxiPath = CType(MouseHasEnteredARoute.Tag, TaxiPath)
                 If path Is Nothing Then
                     Exit Sub
                 End If
@@ -342,7 +341,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If newName.Length > 0 Then
                     path.Name = newName.ToUpper()
                     ' The route name is updated as well, so the map label matches the path.
-                    c89496b1f25236c6ad33465edbcb1b6a8.Name = path.Name
+                    MouseHasEnteredARoute.Name = path.Name
                     bsTaxiPaths.EndEdit()
                     bsTaxiPaths.ResetBindings(False)
                 End If
@@ -364,30 +363,30 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub tsmiSetPathTypeToTaxi_Click(sender As Object, e As EventArgs) Handles tsmiSetPathTypeToTaxi.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing AndAlso TypeOf c89496b1f25236c6ad33465edbcb1b6a8.Tag Is TaxiPath Then
+        If MouseHasEnteredARoute IsNot Nothing AndAlso TypeOf MouseHasEnteredARoute.Tag Is TaxiPath Then
             ' The combo indices must line up with cbTaxiPathType: 0 Taxi, 1 Runway, 2 Parking.
             cbTaxiPathType.SelectedIndex = 0
             bsTaxiPaths.EndEdit()
-            CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath).Type = TaxiPathType.Taxi
+            CType(MouseHasEnteredARoute.Tag, TaxiPath).Type = TaxiPathType.Taxi
         End If
     End Sub
 
     Private Sub tsmiSetPathTypeToRunway_Click(sender As Object, e As EventArgs) Handles tsmiSetPathTypeToRunway.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing Then
-            If TypeOf c89496b1f25236c6ad33465edbcb1b6a8.Tag Is TaxiPath Then
+        If MouseHasEnteredARoute IsNot Nothing Then
+            If TypeOf MouseHasEnteredARoute.Tag Is TaxiPath Then
                 cbTaxiPathType.SelectedIndex = 1
                 bsTaxiPaths.EndEdit()
-                CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath).Type = TaxiPathType.Runway
+                CType(MouseHasEnteredARoute.Tag, TaxiPath).Type = TaxiPathType.Runway
             End If
         End If
     End Sub
 
     Private Sub ParkingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ParkingToolStripMenuItem.Click
-        If c89496b1f25236c6ad33465edbcb1b6a8 IsNot Nothing Then
-            If TypeOf c89496b1f25236c6ad33465edbcb1b6a8.Tag Is TaxiPath Then
+        If MouseHasEnteredARoute IsNot Nothing Then
+            If TypeOf MouseHasEnteredARoute.Tag Is TaxiPath Then
                 cbTaxiPathType.SelectedIndex = 2
                 bsTaxiPaths.EndEdit()
-                CType(c89496b1f25236c6ad33465edbcb1b6a8.Tag, TaxiPath).Type = TaxiPathType.Parking
+                CType(MouseHasEnteredARoute.Tag, TaxiPath).Type = TaxiPathType.Parking
             End If
         End If
     End Sub

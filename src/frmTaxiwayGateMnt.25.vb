@@ -120,7 +120,7 @@ Partial Public Class frmTaxiwayGateMnt
             btnOnTop.ForeColor = Color.White
             Me.TopMost = False
         End If
-        gAppDataMgr.SetBooleanValue(frmTaxiwayGateMntOnTop, Me.TopMost, True)
+        gAppDataMgr.SetBooleanValue(P2AAPPREG.ALWAYS_ON_TOP, Me.TopMost, True)
     End Sub
 
     Private Sub btnClearFilter_Click(sender As Object, e As EventArgs) Handles btnClearFilter.Click

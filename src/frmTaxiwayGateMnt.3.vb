@@ -269,7 +269,7 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntAptCode = ""
         gTaxiMntReopen = False
 
-        Dim sorted As List(Of Airline) = Airlines.Where(Function(x) Not String.IsNullOrEmpty(x.ICAO)).Select(Function(x) x).ToList
+        Dim sorted As List(Of Airline) = Airlines.Where(Function(x) Not String.IsNullOrEmpty(x.ICAO_Code)).Select(Function(x) x).ToList
 
         bdlvAirlines = New BindingListView(Of Airline)(Airlines)
         bsAirlines.DataSource = bdlvAirlines
@@ -284,13 +284,13 @@ Partial Public Class frmTaxiwayGateMnt
                                  Order By a.ICAO_Code
                                  Where a.UserModified = True
                                  Select a).ToList
-        lbModifiedAirports.DisplayMember = NameOf(FlightSimInterfaces.Airport.ICAO_Code)
+        lbModifiedAirports.DisplayMember = NameOf(Airport.ICAO_Code)
 
         chklbGateAirlines.Items.AddRange(ProfileAirlines().ToArray)
-        chklbGateAirlines.DisplayMember = NameOf(Airline.ICAO)
+        chklbGateAirlines.DisplayMember = NameOf(Airline.ICAO_Code)
 
         comboAirlines.DataSource = ProfileAirlines()
-        comboAirlines.DisplayMember = NameOf(Airline.ICAO)
+        comboAirlines.DisplayMember = NameOf(Airline.ICAO_Code)
 
         txtXPlaneRootFolder.Text = gXPlaneRootFolder
         txtP3DRootFolder.Text = gP3DRootFolder
@@ -310,19 +310,19 @@ Partial Public Class frmTaxiwayGateMnt
         ' Any value that is not a known simulator name falls back to X-Plane. In that case the
         ' all-airport import buttons are hidden.
         Select Case m_simulatorImportFolder
-            Case FSI.SimConstants.P3D_NAME
+            Case SIM_P3D
                 rbImportFromP3D.Checked = True
                 btnImportGatesAllAirports.Visible = True
                 btnImportTaxiwaysFromAllAirports.Visible = True
-            Case FSI.SimConstants.MSFS_NAME
+            Case SIM_MSFS
                 rbImportFromMSFS.Checked = True
                 btnImportGatesAllAirports.Visible = True
                 btnImportTaxiwaysFromAllAirports.Visible = True
-            Case FSI.SimConstants.FSX_NAME
+            Case SIM_FSX
                 rbImportFromFSX.Checked = True
                 btnImportGatesAllAirports.Enabled = True
                 btnImportTaxiwaysFromAllAirports.Visible = True
-            Case FSI.SimConstants.XP_NAME
+            Case SIM_XPLANE
                 rbImportFromXPlane.Checked = True
                 btnImportGatesAllAirports.Visible = False
                 btnImportTaxiwaysFromAllAirports.Visible = False
@@ -332,10 +332,10 @@ Partial Public Class frmTaxiwayGateMnt
                 btnImportTaxiwaysFromAllAirports.Visible = False
         End Select
 
-        m_filterGateByAirline = gAppDataMgr.GetBooleanValue(P2AAPPREG.FILTER_GATE_BY_AIRLINE, False)
-        chkGateAirlineFilter.Checked = m_filterGateByAirline
-        m_filterGateByGateType = gAppDataMgr.GetBooleanValue(P2AAPPREG.FILTER_GATE_BY_GATE_TYPE, False)
-        chkGateTypeFilter.Checked = m_filterGateByGateType
+        mbShowGateAirlines = gAppDataMgr.GetBooleanValue(P2AAPPREG.FILTER_GATE_BY_AIRLINE, False)
+        chkGateAirlineFilter.Checked = mbShowGateAirlines
+        mbShowGateTypes = gAppDataMgr.GetBooleanValue(P2AAPPREG.FILTER_GATE_BY_GATE_TYPE, False)
+        chkGateTypeFilter.Checked = mbShowGateTypes
         ' comboGateTypes must already hold at least one item, or setting index 0 throws.
         comboGateTypes.SelectedIndex = 0
         ' NumericUpDown throws ArgumentOutOfRangeException if the stored preference lies outside

@@ -9,16 +9,11 @@ Imports Equin.ApplicationFramework
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private gmapMarkerAC_Image As Bitmap
-    Private mapLayerMarkers As GMapOverlay
-    Private layerTaxiways As GMapOverlay
     Private gmapMarkerAC As GMapMarkerX
     Private GeoPtAC As GeoPoint
     Private mAzimuth As Integer
-    Private rand_acAzimuths As Random
 
     Friend dataset As P2ADataModelContainer
-    Private taxiwaysDisplayed As Boolean
 
     Private Sub RefreshMap()
         ' Disabled on every refresh, so a half-finished two-point path selection does not carry
@@ -34,17 +29,17 @@ Partial Public Class frmTaxiwayGateMnt
             Me.GeoPtAC.GMapPoint = gPt
 
             ' Each refresh gives the aircraft marker a new random heading.
-            mAzimuth = rand_acAzimuths.Next(0, 359)
+            mAzimuth = mRandom.Next(0, 359)
 
             ' The marker and its overlay are created only on the first refresh. Later refreshes
             ' just move the existing marker to the new airport.
-            If Me.mapLayerMarkers.Markers.Count = 0 Then
+            If Me.overlayDefPlanes.Markers.Count = 0 Then
                 Me.gmapMarkerAC = New GMapMarkerX(Me.GeoPtAC.GMapPoint,
-                                                  Me.gmapMarkerAC_Image,
+                                                  Me.gPlaneIconGoldOnGround,
                                                   18, Me.mAzimuth)
 
-                GMapAddMarkerToOverlay(Me.GMap1, Me.mapLayerMarkers, Me.gmapMarkerAC)
-                GMapAddOverlay(Me.GMap1, Me.mapLayerMarkers)
+                GMapAddMarkerToOverlay(Me.GMap1, Me.overlayDefPlanes, Me.gmapMarkerAC)
+                GMapAddOverlay(Me.GMap1, Me.overlayDefPlanes)
 
             Else
                 Me.gmapMarkerAC.Position = Me.GeoPtAC.GMapPoint
@@ -56,9 +51,9 @@ Partial Public Class frmTaxiwayGateMnt
             ' The button caption holds the state, showing the action the next click will take.
             ' "Show Taxiways" means the taxiways are currently hidden.
             If Not Me.btnShowHideTaxiways.Text = "Show Taxiways" Then
-                ShowTaxiways()
+                ShowTaxiwayPoints()
             Else
-                HideTaxiways()
+                HideTaxiwayPoints()
             End If
             ' "Hide Gates" means the gates are currently shown.
             If Me.btnShowHideGates.Text = "Hide Gates" Then
@@ -69,7 +64,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         Else
             ' With no airport, only the taxiways are hidden. The gates are left as they were.
-            HideTaxiways()
+            HideTaxiwayPoints()
         End If
 
     End Sub
@@ -167,16 +162,16 @@ Partial Public Class frmTaxiwayGateMnt
                 ' are not left in the context. A failure here is only traced, and the new airport
                 ' still loads.
                 If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
-                    SetMouseCursor(Cursors.WaitCursor, Me)
+                    SetCursor(Cursors.WaitCursor, Me)
                     If MsgBox("Have changes - save first?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Unsaved Changes") = vbYes Then
                         c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
                     Else
                         FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
                     End If
-                    SetMouseCursor(Cursors.Default, Me)
+                    SetCursor(Cursors.Default, Me)
                 End If
             Catch ex As Exception
-                SetMouseCursor(Cursors.Default, Me)
+                SetCursor(Cursors.Default, Me)
                 Diagnostics.Trace.WriteLine("Save by Enter: " & ex.ToString)
             End Try
 
@@ -318,14 +313,14 @@ Partial Public Class frmTaxiwayGateMnt
 
 
     Private Sub btnShowTaxiways_Click_1(sender As Object, e As EventArgs) Handles btnShowHideTaxiways.Click
-        If Me.taxiwaysDisplayed Then
-            Me.HideTaxiways()
+        If Me._taxiwaysDisplayed Then
+            Me.HideTaxiwayPoints()
             ' Hides the taxiways and then also clears their overlay.
-            GMapClearOverlay(GMap1, Me.layerTaxiways)
+            GMapClearOverlay(GMap1, Me.TaxiwayOverlay)
         Else
-            SetMouseCursor(Cursors.WaitCursor, Me)
-            ShowTaxiways()
-            SetMouseCursor(Cursors.Default, Me)
+            SetCursor(Cursors.WaitCursor, Me)
+            ShowTaxiwayPoints()
+            SetCursor(Cursors.Default, Me)
         End If
     End Sub
 

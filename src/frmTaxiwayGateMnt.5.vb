@@ -9,15 +9,9 @@ Imports System.Math
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private polyRunway As GMapOverlay
-    Private polyTaxi As GMapOverlay
-    Private polyGate As GMapOverlay
     Private currentPosition As GeoPoint
     Private _taxiwaysDisplayed As Boolean
-    Private clickMapPosition As PointLatLng
-    Private currentMarker As GMapMarker
-    Private gateSearchList As List(Of TaxiPoint)
-    Private currentGate As Gate
+    Private gateSearchList As New List(Of TaxiPoint)
     Private _GatesDisplayed As Boolean
 
     Private Sub ShowTaxiwayPoints()
@@ -28,7 +22,7 @@ Partial Public Class frmTaxiwayGateMnt
         ' button text keep their previous state.
         _taxiwaysDisplayed = True
         ' Clearing first stops repeated Show calls from stacking duplicate markers and routes.
-        GMapClearOverlay(GMap1, polyTaxi)
+        GMapClearOverlay(GMap1, TaxiwayOverlay)
 
         ' Paths with exactly two points are drawn red; longer paths are drawn green further down.
         Dim lstPaths = (From c In bsTaxiPaths Where CType(c, TaxiPath).TaxiPoints.Count = 2 Select c).ToList
@@ -64,8 +58,8 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
     Private Sub HideTaxiwayPoints()
         _taxiwaysDisplayed = False
-        GMapClearOverlay(GMap1, polyTaxi)
-        GMapClearOverlay(GMap1, polyRunway)
+        GMapClearOverlay(GMap1, TaxiwayOverlay)
+        GMapClearOverlay(GMap1, overlayRunways)
         btnShowHideTaxiways.Text = "Show Taxiways"
     End Sub
     Private Sub ShowGates()
@@ -78,9 +72,9 @@ Partial Public Class frmTaxiwayGateMnt
         For Each g In lstGates
             Dim mkrM = AddGateMarker(g, GMarkerGoogleType.purple_dot)
         Next
-        ShowAllTaxiPoints()
-        If currentGate IsNot Nothing Then
-            AddMyGate(currentGate)
+        MakeAllPoints()
+        If mcurGate IsNot Nothing Then
+            LinkGateData(mcurGate)
         End If
 
         GMapRefresh(GMap1)
@@ -89,7 +83,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub HideGates()
         _GatesDisplayed = False
         ClearAirport()
-        GMapClearOverlay(GMap1, polyGate)
+        GMapClearOverlay(GMap1, GateOverlay)
         btnShowHideGates.Text = "Show Gates"
     End Sub
     ''' <summary>
@@ -117,7 +111,7 @@ Partial Public Class frmTaxiwayGateMnt
             mrkr = New GMarkerGoogle(lastPoint.Value, GMarkerGoogleType.red_dot)
         End If
 
-        GMapAddMarkerToOverlay(GMap1, polyTaxi, mrkr)
+        GMapAddMarkerToOverlay(GMap1, TaxiwayOverlay, mrkr)
         mrkr.ToolTipText = txp.TaxiPoints(0).Id
         mrkr.Tag = txp.TaxiPoints(0)
         Dim waytoPt As PointLatLng
@@ -132,14 +126,14 @@ Partial Public Class frmTaxiwayGateMnt
 
             mrkr.ToolTipText = txp.TaxiPoints(1).Id
             mrkr.Tag = txp.TaxiPoints(1)
-            GMapAddMarkerToOverlay(GMap1, polyTaxi, mrkr)
+            GMapAddMarkerToOverlay(GMap1, TaxiwayOverlay, mrkr)
             ' Each segment is its own route tagged with the whole path, so a hit on any segment
             ' leads back to the path.
             Dim route = New GMapRoute({lastPoint.Value, waytoPt}, txp.Name)
             route.IsHitTestVisible = True
             route.Tag = txp
             route.Stroke = pn
-            GMapAddRouteToOverlay(GMap1, polyTaxi, route)
+            GMapAddRouteToOverlay(GMap1, TaxiwayOverlay, route)
             lastPoint = waytoPt
         Next
     End Sub
@@ -172,7 +166,7 @@ Partial Public Class frmTaxiwayGateMnt
                 End If
                 mkr.ToolTipText = p.Id
                 mkr.Tag = p
-                GMapAddMarkerToOverlay(GMap1, polyTaxi, mkr)
+                GMapAddMarkerToOverlay(GMap1, TaxiwayOverlay, mkr)
             Next
         Catch e As Exception
             Dim e1 = e.Message
@@ -190,7 +184,7 @@ Partial Public Class frmTaxiwayGateMnt
             route.IsHitTestVisible = True
             route.Tag = txp
             route.Stroke = pn
-            GMapAddRouteToOverlay(GMap1, polyTaxi, route)
+            GMapAddRouteToOverlay(GMap1, TaxiwayOverlay, route)
 
         Catch e As Exception
             Dim e1 = e.Message
@@ -201,12 +195,12 @@ Partial Public Class frmTaxiwayGateMnt
         Dim mkr = New GMarkerGoogle(pnt.Value, gm)
         mkr.ToolTipText = cGate.GateName
         mkr.Tag = cGate
-        GMapAddMarkerToOverlay(GMap1, polyGate, mkr)
+        GMapAddMarkerToOverlay(GMap1, GateOverlay, mkr)
         Return mkr
     End Function
     Private Sub AddMyGateMenuItem_Click(sender As Object, e As EventArgs) Handles AddGateToolStripMenuItem.Click
         ' The new gate is placed at the last clicked map position.
-        Dim gP As New GeoPoint With {.GMapPoint = clickMapPosition}
+        Dim gP As New GeoPoint With {.GMapPoint = GMap1PosPrev}
         Dim mg = AddMyGate(gP)
         ' Selecting the gate in the binding source makes bound controls show it. IndexOf gives -1
         ' if the gate is not in the list.
@@ -229,13 +223,13 @@ Partial Public Class frmTaxiwayGateMnt
         Return newGate
     End Function
     Private Sub RemoveGateMenuItem_Click(sender As Object, e As EventArgs)
-        If currentMarker Is Nothing Then
+        If MouseHasEnteredAMarker Is Nothing Then
             Exit Sub
         End If
         Try
             ' Only gate markers carry a Gate in Tag. A taxi marker's tag fails the conversion and
             ' ends up in the Catch.
-            Dim g As Gate = currentMarker.Tag
+            Dim g As Gate = MouseHasEnteredAMarker.Tag
             If g IsNot Nothing Then
                 bsGates.Remove(g)
 

@@ -44,7 +44,7 @@ Partial Public Class frmTaxiwayGateMnt
         ' ... create the marker for the Taxiway Name ...
         TaxiPathNameMarker = New GMapMarkerText(mNamePosition, item.Name, New Font("Arial", 12, FontStyle.Bold), Brushes.Black, True, Color.White)
         ' ... and add it
-        GMapAddMarkerToOverlay(GMap1, P2ADynamicOverlay, TaxiPathNameMarker)
+        GMapAddMarkerToOverlay(GMap1, overlayAdditional, TaxiPathNameMarker)
         ' Refresh the map
         GMap1.Refresh()
         ' Set the context menu strip
@@ -55,24 +55,24 @@ Partial Public Class frmTaxiwayGateMnt
         ' mouse has left a route
         MouseHasEnteredARoute = Nothing
         ' Delete the temporary marker used to display the Taxiway Name
-        GMapClearOverlayMarkers(GMap1, P2ADynamicOverlay)
+        GMapClearOverlayMarkers(GMap1, overlayAdditional)
         ' Set the context menu strip
         GMapSetContextMenuStrip(GMap1, cmMap)
 
     End Sub
 
     ''' <summary>
-    ''' The previous path is unhighlighted before SetCurrentTaxiPath, while hCurrentEditedTaxiPath
+    ''' The previous path is unhighlighted before GMapSelectPath, while _TaxiPath
     ''' still refers to it.
     ''' </summary>
     Private Sub GMap1_OnRouteClick(item As GMapRoute, e As MouseEventArgs) Handles GMap1.OnRouteClick
         ' Disable the highlight of the previous item
-        If hCurrentEditedTaxiPath IsNot Nothing Then
+        If _TaxiPath IsNot Nothing Then
             If chkHightlightTaxiway.Checked Then UnHighlightCurrentTaxiwayPoints()
-            UnHighlightTaxiPath(hCurrentEditedTaxiPath)
+            GMapSelectSinglePath(_TaxiPath)
         End If
         ' Set the current edited TaxiPath
-        SetCurrentTaxiPath(CType(item.Tag, TaxiPath))
+        GMapSelectPath(CType(item.Tag, TaxiPath))
         ' Highlight the Taxiway
         If chkHightlightTaxiway.Checked Then HighlightCurrentTaxiwayPoints()
     End Sub
@@ -83,14 +83,14 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub HighlightCurrentTaxiwayPoints()
         ' highlight the current TaxiPath if there is a current selected path
-        If hCurrentEditedTaxiPath IsNot Nothing Then
+        If _TaxiPath IsNot Nothing Then
             ' Takes the tags of every route except the current one's. ToList gives a snapshot, so
             ' the loop does not enumerate the live Routes collection.
-            Dim lsroutes = (From r In TaxiwayOverlay.Routes Where r IsNot hCurrentEditedTaxiPath.GMapRoute Select r.Tag).ToList
+            Dim lsroutes = (From r In TaxiwayOverlay.Routes Where r.Tag IsNot _TaxiPath Select r.Tag).ToList
             For Each RPath As Object In lsroutes
                 ' Skips the current path a second time, by tag equality rather than by route
                 ' reference.
-                If Not RPath.Equals(hCurrentEditedTaxiPath) Then
+                If Not RPath.Equals(_TaxiPath) Then
                     HighlightPointsForCurrentTaxiway(CType(RPath, TaxiPath))
                 End If
             Next
@@ -187,7 +187,7 @@ Partial Public Class frmTaxiwayGateMnt
         GMapRemoveMarkerFromOverlay(GMap1, GateOverlay, moMarker)
         GMapAddMarkerToOverlay(GMap1, GateOverlay, myMarker)
         ' Set the current gate
-        mCurrentGate = CType(moMarker.Tag, Gate)
+        mcurGate = CType(moMarker.Tag, Gate)
         Return myMarker
     End Function
 
@@ -205,43 +205,43 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub tsmiAddTaxiPoint_Click(sender As Object, e As EventArgs) Handles MoveAircraftToHereToolStripMenuItem.Click
         ' Move the aircraft to the clicked position with a random heading
-        mPlanePosition.GMapPoint = ClickPosition
+        GeoPtAC.GMapPoint = GMap1PosPrev
         ' Next has an exclusive upper bound, so the heading is 0 to 358.
-        mPlaneHeading = mRandom.Next(0, 359)
+        mAzimuth = mRandom.Next(0, 359)
         ' Call the function to set the aircraft position on the map
         SetTaxiwayPointLocation()
     End Sub
 
     Private Sub SetTaxiwayPointLocation()
         ' Create the aircraft marker if it does not exist yet
-        If PlaneMarker Is Nothing Then
-            PlaneMarker = New GMapMarkerX(mPlanePosition.GMapPoint, PlaneImage, 18, mPlaneHeading)
-            GMapAddMarkerToOverlay(GMap1, PlaneOverlay, PlaneMarker)
-            GMapAddOverlay(GMap1, PlaneOverlay)
+        If gmapMarkerAC Is Nothing Then
+            gmapMarkerAC = New GMapMarkerX(GeoPtAC.GMapPoint, gPlaneIconGoldOnGround, 18, mAzimuth)
+            GMapAddMarkerToOverlay(GMap1, overlayDefPlanes, gmapMarkerAC)
+            GMapAddOverlay(GMap1, overlayDefPlanes)
         End If
         ' Update the aircraft position and heading
-        PlaneMarker.Position = mPlanePosition.GMapPoint
-        PlaneMarker.Bearing = mPlaneHeading
+        gmapMarkerAC.Position = GeoPtAC.GMapPoint
+        gmapMarkerAC.Bearing = mAzimuth
         ' Recomputes the marker's on-screen position after Position and Bearing change.
-        GMapUpdateMarkerLocalPosition(GMap1, PlaneMarker)
+        GMapUpdateMarkerLocalPosition(GMap1, gmapMarkerAC)
     End Sub
 
     Private Sub tsmiSetCurrentTaxiingPositionFromHere_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetTaxiToPosition_ToolStripMenuItem.Click
 
         Dim newGeoPos As New GeoPoint
-        newGeoPos.SetFromGMAPPointLatLon(ClickPosition)
-        mSelectedPosition = newGeoPos
+        newGeoPos.SetFromGMAPPointLatLon(GMap1PosPrev)
+        currentPosition = newGeoPos
 
     End Sub
 
     Private Sub tsmiSetCurrentTakeoffRunwayFromHere_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetActiveRunwayToolStripMenuItem.Click
 
         Dim newGeoPos As New GeoPoint
-        newGeoPos.SetFromGMAPPointLatLon(ClickPosition)
-        mSelectedRunway = CurAirport.GetNearestRunway(newGeoPos)
+        newGeoPos.SetFromGMAPPointLatLon(GMap1PosPrev)
+        FromRwy = CurAirport.GetNearestRunway(newGeoPos)
         ' Choosing a runway discards any selected taxi position. Choosing a position does not
         ' clear the runway.
-        mSelectedPosition = Nothing
+        currentPosition = Nothing
 
     End Sub
 
@@ -279,9 +279,9 @@ Partial Public Class frmTaxiwayGateMnt
             ' Handling a click to start a new path from a point of an existing path
         ElseIf MouseHasEnteredARoute IsNot Nothing Then
             ' Get the click position as Geopoint
-            Dim newGeoPos As New GeoPoint With {.GMapPoint = ClickPosition}
+            Dim newGeoPos As New GeoPoint With {.GMapPoint = GMap1PosPrev}
             ' Create a New taxiPoint with this position
-            Dim tp As TaxiPoint = AddTaxiPointToPath(CType(MouseHasEnteredARoute.Tag, TaxiPath), newGeoPos, TaxiPointType.Normal)
+            Dim tp As TaxiPoint = AddNewTaxiPoint(CType(MouseHasEnteredARoute.Tag, TaxiPath), newGeoPos, TaxiPointType.Normal)
             ' Add to Airport
             CurAirport.TaxiPoints.Add(tp)
             ' Get the existing path
@@ -303,7 +303,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' create a new taxiPoint
             Dim tp As TaxiPoint = CType(bsTaxiPoints.AddNew, TaxiPoint)
             tp.Airport = CurAirport
-            tp.Position = New GeoPoint() With {.GMapPoint = ClickPosition}
+            tp.Position = New GeoPoint() With {.GMapPoint = GMap1PosPrev}
             tp.Reverse = False
             tp.Type = TaxiPointType.Normal
             CurAirport.TaxiPoints.Add(tp)
@@ -342,9 +342,9 @@ Partial Public Class frmTaxiwayGateMnt
             ' Handling a click to end a new path on a point of an existing path
         ElseIf MouseHasEnteredARoute IsNot Nothing Then
             ' Get the click position as Geopoint
-            Dim newGeoPos As New GeoPoint With {.GMapPoint = ClickPosition}
+            Dim newGeoPos As New GeoPoint With {.GMapPoint = GMap1PosPrev}
             ' Create a New taxiPoint with this position
-            Dim tp As TaxiPoint = AddTaxiPointToPath(CType(MouseHasEnteredARoute.Tag, TaxiPath), newGeoPos, TaxiPointType.Normal)
+            Dim tp As TaxiPoint = AddNewTaxiPoint(CType(MouseHasEnteredARoute.Tag, TaxiPath), newGeoPos, TaxiPointType.Normal)
             ' Add to Airport
             CurAirport.TaxiPoints.Add(tp)
             ' Add the taxipoint to the path
@@ -352,7 +352,7 @@ Partial Public Class frmTaxiwayGateMnt
             tp.TaxiPaths.Add(mcurrentTaxiPath)
         Else
             ' create a new taxiPoint
-            Dim tp As New TaxiPoint With {.Airport = CurAirport, .Position = New GeoPoint() With {.GMapPoint = ClickPosition}, .Reverse = False, .Type = TaxiPointType.Normal}
+            Dim tp As New TaxiPoint With {.Airport = CurAirport, .Position = New GeoPoint() With {.GMapPoint = GMap1PosPrev}, .Reverse = False, .Type = TaxiPointType.Normal}
             ' This point is built directly and then added, unlike the AddNew call in the first
             ' step.
             Dim newrow = bsTaxiPoints.Add(tp)
@@ -372,9 +372,9 @@ Partial Public Class frmTaxiwayGateMnt
         bsTaxiPaths.EndEdit()
         bsTaxiPoints.EndEdit()
         ' Add the new point on the map
-        AddTaxiPointDataToMap()
+        MakeAllPoints()
         ' Display routes for all points in the overlay marked with a TaxiPoint tag
-        ShowAllTaxiwayPath()
+        MakeAllPaths()
         ' Refresh the binding to sync its data in the controls
         bsTaxiPaths.ResetBindings(False)
         ' Set the binding position to the object
@@ -385,7 +385,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' Does nothing unless the mouse is over a route.
         If MouseHasEnteredARoute IsNot Nothing Then
-            AddTaxiPointToPath(CType(MouseHasEnteredARoute.Tag, TaxiPath), New GeoPoint() With {.GMapPoint = ClickPosition}, TaxiPointType.Normal)
+            AddNewTaxiPoint(CType(MouseHasEnteredARoute.Tag, TaxiPath), New GeoPoint() With {.GMapPoint = GMap1PosPrev}, TaxiPointType.Normal)
         End If
 
     End Sub

@@ -11,7 +11,6 @@ Partial Public Class frmTaxiwayGateMnt
     Private showAllTaxiways As Boolean
     Friend dbContainer As P2ADataModelContainer
     Private pntMarker As GMapMarker
-    Private routeLine As GMapRoute
     Private bDragInProgress As Boolean
     Private bMarkerClicked As Boolean
     Private STRPoint As TaxiPoint
@@ -90,12 +89,12 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub tsmiRemovePath_Click(sender As Object, e As EventArgs)
 
-        If routeLine Is Nothing Then
+        If MouseHasEnteredARoute Is Nothing Then
             Return
         End If
 
         Try
-            Dim SelPath As TaxiPath = routeLine.Tag
+            Dim SelPath As TaxiPath = MouseHasEnteredARoute.Tag
             If SelPath Is Nothing Then
                 Return
             End If
@@ -124,7 +123,7 @@ Partial Public Class frmTaxiwayGateMnt
             bsTaxiPaths.EndEdit()
             ' Cleared so a later click returns early at the check above instead of acting on the
             ' deleted path.
-            routeLine = Nothing
+            MouseHasEnteredARoute = Nothing
             MakeAllPaths()
             MakeAllPoints()
 
@@ -144,7 +143,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub DisplayRouteToRunway()
         GMapClearOverlay(GMap1, layOverlay)
-        SetFormCursor(Cursors.WaitCursor, Me)
+        SetCursor(Cursors.WaitCursor, Me)
         ' Each target is tried first within its own parking network and only then with networks
         ' merged. The message appears only when both attempts fail.
         Try
@@ -182,7 +181,7 @@ Partial Public Class frmTaxiwayGateMnt
         Catch ex As Exception
         Finally
             ' Restores the cursor on every path, including errors swallowed by the empty Catch.
-            SetFormCursor(Cursors.Default, Me)
+            SetCursor(Cursors.Default, Me)
         End Try
 
     End Sub

@@ -67,7 +67,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         Dim appPath As String
 
-        Select Case gSimID
+        Select Case m_simulatorImportFolder
             Case SIM_P3D
 
                 appPath = txtP3DRootFolder.Text
@@ -131,7 +131,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' <param name="percentDone">As Integer: the new number to show. Must be within 0 to 100.</param>
     ''' <remarks></remarks>
     Private Sub GatesBulkPercentUpdate(ByVal percentDone As Integer)
-        SetFormProgress(My.Resources.msgGatesPercentDone & percentDone, Me.lblGatesPercentDone)
+        SetText(My.Resources.msgGatesPercentDone & percentDone, Me.lblGatesPercentDone)
     End Sub
 
     ''' <summary>Event handler that picks up when the installation of xpDBEditor is completed and starts the import.</summary>
@@ -296,7 +296,7 @@ Partial Public Class frmTaxiwayGateMnt
                 End If
 
             Case IMPORT_TAXIWAYS
-                SetFormCursor(Cursors.WaitCursor, Me)
+                SetCursor(Cursors.WaitCursor, Me)
                 If String.IsNullOrEmpty(Me.selectedAirportFolder) Then
                     bkgwkrReadAllTaxiways.WorkerReportsProgress = True
                     If Not bkgwkrReadAllTaxiways.IsBusy Then
@@ -332,7 +332,7 @@ Partial Public Class frmTaxiwayGateMnt
                 bkgwkrReadCenters.WorkerReportsProgress = True
                 If Not bkgwkrReadCenters.IsBusy Then
                     ' The wait cursor is set only when a read actually starts.
-                    SetFormCursor(Cursors.WaitCursor, Me)
+                    SetCursor(Cursors.WaitCursor, Me)
                     bkgwkrReadCenters.RunWorkerAsync()
                 End If
         End Select

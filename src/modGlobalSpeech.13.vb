@@ -10,6 +10,11 @@ Partial Public Module modGlobalSpeech
     Public Const SST_OriginatingAirport As String = "originating_airport"
     Public Const SST_CallingController As String = "calling_controller"
 
+    Public Enum MessageDirection
+        PilotToController
+        ControllerToPilot
+    End Enum
+
     ''' <summary>
     ''' One subject a controller type answers for one interaction type, e.g. Ground / Request /
     ''' "taxi". Controller.CreateControllerPhrases fills the list; GetControllerInteractions picks the
@@ -19,6 +24,8 @@ Partial Public Module modGlobalSpeech
         Public Property CtlrType As ATCControllerType
         Public Property InteractionType As SpeechInteractionType
         Public Property Subject As String
+        ''' <summary>Who speaks the subject: the pilot (the default) or the controller.</summary>
+        Public Property MsgDirection As MessageDirection = MessageDirection.PilotToController
 
         Public Sub New()
         End Sub

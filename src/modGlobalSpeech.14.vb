@@ -43,11 +43,16 @@ Partial Public Module modGlobalSpeech
         Metric = InternationalUnitValue.Metric
     End Enum
 
-    Public Function MetarNumber(p1 As Object) As String
-        Return " metar number"
+    ''' <summary>A METAR temperature as spoken: -5 gives "minus five", 15 gives "one five".</summary>
+    Public Function MetarNumber(Value As Object) As String
+        Dim v As Integer = CInt(Value)
+        Return If(v < 0, "minus ", "") & GenerateSmallNumberPhonetic(Math.Abs(v)).Trim
     End Function
 
-    Public Sub NormalizeSpeech(p1 As Object)
+    ''' <summary>Tidies a transmission before it is merged: single spaces, no leading or trailing blanks.</summary>
+    Public Sub NormalizeSpeech(ByRef Speech As String)
+        If Speech Is Nothing Then Speech = "" : Return
+        Speech = String.Join(" ", Speech.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
     ''' <summary>Setting keys and folder of the speech-recognition tone options.</summary>
@@ -74,8 +79,17 @@ Partial Public Module modGlobalSpeech
         Public Const gToneFileDir As String = "Windows\Media\"
     End Class
 
-    Public Function SpokenNumberToDecimal(p1 As Object) As Decimal
-        Return " spoken number to decimal"
+    ''' <summary>A spoken number with a decimal point: "two niner point niner two" gives 29.92.</summary>
+    Public Function SpokenNumberToDecimal(Spoken As Object) As Decimal
+        Dim s As String = If(Spoken Is Nothing, "", Spoken.ToString.ToUpper.Replace("DECIMAL", "POINT"))
+        Dim parts() As String = s.Split(New String() {"POINT"}, StringSplitOptions.None)
+        Dim whole As Integer = SpokenNumberToInteger(parts(0))
+        If parts.Length < 2 Then Return whole
+        Dim fracWords As String = parts(1).Trim
+        Dim frac As Integer = SpokenNumberToInteger(fracWords)
+        Dim digits As Integer = fracWords.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Length
+        If digits = 0 Then Return whole
+        Return whole + CDec(frac / Math.Pow(10, digits))
     End Function
 
     ''' <summary>
@@ -119,8 +133,23 @@ Partial Public Module modGlobalSpeech
         Return 0
     End Function
 
-    Public Function SpokenRunwayFromRunwayName(p1 As Object) As String
-        Return " spoken runway from runway name"
+    ''' <summary>A runway name as spoken: "27L" gives "two seven left", "09" gives "zero niner".</summary>
+    Public Function SpokenRunwayFromRunwayName(RunwayName As Object) As String
+        Dim name As String = If(RunwayName Is Nothing, "", RunwayName.ToString.ToUpper.Trim)
+        If name = "" Then Return ""
+        Dim sb As New Text.StringBuilder
+        For Each ch As Char In name
+            If Char.IsDigit(ch) Then
+                sb.Append(GeneratePhonetic(ch.ToString).Trim.ToLower & " ")
+            ElseIf ch = "L"c Then
+                sb.Append("left ")
+            ElseIf ch = "R"c Then
+                sb.Append("right ")
+            ElseIf ch = "C"c Then
+                sb.Append("center ")
+            End If
+        Next
+        Return sb.ToString.Trim
     End Function
 
     ''' <summary>
@@ -148,10 +177,17 @@ Partial Public Module modGlobalSpeech
         Return num.ToString("00") & side
     End Function
 
+    ''' <summary>Stops the recorded airport ATIS being played.</summary>
     Public Sub StopAPAtis()
+        cAPAtisPlaying = False
+        StopPlayChatter()
     End Sub
 
+    ''' <summary>Stops the ATIS broadcast being read.</summary>
     Public Sub StopATIS()
+        ATISStopSpeak = True
+        cATISPlaying = False
+        StopSpeakingPhrase()
     End Sub
 
     ' Setting keys of the chatter messages are BaseID & number & TelID.

@@ -156,9 +156,12 @@ Partial Public Module modGlobalSpeech
         Dim tempString As String = input
         tempString = tempString.ToUpper.Replace(Hundred, "").Replace(CruiseLevel, "").Replace(Feet, "").Replace(Thousand, "")
 
-        ' The scale check reads the original input, because tempString has these words removed;
-        ' either word multiplies the result by 100.
-        If input.ToUpper.Contains(Hundred) OrElse input.ToUpper.Contains(Thousand) Then
+        ' The scale check reads the original input, because tempString has these words removed.
+        ' Thousands alone ("one two thousand") scale by 1000; with hundreds ("one two thousand
+        ' five hundred" gives the digits 125) either word scales by 100.
+        If input.ToUpper.Contains(Thousand) AndAlso Not input.ToUpper.Contains(Hundred) Then
+            Return SpokenNumberToInteger(tempString) * 1000
+        ElseIf input.ToUpper.Contains(Hundred) OrElse input.ToUpper.Contains(Thousand) Then
             Return SpokenNumberToInteger(tempString) * 100
         Else
             Return SpokenNumberToInteger(tempString)

@@ -217,7 +217,7 @@ Partial Public Class ucMap
         Dim goldpen = System.Drawing.Color.Gold
         Dim FPbrush = System.Drawing.Brushes.Black
         If Not gGPSFlightPlan Is Nothing Then
-            If gGPSFlightPlan.Type = FPTypes.IFR Then
+            If gGPSFlightPlan.Type = FlightPlanType.IFR Then
                 Dim plan As ApproachPlan
                 Dim center As GeoPoint
 

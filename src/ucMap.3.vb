@@ -17,7 +17,7 @@ Partial Public Class ucMap
 
     Private zoomCount As Integer
 
-    Private Sub GMapDrawApproach(Optional centerPt As GeoPoint = Nothing, Optional centerHdg As Integer = 0)
+    Private Sub DisplayGPSApproach(Optional centerPt As GeoPoint = Nothing, Optional centerHdg As Integer = 0)
         Dim penColor As Color = Color.Black
         Dim waypointColor As Color = Color.DarkMagenta
         Dim curPosColor As Brush = Brushes.Black

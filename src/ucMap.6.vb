@@ -148,10 +148,10 @@ Partial Public Class ucMap
                         Dim apt As Airport = FlightData.GetAirport(item.Tag.Identifier, True, True)
                         DoAirportClicked(apt)
                     Case NavFixType.VOR
-                        Dim vorNear As Object = FlightData.GetNearbyVOR(item.Tag.Identifier, item.Tag.GeoLocation)
+                        Dim vorNear As Object = FlightData.GetNearbyVOR(item.Tag.Identifier, item.Tag.GeoLocation, 5)
                         DoAirportClicked(vorNear)
                     Case NavFixType.NDB
-                        Dim ndbNear As Object = FlightData.GetNearbyNDB(item.Tag.Identifier, item.Tag.GeoLocation)
+                        Dim ndbNear As Object = FlightData.GetNearbyNDB(item.Tag.Identifier, item.Tag.GeoLocation, 5)
                         DoAirportClicked(ndbNear)
                     Case Else
                         DoAirportClicked(item.Tag)

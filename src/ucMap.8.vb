@@ -150,7 +150,7 @@ Partial Public Class ucMap
         DefineAllMapOverlays()
 
         ' Initialize All Event Handlers that have same Asynchronous lifetime as th form
-        AddHandler gInfoObjectChanged, AddressOf InfoObjectChanged
+        AddHandler gInfoObjectChanged, AddressOf RaiseInfoObjectChanged
 
         ' FP Events
         AddHandler gGPSTODPositionChanged, AddressOf GPSTODPositionChanged

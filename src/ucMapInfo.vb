@@ -419,11 +419,11 @@ Public Class ucMapInfo
 
                     Dim sbText = New System.Text.StringBuilder()
 
-                    ' Converting the enum to text yields its name, e.g. NONE, which the next
+                    ' Converting the enum to text yields its name, e.g. CLR, which the next
                     ' checks turn into "Clear" or "CAVOK".
                     If CStr(Wx.SkyCondition) <> "" Then
                         sbText.Append("Sky: ")
-                        If Wx.SkyCondition = SkyCondition.NONE Then
+                        If Wx.SkyCondition = SkyCondition.CLR Then
                             sbText.Append("Clear")
                         ElseIf Wx.SkyCondition = SkyCondition.CAVOK Then
                             sbText.Append("CAVOK")

@@ -21,7 +21,7 @@ Partial Public Module modP2ADataGlobal
                 For i As Integer = 0 To .Count - 2
                     Select Case .ElementAtOrDefault(i).Type
                         Case WaypointType.AF_ArcToFix_DMEArc
-                            Dim navObj = FlightData.GetNavFix(.ElementAtOrDefault(i).NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
+                            Dim navObj = FlightData.GetNavFixByID(.ElementAtOrDefault(i).NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
                             Dim ctrTrueTrack = Geo.GetTrueCourseDegrees(navObj.Position, .ElementAtOrDefault(i).Position)
                             ' Course and bearing are shifted by the navaid's variation, not the
                             ' airport's. The + 360 and Mod 360 keep the result in 0-359: 350 + 15
@@ -29,7 +29,7 @@ Partial Public Module modP2ADataGlobal
                             Dim ArcTo = CreateDMEArcRoute(.ElementAtOrDefault(i), navObj.Position, NormalizedHeading((.ElementAtOrDefault(i).MagCourse + navObj.MagVar + 360) Mod 360), .ElementAtOrDefault(i).TurnDirection, (.ElementAtOrDefault(i).WPtBearing + navObj.MagVar + 360) Mod 360, .ElementAtOrDefault(i).WPDistance, 4, ApprTran.Airport.MagVar)
                             Fp.AddRange(ArcTo)
                         Case WaypointType.RF_RadiusToFix
-                            Dim arcCenterObj = FlightData.GetNavFix(.ElementAtOrDefault(i).ArcCenterFix_Id)
+                            Dim arcCenterObj = FlightData.GetNavFixByID(.ElementAtOrDefault(i).ArcCenterFix_Id)
                             ' The arc runs from the previous leg's position to this leg's position
                             ' around the arc center fix. This relies on an earlier leg existing,
                             ' because ElementAtOrDefault(-1) returns Nothing.
@@ -92,10 +92,10 @@ Partial Public Module modP2ADataGlobal
                                 Fp.Add(WptItem)
                             Else
                                 If i > 0 AndAlso .ElementAtOrDefault(i - 1).Type = WaypointType.RF_RadiusToFix Then
-                                    Dim arcCenterObj = FlightData.GetNavFix(.ElementAtOrDefault(i).ArcCenterFix_Id)
+                                    Dim arcCenterObj = FlightData.GetNavFixByID(.ElementAtOrDefault(i).ArcCenterFix_Id)
                                     Fp.AddRange(CreateDMEArcRoute(.ElementAtOrDefault(i), arcCenterObj.Position, .ElementAtOrDefault(i - 1).Position, .ElementAtOrDefault(i).Position, .ElementAtOrDefault(i).Radius, .ElementAtOrDefault(i).TurnDirection, 4, AptMagVar, True))
                                 ElseIf i > 0 AndAlso .ElementAtOrDefault(i - 1).Type = WaypointType.AF_ArcToFix_DMEArc Then
-                                    Dim navObj = FlightData.GetNavFix(.ElementAtOrDefault(i).NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
+                                    Dim navObj = FlightData.GetNavFixByID(.ElementAtOrDefault(i).NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
                                     Dim ctrTrack = Geo.GetMagneticCourseDegrees(navObj.Position, .ElementAtOrDefault(i).Position, AptMagVar)
                                     Dim ArcTo = CreateDMEArcRoute(.ElementAtOrDefault(i), navObj.Position, (.ElementAtOrDefault(i).MagCourse + navObj.MagVar + 360) Mod 360, .ElementAtOrDefault(i).TurnDirection, (.ElementAtOrDefault(i).WPtBearing + navObj.MagVar + 360) Mod 360, .ElementAtOrDefault(i).WPDistance, 4, AptMagVar)
                                     Fp.AddRange(ArcTo)
@@ -122,12 +122,12 @@ Partial Public Module modP2ADataGlobal
                 If .Count > 1 Then
                     Select Case .Last.Type
                         Case WaypointType.AF_ArcToFix_DMEArc
-                            Dim navObj = FlightData.GetNavFix(.Last.NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
+                            Dim navObj = FlightData.GetNavFixByID(.Last.NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid
                             Dim ctrTrueTrack = Geo.GetTrueCourseDegrees(navObj.Position, .Last.Position)
                             Dim ArcTo = CreateDMEArcRoute(.Last, navObj.Position, (.Last.MagCourse + navObj.MagVar + 360) Mod 360, (.Last.TurnDirection), (.Last.WPtBearing + navObj.MagVar + 360) Mod 360, .Last.WPDistance, 4, AptMagVar)
                             Fp.AddRange(ArcTo)
                         Case WaypointType.RF_RadiusToFix
-                            Dim arcCenterObj = FlightData.GetNavFix(.Last.ArcCenterFix_Id)
+                            Dim arcCenterObj = FlightData.GetNavFixByID(.Last.ArcCenterFix_Id)
                             Fp.AddRange(CreateDMEArcRoute(.Last, arcCenterObj.Position, .ElementAtOrDefault(.Count - 2).Position, .Last.Position, .Last.Radius, .Last.TurnDirection, 4, AptMagVar, True))
 
                         Case WaypointType.VR_HoldVR
