@@ -13,9 +13,11 @@ Public Class GrmrDataMgr
         ' back to the same path.
         FpathName = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Pilot2ATC\GrammarData.xml"
 
-        If File.Exists(FpathName) Then
+        ' Until the user saves a list of their own, the list shipped beside the program is read.
+        Dim readPath As String = If(File.Exists(FpathName), FpathName, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "GrammarData.xml"))
+        If File.Exists(readPath) Then
             Try
-                Dim reader As New StreamReader(FpathName)
+                Dim reader As New StreamReader(readPath)
                 Dim serializer As New XmlSerializer(GrmrDataItems.GetType)
                 GrmrDataItems = CType(serializer.Deserialize(reader), List(Of GrammarData))
                 reader.Close()

@@ -1,7 +1,11 @@
 Partial Public Class frmGrammarMgr
     Inherits System.Windows.Forms.Form
 
-    Private appData As AppDataMgr
+    Private ReadOnly Property appData As AppDataMgr
+        Get
+            Return oApp
+        End Get
+    End Property
 
     Private cListeners As List(Of modGlobalSpeech.ControllerInteractionSubject)
 

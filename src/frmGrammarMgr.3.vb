@@ -17,7 +17,11 @@ Partial Public Class frmGrammarMgr
     ' so, we'll read the file into a list and then update the db from the file one by one
     Private CtlrDataItems As List(Of ControllerInteractionSubject)
 #Disable Warning IDE0044 ' Add readonly modifier
-    Private GrmrMgr As GrmrDataMgr
+    Private ReadOnly Property GrmrMgr As GrmrDataMgr
+        Get
+            Return odataMgr
+        End Get
+    End Property
 #Enable Warning IDE0044 ' Add readonly modifier
     Private SpeechBuffer As List(Of SpeechInteraction)
 

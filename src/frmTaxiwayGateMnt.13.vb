@@ -5,7 +5,7 @@ Imports System.Data.Entity
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Dim c07225f62705ced1b92c40d3f7b0b8d8c As String
+    Dim airportFileName As String
     Dim c8e17e7d602d88266333b8f4caa9f5bad As Integer
     Dim c156923944c5b917a56d6f9638a45ced8 As Integer
     Dim c943fa7e689eb2f967f32db4cad961e73 As List(Of Airport)
@@ -15,7 +15,7 @@ Partial Public Class frmTaxiwayGateMnt
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
         ' A missing file ends the work silently. The in-progress flag set above is still cleared
         ' by RunWorkerCompleted.
-        If Not IO.File.Exists(c07225f62705ced1b92c40d3f7b0b8d8c) Then Exit Sub
+        If Not IO.File.Exists(airportFileName) Then Exit Sub
         Try
             worker.ReportProgress(0)
             c156923944c5b917a56d6f9638a45ced8 = 0
@@ -38,7 +38,7 @@ Partial Public Class frmTaxiwayGateMnt
             End If
             Dim controllerList As New List(Of ATCController)
             Dim xmlDoc As XmlDocument = New XmlDocument
-            xmlDoc.Load(c07225f62705ced1b92c40d3f7b0b8d8c)
+            xmlDoc.Load(airportFileName)
             If xmlDoc IsNot Nothing Then
                 ' Only children of the first PolygonParent element with more than one attribute
                 ' become airspaces. Without a PolygonParent this throws, and the outer Catch skips
@@ -156,7 +156,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Me.BulkInsert(Of BoundaryPoint)(cs, "BoundaryPoints", boundaryPointList)
                     Me.BulkInsert(Of AirspaceATCController)(cs, "AirspaceATCController", airspaceControllerList)
                     worker.ReportProgress(100)
-                    bkgwkrReadAllTaxiways_RunWorkerCompleted()
+                    bkgwkrReadAllTaxiways_RunWorkerCompleted(Nothing, Nothing)
                 Catch ex As Exception
                     Trace.WriteLine("frmAirspaceMaintenance.bkgwkrReadAirspaces_DoWork: " & ex.ToString)
                 End Try
@@ -246,7 +246,7 @@ Partial Public Class frmTaxiwayGateMnt
             loadAirportsInDatabase(worker)
         End If
 
-        bkgwkrReadAllTaxiways_RunWorkerCompleted()
+        bkgwkrReadAllTaxiways_RunWorkerCompleted(Nothing, Nothing)
         SetCursor(Cursors.Default, Me)
     End Sub
 

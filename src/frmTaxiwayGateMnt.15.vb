@@ -81,7 +81,7 @@ Partial Public Class frmTaxiwayGateMnt
                     ' as Nothing, so its rows are skipped until the name changes again.
                     If readerApname <> taxiArray(0) Then
                         readerApname = taxiArray(0)
-                        airportDef = FindAirport(taxiArray(0))
+                        airportDef = FetchAptFromSQL(taxiArray(0))
                         If airportDef IsNot Nothing Then
                             ' Points already created for this airport, in this run, are reused by
                             ' position. Rows for one airport that appear in separate groups

@@ -56,7 +56,7 @@ Partial Public Class frmTaxiwayGateMnt
                         ' not extended inside the loop.
                         Dim aptData = (From s In currAptList Where s.Airport_Ident = filterAptICAO Select s).FirstOrDefault
                         If aptData Is Nothing Then
-                            aptData = UpdateAirport(CStr(filterAptICAO), currAptIDPtr, currRWIDPtr, currILSIDPtr, aptFindE)
+                            aptData = ScrapeAirportFromAIP(CStr(filterAptICAO), currAptIDPtr, currRWIDPtr, currILSIDPtr, aptFindE)
                             apticount += 1
                             filterAptList.Add(aptData)
                             If aptData.Runways.Count > 0 Then

@@ -91,7 +91,7 @@ Partial Public Class frmTaxiwayGateMnt
                         ' several paths gets one point Id and several link rows.
                         Dim existingStart As TaxiPoint = knownPoints _
                     .Where(Function(point) _
-                    Me.c5ea957584f3a410901248896dc8506af(point, startPosition)).FirstOrDefault
+                    point.Matches(startPosition)).FirstOrDefault
                         Dim startPoint As TaxiPoint
                         If (existingStart IsNot Nothing) Then
                             startPoint = existingStart
@@ -123,7 +123,7 @@ Partial Public Class frmTaxiwayGateMnt
                         Dim endLatParsed = Single.TryParse(fields(segmentStart + 5), endLatitude)
                         Dim endLonParsed = Single.TryParse(fields(segmentStart + 6), endLongitude)
                         Dim endPosition As New GeoPoint(endLatitude, endLongitude)
-                        Dim existingEnd As TaxiPoint = knownPoints.Where(Function(point) c5ea957584f3a410901248896dc8506af(point, endPosition)).FirstOrDefault
+                        Dim existingEnd As TaxiPoint = knownPoints.Where(Function(point) point.Matches(endPosition)).FirstOrDefault
                         Dim endPoint As TaxiPoint
                         If (existingEnd IsNot Nothing) Then
                             endPoint = existingEnd
@@ -207,7 +207,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
         If Not cb8b6cbe8141153b4537cd21e1de03005(CurAirport.ICAO_Code, outputFile) Then
             If MsgBox("Apt_Taxiway.x file is missing or invalid - continue", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), _
-        Constants.vbSuccess) = MsgBoxResult.No Then
+        vbNullString) = MsgBoxResult.No Then
                 gTaxiMntImportInProgress = False
                 ' Answering No ends the work before any rows are marked for deletion.
                 bkgwkrReadAptTaxiways.CancelAsync()
@@ -249,7 +249,7 @@ Partial Public Class frmTaxiwayGateMnt
         SetText("Taxiways processed:" & CInt(c8e17e7d602d88266333b8f4caa9f5bad), lblTaxiwaysProcessed)
     End Sub
 
-    Private Sub c6ba1f665bf26b7bda637b2a946d656d1(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAllTaxiways.RunWorkerCompleted
+    Private Sub bkgwkrReadAllTaxiways_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAllTaxiways.RunWorkerCompleted
         gTaxiMntImportInProgress = False
         MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.OkOnly Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
     End Sub

@@ -14,7 +14,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' these are the gates that are currently being displayed and editted
     ''' </summary>
     ''' <remarks></remarks>
-    Private mDisplayedGateList As List(Of Gate)
+    Private mDisplayedGateList As New List(Of Gate)
     Private sCurAirportCode As String
     ''' <summary>
     ''' List of Parking Area Types to display based on the current selection in comboGateTypes
@@ -143,7 +143,7 @@ Partial Public Class frmTaxiwayGateMnt
                 ' The selected gate's marker survives ClearDisplayedGates, so it is selected again
                 ' after the redraw.
                 If mcurGate IsNot Nothing Then
-                    SelectGate(mcurGate)
+                    LinkGateData(mcurGate)
                 End If
             End If
         End If
@@ -193,16 +193,16 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub chkHightlightTaxiway_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkHightlightTaxiway.CheckedChanged
         If chkHightlightTaxiway.Checked Then
-            HighlightTaxiway()
+            HighlightCurrentTaxiwayPoints()
         Else
-            ClearTaxiwayHighlight()
+            UnHighlightCurrentTaxiwayPoints()
         End If
     End Sub
 
     Private Sub ComboGates_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboGates.SelectionChangeCommitted
         ' The previous gate is unselected first so only one gate is highlighted at a time.
         UnselectGate(mcurGate)
-        Dim oMarker As GMarkerGoogle = SelectGate(CType(ComboGates.SelectedItem, Gate))
+        Dim oMarker As GMarkerGoogle = LinkGateData(CType(ComboGates.SelectedItem, Gate))
     End Sub
 
     Private Sub chkShowAssignedGates_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkShowAssignedGates.CheckedChanged

@@ -13,7 +13,6 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Overlay for taxiway related markers and routes
     ''' </summary>
     ''' <remarks></remarks>
-    Private moTaxiwayPointsOverlay As GMapOverlay
 
     Private mfTaxiwayPointShown As Boolean
 
@@ -195,7 +194,7 @@ Partial Public Class frmTaxiwayGateMnt
             Try
                 If IO.File.Exists(sLayoutPath) Then
                     'We have a layout file so proceed
-                    If String.IsNullOrEmpty(gDataDirectory) Then gDataDirectory = IO.Path.GetDirectoryName(Application.ExecutablePath) & P2A_DATA_SUBDIR
+                    If String.IsNullOrEmpty(gDataDirectory) Then gDataDirectory = IO.Path.GetDirectoryName(Application.ExecutablePath) & My.Resources.strDefaultDataDir
                     Dim sTmpDataPath As String = gDataDirectory & "\" & .ICAO_Code & XODR_FILE_EXT
                     If Not IO.Directory.Exists(IO.Path.GetDirectoryName(sTmpDataPath)) Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sTmpDataPath))
                     ' An existing data file is not overwritten; GetNewFileName supplies another
@@ -306,7 +305,7 @@ Partial Public Class frmTaxiwayGateMnt
                 With actv_rwy
                     Dim sRunwayName As String = .Name
                     Dim objMarker As New GMapMarkerText(.PositionLatLon, sRunwayName, objBoldFont, Drawing.Brushes.Gold, True, Drawing.Color.DarkBlue)
-                    GMapAddMarkerToOverlay(GMap1, moTaxiwayPointsOverlay, objMarker)
+                    GMapAddMarkerToOverlay(GMap1, overlayRunways, objMarker)
                 End With
             Next
             Call GMapRefresh(GMap1)
@@ -315,7 +314,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub HideRwyNames()
         ' This clears every marker on the overlay, not just runway labels.
-        moTaxiwayPointsOverlay.Clear()
+        overlayRunways.Clear()
         mobjShowLblState = False
         btnShowRwyNames.Text = "Show Runway Names"
     End Sub

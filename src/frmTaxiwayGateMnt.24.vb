@@ -4,7 +4,6 @@ Imports GMap.NET
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private c6a3774b9f714d1823c30f2ccbd25e545 As GMap.NET.WindowsForms.GMapOverlay
 
     Private Sub DrawAirspaceArcs(airspace As Airspace, overlay As GMap.NET.WindowsForms.GMapOverlay)
         Dim ProcSegs As List(Of BoundaryPoint) = airspace.BoundaryPoints.ToList
@@ -352,10 +351,10 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub txtTaxiPathName_Validated(sender As Object, e As EventArgs) Handles txtTaxiPathName.Validated
         Dim curPath As TaxiPath = CType(bsTaxiPaths.Current, TaxiPath)
-        If curPath IsNot Nothing AndAlso c6a3774b9f714d1823c30f2ccbd25e545 IsNot Nothing Then
+        If curPath IsNot Nothing AndAlso TaxiwayOverlay IsNot Nothing Then
             ' The route is matched by reference on its Tag. Nothing happens before the overlay
             ' exists.
-            Dim rt As GMap.NET.WindowsForms.GMapRoute = c6a3774b9f714d1823c30f2ccbd25e545.Routes.Where(Function(r) r.Tag Is curPath).FirstOrDefault
+            Dim rt As GMap.NET.WindowsForms.GMapRoute = TaxiwayOverlay.Routes.Where(Function(r) r.Tag Is curPath).FirstOrDefault
             If rt IsNot Nothing Then
                 rt.Name = curPath.Name
             End If

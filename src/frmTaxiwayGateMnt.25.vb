@@ -169,7 +169,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' actually disappear.
             FlightData.RemoveUserDefinedCtlr(CurAirport.ICAO_Code)
 
-            FlightData.AddUserDefinedCtlrs(bsAptCtlrs.List)
+            FlightData.AddUserDefinedCtlrs(bsAptCtlrs.List.Cast(Of ATCController).ToList)
 
             Dim res = FlightData.SaveUserCtlrs
             ' The airport's controllers are rebuilt and sorted only after the save, so they

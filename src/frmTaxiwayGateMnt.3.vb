@@ -121,7 +121,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                 bsAirports.ResetBindings(False)
 
-                UpdateControlMap()
+                RefreshMap()
 
                 RefreshCurAirport()
             Else
@@ -151,19 +151,21 @@ Partial Public Class frmTaxiwayGateMnt
 
         overlayDefPlanes = New GMapOverlay("planes")
         overlayOnlyOnePlane = New GMapOverlay("NearestPlaneToMouse")
-        overlayTaxiways = New GMapOverlay("Taxiways")
+        TaxiwayOverlay = New GMapOverlay("Taxiways")
         overlayRunways = New GMapOverlay("Runways")
-        overlayParkingAreas = New GMapOverlay("Parking")
+        GateOverlay = New GMapOverlay("Parking")
         overlayImportedAreas = New GMapOverlay("ImportedAreas")
         overlayAdditional = New GMapOverlay("AdditionalOverlay")
+        GMap1MarkersOverlay = New GMapOverlay("Route")
 
-        GMapAddOverlay(GMap1, overlayTaxiways)
+        GMapAddOverlay(GMap1, TaxiwayOverlay)
         GMapAddOverlay(GMap1, overlayDefPlanes)
         GMapAddOverlay(GMap1, overlayOnlyOnePlane)
         GMapAddOverlay(GMap1, overlayRunways)
-        GMapAddOverlay(GMap1, overlayParkingAreas)
+        GMapAddOverlay(GMap1, GateOverlay)
         GMapAddOverlay(GMap1, overlayImportedAreas)
         GMapAddOverlay(GMap1, overlayAdditional)
+        GMapAddOverlay(GMap1, GMap1MarkersOverlay)
 
         cbTaxiPathType.DataSource = [Enum].GetValues(GetType(TaxiPathType))
 
@@ -271,8 +273,8 @@ Partial Public Class frmTaxiwayGateMnt
 
         Dim sorted As List(Of Airline) = Airlines.Where(Function(x) Not String.IsNullOrEmpty(x.ICAO_Code)).Select(Function(x) x).ToList
 
-        bdlvAirlines = New BindingListView(Of Airline)(Airlines)
-        bsAirlines.DataSource = bdlvAirlines
+        _blvAirlines = New BindingListView(Of Airline)(Airlines)
+        bsAirlines.DataSource = _blvAirlines
 
         adgvAirlines.SetSortEnabled(adgvAirlines.Columns("ICAO_Code"), False)
         adgvAirlines.SetFilterChecklistEnabled(adgvAirlines.Columns("ICAO_Code"), False)
@@ -286,10 +288,10 @@ Partial Public Class frmTaxiwayGateMnt
                                  Select a).ToList
         lbModifiedAirports.DisplayMember = NameOf(Airport.ICAO_Code)
 
-        chklbGateAirlines.Items.AddRange(ProfileAirlines().ToArray)
+        chklbGateAirlines.Items.AddRange(GetFavoriteAirlines().ToArray)
         chklbGateAirlines.DisplayMember = NameOf(Airline.ICAO_Code)
 
-        comboAirlines.DataSource = ProfileAirlines()
+        comboAirlines.DataSource = GetFavoriteAirlines()
         comboAirlines.DisplayMember = NameOf(Airline.ICAO_Code)
 
         txtXPlaneRootFolder.Text = gXPlaneRootFolder

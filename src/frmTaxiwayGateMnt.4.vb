@@ -76,7 +76,7 @@ Partial Public Class frmTaxiwayGateMnt
 
             ' The list is cleared before refilling, so repeated refreshes do not pile up entries.
             chklbGateAirlines.Items.Clear()
-            chklbGateAirlines.Items.AddRange(GetAirlineList.ToArray)
+            chklbGateAirlines.Items.AddRange(GetFavoriteAirlines.ToArray)
             chklbGateAirlines.DisplayMember = "Name"
 
             Dim gA =
@@ -292,7 +292,7 @@ Partial Public Class frmTaxiwayGateMnt
             End If
 
             If (Me.CurAirport IsNot Nothing) Then
-                LoadCurAirport()
+                RefreshCurAirport()
             End If
         End If
     End Sub

@@ -82,7 +82,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
     Private Sub HideGates()
         _GatesDisplayed = False
-        ClearAirport()
+        ClearDisplayedGates()
         GMapClearOverlay(GMap1, GateOverlay)
         btnShowHideGates.Text = "Show Gates"
     End Sub
@@ -190,7 +190,7 @@ Partial Public Class frmTaxiwayGateMnt
             Dim e1 = e.Message
         End Try
     End Sub
-    Private Function AddGateMarker(cGate As Gate, gm As GMarkerGoogleType) As GMarkerGoogle
+    Private Function AddGateMarker(cGate As Gate, Optional gm As GMarkerGoogleType = GMarkerGoogleType.purple_dot) As GMarkerGoogle
         Dim pnt = cGate.PositionLatLon
         Dim mkr = New GMarkerGoogle(pnt.Value, gm)
         mkr.ToolTipText = cGate.GateName

@@ -17,9 +17,9 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private _TaxiPoint As TaxiPoint
     Private _TaxiPath As TaxiPath
-    Private _TaxiPoints As List(Of TaxiPoint)
-    Private _TaxiPaths As List(Of TaxiPath)
-    Private _Gates As List(Of Gate)
+    Private _TaxiPoints As New List(Of TaxiPoint)
+    Private _TaxiPaths As New List(Of TaxiPath)
+    Private _Gates As New List(Of Gate)
 
 #Region "Initializers"
 

@@ -6,7 +6,6 @@ Imports Microsoft.Win32
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private layOverlay As GMapOverlay
     Private DEPArr As GeoPoint
     Private showAllTaxiways As Boolean
     Friend dbContainer As P2ADataModelContainer
@@ -142,7 +141,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub DisplayRouteToRunway()
-        GMapClearOverlay(GMap1, layOverlay)
+        GMapClearOverlay(GMap1, GMap1MarkersOverlay)
         SetCursor(Cursors.WaitCursor, Me)
         ' Each target is tried first within its own parking network and only then with networks
         ' merged. The message appears only when both attempts fail.

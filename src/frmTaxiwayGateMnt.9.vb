@@ -213,7 +213,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If ImportGatesFromFile(selectedAirportFolder, importPath) Then
                     ' Changes are committed only after the import reports success. The grids and
                     ' map are refreshed after the save, so they show the saved data.
-                    Dim count As Integer = dbContext.SaveChanges()
+                    Dim count As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
                     Dim msg As MsgBoxResult = MsgBox(My.Resources.msgGatesImportCompleteFrom & selectedAirportFolder, MsgBoxTopMost)
                     RefreshGates()
                     RefreshAirportView()
@@ -231,7 +231,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Exit Sub
                 End If
                 If ImportTaxiwaysFromFile(selectedAirportFolder, importPath) Then
-                    Dim count As Integer = dbContext.SaveChanges()
+                    Dim count As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
                     Dim msg As MsgBoxResult = MsgBox(My.Resources.msgTaxiwaysImportCompleteFrom & selectedAirportFolder, MsgBoxTopMost)
                     RefreshTaxiways()
                     RefreshAirportView()

@@ -45,7 +45,7 @@ Partial Public Module modP2ADataGlobal
                     ' Last resort: among controllers for the nearest airport, the one with the
                     ' smallest absolute heading from the aircraft. Nothing is returned when none
                     ' match.
-                    ctl = ATC_Cntrls.OrderBy(Function(pr) Math.Abs(pr.RadioID.AssociatedAirport.HeadingFrom(gAcft.Position))).Where(Function(pr) pr.RadioID.AssociatedAirport Is gAcft.NearestAirport1).Select(Function(pr) pr).FirstOrDefault
+                    ctl = ATC_Cntrls.OrderBy(Function(pr) Math.Abs(pr.RadioID.AssociatedAirport.HeadingFrom(gAcft.Position))).Where(Function(pr) pr.RadioID.AssociatedAirport Is gAcft.NearestAirport).Select(Function(pr) pr).FirstOrDefault
                 End If
             End If
 
@@ -214,7 +214,7 @@ Partial Public Module modP2ADataGlobal
         Dim new_appr_plan As ApproachPlan = ArrivalAppchPlan.Clone
 
         If new_appr_plan.ApproachTransition IsNot Nothing Then
-            new_appr_plan.SetActiveApproachRoute(Nothing) 'Reset the approach plan
+            new_appr_plan.SetActiveApproachRoute(CType(Nothing, APPRTransition)) 'Reset the approach plan
         End If
 
         ' Only waypoints reached via gGPSEnroute are kept; the next removals drop that marker

@@ -79,7 +79,7 @@ Partial Public Module modP2ADataGlobal
         If CurrentPosition IsNot Nothing Then
             Dim FAF0 As FPWpt = FAprp.ActiveWaypoints(0)
             If FAF0.Identifier = gcIAF Then ' create new FP with no name - dyn Appr wpt 0 will always be Trk/Hdg line   
-                Dim FAF As New FPWpt With {.Identifier = gcFAF, .Via = gcDirectTo}
+                Dim FAF As New FPWpt With {.Identifier = gcFAF, .Via = ViaType.Direct}
                 FAF.Name = FAF.Identifier
                 FAF.TargetAltitudeCalculated = False
                 FAF.TargetAltitude = FAF0.TargetAltitude
@@ -100,7 +100,7 @@ Partial Public Module modP2ADataGlobal
             End If
 
             ' Create a wpt 'Current Pos' with no name at the current position as APPR wpt 0
-            Dim CurrWpt As New FPWpt With {.Position = CurrentPosition, .Name = "Current Pos", .Identifier = gPPosWpt, .Via = gcDirectTo,
+            Dim CurrWpt As New FPWpt With {.Position = CurrentPosition, .Name = "Current Pos", .Identifier = gPPosWpt, .Via = ViaType.Direct,
                                            .Type = FPWaypointType.UserDefined, .OwnerType = FPWptOwnerType.Temporary, .MagVar = Appr.Airport.MagVar.Value}
             ' Order matters: FAF was inserted at 0 first, so this pushes it to 1, giving Current
             ' Pos, FAF, IAF and then the rest.

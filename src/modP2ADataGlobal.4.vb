@@ -78,7 +78,7 @@ Partial Public Module modP2ADataGlobal
                                 CreateFPRoute.Add(LastArrWpt)
                             End If
                         End If
-                    ElseIf wpt.Identifier = RWName AndAlso wpt.Via.StartsWith(gem_STAR) Then
+                    ElseIf wpt.Identifier = RWName AndAlso wpt.Via.StartsWith(Literal.STAR) Then
                         If CreateFPRoute.Count = 0 Then
                             CreateFPRoute.Add(wpt)
                             Continue For

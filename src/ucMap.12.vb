@@ -20,7 +20,9 @@ Partial Public Class ucMap
     End Sub
 
     Private Sub GPSFlightPlanChanged(NewFltPlan As FltPlan)
-        If NewFltPlan IsNot Nothing Then UpdateStatusOnNewGPSFlightPlan(NewFltPlan)
+        ' The overlays of the plan are drawn by UpdateStatusOnNewGPSFlightPlan in ucMap.7.vb, which
+        ' stays out of the build (hidden constants); the plan still becomes the map's current one.
+        If NewFltPlan IsNot Nothing Then RefreshFlightPlan(NewFltPlan)
         OnGPSFlightPlanChanged(NewFltPlan)
     End Sub
 
@@ -42,6 +44,34 @@ Partial Public Class ucMap
 
     Private Sub HandleAIAirborneTrafficRemoved()
         RemoveAIAirborneMarkers()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the drawn approach, whose transition point is then worked out again.
+    ''' </summary>
+    Private Sub ClearApproachTransInfo()
+        HideGPSApproach()
+    End Sub
+
+    ''' <summary>
+    ''' Draws the approach again from the given lead-in point and heading (Nothing and 0 let the
+    ''' plan decide).
+    ''' </summary>
+    Private Sub RefreshApproachTransitionPt(centerPt As GeoPoint, centerHdg As Integer)
+        HideGPSApproach()
+        DisplayGPSApproach(centerPt, centerHdg)
+    End Sub
+
+    ''' <summary>
+    ''' Moves the GPS position (TOD) arrow to Pos.
+    ''' </summary>
+    Private Sub SetMarkerToNewGPSPosition(Pos As GeoPoint)
+        If Pos Is Nothing OrElse Pos.IsEmpty Then Exit Sub
+        UpdateGMapNETMarker(Pos)
+    End Sub
+
+    Private Sub ClearGMapTrafficOverlay()
+        GMapClearOverlay(GMap1, AISurfaceTrafficOverlay)
     End Sub
 
 End Class

@@ -8,18 +8,6 @@ Imports GMap.NET.WindowsForms.Markers
 Partial Public Class ucMap
     Inherits System.Windows.Forms.UserControl
 
-    Private LghtGreen As System.Drawing.Bitmap
-    Private LghtBlue As System.Drawing.Bitmap
-
-    Private ExtendedRunwayCLOverlay As GMapOverlay
-    Private MissedApprOverlay As GMapOverlay
-    Private FltPlanOverlay As GMapOverlay
-    Private FltPlanReshapeOverlay As GMapOverlay
-    Private AISurfaceTrafficOverlay As GMapOverlay
-    Private FltPlanEdtMkrPrevPos As List(Of PointLatLng)
-    Private FltPlanEditMarker1 As GMapMarker
-    Private ContextMenuTarget As Object
-    Friend Shared UserFixCounter As Integer
 
     Private Sub ContextMenu_GMap1_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenu_GMap1.Opening
         Dim m2 As Integer
@@ -163,17 +151,6 @@ Partial Public Class ucMap
         End If
     End Sub
 
-    Private Sub OnGPSFlightPlanChanged(fp As FltPlan)
-        If btnShowAppr.BackColor <> Color.Black Then
-            RefreshApproachTransitionPt(Nothing, 0)
-        End If
-
-    End Sub
-
-    Private Sub FlightInstance_CurrentGPSFPPosUpdate(Pos As GeoPoint)
-        SetMarkerToNewGPSPosition(Pos)
-    End Sub
-
 
     Private Sub UpdateStatusOnNewGPSFlightPlan(FP As FltPlan)
         RefreshFlightPlan(FP)
@@ -194,21 +171,6 @@ Partial Public Class ucMap
         ' Zooming only when routes exist avoids fitting the view to an empty overlay.
         If FltPlanOverlay.Routes.Count > 0 Then
             GMapZoomAndCenterRoutes(GMap1, ConstantsP2A2021.gOverlays_FlightPlanOvl)
-        End If
-    End Sub
-
-    Public Sub RefreshFlightPlan(ByVal CurFltPlan As FltPlan)
-        If CurFltPlan Is Nothing Then
-            ' Nothing clears the selection instead of keeping the last plan current.
-            Me.bsFlightPlan.Position = -1
-
-        Else
-            ' Identity, not equality, decides whether to reposition. If the plan is not in the
-            ' list, IndexOf gives -1.
-            If Not Object.ReferenceEquals(Me.bsFlightPlan.Current, CurFltPlan) Then
-                Me.UIBindingSourceAction(Of BindingSource)(Me.bsFlightPlan, Sub(bs) bs.Position = CType(bs.List, System.ComponentModel.BindingList(Of FltPlan)).IndexOf(CurFltPlan))
-            End If
-            Me.UIBindingSourceAction(Of BindingSource)(bsFlightPlan, Sub(bs) bs.ResetBindings(False))
         End If
     End Sub
 
@@ -325,52 +287,6 @@ Partial Public Class ucMap
         End If
     End Sub
 
-
-    Private Sub UpdateAITrafficMarkerPosition(CurSimAcft As simAIAcft)
-        Dim theMarker As GMapMarkerX = CurSimAcft.Marker
-        ' Aircraft without a marker have none to move.
-        If theMarker Is Nothing Then Exit Sub
-        theMarker.Pos = CurSimAcft.Position
-        theMarker.Bearing = CurSimAcft.HeadingTrue
-        GMapUpdateMarkerLocalPosition(GMap1, theMarker)
-    End Sub
-
-    Private Sub UpdateMarkerWithBestBmp(CurSimAcft As simAIAcft)
-        Dim simAcftNewImage As Object
-        ' Ground traffic uses the blue image and airborne traffic the green one. New markers start
-        ' blue because only ground traffic is queued.
-        simAcftNewImage = IIf(CurSimAcft.OnGround, LghtBlue, LghtGreen)
-        CurSimAcft.Marker.MarkerImage = CType(simAcftNewImage, Image)
-        GMapUpdate(GMap1)
-    End Sub
-
-    Private Sub AddAITrafficToOverlays()
-        ' Layout is suspended while markers are added in bulk and resumed before the single map
-        ' update.
-        UIAction(GMap1, Sub(c) c.SuspendLayout())
-
-        ' Only aircraft whose numeric Type is 7 through 13 inclusive get a marker.
-        For Each CurSimAcft As simAIAcft In gNewGroundTraffic.Where(Function(Acft) CInt(Acft.Type) >= 7 AndAlso CInt(Acft.Type) <= 13)
-            Dim mk As New GMapMarkerX(CurSimAcft.Position.GMapPoint, LghtBlue, 14, CurSimAcft.HeadingTrue)
-            CurSimAcft.Marker = mk
-            mk.Tag = CurSimAcft
-
-            AddHandler CurSimAcft.AITrafficPositionChanged, AddressOf UpdateAITrafficMarkerPosition
-            AddHandler CurSimAcft.AITrafficAirborneChanged, AddressOf UpdateMarkerWithBestBmp
-            GMapAddMarkerToOverlay(GMap1, AISurfaceTrafficOverlay, mk)
-
-        Next
-
-        UIAction(GMap1, Sub(c) c.ResumeLayout())
-
-        GMapUpdate(GMap1)
-        ' Clearing the queue after the loop means each aircraft gets one marker and one pair of
-        ' handlers. Running the loop again over the same list would add duplicate markers and
-        ' attach the handlers twice. Aircraft outside the type range are dropped here without a
-        ' marker.
-        gNewGroundTraffic.Clear()
-
-    End Sub
 
 
 End Class

@@ -40,3 +40,12 @@ Partial Public Module modGlobalSpeech
         Return Global.A.StringTable.Lookup(index)
     End Function
 End Module
+
+' P2ATxtCode("key"): a string-keyed look-up into the same hidden strings, used once, inside
+' Airport.AssignRunwayApproachAndSTAR, which the arrival set-up (Airport.3.vb) needs. Nothing is
+' decoded: like StringTableDecoder it fails at run time, and the strings stay unavailable.
+Partial Public Class Airport
+    Private Shared Function P2ATxtCode(key As String) As String
+        Throw New NotSupportedException("The hidden string table is not available in this build.")
+    End Function
+End Class

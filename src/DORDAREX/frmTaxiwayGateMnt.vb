@@ -15,7 +15,6 @@ Partial Public Class frmTaxiwayGateMnt
 
 #Region "Declarations"
 
-    Dim GMap1DBOverlay As GMapOverlay
     Dim GMap1MarkersOverlay As GMapOverlay
 
     Friend GMAPdb As P2ADataModelContainer
@@ -26,11 +25,10 @@ Partial Public Class frmTaxiwayGateMnt
     Private IsMouseDown As Boolean
     Private IsMouseDragging As Boolean
     Private CurPnt As TaxiPoint
-    Private CurRoutes As List(Of TaxiPoint)
-    Private CurGate As Gate
+    Private CurRoutes As New List(Of TaxiPoint)
     Private CurATCC As ATCController
     Private CurGMapTextRectangle As GMapTextRectangle
-    Private CurGates As List(Of Gate)
+    Private CurGates As New List(Of Gate)
 
 #End Region
 
@@ -41,7 +39,7 @@ Partial Public Class frmTaxiwayGateMnt
         ' inside this branch.
         If paths.Count > 0 Then
             GMapClearOverlay(GMap1, GMap1MarkersOverlay)
-            Dim CurRoute As New TaxiRoute(CurAirport) With {.Paths = paths, .ToLocationType = TaxiPointLocationType.Gate_Pushback}
+            Dim CurRoute As New TaxiRoute(CurAirport) With {.Paths = paths, .ToLocationType = "Gate"}
             For Each p In paths
                 ' Each path is drawn from its first two taxi points only, so it needs at least
                 ' two.
@@ -50,7 +48,7 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Hold-short ends turn red when the route lists a hold point for this path.
                 ' Otherwise type 2 is orange, type 4 is blue, and the rest stay green.
                 If {TaxiPointType.Hold_Short, TaxiPointType.ILS_Hold_Short, TaxiPointType.Hold_Short_No_Draw, TaxiPointType.ILS_Hold_Short_No_Draw}.Contains(p.TaxiPoints(0).Type.Value) Then
-                    Dim ht = CurRoute.HoldPoints.Where(Function(h) h.TaxiPoint.Id = p.Id).FirstOrDefault
+                    Dim ht = CurRoute.HoldPoints.Where(Function(h) h.TaxiPt.Id = p.Id).FirstOrDefault
                     If ht IsNot Nothing Then
                         marker = New GMarkerGoogle(pos.Value, GMarkerGoogleType.red_small)
                     Else
@@ -69,7 +67,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Dim pos2 = p.TaxiPoints(1).PositionLatLon
                 Dim marker2 = New GMarkerGoogle(pos2.Value, GMarkerGoogleType.green_small)
                 If {TaxiPointType.Hold_Short, TaxiPointType.ILS_Hold_Short, TaxiPointType.Hold_Short_No_Draw, TaxiPointType.ILS_Hold_Short_No_Draw}.Contains(p.TaxiPoints(1).Type.Value) Then
-                    Dim ht = CurRoute.HoldPoints.Where(Function(h) h.TaxiPoint.Id = p.Id).FirstOrDefault
+                    Dim ht = CurRoute.HoldPoints.Where(Function(h) h.TaxiPt.Id = p.Id).FirstOrDefault
                     If ht IsNot Nothing Then
                         marker2 = New GMarkerGoogle(pos2.Value, GMarkerGoogleType.red_small)
                     Else
@@ -181,11 +179,11 @@ Partial Public Class frmTaxiwayGateMnt
                 AddTaxiPntToSelection(DirectCast(item.Tag, TaxiPoint))
             End If
         ElseIf TypeOf item.Tag Is Gate Then
-            If CurGate IsNot Nothing Then
-                If Not CurGates.Contains(CurGate) Then
-                    AddGateToSelection(CurGate)
+            If mcurGate IsNot Nothing Then
+                If Not CurGates.Contains(mcurGate) Then
+                    AddGateToSelection(mcurGate)
                 Else
-                    Dim m = GetGateMarker(CurGate)
+                    Dim m = GetGateMarker(mcurGate)
                 End If
             End If
             Dim m1 = GetGateMarker(DirectCast(item, GMarkerGoogle))
@@ -193,9 +191,9 @@ Partial Public Class frmTaxiwayGateMnt
             Dim a = DirectCast(item.Tag, ATCController)
             If a.Airspaces IsNot Nothing Then
                 Dim asp = a.Airspaces(0)
-                ' ToList loads all controllers with their airport links, and the Where then runs
-                ' in memory against the first airspace.
-                bsARTCCtlrs.DataSource = (From b In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.Include(Function(d) d.ControllingAirportATCControllers).ToList
+                ' ToList loads all controllers, and the Where then runs in memory against the first
+                ' airspace.
+                bsARTCCtlrs.DataSource = (From b In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.ToList
                                          Where b.Airspaces.Contains(asp)).Select(Function(f) f).ToList
                 dgvARTCCCtlrs.DataSource = bsARTCCtlrs
                 bsARTCCtlrs.ResetBindings(False)
@@ -239,11 +237,11 @@ Partial Public Class frmTaxiwayGateMnt
 
             ' The old marker is found by reference to the point, and the new one is added even if
             ' none was found.
-            routemarker = (From g In GMap1DBOverlay.Markers Where ReferenceEquals(g.Tag, curpnt) Select g).FirstOrDefault
+            routemarker = (From g In TaxiwayOverlay.Markers Where ReferenceEquals(g.Tag, curpnt) Select g).FirstOrDefault
             If routemarker IsNot Nothing Then
-                GMapRemoveMarkerFromOverlay(GMap1, GMap1DBOverlay, routemarker)
+                GMapRemoveMarkerFromOverlay(GMap1, TaxiwayOverlay, routemarker)
             End If
-            GMapAddMarkerToOverlay(GMap1, GMap1DBOverlay, marker)
+            GMapAddMarkerToOverlay(GMap1, TaxiwayOverlay, marker)
         Catch ex As Exception
             ' Errors are only traced, so CurRoutes and the overlay may be left half updated.
             Trace.WriteLine("RemoveTaxiPntFromSelection error: " & ex.ToString)
