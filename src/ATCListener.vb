@@ -1317,7 +1317,7 @@ Public Class ATCListener
             Me.ATCController.ATC.IsDestinationController = False
 
             Select Case ctlr.Type
-                Case ATCControllerType.TWR, ATCControllerType.GND, ATCControllerType.RMP, ATCControllerType.DEL, ATCControllerType.CLR
+                Case ATCControllerType.Tower, ATCControllerType.Ground, ATCControllerType.Ramp, ATCControllerType.ClearanceDelivery
 
                     If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport IsNot Nothing AndAlso ctlr.Apt IsNot Nothing AndAlso
                        ctlr.Apt.ICAO_Code = gATCFlightPlan.DestinationAirport.ICAO_Code Then
@@ -1328,8 +1328,8 @@ Public Class ATCListener
                         Me.ATCController.ATC.IsDestinationController = False
                     End If
 
-                Case ATCControllerType.APP, ATCControllerType.ARR, ATCControllerType.TMA, ATCControllerType.FIN,
-                     ATCControllerType.DIR, ATCControllerType.TCHDN, ATCControllerType.ATIS
+                Case ATCControllerType.Approach, ATCControllerType.Arrival, ATCControllerType.TerminalControlArea, ATCControllerType.FIN,
+                     ATCControllerType.RadarDirector, ATCControllerType.TCHDN, ATCControllerType.ATIS
 
                     If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport IsNot Nothing AndAlso ctlr.Apt IsNot Nothing AndAlso
                        ctlr.Apt.ICAO_Code = gATCFlightPlan.DestinationAirport.ICAO_Code Then

@@ -1,4 +1,4 @@
-' Moved from Airport.23.vb, which stays out of the build: it keeps only the look-up that reads a
+' Moved from Airport.23.vb, which stays out of the build: it keeps only the two members that read a
 ' holder of hidden constants (A.ATCInstructionsText).
 Imports P2A2021.extensions
 
@@ -97,39 +97,6 @@ Partial Public Class Airport
 
     End Property
 
-    ''' <summary>
-    ''' IGS and GPS both map to GPSnameA, and an unlisted kind gives an empty string.
-    ''' </summary>
-    Public ReadOnly Property ApproachTypeName(ByVal Type As ApproachType) As String
-
-        Get
-            Select Case Type
-                Case ApproachType.ILS
-                    ApproachTypeName = A.ATCInstructionsText.ILSnameA
-                Case ApproachType.IGS
-                    ApproachTypeName = A.ATCInstructionsText.GPSnameA
-                Case ApproachType.LDA
-                    ApproachTypeName = A.ATCInstructionsText.LDAnameA
-                Case ApproachType.LocalizerOnly, ApproachType.Localizer_Backcourse
-                    ApproachTypeName = A.ATCInstructionsText.LOCnameA
-                Case ApproachType.SDF
-                    ApproachTypeName = A.ATCInstructionsText.LOC_BCnameA
-                Case ApproachType.VOR, ApproachType.VOR_DME
-                    ApproachTypeName = A.ATCInstructionsText.VORnameA
-                Case ApproachType.NDB, ApproachType.NDB_DME
-                    ApproachTypeName = A.ATCInstructionsText.NDBnameA
-                Case ApproachType.RNAV
-                    ApproachTypeName = A.ATCInstructionsText.RNAVnameA
-                Case ApproachType.GPS
-                    ApproachTypeName = A.ATCInstructionsText.GPSnameA
-                Case Else
-                    ApproachTypeName = ""
-
-            End Select
-
-        End Get
-
-    End Property
 
 #End Region 'Functions
 

@@ -106,7 +106,7 @@ Partial Public Class Controller
                     FlightOnPNI(ReplyWILCO, R, CallSign)
                 End If
 
-            Case ATCControllerType.CD
+            Case ATCControllerType.ClearanceDelivery
                 If {FlightState.TakeoffIFR, FlightState.TakeoffVFR, FlightState.DepartureVFR, FlightState.DepartureIFR}.Contains(gATCFlt.State.State) Then
                     FlightOnTWR(ReplyWILCO, R, CallSign)
 
@@ -196,14 +196,14 @@ Partial Public Class Controller
                     End If
                 End If
 
-            Case ATCControllerType.ASDE, ATCControllerType.Apron, ATCControllerType.Taxi, ATCControllerType.Gate,
+            Case ATCControllerType.ASDE, ATCControllerType.Apron, ATCControllerType.Taxi, ATCControllerType.GateControl,
                  ATCControllerType.Marshaller, ATCControllerType.Heliport, ATCControllerType.Surface
                 FlightOnGround(ReplyWILCO, R, CallSign)
 
             Case ATCControllerType.Unicom, ATCControllerType.CTAF, ATCControllerType.Multicom
                 FlightOnUnicom(ReplyWILCO, R)
 
-            Case ATCControllerType.Multicom, ATCControllerType.Info
+            Case ATCControllerType.Multicom, ATCControllerType.Information
                 ' When the flag is off, no handler runs and only the final WILCO check applies.
                 If gInfoActsAsTower Then
                     FlightOnGround(ReplyWILCO, R, CallSign)

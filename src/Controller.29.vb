@@ -358,7 +358,7 @@ Partial Public Class Controller
                 Select Case ATC.Type
 
                     Case ATCControllerType.Departure,
-                         ATCControllerType.DepartureControl,
+                         ATCControllerType.Departure,
                          ATCControllerType.Tower,
                          ATCControllerType.Ground,
                          ATCControllerType.ClearanceDelivery,

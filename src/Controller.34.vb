@@ -71,7 +71,7 @@ Partial Public Class Controller
         ' After this point gATCFlightPlan is never Nothing, so its airports can be dereferenced
         ' below.
         Select Case Me.ATC.Type
-            Case ATCControllerType.Departure, ATCControllerType.Clearance, ATCControllerType.Apron, ATCControllerType.Ramp, ATCControllerType.Unicom, ATCControllerType.Gate, ATCControllerType.Ground, ATCControllerType.CTAF, ATCControllerType.PreTaxi, ATCControllerType.Delivery
+            Case ATCControllerType.Departure, ATCControllerType.ClearanceDelivery, ATCControllerType.Apron, ATCControllerType.Ramp, ATCControllerType.Unicom, ATCControllerType.GateControl, ATCControllerType.Ground, ATCControllerType.CTAF, ATCControllerType.Clr_PreTaxi
                 gATCFlt.State.State = FlightState.DepartureVFRFlightFollowing
             Case ATCControllerType.Center
                 If gAcft.OnGround Then
@@ -80,7 +80,7 @@ Partial Public Class Controller
                     gATCFlt.State.State = FlightState.EnRouteVFRFlightFollow
                     gATC.PositionWhenAssignedLastATCCenter = gAcft.Position
                 End If
-            Case ATCControllerType.Approach, ATCControllerType.Arrival, ATCControllerType.Terminal, ATCControllerType.Radar
+            Case ATCControllerType.Approach, ATCControllerType.Arrival, ATCControllerType.TerminalControlArea, ATCControllerType.RadarControl
                 ' An aircraft nearer the departure than the destination is treated as departing or
                 ' en route. Otherwise it is arriving.
                 If gAcft.Position(gATCFlightPlan.DepartureAirport.Position) < gAcft.Position(gATCFlightPlan.DestinationAirport.Position) Then

@@ -19,7 +19,7 @@ Partial Public Class Controller
                     ' Any value other than DEPARTURE, including READY_FOR_DEPARTURE and an empty
                     ' value, adds the departures-only notice when this controller is a tower.
                     If Sub0.Value <> My.UIText.DEPARTURE Then
-                        If Me.ATC.Type = ATCControllerType.CTOWER Then
+                        If Me.ATC.Type = ATCControllerType.Tower Then
                             sMsgText &= " " & Me.ATC.SpokenName & ", for now, I can only handle departures."
                             gETX = "rgDepartures"
                         End If

@@ -47,14 +47,14 @@ Partial Public Class Controller
                             ' approach controller, and the aircraft is not already with a center.
                             If Me.Airport IsNot Nothing AndAlso Me.Airport.Id <> theArrivalAirport.Id AndAlso
                                     (gATC.AssignedATCController.Airport_Id <> theArrivalAirport.Id OrElse (gATC.AssignedATCController.Type = ATCControllerType.Approach)) AndAlso
-                                    gATC.AssignedATCController.Type <> ATCControllerType.CenterController Then
+                                    gATC.AssignedATCController.Type <> ATCControllerType.Center Then
                                 ' Approach control is tried first; a center is tried only when
                                 ' this controller is not itself a center.
                                 If gATC.AssignApproachController(theArrivalAirport) Then
                                     pLandingMsg &= "approach control on " & gATC.AssignedATCController.SpokenName.Trim & " frequency " & gATC.SpokenAssignedFreq & "." & Router(False)
                                     pLandingReadback = "Approach control on " & gATC.AssignedATCController.TypeName & " frequency " & gATC.SpokenAssignedFreq
                                     AdviseAtcFreq("PATC", gATC.AssignedFreq)
-                                ElseIf Me.ATC.Type <> ATCControllerType.CenterController Then
+                                ElseIf Me.ATC.Type <> ATCControllerType.Center Then
                                     If gATC.AssignCenterController(theArrivalAirport) Then
                                         pLandingMsg &= "approach control on " & gATC.AssignedATCController.SpokenName.Trim & " frequency " & gATC.SpokenAssignedFreq & "." & Router(False)
                                         pLandingReadback = "Approach control on " & gATC.AssignedATCController.TypeName & " frequency " & gATC.SpokenAssignedFreq

@@ -42,6 +42,47 @@ Public Enum ATCControllerType As Integer
     ' A centre (area) controller owning airspaces, and an arrival-only ATIS.
     All = 38
     Arrival_ATIS = 39
+    ' Kinds the controller and voice code tell apart that the navigation data does not list
+    ' (not in the EF model; no stored controller has them).
+    Ramp = 40
+    Apron = 41
+    Taxi = 42
+    ASDE = 43
+    Marshaller = 44
+    Surface = 45
+    Heliport = 46
+    Arrival = 47
+    FIN = 48
+    TCHDN = 49
+    Prime = 50
+    Pattern = 51
+    FlightFollowing = 52
+    AI = 53
+    ' Grouped kinds of the recorded contact messages.
+    GLOBAL_ATC = 60
+    DEPARTURE_POOL = 61
+    CLEARANCE_DEPARTURE_APPROACH_POOL = 62
+    TOWER_GROUND_DEPARTURE_APPROACH_GROUP_POOL = 63
+    GENERAL_DEPARTURE_APPROACH_POOL = 64
+    GROUND_DEPARTURE_POOL_APPROACH_POOL = 65
+    TOWER_GROUND_APPROACH_POOL = 66
+    GROUND_DEPARTURE_APPROACH_GROUP_POOL = 67
+    GROUND_TWR_APPROACH_POOL = 68
+    GROUND_TWR_DEPARTURE_POOL = 69
+    ' Frequency-use names the voice assignment lists beside the usual kinds.
+    _TAC_Approach = 70
+    _TAC_Departure = 71
+    _International_Arrival = 72
+    _TAC_Ground_VFR = 73
+    _TAC_Ground_IFR = 74
+    _Launch_Site = 75
+    _TAC_Tower = 76
+    _TAC_Arrival_Tower = 77
+    _TAC_Local_Tower = 78
+    _Local = 79
+    _Arriving_Tower = 80
+    _ATIS_Departure = 81
+    _Center_AF_Center_Remote_AF_Transmitter = 82
 End Enum
 
 Public Enum AircraftType As Integer

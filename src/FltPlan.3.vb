@@ -326,7 +326,7 @@ Partial Public Class FltPlan
                 ' aircraft, a missing one stops the calculation with False; airborne, it goes on.
                 If TODWaypoint Is Nothing Then
                     If gAcft Is Nothing OrElse gAcft.OnGround Then
-                        Dim msgRes As DialogResult = MessageBox.Show(My.Forms.Pln3DForm, "This arrival route does not allow the '2K/20NM' distance for nominal vertical speed rate of descent.
+                        Dim msgRes As DialogResult = MessageBox.Show(My.Forms.frmP2AMain, "This arrival route does not allow the '2K/20NM' distance for nominal vertical speed rate of descent.
   Check the desnity of each waypoint close to the destination.
   This FAR 'rule' states to use absolute lowest ALT constraint desncent" &
                                                      " method vs. the nominal TOD desecent method.  Use the absolute lowest cosntraint desent anyway?",

@@ -20,6 +20,9 @@ Partial Public Class FltPlan
             End If
         End Set
     End Property
+    ' The unit written after a formatted climb rate (feet per minute).
+    Private Const satPerUnit As String = " fpm"
+
     Public ReadOnly Property FormatedClimbRate
         Get
             ' A zero or negative rate shows a phrase instead of a number.

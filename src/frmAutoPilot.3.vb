@@ -13,74 +13,74 @@ Partial Public Class frmAutoPilot
 
         If gRadioStack.AutopilotIASEngaged Then
             btnIASEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
-            gboolAutopilotIASHoldPreEngaged = True
+            IASEngaged = True
         Else
             btnIASEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
-            gboolAutopilotIASHoldPreEngaged = False
+            IASEngaged = False
         End If
         ' The VNAV light follows AutoThrottleArmed here, not gGPS.VNAV_Engaged, so any color set
         ' by btnVNAV_Click is repainted on the next sync.
         If gRadioStack.AutoThrottleArmed Then
             btnVNAV.ToggleState = enumIndicatorToggleState.Indicator_Green
-            gboolVNAVPreEngaged = True
+            VNAVEngaged = True
         Else
             btnVNAV.ToggleState = enumIndicatorToggleState.Indicator_Gray
-            gboolVNAVPreEngaged = False
+            VNAVEngaged = False
         End If
         If gRadioStack.AutoPilotWingLevelerEngaged Then
-            gboolWingLevelerEngaged = True
+            LevelEngaged = True
             btnLevel.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolWingLevelerEngaged = False
+            LevelEngaged = False
             btnLevel.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutoPilotFltDirectorEngaged Then
-            gboolFltDirEngaged = True
+            FlightDirector = True
             btnFltDir.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolFltDirEngaged = False
+            FlightDirector = False
             btnFltDir.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotHeadingEngaged Then
-            gboolHdgPreEngaged = True
+            HeadingHoldEngaged = True
             btnHeadingEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolHdgPreEngaged = False
+            HeadingHoldEngaged = False
             btnHeadingEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotAltitudeEngaged Then
-            gboolAltitudePreEngaged = True
+            AltitudeEngaged = True
             btnAltitudeEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolAltitudePreEngaged = False
+            AltitudeEngaged = False
             btnAltitudeEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotVSEngaged Then
-            gboolVSPreEngaged = True
+            VSEngaged = True
             btnVSEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolVSPreEngaged = False
+            VSEngaged = False
             btnVSEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotEngaged Then
-            gboolAutopilotEngaged = True
+            AutopilotEngaged = True
             btnAutopilotEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolAutopilotEngaged = False
+            AutopilotEngaged = False
             btnAutopilotEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotNavEngaged Then
-            gboolAutopilotNavEngaged = True
+            NavEngaged = True
             btnNavEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolAutopilotNavEngaged = False
+            NavEngaged = False
             btnNavEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
         If gRadioStack.AutopilotApproachEngaged Then
-            gboolAutopilotApproachEngaged = True
+            APEngaged = True
             btnApproachEngaged.ToggleState = enumIndicatorToggleState.Indicator_Green
         Else
-            gboolAutopilotApproachEngaged = False
+            APEngaged = False
             btnApproachEngaged.ToggleState = enumIndicatorToggleState.Indicator_Gray
         End If
 
@@ -333,13 +333,13 @@ Partial Public Class frmAutoPilot
     ''' SynchButtons runs again.
     ''' </summary>
     Private Sub btnLevel_Click(sender As Object, e As EventArgs) Handles btnLevel.Click
-        gboolWingLevelerEngaged = Not gboolWingLevelerEngaged
-        gRadioStack.AutoPilotWingLevelerEngaged = gboolWingLevelerEngaged
+        LevelEngaged = Not LevelEngaged
+        gRadioStack.AutoPilotWingLevelerEngaged = LevelEngaged
     End Sub
 
     Private Sub btnFltDir_Click(sender As Object, e As EventArgs) Handles btnFltDir.Click
-        gboolFltDirEngaged = Not gboolFltDirEngaged
-        gRadioStack.AutoPilotFltDirectorEngaged = gboolFltDirEngaged
+        FlightDirector = Not FlightDirector
+        gRadioStack.AutoPilotFltDirectorEngaged = FlightDirector
 
 
     End Sub

@@ -17,14 +17,14 @@ Partial Public Module modGlobalSpeech
                 ' "".
                 strMessage = gAppDataMgr.GetValue(BaseID & 8988 & TelID, "")
 
-            Case ATCControllerType.CLEARANCE_DELIVERY,
-                ATCControllerType.CLEARANCE_DELIVERY_TOWER,
+            Case ATCControllerType.ClearanceDelivery,
+                ATCControllerType.Clr_Twr,
                 ATCControllerType.CLEARANCE_DEPARTURE_APPROACH_POOL
 
                 strMessage = gAppDataMgr.GetValue(BaseID & 9203 & TelID, "")
 
-            Case ATCControllerType.TOWER_GROUND,
-                ATCControllerType.CLEARANCE_DELIVERY_TOWER,
+            Case ATCControllerType.Gnd_Twr,
+                ATCControllerType.Clr_Twr,
                 ATCControllerType.TOWER_GROUND_DEPARTURE_APPROACH_GROUP_POOL
 
                 strMessage = gAppDataMgr.GetValue(BaseID & 9306 & TelID, "")

@@ -611,7 +611,7 @@ Module modTTSGlobal
         ' Clearance Delivery, and _TAC_Ground_IFR and _Launch_Site fall under Ground; their later
         ' listings never apply.
         Select Case ATC.Type
-            Case ATCControllerType._TRACON
+            Case ATCControllerType.App_Dep
                 Dim VoiceName As String
                 If (From State In {FlightState.DepartureVFR, FlightState.DepartureIFR, FlightState.TakeoffVFR, FlightState.TakeoffIFR}).Contains(gATCFlt.State.State) = True Then
                     VoiceName = gAppDataMgr.GetValue(_ATCAppAVVoice, "")
@@ -659,7 +659,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Approach, ATCControllerType._TAC_Approach, ATCControllerType._TAC_Departure, ATCControllerType._International_Arrival
+            Case ATCControllerType.Approach, ATCControllerType._TAC_Approach, ATCControllerType._TAC_Departure, ATCControllerType._International_Arrival
                 Dim VoiceName As String
                 VoiceName = gAppDataMgr.GetValue(_ATCAppAVVoice, "")
                 ProcessVoiceAssignment(ATC, VoiceName, VoiceGender.Male)
@@ -688,7 +688,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Clearance_Delivery, ATCControllerType._Delivery, ATCControllerType._Remote_Clearance_Delivery, ATCControllerType._TAC_Ground_VFR
+            Case ATCControllerType.ClearanceDelivery, ATCControllerType.Remote_ClrDel, ATCControllerType._TAC_Ground_VFR
                 'a pre-selected voice does not need the randomizer
                 Dim VoiceName As String
                 VoiceName = gAppDataMgr.GetValue(_ATCClnAVVoice, "")
@@ -719,10 +719,10 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Center
+            Case ATCControllerType.Center
                 SetCenterVoice(ATC)
 
-            Case ATCControllerType._Ground, ATCControllerType._Launch_Site, ATCControllerType._TAC_Ground_IFR, ATCControllerType._TAC_Ground_VFR
+            Case ATCControllerType.Ground, ATCControllerType._Launch_Site, ATCControllerType._TAC_Ground_IFR, ATCControllerType._TAC_Ground_VFR
                 Dim VoiceName As String
                 ' The destination voice is used only when the departure and destination ICAO codes
                 ' differ, compared without case; a flight back to its own field keeps the
@@ -769,7 +769,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Tower, ATCControllerType._TAC_Ground_IFR, ATCControllerType._TAC_Tower, ATCControllerType._TAC_Arrival_Tower, ATCControllerType._TAC_Local_Tower, ATCControllerType._Launch_Site, ATCControllerType._Local, ATCControllerType._Arriving_Tower
+            Case ATCControllerType.Tower, ATCControllerType._TAC_Ground_IFR, ATCControllerType._TAC_Tower, ATCControllerType._TAC_Arrival_Tower, ATCControllerType._TAC_Local_Tower, ATCControllerType._Launch_Site, ATCControllerType._Local, ATCControllerType._Arriving_Tower
                 Dim VoiceName As String
                 If ATC.IsDestinationController = True AndAlso gATCFlightPlan Is Nothing = False Then
                     If gATCFlightPlan.DepartureAirportICAOCode.ToUpper() <> gATCFlightPlan.DestinationAirportICAOCode.ToUpper() Then
@@ -813,7 +813,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._ATIS_D, ATCControllerType._ATIS_Arrival, ATCControllerType._ATIS_Departure
+            Case ATCControllerType.ATIS, ATCControllerType.Arrival_ATIS, ATCControllerType._ATIS_Departure
                 ' ATIS voices and playback are set only when this program provides ATIS; otherwise
                 ' the controller keeps the reset defaults.
                 If gP2AProvidesATIS = True Then
@@ -875,7 +875,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Departure
+            Case ATCControllerType.Departure
                 Dim VoiceName As String
                 VoiceName = gAppDataMgr.GetValue(_ATCDepAVVoice, "")
                 ProcessVoiceAssignment(ATC, VoiceName, VoiceGender.Male)
@@ -904,7 +904,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._Unicom, ATCControllerType._Multicom, ATCControllerType._CTAF
+            Case ATCControllerType.UNICOM, ATCControllerType.MULTICOM, ATCControllerType.CTAF
                 Dim VoiceName As String
                 VoiceName = gAppDataMgr.GetValue(_ATCUnicomAVVoice, "")
 
@@ -933,7 +933,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._FSS, ATCControllerType._Center_AF_Center_Remote_AF_Transmitter
+            Case ATCControllerType.FSS, ATCControllerType._Center_AF_Center_Remote_AF_Transmitter
                 Dim VoiceName As String
                 VoiceName = gAppDataMgr.GetValue(_ATCFSSAVVoice, "")
 
@@ -964,7 +964,7 @@ Module modTTSGlobal
                     End If
                 End If
 
-            Case ATCControllerType._None
+            Case ATCControllerType.None
                 ATC.CurrentVoiceGender = VoiceGender.Male
 
             Case Else
@@ -1058,7 +1058,7 @@ Module modTTSGlobal
 
         If ATC Is Nothing = False Then
             Select Case ATC.Type
-                Case ATCControllerType._TRACON
+                Case ATCControllerType.App_Dep
                     If (From State In {FlightState.DepartureVFR, FlightState.DepartureIFR, FlightState.TakeoffVFR, FlightState.TakeoffIFR}).Contains(gATCFlt.State.State) = True Then
                         mCurrentRateKey = _ATCDepAVRate
                         ' The volume is read with Val from the setting saved under the role's rate
@@ -1076,21 +1076,21 @@ Module modTTSGlobal
                         gDepVolume = ATC.CurrentVoiceVolume
                     End If
 
-                Case ATCControllerType._Approach
+                Case ATCControllerType.Approach
                     mCurrentRateKey = _ATCAppAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                     ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                     gAppVolume = ATC.CurrentVoiceVolume
 
-                Case ATCControllerType._ATIS_D, ATCControllerType._ATIS_Departure, ATCControllerType._ATIS_Arrival
+                Case ATCControllerType.ATIS, ATCControllerType._ATIS_Departure, ATCControllerType.Arrival_ATIS
                     mCurrentRateKey = _ATCATISAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                     ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                     gATISVolume = ATC.CurrentVoiceVolume
 
-                Case ATCControllerType._Center
+                Case ATCControllerType.Center
                     ' Center uses the slot from the latest SetCenterVoice call, so this must run
                     ' after SetATCVoice for the same controller; at slot 0, before any Center
                     ' assignment, nothing changes.
@@ -1121,14 +1121,14 @@ Module modTTSGlobal
                             gATC4Volume = ATC.CurrentVoiceVolume
                     End Select
 
-                Case ATCControllerType._Clearance_Delivery, ATCControllerType._Delivery, ATCControllerType._Remote_Clearance_Delivery, ATCControllerType._TAC_Ground_VFR
+                Case ATCControllerType.ClearanceDelivery, ATCControllerType.Remote_ClrDel, ATCControllerType._TAC_Ground_VFR
                     mCurrentRateKey = _ATCClnAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                     ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                     gClrDelVolume = ATC.CurrentVoiceVolume
 
-                Case ATCControllerType._TAC_Ground_IFR, ATCControllerType._Ground
+                Case ATCControllerType._TAC_Ground_IFR, ATCControllerType.Ground
                     If ATC.IsDestinationController = True Then
                         mCurrentRateKey = _ATCDestGndAVRate
                         Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
@@ -1143,7 +1143,7 @@ Module modTTSGlobal
                         gGndVolume = ATC.CurrentVoiceVolume
                     End If
 
-                Case ATCControllerType._Tower, ATCControllerType._TAC_Tower, ATCControllerType._TAC_Arrival_Tower, ATCControllerType._Launch_Site, ATCControllerType._TAC_Local_Tower, ATCControllerType._Local, ATCControllerType._Arriving_Tower
+                Case ATCControllerType.Tower, ATCControllerType._TAC_Tower, ATCControllerType._TAC_Arrival_Tower, ATCControllerType._Launch_Site, ATCControllerType._TAC_Local_Tower, ATCControllerType._Local, ATCControllerType._Arriving_Tower
                     If ATC.IsDestinationController = True Then
                         mCurrentRateKey = _ATCDestTwrAVRate
                         Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
@@ -1158,21 +1158,21 @@ Module modTTSGlobal
                         gTwrVolume = ATC.CurrentVoiceVolume
                     End If
 
-                Case ATCControllerType._Departure
+                Case ATCControllerType.Departure
                     mCurrentRateKey = _ATCDepAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                     ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                     gDepVolume = ATC.CurrentVoiceVolume
 
-                Case ATCControllerType._Unicom, ATCControllerType._Multicom, ATCControllerType._CTAF
+                Case ATCControllerType.UNICOM, ATCControllerType.MULTICOM, ATCControllerType.CTAF
                     mCurrentRateKey = _ATCUnicomAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                     ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                     gUnicomVolume = ATC.CurrentVoiceVolume
 
-                Case ATCControllerType._FSS, ATCControllerType._Center_AF_Center_Remote_AF_Transmitter
+                Case ATCControllerType.FSS, ATCControllerType._Center_AF_Center_Remote_AF_Transmitter
                     mCurrentRateKey = _ATCFSSAVRate
                     Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 

@@ -49,3 +49,10 @@ Partial Public Class Airport
         Throw New NotSupportedException("The hidden string table is not available in this build.")
     End Function
 End Class
+
+' T.TPhrase(n): one more name for the table's look-up, used by FltPlan.8.vb.
+Friend NotInheritable Class T
+    Friend Shared Function TPhrase(index As Int32) As String
+        Return Global.A.StringTable.Lookup(index)
+    End Function
+End Class
