@@ -58,7 +58,7 @@ Partial Public Class Controller
                                 ' the next waypoint plus gMinApproachAGL. The bearing is corrected
                                 ' by the airport magnetic variation, or by 0 when there is no
                                 ' airport.
-                                MinAlt = Geo.GetMaxElevationAlongPath(gAcft.Position, gAcft.GetBearingToFix(gATCFlt.NextWaypoint.Position) + MinMag, gAcft.Elevation(gATCFlt.NextWaypoint.Position), 0.5) + gMinApproachAGL
+                                MinAlt = Geo.GetMaxElevationAlongPath(gAcft.Position, gAcft.GetBearingToFix(gATCFlt.NextWaypoint.Position) + MinMag, gAcft.DistanceTo(gATCFlt.NextWaypoint.Position), 0.5) + gMinApproachAGL
                             Else
                                 MinAlt = gATCFlt.FlightMinAltitude
                             End If

@@ -1,6 +1,5 @@
 Partial Public Class Controller
 
-    Public AirborneTrafficAlertsOn As Boolean
     Private mAltitudeCheckInProgress As Boolean
 
     Private Sub ProcessCommunicationATCFacilityChange(ByRef strTmp As String, ByVal si As SpeechInteraction, ByRef strATCHOT As String)

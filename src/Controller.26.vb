@@ -201,7 +201,7 @@ Partial Public Class Controller
                                                 ' landing sequence, plus one for the pilot. Example:
                                                 ' 3 on final with 2 inside 7.5 NM gives 3. If none
                                                 ' is inside 7.5 NM, the total count of 3 is kept.
-                                                Dim behindAcft As List(Of simAIAcft) = gAITrafficOnFinal.Where(Function(a) a.Distance.TotalNM < 7.5).ToList
+                                                Dim behindAcft As List(Of simAIAcft) = gAITrafficOnFinal.Where(Function(a) a.Distance < 7.5).ToList
                                                 If behindAcft.Count > 0 Then
                                                     expectApproach = behindAcft.Count + 1 ' includes the pilot aircraft
                                                 End If

@@ -104,7 +104,7 @@ Partial Public Class Controller
                 If gAcft.NearLastTaxiPoint OrElse
                             gAcft.TaxiRoute Is Nothing OrElse
                             gAcft.TaxiRoute.Paths.Count = 0 OrElse
-                            Not gAcft.TaxiRoute.Paths.Last.Type = TaxiPathType.Taxiway Then
+                            Not gAcft.TaxiRoute.Paths.Last.Type = TaxiPathType.Taxi Then
                     If gAcft.NearTakeoffPosition(gATC.AssignedRunway) Then
                         If AtATCTower(apt, msg, ocResponse) Then Exit Sub
                         ' The sequence number counts AI traffic holding short, plus one for this
@@ -189,7 +189,7 @@ Partial Public Class Controller
             ' A next path exists only when the crossed runway is not the last path in the route.
             If idx > -1 AndAlso idx < gAcft.TaxiRoute.Paths.Count - 1 Then
                 Dim path As TaxiPath = gAcft.TaxiRoute.Paths(idx + 1)
-                If path.Type = TaxiPathType.Taxiway Then
+                If path.Type = TaxiPathType.Taxi Then
                     nextPath = "taxiway " & path.Name
                 ElseIf path.Type = TaxiPathType.Runway Then
                     ' Path runway names lack the "RW" prefix that GetRunway lookups use here.

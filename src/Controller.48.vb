@@ -119,7 +119,7 @@ Partial Public Class Controller
             ' Set before the rebuild so the route is built with this approach. It is set even when
             ' no approach was found, which replaces the previous plan with Nothing.
             gATCFlightPlan.ActiveApproachPlan = gATC.AssignedApproach
-            gATCFlightPlan.BuildFPRoute(True, True)
+            gATCFlightPlan.BuildFPRoute(True)
 
             If gATC.AssignedApproach IsNot Nothing Then
                 gATC.AssignedApproach.CheckForInterceptCourseSegment(gAcft)
@@ -303,7 +303,7 @@ Partial Public Class Controller
             Trace.WriteLine("Build Route : " & Now.ToLongTimeString)
             ' Set before the rebuild so the route uses this approach, even when it is Nothing.
             gATCFlightPlan.ActiveApproachPlan = gATC.AssignedApproach
-            gATCFlightPlan.BuildFPRoute(True, True)
+            gATCFlightPlan.BuildFPRoute(True)
 
             If gATC.AssignedApproach IsNot Nothing Then
                 gATC.AssignedApproach.CheckForInterceptCourseSegment(gAcft)

@@ -99,7 +99,9 @@ Partial Public Class Controller
     Private Sub cReport(ByRef phrase As String, SI As SpeechInteraction, ByRef irid As String)
         If SI.GetSubject(SubjCheckIn) IsNot Nothing OrElse
            (SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing AndAlso Not gAcft.OnGround) Then
-            ProcessCommunicationATCFacilityChange(phrase, SI, irid)
+            ' The check-in handler (ProcessCommunicationATCFacilityChange) stands in Controller.24.vb,
+            ' which stays out of the build for its hidden constants.
+            ProcessSpeechRecognized(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjLanding) IsNot Nothing Then
             RespondToLandingIntention(phrase, SI)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
@@ -125,7 +127,7 @@ Partial Public Class Controller
     ''' the check-in.
     ''' </summary>
     Private Sub cControllerChanging(ByRef phrase As String, SI As SpeechInteraction, ByRef irid As String)
-        ProcessCommunicationATCFacilityChange(phrase, SI, irid)
+        ProcessSpeechRecognized(phrase, SI, irid)
     End Sub
 
     ''' <summary>

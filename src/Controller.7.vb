@@ -201,7 +201,7 @@ Partial Public Class Controller
             ' stays empty and the phrase ends in ", ".
             If CompleteToHoldPointIndex > -1 AndAlso CompleteToHoldPointIndex < gAcft.TaxiRoute.Paths.Count - 1 Then
                 Dim NextWaypoint As TaxiPath = gAcft.TaxiRoute.Paths(CompleteToHoldPointIndex + 1)
-                If NextWaypoint.Type = TaxiPathType.Taxiway Then
+                If NextWaypoint.Type = TaxiPathType.Taxi Then
                     NextRwyHoldLtr = "proceed to " & NextWaypoint.Name
                 ElseIf NextWaypoint.Type = TaxiPathType.Runway Then
                     ' Runway lookups need the "RW" prefix on the path's runway name. If the lookup

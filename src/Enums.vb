@@ -542,6 +542,11 @@ Public Enum FlightTrigger As Integer
     StartedGoAround = 67
     CancelledIFR = 68
     CancelledFlightFollowing = 69
+    ' Marks the controllers keep in the handled lists.
+    ClearedToLand = 70
+    MyNewFlightCycle = 71
+    OffCoursePromptToDescend = 72
+    OffAssignedApproachHeadingPromptToDescend = 73
 End Enum
 
 ''' <summary>
@@ -800,6 +805,8 @@ Public Enum SpeechInteractionType As Integer
     Report = 2
     Readback = 3
     Request = 4
+    ' A controller-to-pilot instruction (the grammar manager lists these).
+    ATC_Instruction = 5
 End Enum
 
 Public Enum SpeedConstraint As Integer
@@ -901,4 +908,7 @@ Public Enum TaxiPointType As Integer
     RUNWAY_DESTINATION = 13
     TAXI_PARKING_AREA_BEGIN = 14
     BOARDING_RAMP_GA_SMALL = 15
+    ' Hold points the taxi route keeps over a neighbouring duplicate (Controller.36).
+    TakeOff = 16
+    HoldingPoint = 17
 End Enum

@@ -29,4 +29,11 @@ Partial Public Class NDB
             Return P2ADataModel.CIFP_DATASOURCE
         End Get
     End Property
+    ''' <summary>NM from the user aircraft (Single.MaxValue while it has no position).</summary>
+    Public ReadOnly Property DistanceFromAircraft As Single
+        Get
+            If gAcft Is Nothing Then Return Single.MaxValue
+            Return DistanceTo(gAcft.Position)
+        End Get
+    End Property
 End Class

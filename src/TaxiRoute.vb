@@ -249,6 +249,8 @@ Public Class TaxiHoldPoint
     Property Runway As Runway
     Property RunwayName As String
     Property TaxiPathName As String
+    ''' <summary>Set once the aircraft has passed the point; the taxi phrase drops such points from its route.</summary>
+    Property Visited As Boolean
 
     Public Function Matches(HldPt As TaxiHoldPoint) As Boolean
         ' TaxiPt is not compared. Only position and runway name decide a match.

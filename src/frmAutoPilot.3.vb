@@ -2,8 +2,8 @@ Partial Public Class frmAutoPilot
     Inherits Form
 
     ''' <summary>
-    ''' Copies each autopilot mode from gRadioStack into its global flag and its indicator light.
-    ''' The click handlers below flip those globals, so this must run before them for a toggle to
+    ''' Copies each autopilot mode from gRadioStack into its mirror flag and its indicator light.
+    ''' The click handlers flip those flags, so this must run before them for a toggle to
     ''' start from the simulator's real state.
     ''' </summary>
     Sub SynchButtons()

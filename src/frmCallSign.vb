@@ -3,25 +3,25 @@ Public Class frmCallSign
     Private Sub btnSaveCallSign_Click(sender As Object, e As EventArgs) Handles btnSaveCallSign.Click
         ' The type comes from gCallSign, not the radio buttons; their CheckedChanged handlers must
         ' already have set it.
-        gAppDataMgr.SetValue(APP_DATA_ATC_CALLSIGN_TYPE, CStr(CInt(gCallSign.Type)), True)
+        gAppDataMgr.SetValue(CallSignSettingKey.CallSignType, CStr(CInt(gCallSign.Type)), True)
 
         gCallSign.IsHeavy = chkHeavy.Checked
-        gAppDataMgr.SetBooleanValue(APP_DATA_ATC_CALLSIGN_HEAVY, chkHeavy.Checked, True)
+        gAppDataMgr.SetBooleanValue(CallSignSettingKey.IsHeavy, chkHeavy.Checked, True)
 
         gCallSign.Call_Sign = txtAirlineMfg.Text
-        gAppDataMgr.SetValue(APP_DATA_ATC_CALLSIGN, gCallSign.Call_Sign, True)
+        gAppDataMgr.SetValue(CallSignSettingKey.Call_Sign, gCallSign.Call_Sign, True)
 
         gCallSign.FlightTailNumber = txtFlightTailNumber.Text
-        gAppDataMgr.SetValue(APP_DATA_ATC_TAILNUMBER, gCallSign.FlightTailNumber, True)
+        gAppDataMgr.SetValue(CallSignSettingKey.FlightTailNumber, gCallSign.FlightTailNumber, True)
 
         ' Only airline call signs keep an ICAO code; any other type clears the saved one.
         If gCallSign.Type = CallSignType.Airline Then
             ' Upper-cased to match the form SearchAirline uses for its lookup.
             gCallSign.AirlineCode = txtAirlineCode.Text.ToUpper
-            gAppDataMgr.SetValue(APP_DATA_ATC_AIRLINECODE, gCallSign.AirlineCode, True)
+            gAppDataMgr.SetValue(CallSignSettingKey.AirlineCode, gCallSign.AirlineCode, True)
         Else
             gCallSign.AirlineCode = ""
-            gAppDataMgr.SetValue(APP_DATA_ATC_AIRLINECODE, "", True)
+            gAppDataMgr.SetValue(CallSignSettingKey.AirlineCode, "", True)
         End If
 
         'now load it...
@@ -65,12 +65,12 @@ Public Class frmCallSign
             chklistAirlineSelect.Items.AddRange(
                 matches.ToArray)
 
-            chklistAirlineSelect.DisplayMember = Airline.propDISPLAY_TEXT
+            chklistAirlineSelect.DisplayMember = NameOf(Airline.DisplayName)
 
             ' Only a single match is picked automatically; with several, the user must check one.
             If chklistAirlineSelect.Items.Count = 1 Then
                 chklistAirlineSelect.SetItemChecked(0, True)
-                txtAirlineMfg.Text = chklistAirlineSelect.Items(0).Display_Text
+                txtAirlineMfg.Text = chklistAirlineSelect.Items(0).DisplayName
                 gAirlineCode = id
                 gCallSign.Airline = CType(chklistAirlineSelect.Items(0), Airline)
             End If
@@ -81,7 +81,7 @@ Public Class frmCallSign
         ' A selected item counts only while it is checked; otherwise the call sign text and
         ' gAirlineCode are cleared.
         If chklistAirlineSelect.CheckedIndices.Contains(chklistAirlineSelect.SelectedIndex) Then
-            txtAirlineMfg.Text = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).Display_Text
+            txtAirlineMfg.Text = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).DisplayName
             gAirlineCode = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).ICAO_Code
             gCallSign.Airline = chklistAirlineSelect.SelectedItem
         Else

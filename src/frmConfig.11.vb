@@ -135,16 +135,16 @@ Partial Public Class frmConfig
 
         ' airlineCode is upper-cased, so this exact match finds only codes stored in upper case.
         airlineNamesToDisplay = (From airline As Airline In modP2ADataGlobal.Airlines
-                                Where airline.Code = airlineCode).ToArray
+                                Where airline.ICAO_Code = airlineCode).ToArray
 
         chklistAirlineSelect.Items.AddRange(airlineNamesToDisplay)
-        chklistAirlineSelect.DisplayMember = "AirlineName"
+        chklistAirlineSelect.DisplayMember = NameOf(Airline.Name)
 
         ' Only a single match is chosen automatically. With none or several, the user must check a
         ' row, and gCallSign.Airline keeps its earlier value until then.
         If chklistAirlineSelect.Items.Count = 1 Then
             chklistAirlineSelect.SetItemChecked(0, True)
-            txtAirlineMfg.Text = chklistAirlineSelect.Items(0).AirlineName
+            txtAirlineMfg.Text = chklistAirlineSelect.Items(0).Name
             gAirlineCode = airlineCode
             gCallSign.Airline = chklistAirlineSelect.Items(0)
         End If
@@ -153,8 +153,8 @@ Partial Public Class frmConfig
     Private Sub chklistAirlineSelect_SelectedIndexChanged(sender As Object, e As EventArgs) Handles chklistAirlineSelect.SelectedIndexChanged
         ' Selecting a row counts only if that row is checked.
         If chklistAirlineSelect.CheckedIndices.Contains(chklistAirlineSelect.SelectedIndex) Then
-            txtAirlineMfg.Text = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).AirlineName
-            gAirlineCode = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).Code
+            txtAirlineMfg.Text = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).Name
+            gAirlineCode = chklistAirlineSelect.Items(chklistAirlineSelect.SelectedIndex).ICAO_Code
             gCallSign.Airline = chklistAirlineSelect.SelectedItem
         Else
             ' gCallSign.Airline is not reset here; only the code and the name box are cleared.

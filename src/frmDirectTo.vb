@@ -15,8 +15,8 @@ Public Class frmDirectTo
     Public Property Result As System.Windows.Forms.DialogResult
     Private cbSelType As String
     Private aptIdentifiers As New List(Of Airport)
-    Private DirectToOverlay As GMapOverlay = New GMapOverlay(modGMapGlobal.Drawing)
-    Private LayerOverlay As GMapOverlay = New GMapOverlay(modGMapGlobal.DrawingLayerLines)
+    Private DirectToOverlay As GMapOverlay = New GMapOverlay("Drawing")
+    Private LayerOverlay As GMapOverlay = New GMapOverlay("DrawingLayerLines")
     Private DrawingLayerLines As GMapOverlay = New GMapOverlay("DirectTo")
 #Region "DECLARATIONS"
     Public DirectFPL As FltPlan
@@ -63,18 +63,18 @@ Public Class frmDirectTo
         Me.imgNDB = My.Resources.NDBBlue32New
         Me._IPActive = My.Resources.UpArrow16Trans
         Me.imgAirplane = My.Resources.airplaneGold32
-        Me.mgrOvrMarkAircraft = New GMapOverlay(modGMapGlobal.Aircraft)
-        Me.mgrOverlayLabels = New GMapOverlay(modGMapGlobal.AircraftLabels)
-        Me.MapOverlayNDB = New GMapOverlay(modGMapGlobal.NDB)
-        Me.MapOverlayWaypoints = New GMapOverlay(modGMapGlobal.Fixes)
-        Me.MapOverlayVOR = New GMapOverlay(modGMapGlobal.VOR)
-        Me.MapOverlayOuterMarker = New GMapOverlay(modGMapGlobal.Fixes)
-        Me.OvrAirports = New GMapOverlay(modGMapGlobal.Airports)
+        Me.mgrOvrMarkAircraft = New GMapOverlay("Aircraft")
+        Me.mgrOverlayLabels = New GMapOverlay("AircraftLabels")
+        Me.MapOverlayNDB = New GMapOverlay("NDB")
+        Me.MapOverlayWaypoints = New GMapOverlay("Fixes")
+        Me.MapOverlayVOR = New GMapOverlay("VOR")
+        Me.MapOverlayOuterMarker = New GMapOverlay("Fixes")
+        Me.OvrAirports = New GMapOverlay("Airports")
         Me.MapOverlayInnerMarker = New GMapOverlay("DirectTo")
-        Me.TmpOverlay = New GMapOverlay(modGMapGlobal.TemporaryMarkers)
-        Me.mgrscenerymarker = New GMapOverlay(modGMapGlobal.Scenery)
-        Me.mgrNavSignals = New GMapOverlay(modGMapGlobal.NavSignals)
-        Me.mgrAirportSignsOverlay = New GMapOverlay(modGMapGlobal.AirportSigns)
+        Me.TmpOverlay = New GMapOverlay("TemporaryMarkers")
+        Me.mgrscenerymarker = New GMapOverlay("Scenery")
+        Me.mgrNavSignals = New GMapOverlay("NavSignals")
+        Me.mgrAirportSignsOverlay = New GMapOverlay("AirportSigns")
     End Sub
 
     ''' <summary>

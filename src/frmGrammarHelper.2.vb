@@ -30,7 +30,7 @@ Partial Public Class frmGrammarHelper
                 lbPersonalTrainingPhrases.Items.Add(line)
             Next
         End If
-        ControllerInteractionSubjects = ATCController.ControllerInteractionSubjects
+        ControllerInteractionSubjects = gATCListener.ATCController.ControllerInteractionSubjects
         ' Distinct lists each controller role once, even though many subjects share a role.
         lstControllerContexts = ControllerInteractionSubjects.Select(Function(user) user.ControllerContext).Distinct()
         cbControllerNames.DataSource = lstControllerContexts.ToList

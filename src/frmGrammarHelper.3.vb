@@ -107,7 +107,7 @@ Partial Public Class frmGrammarHelper
         PrintControl.SelectionFont = New Font("", 12.0F, FontStyle.Regular)
         PrintControl.SelectionColor = Color.Brown
         PrintControl.AppendText("" & gd.Phrase & "")
-        Dim Expanded As String = ExpandPhrase(gd.Phrase, False) & ""
+        Dim Expanded As String = PhraseSpokenString(gd.Phrase, False) & ""
         PrintControl.SelectionFont = New Font("", 12.0F, FontStyle.Bold)
         PrintControl.SelectionColor = Color.Green
         PrintControl.AppendText("" & Expanded)

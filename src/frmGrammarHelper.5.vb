@@ -12,8 +12,8 @@ Partial Public Class frmGrammarHelper
     Private Sub bsPhrases_CurrentChanged(sender As Object, e As EventArgs) Handles bsPhrases.CurrentChanged
         ' With an empty list Current is Nothing, and the label keeps its old text.
         If bsPhrases.Current IsNot Nothing Then
-            ' p_text is read through late binding, so Option Strict must stay off.
-            lblSayThis.Text = deBracket(CStr(bsPhrases.Current.p_text), False) & """"
+            ' Phrase is read through late binding, so Option Strict must stay off.
+            lblSayThis.Text = PhraseSpokenString(CStr(bsPhrases.Current.Phrase), False) & """"
         End If
     End Sub
 

@@ -229,8 +229,8 @@ Partial Public Class frmGrammarMgr
                 Try
                     Dim ReleaseDir As String = m_P2ABinFolder & P2A_Release_Data_Dir
                     Dim DebugDir As String = m_P2ABinFolder & P2A_Debug_Data_Dir
-                    Dim RelDBFilename As String = ReleaseDir & "\" & P2ADatabaseName
-                    Dim DbgDBFilename As String = DebugDir & "\" & P2ADatabaseName
+                    Dim RelDBFilename As String = ReleaseDir & "\" & P2ADatabaseName & ".mdf"
+                    Dim DbgDBFilename As String = DebugDir & "\" & P2ADatabaseName & ".mdf"
                     If Not String.IsNullOrEmpty(m_ReleaseDataFolder) Then
                         File.Copy(RelDBFilename, m_ReleaseDataFolder & "\" & P2ADatabaseName & ".mdf", True)
                         ' The old log file is deleted so it is not attached alongside the newly
@@ -405,7 +405,7 @@ Partial Public Class frmGrammarMgr
         If dr = DialogResult.OK Then
             txtReleaseDataFolder.Text = dlgFolder.SelectedPath
             m_ReleaseDataFolder = txtReleaseDataFolder.Text
-            m_AppRegKey.SetValue(P2A_Release_Data_Dir, dlgFolder.SelectedPath, True)
+            m_AppRegKey.SetValue(Release_Data_Folder_Key, dlgFolder.SelectedPath, True)
 
         End If
     End Sub

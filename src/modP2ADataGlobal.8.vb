@@ -28,6 +28,10 @@ Partial Public Module modP2ADataGlobal
     ' (ApproachPlan), "FAF" (FPWpt.IsFAF), the present position "PPOS" (ATCFlt) and the Via of
     ' vector waypoints "VectorTransition" (ApproachPlan).
     Public Const gTODIdent As String = "TOD"
+    ' The bottom of descent, beside the top of descent, and the marker of the en-route part of a
+    ' plan (InsertSIDPatternVectorIntoArrivalPlan keeps the waypoints reached via it).
+    Public Const gBODIdent As String = "BOD"
+    Public Const gGPSEnroute As String = "ENROUTE"
     Public Const gcIAF As String = "IAF"
     Public Const gcFAF As String = "FAF"
     Public Const gPPosWpt As String = "PPOS"

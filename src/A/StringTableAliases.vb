@@ -56,3 +56,11 @@ Friend NotInheritable Class T
         Return Global.A.StringTable.Lookup(index)
     End Function
 End Class
+
+' mHStr("key"): the string-keyed look-up the X-Plane 11 export (FltPlan.21.vb) reads its record
+' texts through. Nothing is decoded: it fails at run time, and the strings stay unavailable.
+Partial Public Class FltPlan
+    Private Shared Function mHStr(key As String) As String
+        Throw New NotSupportedException("The hidden string table is not available in this build.")
+    End Function
+End Class

@@ -80,6 +80,20 @@ Public Class CallSign
 
     End Sub
 
+    ''' <summary>
+    ''' Takes the call sign of the airline whose ICAO code begins the given ICAO flight code (e.g.
+    ''' "BAW" of "BAW123"), without regard to case. If none match, Call_Sign stays unchanged.
+    ''' </summary>
+    Public Sub SetCall_SignFromIcaoCode(tIcaoCode As String)
+        Dim code As String = If(tIcaoCode, "").Trim.ToUpper
+        If code.Length > 3 Then code = code.Substring(0, 3)
+        If code.Length = 0 Then Return
+        Dim c = modP2ADataGlobal.Airlines.FirstOrDefault(Function(a) a.ICAO_Code IsNot Nothing AndAlso a.ICAO_Code.ToUpper = code)
+        If c IsNot Nothing Then
+            Me.Call_Sign = c.CallSign
+        End If
+    End Sub
+
     Friend Sub SetCallSign(tCallSign As String)
         Me.Call_Sign = tCallSign
     End Sub

@@ -50,7 +50,8 @@ Partial Public Class Controller
             If Rwy.ILSs.Count > 0 Then
                 rRwy = Rwy
 
-                rAPPR = Rwy.Airport.GetRecommendedApproachPlan(rRwy.Name, "ILS", gATCFlightPlan)
+                ' As in FltPlan.RecommendedApproachPlan, the recommended STAR is used when the plan has one.
+                rAPPR = Rwy.Airport.GetRecommendedApproachPlan(rRwy.Name, "ILS", gATCFlightPlan, gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.ActiveSTARPlan IsNot Nothing)
                 gATC.AssignedApproach = rAPPR
             Else
 
@@ -67,14 +68,14 @@ Partial Public Class Controller
 
                     End If
                     rRwy = Rwy
-                    rAPPR = Airport.GetRecommendedApproachPlan(rRwy.Name, "ILS", gATCFlightPlan)
+                    rAPPR = Airport.GetRecommendedApproachPlan(rRwy.Name, "ILS", gATCFlightPlan, gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.ActiveSTARPlan IsNot Nothing)
 
                     'I need to get the Assigned APPR/RWY to match the runway specified by the User
                     ' This is okay becuase the User SPECIFIED the Runway they wanted to land onto,
                     '   we KNOW we have and ILS, and we don't want to change the Red Squawk expectations
                     '   for this Approach to something different than what was specified (if it can't
                     '   be flown, then no change).
-                    If rAPPR Is Nothing Then rAPPR = Airport.GetRecommendedApproachPlan(rRwy.Name, "LocalizerOnly", gATCFlightPlan)
+                    If rAPPR Is Nothing Then rAPPR = Airport.GetRecommendedApproachPlan(rRwy.Name, "LocalizerOnly", gATCFlightPlan, gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.ActiveSTARPlan IsNot Nothing)
 
 
                     If rAPPR IsNot Nothing Then gATC.AssignedApproach = rAPPR

@@ -263,7 +263,8 @@ Partial Public Class frmGrammarHelper
         LoadRecoEngineSettings()
 
         loaded = True
-        SetMicLevel(RecoEng)
+        ' The practice grammar (call signs and the airports around txtDepartICAO/txtArrivalICAO).
+        CreateNearAirportGrammar(RecoEng)
         Return True
     End Function
     Public Sub LoadRecoEngineSettings()

@@ -21,6 +21,28 @@ Namespace System.Speech.Recognition
     Public Class RecognizedAudio
         Private Sub New()
         End Sub
+
+        ''' <summary>
+        ''' Writes the recognised audio as a WAV file (RIFF, 16 kHz 16-bit PCM mono) into the stream from where it
+        ''' stands. There is no recorded audio here, so the file holds no samples (silence).
+        ''' </summary>
+        Public Sub WriteToWaveStream(outputStream As IO.Stream)
+            Dim w As New IO.BinaryWriter(outputStream, Text.Encoding.ASCII, True)
+            w.Write(Text.Encoding.ASCII.GetBytes("RIFF"))
+            w.Write(36)
+            w.Write(Text.Encoding.ASCII.GetBytes("WAVE"))
+            w.Write(Text.Encoding.ASCII.GetBytes("fmt "))
+            w.Write(16)
+            w.Write(CShort(1))              ' PCM
+            w.Write(CShort(1))              ' mono
+            w.Write(16000)
+            w.Write(16000 * 2)              ' bytes a second
+            w.Write(CShort(2))              ' block align
+            w.Write(CShort(16))             ' bits a sample
+            w.Write(Text.Encoding.ASCII.GetBytes("data"))
+            w.Write(0)
+            w.Flush()
+        End Sub
     End Class
 
     ''' <summary>A recognised phrase: text, confidence, words, grammar and semantics.</summary>

@@ -1,0 +1,2 @@
+Partial Public Module modP2ADataGlobal
+End Module
