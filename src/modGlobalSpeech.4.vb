@@ -8,7 +8,7 @@ Partial Public Module modGlobalSpeech
         Dim strMessage As String
 
         ' VB runs only the first matching Case, so a type listed twice reads the earlier key:
-        ' CLEARANCE_DELIVERY_TOWER and CLEARANCE_DEPARTURE_APPROACH_POOL read 9203,
+        ' Clr_Twr and CLEARANCE_DEPARTURE_APPROACH_POOL read 9203,
         ' TOWER_GROUND_DEPARTURE_APPROACH_GROUP_POOL reads 9306. Reordering these cases changes
         ' those messages.
         Select Case gATCListener.ATCController.ATC.Type

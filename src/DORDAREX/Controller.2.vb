@@ -178,7 +178,7 @@ Partial Public Class Controller
                 ' The first matching final approach is used when several qualify.
                 Dim aFINAL As List(Of FINALApproach) = Rwy.FINALApproaches.Where(Function(fa) fa.ApprType = ApproachType.VisualStraightIn AndAlso
                                                                                                fa.ApprName IsNot Nothing AndAlso
-                                                                                               fa.Runway.Equals(RwyLetter) AndAlso
+                                                                                               Rwy.Equals(fa.Runway) AndAlso
                                                                                                fa.IsSiTiBlueRedCapable).Select(Function(fa) fa).ToList
                 If aFINAL Is Nothing OrElse aFINAL.Count = 0 Then
                     tSayIt &= "Unable to find a SiTi approach for runway " & Rwy.SpokenName & ". Confirm that your specified Runway is equipped and/or active."
