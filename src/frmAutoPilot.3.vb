@@ -8,7 +8,7 @@ Partial Public Class frmAutoPilot
     ''' </summary>
     Sub SynchButtons()
 
-        ' Does nothing until the radio stack exists, leaving the lights and globals as they were.
+        ' Does nothing until the radio stack exists, leaving the lights and flags as they were.
         If gRadioStack Is Nothing Then Exit Sub
 
         If gRadioStack.AutopilotIASEngaged Then
@@ -329,7 +329,7 @@ Partial Public Class frmAutoPilot
 #Region "engage buttons"
 
     ''' <summary>
-    ''' The toggle trusts the global mirrored by SynchButtons. The light changes only when
+    ''' The toggle trusts the flag mirrored by SynchButtons and OnPropertyChanged. The light changes only when
     ''' SynchButtons runs again.
     ''' </summary>
     Private Sub btnLevel_Click(sender As Object, e As EventArgs) Handles btnLevel.Click

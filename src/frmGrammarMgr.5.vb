@@ -94,12 +94,6 @@ Partial Public Class frmGrammarMgr
         End If
     End Sub
 
-    Private Sub bsPhrases_PositionChanged(sender As Object, e As EventArgs) Handles bsPhrases.PositionChanged
-        If bsPhrases.Current IsNot Nothing Then
-            txtDecodedPhrase.Text = CreateDisplayGrammar(bsPhrases.Current.PhraseText)
-
-        End If
-    End Sub
 
     Private Sub btnPTT_MouseDown(sender As Object, e As Windows.Forms.MouseEventArgs) Handles btnPTT.MouseDown
         CurrentRecognizedAudio = Nothing

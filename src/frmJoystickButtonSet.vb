@@ -176,7 +176,7 @@ Public Class frmJoystickButtonSet
         Select Case TargetName
             Case "PTT"
                 gPTTJoyNum = mActiveDevice
-                gAppDataMgr.SetValue(ppPTTJoyNum, CStr(mActiveDevice), True)
+                gAppDataMgr.SetValue(NameOf(gPTTJoyNum), CStr(mActiveDevice), True)
                 ' Out-of-range indexes, including -1, save Guid.Empty and "(None)" instead of
                 ' indexing Devices. The raw index is still stored above.
                 If mActiveDevice > -1 AndAlso mActiveDevice < cbJoystick.Items.Count Then
@@ -186,15 +186,15 @@ Public Class frmJoystickButtonSet
                     gPTTJoyGuid = Guid.Empty
                     gPTTJoyName = "(None)"
                 End If
-                gAppDataMgr.SetValue(ppPTTDevGUID, gPTTJoyGuid.ToString, True)
-                gAppDataMgr.SetValue(ppPTTDevName, gPTTJoyName, True)
+                gAppDataMgr.SetValue(NameOf(gPTTJoyGuid), gPTTJoyGuid.ToString, True)
+                gAppDataMgr.SetValue(NameOf(gPTTJoyName), gPTTJoyName, True)
 
                 ' CShort throws OverflowException for values outside -32768 to 32767.
                 gPTTBtnNum = CShort(mButtonValue)
-                gAppDataMgr.SetValue(ppPTTBtnNum, CStr(mButtonValue), True)
+                gAppDataMgr.SetValue(NameOf(gPTTBtnNum), CStr(mButtonValue), True)
             Case "RespondToRadio"
                 gCopilotRespondToRadioJoyNum = mActiveDevice
-                gAppDataMgr.SetValue(ppCopilotRespondToRadioJoyNum, CStr(mActiveDevice), True)
+                gAppDataMgr.SetValue("CopilotRespondToRadioJoyNum", CStr(mActiveDevice), True)
 
                 If mActiveDevice > -1 AndAlso mActiveDevice < cbJoystick.Items.Count Then
                     gCopilotRespondToRadioJoyGuid = mJoystk.Devices(mActiveDevice).InstanceGuid
@@ -203,17 +203,17 @@ Public Class frmJoystickButtonSet
                     gCopilotRespondToRadioJoyGuid = Guid.Empty
                     gCopilotRespondToRadioJoyName = "(None)"
                 End If
-                gAppDataMgr.SetValue(ppCopilotRespondToRadioDevName, gCopilotRespondToRadioJoyName, True)
-                gAppDataMgr.SetValue(ppCopilotRespondToRadioDevGUID, gCopilotRespondToRadioJoyGuid.ToString, True)
+                gAppDataMgr.SetValue("CopilotRespondToRadioJoyName", gCopilotRespondToRadioJoyName, True)
+                gAppDataMgr.SetValue("CopilotRespondToRadioJoyGuid", gCopilotRespondToRadioJoyGuid.ToString, True)
 
                 gCopilotRespondToRadioBtnNum = CShort(mButtonValue)
-                gAppDataMgr.SetValue(ppCopilotRespondToRadioBtnNum, CStr(mButtonValue), True)
+                gAppDataMgr.SetValue("CopilotRespondToRadioBtnNum", CStr(mButtonValue), True)
                 ' Only this target calls its own initializer before the shared InitJoyStick below.
                 InitCopilotRespondToRadioJoyStick()
 
             Case "Mini-commands"
                 gMiniJoyNum = mActiveDevice
-                gAppDataMgr.SetValue(ppMiniJoyNum, CStr(mActiveDevice), True)
+                gAppDataMgr.SetValue(NameOf(gMiniJoyNum), CStr(mActiveDevice), True)
 
                 If mActiveDevice > -1 AndAlso mActiveDevice < cbJoystick.Items.Count Then
                     gMiniJoyGuid = mJoystk.Devices(mActiveDevice).InstanceGuid
@@ -222,14 +222,14 @@ Public Class frmJoystickButtonSet
                     gMiniJoyGuid = Guid.Empty
                     gMiniJoyName = "(None)"
                 End If
-                gAppDataMgr.SetValue(ppMiniJoyName, gMiniJoyName, True)
-                gAppDataMgr.SetValue(ppMiniDevGUID, gMiniJoyGuid.ToString, True)
+                gAppDataMgr.SetValue(NameOf(gMiniJoyName), gMiniJoyName, True)
+                gAppDataMgr.SetValue(NameOf(gMiniJoyGuid), gMiniJoyGuid.ToString, True)
 
                 gMiniBtnNum = CShort(mButtonValue)
-                gAppDataMgr.SetValue(ppMiniBtnNum, CStr(mButtonValue), True)
+                gAppDataMgr.SetValue(NameOf(gMiniBtnNum), CStr(mButtonValue), True)
             Case "SayIt"
                 gSayItJoyNum = mActiveDevice
-                gAppDataMgr.SetValue(ppSayItJoyNum, CStr(mActiveDevice), True)
+                gAppDataMgr.SetValue(NameOf(gSayItJoyNum), CStr(mActiveDevice), True)
 
                 If mActiveDevice > -1 AndAlso mActiveDevice < cbJoystick.Items.Count Then
                     gSayItJoyGuid = mJoystk.Devices(mActiveDevice).InstanceGuid
@@ -238,17 +238,17 @@ Public Class frmJoystickButtonSet
                     gSayItJoyGuid = Guid.Empty
                     gSayItJoyName = "(None)"
                 End If
-                gAppDataMgr.SetValue(ppSayItJoyName, gSayItJoyName, True)
-                gAppDataMgr.SetValue(ppSayItDevGUID, gSayItJoyGuid.ToString, True)
+                gAppDataMgr.SetValue(NameOf(gSayItJoyName), gSayItJoyName, True)
+                gAppDataMgr.SetValue(NameOf(gSayItJoyGuid), gSayItJoyGuid.ToString, True)
 
                 gSayItBtnNum = CShort(mButtonValue)
-                gAppDataMgr.SetValue(ppSayItBtnNum, CStr(mButtonValue), True)
+                gAppDataMgr.SetValue(NameOf(gSayItBtnNum), CStr(mButtonValue), True)
                 ' Enabling follows assignment, so picking a button always turns the feature on.
                 gSayItJoystickBtnEnabled = True 'since we just made this assignment, use this button
-                gAppDataMgr.SetBooleanValue(ppSayItBtnEnabled, True, True)
+                gAppDataMgr.SetBooleanValue(NameOf(gSayItJoystickBtnEnabled), True, True)
             Case "Transponder"
                 gXPDRJoyNum = mActiveDevice
-                gAppDataMgr.SetValue(ppXPDRJoyNum, CStr(mActiveDevice), True)
+                gAppDataMgr.SetValue(NameOf(gXPDRJoyNum), CStr(mActiveDevice), True)
 
                 If mActiveDevice > -1 AndAlso mActiveDevice < cbJoystick.Items.Count Then
                     gXPDRJoyGuid = mJoystk.Devices(mActiveDevice).InstanceGuid
@@ -257,14 +257,14 @@ Public Class frmJoystickButtonSet
                     gXPDRJoyGuid = Guid.Empty
                     gXPDRJoyName = "(None)"
                 End If
-                gAppDataMgr.SetValue(ppXPDRJoyName, gXPDRJoyName, True)
-                gAppDataMgr.SetValue(ppXPDRDevGUID, gXPDRJoyGuid.ToString, True)
+                gAppDataMgr.SetValue(NameOf(gXPDRJoyName), gXPDRJoyName, True)
+                gAppDataMgr.SetValue(NameOf(gXPDRJoyGuid), gXPDRJoyGuid.ToString, True)
 
                 gXPDRBtnNum = CShort(mButtonValue)
-                gAppDataMgr.SetValue(ppXPDRBtnNum, CStr(mButtonValue), True)
+                gAppDataMgr.SetValue(NameOf(gXPDRBtnNum), CStr(mButtonValue), True)
                 ' As with SayIt, a new assignment always enables the transponder button.
                 gXPDRJoystickBtnEnabled = True
-                gAppDataMgr.SetBooleanValue(ppXPDRBtnEnabled, True, True)
+                gAppDataMgr.SetBooleanValue(NameOf(gXPDRJoystickBtnEnabled), True, True)
 
         End Select
 

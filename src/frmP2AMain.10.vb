@@ -9,6 +9,7 @@ Option Infer Off
 #Region "Imports"
 
 Imports System.ComponentModel
+Imports UnitsOfMeasure = P2A2021.Controller.UnitsOfMeasure
 Imports System.Linq
 Imports System.Reflection
 Imports System.Runtime.CompilerServices

@@ -92,6 +92,10 @@ Partial Public Class frmP2AMain
                 End Select
             End If
 
+            ' Settings, navigation data and the window's own start (frmP2AMain.14.vb) come first:
+            ' SetupSimConnect reads the X-Plane options they load.
+            StartUp()
+
             Trace.WriteLine("Setting up sim")
             SetupSimConnect()
             Trace.WriteLine("SimConnect set up")

@@ -188,11 +188,6 @@ Partial Public Class frmTaxiwayGateMnt
         SetCursor(Cursors.Default, Me)
     End Sub
 
-    Private Sub bkgwkrReadMakeRwysXMLAirports_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.DoWork
-        gTaxiMntImportInProgress = True
-        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        loadTaxiDatabase(worker)
-    End Sub
 
     Private Sub bkgwkrReadMakeRwysXMLAirports_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.ProgressChanged
         ' The percentage is not shown here, only the processed count.
@@ -202,52 +197,6 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub bkgwkrReadMakeRwysXMLAirports_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.RunWorkerCompleted
         gTaxiMntImportInProgress = False
         MsgBox("Taxiway import completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
-    End Sub
-    Private Sub bkgwkrReadAllTaxiways_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadAllTaxiways.DoWork
-        gTaxiMntImportInProgress = True
-        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        c8e17e7d602d88266333b8f4caa9f5bad = 0
-        worker.ReportProgress(0)
-        Dim bDbOpenedLocal As Boolean = False
-        ' The connection is opened here so the deletes share it, and it is closed only if it was
-        ' opened here.
-        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
-            bDbOpenedLocal = True
-        End If
-        ' User-modified airports are read into memory before the Airports table is emptied below.
-        If Not cd644e3483e9c491eb520d1c4c9186a79 Then
-            c943fa7e689eb2f967f32db4cad961e73 = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports Where a.UserModified = True).ToList
-        End If
-
-        Try
-            ' The timeout is 180 seconds, for deletes over whole tables.
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.CommandTimeout = 180
-            ' Boundary points and taxiways are deleted before airports. This also removes every
-            ' center airspace boundary point.
-            Dim commandText As String = "DELETE FROM dbo.BoundaryPoints;"
-            Dim r1 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
-            commandText = "delete from dbo.Taxiways"
-            Dim r2 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
-            commandText = "DELETE FROM dbo.Airports"
-            Dim r3 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
-            If bDbOpenedLocal Then
-                c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
-            End If
-        Catch ex As Exception
-            ' On a failed delete the import stops here and the load below is skipped.
-            Dim mr = MsgBox("Error with SQL delete: " & ex.ToString, MsgBoxStyle.Exclamation, Nothing)
-            SetCursor(Cursors.Default, Me)
-            Exit Sub
-        End Try
-
-        loadTaxiDatabase(worker)
-        If cd644e3483e9c491eb520d1c4c9186a79 Then
-            loadAirportsInDatabase(worker)
-        End If
-
-        bkgwkrReadAllTaxiways_RunWorkerCompleted(Nothing, Nothing)
-        SetCursor(Cursors.Default, Me)
     End Sub
 
 End Class

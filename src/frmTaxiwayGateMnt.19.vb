@@ -180,69 +180,6 @@ Partial Public Class frmTaxiwayGateMnt
         End Try
     End Sub
 
-    Private Sub c446123eec3733e7aa8eae29af83c9ee5(sender As Object, e As DoWorkEventArgs) Handles bkgwkrReadAptTaxiways.DoWork
-        gTaxiMntImportInProgress = True
-        Dim connectionOpened As Boolean = False
-        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
-            connectionOpened = True
-        End If
-
-        If String.IsNullOrEmpty(gDataDirectory) Then
-            gDataDirectory = Path.GetDirectoryName(Application.ExecutablePath) &
-            "\MSFS_Topdown\Data"
-        End If
-
-        Dim outputFile As String = gDataDirectory &
-        "\TaxiMnt\" & CurAirport.ICAO_Code & "\TaxiMnt.txt"
-        If Not Directory.Exists(Path.GetDirectoryName(outputFile)) Then
-            Dim createdDirectory As DirectoryInfo = Directory.CreateDirectory(
-            Path.GetDirectoryName(outputFile))
-        End If
-        ' An existing output file gets a new name from GetNewFileName and is not reused.
-        If File.Exists(outputFile) Then
-            outputFile = GetNewFileName(Path.GetDirectoryName(outputFile),
-                                                        Path.GetFileNameWithoutExtension(outputFile),
-                                                        Path.GetExtension(outputFile))
-        End If
-        If Not cb8b6cbe8141153b4537cd21e1de03005(CurAirport.ICAO_Code, outputFile) Then
-            If MsgBox("Apt_Taxiway.x file is missing or invalid - continue", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), _
-        vbNullString) = MsgBoxResult.No Then
-                gTaxiMntImportInProgress = False
-                ' Answering No ends the work before any rows are marked for deletion.
-                bkgwkrReadAptTaxiways.CancelAsync()
-                Exit Sub
-            End If
-        End If
-
-        ' RemoveRange only marks the old points and paths for deletion in the context. They are
-        ' deleted when SaveChanges runs in the completed handler, after the new rows are already
-        ' bulk inserted.
-        Dim oldPoints As IQueryable(Of TaxiPoint) = From pointRow In _
-        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints
-                                                                           Where (pointRow.Airport.ICAO_Code _
-        = CurAirport.ICAO_Code)
-                                                                           Select pointRow
-        Dim removedPoints = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.RemoveRange(oldPoints)
-
-        Dim oldPaths As IQueryable(Of TaxiPath) = From pathRow In _
-        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths
-                                                                           Where (pathRow.Airport.ICAO_Code _
-        = CurAirport.ICAO_Code)
-                                                                           Select pathRow
-        Dim removedPaths = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.RemoveRange(oldPaths)
-
-        ' The connection is closed only if it was opened above. BulkInsert receives just the
-        ' connection string.
-        If connectionOpened Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
-        End If
-        Dim worker =
-            DirectCast(sender, BackgroundWorker)
-        c4505d51a6006772f7f2dbc07c8c9fd75(worker)
-        BackGroundTaxiways(worker, CurAirport)
-        gTaxiMntImportInProgress = False
-    End Sub
 
     Private Sub c6c9bba1e804e64a8b9f445fb51692826(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
         SetText("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
@@ -254,28 +191,6 @@ Partial Public Class frmTaxiwayGateMnt
         MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.OkOnly Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
     End Sub
 
-    Private Sub c9a240472a174f4de7f5fd4411c896902(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptTaxiways.RunWorkerCompleted
-        gTaxiMntImportInProgress = False
-        ' This deletes the old rows. Errors in the import are only traced, so this still runs and
-        ' removes them even when no new rows were inserted.
-        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
-        MsgBox("TaxiWay Import Complete.  You will need to review the data.  Specifically, zooming in or out within the MAP tab will reposition the taxiways.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
-        MakeAllPaths()
-        cba97596e57f25e06bc0b1db54d5b544d()
-        If CurAirport IsNot Nothing Then
-            ' The airport is reloaded by ICAO code so the bound lists pick up the new rows before
-            ' ResetBindings.
-            CurAirport = FetchAptFromSQL(CurAirport.ICAO_Code)
-            txtICAO.Text = CurAirport.ICAO_Code
-            bsTaxiPaths.ResetBindings(False)
-            bsTaxiPoints.ResetBindings(False)
-            bsGates.ResetBindings(False)
-            MakeAllPoints()
-            tabsMain.SelectedTab = tabMap
-        End If
-        SetCursor(Cursors.Default, Me)
-
-    End Sub
 
     Private Sub cf4ba54c18bd9a5a60db0b91d29165f89(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
         gTaxiMntImportInProgress = False

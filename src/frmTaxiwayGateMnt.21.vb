@@ -217,37 +217,5 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    ''' <summary>
-    ''' Returns "" when the list file is missing, nothing matches, or no candidate file exists;
-    ''' otherwise the first existing candidate in list order wins.
-    ''' </summary>
-    Private Function FindMatchingFilePath(ByVal sName As String) As String
-        Dim sFolder As String = sCurAirportCode
-        Dim sListFile As String = sFolder & ""
-        Dim sBaseFolder As String = sFolder & ""
-        If File.Exists(sListFile) Then
-            ' The whole list file is read again on every call.
-            Dim lstLines As List(Of String) = File.ReadAllLines(sListFile).ToList()
-            Dim lstMatches As List(Of String) = lstLines.Where(Function(s) IsEntryLine(s)).Select(Function(s) GetEntryText(s)).ToList().Where(Function(s) EntryMatchesName(s, sName)).Select(Function(s) CleanEntry(s)).ToList()
-            If lstMatches.Count = 0 Then
-                Return ""
-            Else
-                For Each sLine As String In lstMatches
-                    If Not sLine.EndsWith("") Then
-                        sLine &= ""
-                    End If
-                    ' Each match must be at least 28 characters long once the suffix is added, or
-                    ' Substring throws.
-                    Dim sPath As String = sBaseFolder & sLine.Substring(28).Trim() & ""
-                    If File.Exists(sPath) Then
-                        Return sPath
-                    End If
-                Next
-                Return ""
-            End If
-        Else
-            Return ""
-        End If
-    End Function
 
 End Class

@@ -131,7 +131,7 @@ Partial Public Class ucFltPln
     Private _InitFlightPlan As Boolean
     Private _DataSourceChanged As Object
 
-    Private Sub FPLAction_Click(sender As Object, e As EventArgs)
+    Private Sub FPLAction_Click(sender As Object, e As EventArgs) Handles btnFPLValidate.Click, btnFPLFile.Click
         Dim Btn As Button = sender
 
         ' The dialog is recreated whenever it has been disposed.

@@ -107,14 +107,14 @@ Partial Public Class frmConfig
             Select Case gCallSign.Type
 
                 ' For an airline call sign with an empty code, the code box is cleared and
-                ' LoadAirline still runs once.
+                ' LoadAirlineCodes still runs once.
                 Case CallSignType.Airline
 
                     rbCST_Airline.Checked = True
 
                     txtAirlineCode.Text = gCallSign.AirlineCode
 
-                    LoadAirline()
+                    LoadAirlineCodes()
 
                 Case CallSignType.Military
 
@@ -138,7 +138,7 @@ Partial Public Class frmConfig
 
                 txtAirlineCode.Text = gCallSign.AirlineCode
 
-                LoadAirline()
+                LoadAirlineCodes()
 
             End If
 

@@ -1,0 +1,178 @@
+' Members moved out of the class's other pieces because they call routines, or read names,
+' that are declared nowhere and whose meaning the code does not give; this piece stays out
+' of the build until they are written.
+Imports System.ComponentModel
+Imports System.Speech
+Imports System.Speech.Recognition
+Imports System.Speech.Synthesis
+Imports System.Text
+
+Partial Public Class frmGrammarMgr
+
+    ' from frmGrammarMgr.3.vb
+    Private Sub CbPhraseNames_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPhraseNames.SelectedIndexChanged
+        ' read generic and appl specific grmr data for this phrase name, to get all the pilot phrases from appl db file based on the name
+        Dim d = GrmrMgr.GetGrmrPhrases(cbPhraseTypes.SelectedItem, cbPhraseNames.SelectedItem)
+        ' If GetGrmrPhrases returns an empty list, Current is Nothing and both the decoded text
+        ' and grid selection are left as they were.
+        bsPhrases.DataSource = d
+
+        ' and lets see if we can decode it using our current syntax analysis algorythm
+        If bsPhrases.Current IsNot Nothing Then
+            Dim GrmrItem As GrammarData = bsPhrases.Current
+            If bsPhrases.Current IsNot Nothing Then
+                txtDecodedPhrase.Text = DecodePhrase(bsPhrases.Current.Phrase)
+            End If
+            ' select the item in the datagrid that matches the currnt item in pilotphrasesbs
+            Call SelectGridRowByGrammarId(d)
+
+        End If
+    End Sub
+
+    ' from frmGrammarMgr.4.vb
+    ''' <summary>
+    ''' Replaces the Military_Types rule with the three aircraft-type alternatives.
+    ''' </summary>
+    Private Sub AddAmbiguousNamesList(ByRef GramDoc As SrgsDocument)
+        If GramDoc.Rules.Contains("Military_Types") Then
+            Dim Elem = GramDoc.Rules.Remove("Military_Types")
+        End If
+        Dim Airliners As New SrgsOneOf({New SrgsItem(gStrAirliners()), New SrgsItem(gStrMilitaryFighters()), New SrgsItem(gStrPrivatePlanes())})
+        Dim CVTypes As New SrgsRule("Military_Types", Airliners)
+        CVTypes.Scope = SrgsRuleScope.Public
+        GramDoc.Rules.Add(CVTypes)
+    End Sub
+
+    ' from frmGrammarMgr.4.vb
+    Private Sub SetDeparturenameBACKUP(RecoEng As SpeechRecognitionEngine)
+        ' All grammars are unloaded before the try. If GetBaseGrammar returns Nothing or any step
+        ' throws, the engine is left with no grammar loaded.
+        RecoEng.UnloadAllGrammars()
+
+        Try
+            Dim Grammar = RecoEng.Grammars.Where(Function(e) e.Name = gGrammarName).Select(Function(g) g).FirstOrDefault
+            If Grammar IsNot Nothing Then
+                If RecoEng.Grammars.Contains(Grammar) Then
+                    RecoEng.RecognizeAsyncCancel()
+                    RecoEng.UnloadGrammar(Grammar)
+                End If
+            End If
+
+            Dim GramDoc As SrgsDocument = GetBaseGrammar()
+            If GramDoc Is Nothing Then Exit Sub
+
+            ' A rule id can appear only once in the document, so any existing rule is removed
+            ' before its replacement is added.
+            If GramDoc.Rules.Contains("Military_Types") Then
+                GramDoc.Rules.Remove("Military_Types")
+            End If
+            ' Three alternatives, each matched as the whole phrase its function returns.
+            Dim Airliners As New SrgsOneOf({New SrgsItem(gStrAirliners()), New SrgsItem(gStrMilitaryFighters()), New SrgsItem(gStrPrivatePlanes())})
+            Dim CVTypes As New SrgsRule("Military_Types", Airliners)
+            CVTypes.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(CVTypes)
+
+            If GramDoc.Rules.Contains("Flight_Levels") Then
+                Dim Elem = GramDoc.Rules.Remove("Flight_Levels")
+            End If
+            ' Each phrase is one complete alternative of the Flight_Levels rule.
+            Dim GivenFLTCHGs As New List(Of String) From {
+                "Maintain",
+                "Climb And Maintain",
+                "Descend And Maintain"
+            }
+            Dim FlLevels As New SrgsRule("Flight_Levels")
+            Dim FLOneOf = New SrgsOneOf()
+            For Each A As String In GivenFLTCHGs
+                Dim GivenFltchgItem As New SrgsItem(A)
+                FLOneOf.Add(GivenFltchgItem)
+            Next
+            FlLevels.Add(FLOneOf)
+            FlLevels.Scope = SrgsRuleScope.Public
+            GramDoc.Rules.Add(FlLevels)
+
+            'Departure Name
+            If GramDoc.Rules.Contains("Depart_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSIDPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSIDPlan.Name
+                        TrName = gATCFlightPlan.ActiveSIDPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Maintain Runway Heading"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Maintain Runway Heading"
+                    TrName = "Vectors"
+                End If
+
+                ' Both flags are False so only the in-memory document changes. It is written,
+                ' compiled and loaded once, below.
+                SetDepartureName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            'Arrival Name
+            If GramDoc.Rules.Contains("Arrive_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSTARPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSTARPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSTARPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Arrival"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Arrival"
+                    TrName = "Vectors"
+                End If
+
+                SetArrivalName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            ' The XML is written, read back and compiled to a binary grammar. The source file is
+            ' only an intermediate and is deleted after compiling.
+            Dim Xmlfile = XmlWriter.Create(gGrammarPath & gGrammarSourceXML)
+            GramDoc.WriteSrgs(Xmlfile)
+            Xmlfile.Close()
+
+            If File.Exists(gGrammarPath & gGrammarSourceXML) Then
+                Dim Fin As New SrgsDocument(gGrammarPath & gGrammarSourceXML)
+                Dim Fster As New FileStream(gGrammarPath & gGrammarCompiled, FileMode.Create)
+                SrgsGrammarCompiler.Compile(Fin, Fster)
+                Fster.Close()
+            End If
+
+            ' File.Delete does not throw when the file is absent, so this also runs after a
+            ' skipped compile.
+            File.Delete(gGrammarPath & gGrammarSourceXML)
+
+            'and load the compiled file.
+            Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
+                .Name = gGrammarName
+            }
+            RecoEng.LoadGrammarAsync(FileGram)
+
+            File.Delete(gGrammarPath & gGrammarCompiled)
+
+        Catch ee As Exception
+            ' Any failure in the rebuild ends here and is shown to the user. Nothing is rethrown.
+            Dim Resp = MsgBox(ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+        End Try
+
+    End Sub
+
+    ' from frmGrammarMgr.5.vb
+    Private Sub bsPhrases_PositionChanged(sender As Object, e As EventArgs) Handles bsPhrases.PositionChanged
+        If bsPhrases.Current IsNot Nothing Then
+            txtDecodedPhrase.Text = CreateDisplayGrammar(bsPhrases.Current.PhraseText)
+
+        End If
+    End Sub
+
+End Class
