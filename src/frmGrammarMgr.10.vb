@@ -175,4 +175,85 @@ Partial Public Class frmGrammarMgr
         End If
     End Sub
 
+    ' from frmGrammarMgr.4.vb
+    ''' <summary>
+    ''' Unlike the routine above, this compiles the in-memory document directly, with no XML round
+    ''' trip. It writes to gGrammarDirectory, not gGrammarPath.
+    ''' </summary>
+    Private Sub SetProcedureNames(RecoEng As SpeechRecognitionEngine)
+        RecoEng.UnloadAllGrammars()
+
+        Try
+            Dim Grammar = RecoEng.Grammars.Where(Function(e) e.Name = gGrammarName).Select(Function(g) g).FirstOrDefault
+            If Grammar IsNot Nothing Then
+                If RecoEng.Grammars.Contains(Grammar) Then
+                    RecoEng.RecognizeAsyncCancel()
+                    RecoEng.UnloadGrammar(Grammar)
+                End If
+            End If
+
+            Dim GramDoc As SrgsDocument = GetBaseGrammar()
+            If GramDoc Is Nothing Then Exit Sub
+
+            AddAmbiguousNamesList(GramDoc)
+
+            'Departure Name
+            If GramDoc.Rules.Contains("Depart_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSIDPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSIDPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSIDPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Departure"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Departure"
+                    TrName = "Vectors"
+                End If
+
+                SetDepartureName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            'Arrival Name
+            If GramDoc.Rules.Contains("Arrive_Procedure") = False Then
+
+                Dim DepName As String
+                Dim TrName As String
+                If gATCFlightPlan IsNot Nothing Then
+                    If gATCFlightPlan.ActiveSTARPlan IsNot Nothing Then
+                        DepName = gATCFlightPlan.ActiveSTARPlan.SpokenName
+                        TrName = gATCFlightPlan.ActiveSTARPlan.EnrouteTransitionName
+                    Else
+                        DepName = "Arrival"
+                        TrName = "Vectors"
+                    End If
+                Else
+                    DepName = "Arrival"
+                    TrName = "Vectors"
+                End If
+
+                SetArrivalName(GramDoc, DepName, TrName, False, False)
+            End If
+
+            Dim Fster As New FileStream(gGrammarDirectory & gGrammarCompiled, FileMode.Create)
+            SrgsGrammarCompiler.Compile(GramDoc, Fster)
+            Fster.Close()
+
+            'and load the compiled file.
+            Dim FileGram = New Grammar(gGrammarDirectory & gGrammarCompiled) With {
+                    .Name = gGrammarName
+                    }
+            RecoEng.LoadGrammarAsync(FileGram)
+
+            File.Delete(gGrammarDirectory & gGrammarCompiled)
+        Catch ee As Exception
+            Dim Resp = MsgBox(ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+        End Try
+
+    End Sub
+
 End Class

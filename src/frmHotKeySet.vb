@@ -154,8 +154,8 @@ Public Class frmHotKeySet
         Select Case TargetName
             Case "ptt"
                 gAppDataMgr.SetValue("PTTKeyCode", "", True)
-                gAppDataMgr.SetValue("PTTKeyVal", "", True)
-                gAppDataMgr.SetValue("PTTKeyMod", "", True)
+                gAppDataMgr.SetValue(NameOf(gPTTKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gPTTKeyMod), "", True)
                 txtKeyCode.Text = ""
             Case "CoPilotRespondToRadio"
                 gAppDataMgr.SetValue("CopilotRespondToRadioKeyCode", "", True)
@@ -166,26 +166,26 @@ Public Class frmHotKeySet
 
             Case "xpdr"
                 gAppDataMgr.SetValue("XPDRKeyCode", "", True)
-                gAppDataMgr.SetValue("XPDRKeyVal", "", True)
-                gAppDataMgr.SetValue("XPDRKeyMod", "", True)
+                gAppDataMgr.SetValue(NameOf(gXPDRKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gXPDRKeyMod), "", True)
                 gAppDataMgr.SetBooleanValue("SqwkFromXpndr", False, True)
                 txtKeyCode.Text = ""
             Case "SayIt"
                 gAppDataMgr.SetValue("SayItKeyCode", "", True)
-                gAppDataMgr.SetValue("SayItKeyValue", "", True)
-                gAppDataMgr.SetValue("SayItKeyMod", "", True)
+                gAppDataMgr.SetValue(NameOf(gSayItKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gSayItKeyMod), "", True)
                 gAppDataMgr.SetBooleanValue("TalkGPTQuery", False, True)
                 txtKeyCode.Text = ""
             Case "SpchAsst"
                 gAppDataMgr.SetValue("SpchAsstKeyCode", "", True)
-                gAppDataMgr.SetValue("SpchAsstKeyValue", "", True)
-                gAppDataMgr.SetValue("SpchAsstKeyMod", "", True)
+                gAppDataMgr.SetValue(NameOf(gSpchAsstKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gSpchAsstKeyMod), "", True)
                 gAppDataMgr.SetBooleanValue("SpchAsst", False, True)
                 txtKeyCode.Text = ""
             Case "SpeechOutput"
                 gAppDataMgr.SetValue("SpeechOutputKeyCode", "", True)
-                gAppDataMgr.SetValue("SpeechOutputKeyValue", "", True)
-                gAppDataMgr.SetValue("SpeechOutputKeyMod", "", True)
+                gAppDataMgr.SetValue(NameOf(gSpeechOutputKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gSpeechOutputKeyMod), "", True)
                 gAppDataMgr.SetBooleanValue("SpeechOutputEnabled", False, True)
                 txtKeyCode.Text = ""
 
@@ -209,7 +209,9 @@ Public Class frmHotKeySet
         DialogResult = Windows.Forms.DialogResult.OK
 
         ' The saved KeyCode setting is the box text including any prefix, e.g. "Right F5", while
-        ' the KeyVal setting holds the number, e.g. 116.
+        ' the number (e.g. 116) and the modifier are saved under the names of their globals
+        ' (gSayItKeyCode, gSayItKeyMod, ...), the keys the start-up (frmP2AMain) reads them back
+        ' with; the copilot and mini keys keep their own keys, which their set-up code reads.
         m_keycode = txtKeyCode.Text.Trim
         ' An empty box after trimming means the key is removed from settings rather than saved.
         If String.IsNullOrEmpty(m_keycode) Then
@@ -223,8 +225,8 @@ Public Class frmHotKeySet
                     gPTTKeyCode = m_keycodeVal
                     gPTTKeyMod = m_modVal
                     gAppDataMgr.SetValue("PTTKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("PTTKeyVal", gPTTKeyCode, True)
-                    gAppDataMgr.SetValue("PTTKeyMod", gPTTKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gPTTKeyCode), gPTTKeyCode, True)
+                    gAppDataMgr.SetValue(NameOf(gPTTKeyMod), gPTTKeyMod, True)
                     ' The hook is only re-armed when a sim object exists. The saved settings stay
                     ' either way.
                     If Not gSim Is Nothing Then
@@ -246,8 +248,8 @@ Public Class frmHotKeySet
                             gSayItKeyMod = Keys.None
                     End Select
                     gAppDataMgr.SetValue("SayItKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("SayItKeyValue", m_keycodeVal, True)
-                    gAppDataMgr.SetValue("SayItKeyMod", gSayItKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gSayItKeyCode), m_keycodeVal, True)
+                    gAppDataMgr.SetValue(NameOf(gSayItKeyMod), gSayItKeyMod, True)
 
                     If Not gSim Is Nothing Then
                         gSim.InitSayItKey(gSayItKeyCode, gSayItKeyMod)
@@ -266,8 +268,8 @@ Public Class frmHotKeySet
                             gPlayChatterKeyMod = Keys.None
                     End Select
                     gAppDataMgr.SetValue("PlayChatterKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("PlayChatterKeyValue", m_keycodeVal, True)
-                    gAppDataMgr.SetValue("PlayChatterKeyMod", gPlayChatterKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gPlayChatterKeyCode), m_keycodeVal, True)
+                    gAppDataMgr.SetValue(NameOf(gPlayChatterKeyMod), gPlayChatterKeyMod, True)
 
                     If Not gSim Is Nothing Then
                         ' This one takes no arguments, unlike the other Init calls.
@@ -287,8 +289,8 @@ Public Class frmHotKeySet
                             gSpchAsstKeyMod = Keys.None
                     End Select
                     gAppDataMgr.SetValue("SpchAsstKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("SpchAsstKeyValue", m_keycodeVal, True)
-                    gAppDataMgr.SetValue("SpchAsstKeyMod", gSpchAsstKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gSpchAsstKeyCode), m_keycodeVal, True)
+                    gAppDataMgr.SetValue(NameOf(gSpchAsstKeyMod), gSpchAsstKeyMod, True)
 
                     If Not gSim Is Nothing Then
                         gSim.InitSpchAsstKey(gSpchAsstKeyCode, gSpchAsstKeyMod)
@@ -309,8 +311,8 @@ Public Class frmHotKeySet
                             gSpeechOutputKeyMod = 0
                     End Select
                     gAppDataMgr.SetValue("SpeechOutputKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("SpeechOutputKeyValue", gSpeechOutputKeyCode, True)
-                    gAppDataMgr.SetValue("SpeechOutputKeyMod", gSpeechOutputKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gSpeechOutputKeyCode), gSpeechOutputKeyCode, True)
+                    gAppDataMgr.SetValue(NameOf(gSpeechOutputKeyMod), gSpeechOutputKeyMod, True)
                     ' Called whether or not gSim exists.
                     modP2AEventGlobal.InitSpeechOutputKey(gSpeechOutputKeyCode, gSpeechOutputKeyMod)
 
@@ -327,8 +329,8 @@ Public Class frmHotKeySet
                             gXPDRKeyMod = Keys.None
                     End Select
                     gAppDataMgr.SetValue("XPDRKeyCode", m_keycode, True)
-                    gAppDataMgr.SetValue("XPDRKeyVal", m_keycodeVal, True)
-                    gAppDataMgr.SetValue("XPDRKeyMod", gXPDRKeyMod, True)
+                    gAppDataMgr.SetValue(NameOf(gXPDRKeyCode), m_keycodeVal, True)
+                    gAppDataMgr.SetValue(NameOf(gXPDRKeyMod), gXPDRKeyMod, True)
                     If Not gSim Is Nothing Then
                         gSim.InitXPDRKey(gXPDRKeyCode, gXPDRKeyMod)
                     End If

@@ -5,6 +5,7 @@ Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 
     Private infoForm As frmAptInfo
+    Private gSayItForm As frmSpeechAssistant
 
     Private Sub infoForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
         btnInfo.ForeColor = Color.White

@@ -12,7 +12,6 @@ Partial Public Class frmP2AMain
     Private xpForm As frmXPNDR
     Private dirtoForm As frmDirectTo
     Private comFreq As frmComFreq
-    Private gSayItForm As frmSpeechAssistant
 
     'Controls
 

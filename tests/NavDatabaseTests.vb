@@ -18,7 +18,7 @@ Public Class NavDatabaseTests
     ' program looks airports up in.
     <Fact>
     Public Sub InitLoadsTheAirportList()
-        RunWithin(60,
+        RunWithin(30,
             Sub()
                 Assert.True(FlightData.Init())
                 Assert.Contains(FlightData.Airports, Function(a) a.ICAO_Code = "KOAK")

@@ -64,3 +64,14 @@ Partial Public Class FltPlan
         Throw New NotSupportedException("The hidden string table is not available in this build.")
     End Function
 End Class
+
+' acab("guid"): the look-up through which the start-up's settings (frmP2AMain.7.vb) and the
+' settings window name their settings keys. The key names behind the GUIDs are hidden and are not
+' recovered: each setting is kept under its GUID itself, so what the settings window saves is what
+' the start-up reads, while settings saved under the hidden names are not found.
+<Global.Microsoft.VisualBasic.HideModuleName()>
+Friend Module SettingsKeyLookup
+    Friend Function acab(key As String) As String
+        Return key
+    End Function
+End Module
