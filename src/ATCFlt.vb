@@ -156,9 +156,13 @@ Public Class ATCFlt
 #End Region
 
 #Region "Squawk"
-    ''' <summary>The assigned transponder code as four digits, "" while none is assigned.</summary>
+    ''' <summary>
+    ''' The assigned transponder code as four digits; the VFR code while none is assigned (callers
+    ''' compare it with the transponder as a number).
+    ''' </summary>
     Public Property SquawkCode As String
         Get
+            If mSquawkCode = "" Then Return gVFRSquawkCode.ToString("0000")
             Return mSquawkCode
         End Get
         Set(value As String)

@@ -675,6 +675,10 @@ Public Class ATCListener
 
         AddHandler gRadioStack.PropertyChanged, AddressOf RadioStack_PropertyChanged
 
+        ' The controllers' queued transmissions are taken off once a second.
+        RemoveHandler gMainSecondTimerFired, AddressOf ProcessNextInSpeechQueue
+        AddHandler gMainSecondTimerFired, AddressOf ProcessNextInSpeechQueue
+
         Me.ListeningEnabled = True
 
         SetResponderType()
@@ -700,6 +704,8 @@ Public Class ATCListener
     End Sub
 
     Public Sub Disconnect()
+
+        RemoveHandler gMainSecondTimerFired, AddressOf ProcessNextInSpeechQueue
 
         If Me.RecoEng IsNot Nothing Then
             Me.RecoEng.Dispose()

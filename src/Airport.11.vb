@@ -394,12 +394,12 @@ Partial Public Class Airport
 
     Public ReadOnly Property ArrivalRunways As List(Of Runway)
         Get
-            Return mArrivalRunways
+            Return mLandingRunways
         End Get
     End Property
     Public ReadOnly Property DepartureRunways As List(Of Runway)
         Get
-            Return mDepartureRunways
+            Return mTakeoffRunways
         End Get
     End Property
 

@@ -63,7 +63,7 @@ Partial Public Class Airport
                 End If
             End If
         Else
-            ' These messages check ArrivalRunways and DepartureRunways, not the computed lists.
+            ' ArrivalRunways and DepartureRunways are the lists computed above.
             If ArrivalRunways.Count = 0 Then MessageBox.Show("We need an arrival runway to use but none could be found. Please go select one at destination", "No Arrival Runways Found", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             If DepartureRunways.Count = 0 Then MessageBox.Show("We need a departure runway to use but none could be found. Please go select one at departure", "No Departure Runways Found", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         End If

@@ -192,7 +192,7 @@ Partial Public Class Airport
         SetActiveRunways(False)
 
         If Me.DepartureRunways.Count > 0 Then
-            Dim list = (From r In _UpperWindRunways Where r.ActiveRunway Select r.RunwayDivergentOrParallel).ToList()
+            Dim list = (From r In mTakeoffRunways Where r.ActiveRunway Select r.RunwayDivergentOrParallel).ToList()
 
             If list.Count > 0 Then
                 Return (From r In list Order By r.Number).ToList()

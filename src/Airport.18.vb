@@ -68,7 +68,7 @@ Partial Public Class Airport
     Public Sub RefreshControllers()
         'Reconcile controllers with same Frequency
         myCtlrs = (From c In FlightData.ATCControllers
-                   Where c.Airport.ICAO_Code = ICAO_Code).Select(Function(w) w).ToList
+                   Where c.Airport IsNot Nothing AndAlso c.Airport.ICAO_Code = ICAO_Code).Select(Function(w) w).ToList
 
         ' GroupBy keys on Frequency, so each group holds two or more controllers on one frequency.
         ' ReconcileDuplicateCtlrFreqs always gets a non-empty list.

@@ -1,7 +1,7 @@
 Imports System.Xml.Serialization
 
 Partial Public Class Airport
-    Private _TaxiPathList As List(Of TaxiPoint)
+    Private _TaxiPathList As New List(Of TaxiPoint)
     Private _allTaxiPoints As List(Of TaxiPoint)
     Private _allTaxiPaths As List(Of TaxiPath)
     Private _allowRunwayUsage As Boolean

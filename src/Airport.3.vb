@@ -231,6 +231,8 @@ Partial Public Class Airport
 
     Public Async Sub SetUpForDeparture(FP As FltPlan, Optional ReqRwyName As String = "", Optional ForceDepRwy As Boolean = False)
         Me.SetUpForIFRDeparture(FP, gAutoLoadRecommendedProcedures, GetRunway(ReqRwyName), ForceDepRwy)
+        ' The callers read the departure runway from gATC.AssignedRunway afterwards.
+        AssignRunway(FP)
     End Sub
 
     Public Sub SetUpForIFRDeparture(FP As FltPlan, Optional UpdateFPL As Boolean = False, Optional RequestedRwy As Runway = Nothing, Optional ForceRequest As Boolean = False)

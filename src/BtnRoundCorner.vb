@@ -26,7 +26,7 @@ Public Class BtnRoundCorner
     Private _TopText As String
     Private _TopTextColor As System.Drawing.Color = Color.White
     Private _TextColor As System.Drawing.Color = Color.White
-    Private _Text As String
+    Private _Text As String = ""
     Private _RepeatClickEnabled As Boolean
     Private _PressedDelay As Integer
     Private _Image As System.Drawing.Image

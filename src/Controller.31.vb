@@ -7,7 +7,7 @@ Imports P2A2021.modSimGlobal
 
 Partial Public Class Controller
     Private c608bf6b6bffd692c14528905ec20edd5 As Airport
-    Private c83e2a0119818ddbee8db53a7b7a114d3 As Dictionary(Of String, String)
+    Private c83e2a0119818ddbee8db53a7b7a114d3 As New Dictionary(Of String, String)
 
 
     ''' <summary>

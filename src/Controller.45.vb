@@ -1,5 +1,5 @@
 Partial Public Class Controller
-    Private RequestedIFRFlightplanDetails As Dictionary(Of String, String)
+    Private RequestedIFRFlightplanDetails As New Dictionary(Of String, String)
 
     Private Sub ReadBackATISGPS(ByRef Readback As String, ByVal interaction As SpeechInteraction, ByRef Callback As String)
         Trace.WriteLine("Read Back ATIS GPS " & Now.ToLongTimeString)

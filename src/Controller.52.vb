@@ -41,11 +41,9 @@ Partial Public Class Controller
             ControllerIsCallingPilot(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
             ClearReadbacks()
-            If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.IFR Then
-                TakeoffRequestIFRHandler(phrase, SI, irid)
-            Else
-                AtpHandler(phrase, SI, irid)
-            End If
+            ' AtpHandler clears IFR and VFR flights alike; TakeoffRequestIFRHandler (Controller.32)
+            ' reads its words from the hidden string table, which this build does not have.
+            AtpHandler(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjFlightFollowing) IsNot Nothing Then
             ProcessVFRFlightFollowingRequest(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjApproach) IsNot Nothing Then
@@ -74,6 +72,13 @@ Partial Public Class Controller
                 ReadBackVFRDeparture(phrase, SI, irid)
             Else
                 ReadBackIFRFlightPlan(phrase, SI, irid)
+                ' A clearance read back with nothing to correct: the flight moves on to the next
+                ' controller (IFRReadbackSuccess activates the plan).
+                If RequestedIFRFlightplanDetails.Count = 0 AndAlso gATCFlightPlan IsNot Nothing AndAlso
+                   {FlightPlanStatus.Delivered, FlightPlanStatus.ReadbackErrors}.Contains(gATCFlightPlan.Status) Then
+                    gATCFlt.State.State = FlightState.FlightPlanReadbackCorrect
+                    IFRReadbackSuccess(phrase, irid)
+                End If
             End If
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
             TakeoffIFRReadbackHandler(phrase, SI, irid)
@@ -105,11 +110,7 @@ Partial Public Class Controller
         ElseIf SI.GetSubject(SubjLanding) IsNot Nothing Then
             RespondToLandingIntention(phrase, SI)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
-            If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.IFR Then
-                TakeoffRequestIFRHandler(phrase, SI, irid)
-            Else
-                AtpHandler(phrase, SI, irid)
-            End If
+            AtpHandler(phrase, SI, irid)
         Else
             ProcessSpeechRecognized(phrase, SI, irid)
         End If

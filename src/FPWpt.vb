@@ -230,7 +230,8 @@ Public Class FPWpt
     Public Property Via As String
     Public Property MagVar As Single
     Public Property CountryCode As String
-    Public Property NavFix_Id As Integer?
+    ' Saved as NavFixId: the plan loader (ScrubXMLString) turns "_" into spaces.
+    <XmlElement("NavFixId")> Public Property NavFix_Id As Integer?
 
     Public Property AltitudeConstraint As AltitudeConstraint = AltitudeConstraint.NoRestriction
     Public Property FirstAltitude As Integer?
@@ -477,6 +478,48 @@ Public Class FPWpt
         End Get
         Set(value As String)
         End Set
+    End Property
+
+    ''' <summary>
+    ''' The plan grid's columns (ucFltPln): identifier, airway, magnetic track as "045°" (blank on
+    ''' the first waypoint, which has no leg), target speed in knots and leg time as "h:mm:ss".
+    ''' </summary>
+    <XmlIgnore>
+    Public ReadOnly Property StringDisplayIdent As String
+        Get
+            Return Identifier
+        End Get
+    End Property
+
+    <XmlIgnore>
+    Public ReadOnly Property StringWptViaAirway As String
+        Get
+            Return Via
+        End Get
+    End Property
+
+    <XmlIgnore>
+    Public ReadOnly Property TrackString As String
+        Get
+            If Not _TrackSet AndAlso Not HasLegFromPrevious Then Return ""
+            Return Track.ToString.PadLeft(3, "0"c) & Chr(176)
+        End Get
+    End Property
+
+    <XmlIgnore>
+    Public ReadOnly Property TargetSpeedString As String
+        Get
+            If TargetSpeed <= 0 Then Return ""
+            Return TargetSpeed & "kt"
+        End Get
+    End Property
+
+    <XmlIgnore>
+    Public ReadOnly Property TrackETEString As String
+        Get
+            If TrackETE = TimeSpan.Zero Then Return ""
+            Return TrackETE.ToString("h\:mm\:ss")
+        End Get
     End Property
 
     ''' <summary>

@@ -183,7 +183,7 @@ Partial Public Class FlightData
         If pts.Count = 0 Then Return Nothing
 
         ' Get All Airport that has an Elevation > 10
-        Dim l = (From n In pts Where n.Position.Altitude > 10)
+        Dim l = (From n In pts Where n.ElevationFt > 10)
 
         If l Is Nothing Then Return Nothing
 
@@ -196,7 +196,7 @@ Partial Public Class FlightData
             n1 = lgap(0)
         ElseIf lgap.Count = 2 Then
             If lgap(0).Position.DistanceTo(lgap(1).Position) < 0.5 Then
-                n1 = (From n In lgap Where n.Position.Altitude > 10 Select n).FirstOrDefault
+                n1 = (From n In lgap Where n.ElevationFt > 10 Select n).FirstOrDefault
             Else
                 n1 = lgap(0)
             End If

@@ -217,10 +217,10 @@ Partial Public Class FltPlan
 
 
         Me.DepartureAirportICAOCode = tDeserialized.DepartureAirportICAOCode
-        mDepartureAirport = FlightData.GetAirport(Me.DepartureAirportICAOCode, True, True)
+        Me.DepartureAirport = FlightData.GetAirport(Me.DepartureAirportICAOCode, True, True)
 
         Me.DestinationAirportICAOCode = tDeserialized.DestinationAirportICAOCode
-        mDestinationAirport = FlightData.GetAirport(Me.DestinationAirportICAOCode, True, True)
+        Me.DestinationAirport = FlightData.GetAirport(Me.DestinationAirportICAOCode, True, True)
 
         ' A procedure missing from the XML leaves the current SID, STAR or approach in place, so
         ' restoring into a used plan can keep old procedures. Each one is deserialized before it

@@ -26,11 +26,17 @@ Partial Public Class FltPlan
     Public ReadOnly Property FormatedClimbRate
         Get
             ' A zero or negative rate shows a phrase instead of a number.
-            If cClimbRate > 0 Then
-                Return Format(cClimbRate, T.TPhrase(&H2F2E)) & satPerUnit
-            Else
-                Return T.TPhrase(&H317E)
-            End If
+            Try
+                If cClimbRate > 0 Then
+                    Return Format(cClimbRate, T.TPhrase(&H2F2E)) & satPerUnit
+                Else
+                    Return T.TPhrase(&H317E)
+                End If
+            Catch ex As TypeInitializationException
+                ' The hidden phrase table is not in this build: no text, as Windows' formatting
+                ' binding shows none when the getter throws (mono's binding rethrows instead).
+                Return Nothing
+            End Try
         End Get
     End Property
     Public Property ClimbRate As Integer

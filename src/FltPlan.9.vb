@@ -351,8 +351,10 @@ Partial Public Class FltPlan
 
                     Me.Route.RemoveAll(Function(q) q.Bypass = True)
 
-                    ' Waypoints with exactly zero ETE are dropped before the totals are summed.
-                    Me.Route.RemoveAll(Function(w As FPWpt) w.TrackETE = TimeSpan.Zero)
+                    ' Waypoints with exactly zero ETE are dropped before the totals are summed; the
+                    ' route's first waypoint has no leg (so no ETE) and stays.
+                    Dim firstWpt As FPWpt = Me.Route.FirstOrDefault
+                    Me.Route.RemoveAll(Function(w As FPWpt) w.TrackETE = TimeSpan.Zero AndAlso w IsNot firstWpt)
 
                     Me.PlanETE = TimeSpan.FromMinutes(Me.Route.Sum(Function(r) r.TrackETE.TotalMinutes))
 

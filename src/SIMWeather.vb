@@ -717,13 +717,13 @@ Public Class SIMWeather
         End If
         Select Case runwayDesignator
             Case 1
-                sRunway &= ""
+                sRunway &= "L"
             Case 2
-                sRunway &= ""
+                sRunway &= "R"
             Case 3
-                sRunway &= ""
+                sRunway &= "C"
             Case 4
-                sRunway &= ""
+                sRunway &= "W"
         End Select
         Return sRunway
     End Function

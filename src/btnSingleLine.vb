@@ -59,7 +59,7 @@ Imports System.Drawing.Drawing2D
         End Get
         Set(value As Boolean)
             m_gradientBackColor = value
-            Invalidate(Region)
+            Invalidate()
         End Set
     End Property
     ''' <summary>
@@ -179,7 +179,7 @@ Imports System.Drawing.Drawing2D
         End Get
         Set(value As Integer)
             m_borderwidth = value
-            Invalidate(Region)
+            Invalidate()
         End Set
     End Property
     <System.ComponentModel.Description("Defines the radius of the controls RoundedCorners."), System.ComponentModel.Category("Appearance"), System.ComponentModel.DefaultValue(8)> Public Property CornerRadius As Integer
@@ -193,7 +193,7 @@ Imports System.Drawing.Drawing2D
             End If
 
             m_RoundCorners = value
-            Invalidate(Region)
+            Invalidate()
         End Set
     End Property
     <System.ComponentModel.Browsable(False)> Public ReadOnly Property ButtonState As CustomButtonState

@@ -258,6 +258,10 @@ Partial Public Class frmAptInfo
                 ' airport before the rest of this setter runs.
                 bsAirport.DataSource = apt
                 bsAirport.ResetBindings(False)
+                ' Mono's BindingSource drops the designer's DataMember when DataSource is set after it
+                ' (bsRunway then lists the airport itself): the runways are bound again from the new airport.
+                bsRunway.DataMember = ""
+                bsRunway.DataMember = "Runways"
 
                 ' The Airport getter reads bsAirport.Current, so this query depends on DataSource
                 ' having been set above.

@@ -302,7 +302,7 @@ Public Class frmComFreq
         If ap IsNot Nothing Then
             ' Sorts by the enum member's name, so the order is alphabetical rather than by numeric
             ' value.
-            bsControllers.DataSource = ap.Controllers.OrderBy(Function(c) System.Enum.GetName(GetType(ATCControllerType), c.Type))
+            bsControllers.DataSource = ap.Controllers.OrderBy(Function(c) System.Enum.GetName(GetType(ATCControllerType), c.Type)).ToList
         End If
 
     End Sub

@@ -129,10 +129,10 @@ Partial Public Class frmConfig
 
     Private Sub SetUpToneCollections()
         ' The tone folder sits under the root of the system drive. With a system directory of
-        ' C:\Windows\System32 the root is C:\, and cRadioToneFilePath is appended to it.
-        ' Directory.GetFiles throws if that folder does not exist.
-        gToneFileDir = Path.GetPathRoot(Environment.SystemDirectory) & cRadioToneFilePath
-        Dim uFiles As String() = Directory.GetFiles(gToneFileDir)
+        ' C:\Windows\System32 the root is C:\, and cRadioToneFilePath is appended to it (mono reports
+        ' no system folder: the root is then "/"). A missing folder gives no tones.
+        gToneFileDir = Path.GetPathRoot(Environment.SystemDirectory & Path.DirectorySeparatorChar) & cRadioToneFilePath
+        Dim uFiles As String() = If(Directory.Exists(gToneFileDir), Directory.GetFiles(gToneFileDir), New String() {})
 
         For Each uFile In uFiles
             Dim uName As String = Path.GetFileName(uFile)

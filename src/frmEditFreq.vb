@@ -108,7 +108,9 @@ lists for the airport. This action cannot be undone.",
             db.SaveChangesAsync()
             Cursor = Cursors.Default
         End If
-        mCurrentCtlr = bsControllers.Current
+        ' Mono's BindingSource drops the designer's DataMember (ATCControllers) when DataSource is set
+        ' after it, so until LoadComboBox binds the controllers the list holds the airport.
+        mCurrentCtlr = TryCast(bsControllers.Current, ATCController)
     End Sub
 
     Public Property DlgResult As DialogResult

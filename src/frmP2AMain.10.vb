@@ -340,7 +340,7 @@ Partial Public Class frmP2AMain
             Handles freqDisplaySTBYNav.Click
         If gSim Is Nothing Then Exit Sub
         If gRadioStack Is Nothing Then Exit Sub
-        If Not objNavFreq.Visible Then
+        If objNavFreq Is Nothing OrElse Not objNavFreq.Visible Then
             If objNavFreq Is Nothing OrElse objNavFreq.IsDisposed Then objNavFreq = New frmNavFreq
             objNavFreq.TopMost = True
             objNavFreq.Show(Me)
@@ -426,6 +426,7 @@ Partial Public Class frmP2AMain
 
         If objTERPsWin Is Nothing OrElse objTERPsWin.IsDisposed Then
             objTERPsWin = New frmTERPs
+            objTERPsWin.SynchContext = SynchContext
             objTERPsWin.Location = PointToScreen(New Point(panelRight.Left - objTERPsWin.Width, panelRight.Top + 10))
             objTERPsWin.Show()
             objTERPsWin.Location = PointToScreen(New Point(panelRight.Left - objTERPsWin.Width, panelRight.Top + 10))

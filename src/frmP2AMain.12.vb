@@ -265,6 +265,9 @@ Partial Public Class frmP2AMain
             If frmSpchAsstHist Is Nothing OrElse
             frmSpchAsstHist.IsDisposed Then
                 frmSpchAsstHist = New frmSpeechAssistant
+                ' The saved layout is restored into the new window and saved from it on closing.
+                frmSpeechAssist = frmSpchAsstHist
+                LoadPhraseWindow()
             End If
 
             If gLaunchSpeechAssistantAsChildWindow Then
@@ -334,10 +337,10 @@ Partial Public Class frmP2AMain
 
         Select Case mAltitudeDisp
             Case AltitudeDisplay.IndicatedMSL
-                ' Clear comes before Add because Windows Forms throws if LongDisplayText is bound
+                ' Clear comes before Add because Windows Forms throws if BotText is bound
                 ' twice on the same control.
                 dispAltitude.DataBindings.Clear()
-                dispAltitude.DataBindings.Add("LongDisplayText", gAcft, "IndicatedAltitudeInMSLInFeet", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedIndicatedAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "MSL"
                 dispAltitude.ToolTipHint = "I MSL"
 
@@ -346,7 +349,7 @@ Partial Public Class frmP2AMain
 
             Case AltitudeDisplay.ActualMSL
                 dispAltitude.DataBindings.Clear()
-                dispAltitude.DataBindings.Add("LongDisplayText", gAcft, "ActualAltitudeInMSLInFeet", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedActualAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "MSL"
                 dispAltitude.ToolTipHint = "A MSL"
 
@@ -355,7 +358,7 @@ Partial Public Class frmP2AMain
 
             Case AltitudeDisplay.AGL
                 dispAltitude.DataBindings.Clear()
-                Dim bndGnd As Binding = dispAltitude.DataBindings.Add("LongDisplayText", gAcft, "ActualAltitudeInAGLInFeet", False, DataSourceUpdateMode.OnPropertyChanged)
+                Dim bndGnd As Binding = dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedAGLAltitude", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "AGL"
                 dispAltitude.ToolTipHint = "AGL"
 
@@ -385,7 +388,7 @@ Partial Public Class frmP2AMain
         Select Case gSpeedDisp
             Case SpeedDisplay.IAS
                 dispAirspeed.DataBindings.Clear()
-                dispAirspeed.DataBindings.Add("LongDisplayText", gAcft, "IndicatedAirspeed", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAirspeed.DataBindings.Add("BotText", gAcft, "IASKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = modTextData.Airspeed
                 dispAirspeed.ToolTipHint = "IAS"
 
@@ -394,7 +397,7 @@ Partial Public Class frmP2AMain
 
             Case SpeedDisplay.TAS
                 dispAirspeed.DataBindings.Clear()
-                dispAirspeed.DataBindings.Add("LongDisplayText", gAcft, "TrueAirspeed", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAirspeed.DataBindings.Add("BotText", gAcft, "TASKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = "TAS"
                 dispAirspeed.ToolTipHint = "TRUE"
 
@@ -404,7 +407,7 @@ Partial Public Class frmP2AMain
             Case SpeedDisplay.GS
                 dispAirspeed.DataBindings.Clear()
                 Dim ds As Binding
-                ds = dispAirspeed.DataBindings.Add("LongDisplayText", gAcft, "GroundSpeed", False, DataSourceUpdateMode.OnPropertyChanged)
+                ds = dispAirspeed.DataBindings.Add("BotText", gAcft, "GSKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = "GS"
                 dispAirspeed.ToolTipHint = "GROUND"
 

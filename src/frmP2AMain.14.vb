@@ -117,14 +117,27 @@ Partial Public Class frmP2AMain
     End Sub
 
     ''' <summary>
-    ''' Start state of the window: phrase tooltips, the GPS state log, the pause button and the
-    ''' assigned frequency / STAR / approach labels.
+    ''' Start state of the window: the remaining saved preferences and the call sign (GetDBSettings,
+    ''' which needs gUnitsOfMeasure that P2AMain_Load has read by now; it also shows or hides the
+    ''' assigned frequency / STAR / approach labels), phrase tooltips, the GPS state log and the
+    ''' pause button.
     ''' </summary>
     Private Sub InitMainFormState()
+        ' Some defaults there come through the hidden look-up (acab) and are no numbers, so a failed
+        ' read is traced and the start-up goes on with the settings read so far.
+        Try
+            GetDBSettings()
+        Catch ex As Exception
+            Trace.WriteLine("GetDBSettings: " & ex.Message)
+        End Try
+        ' The pilot's call sign, which GetDBSettings loads last.
+        If gCallSign Is Nothing Then
+            gCallSign = New CallSign
+            gCallSign.Load()
+        End If
         If ttPhrases Is Nothing Then ttPhrases = New ToolTip
         If mConvGPSList Is Nothing Then mConvGPSList = New List(Of String)
         SimPausedChanged(False)
-        ShowHideAssignedFreq(gShowCurrentlyAssignedFreq)
     End Sub
 
     ''' <summary>
@@ -132,7 +145,7 @@ Partial Public Class frmP2AMain
     ''' </summary>
     Private Sub InitMainFormLayout()
         LoadFormSettings()
-        ShowMapPanel()
+        frmP2AMainBetter_GlobalMapDisplaysRefresh(1)
     End Sub
 
     ''' <summary>
@@ -168,12 +181,20 @@ Partial Public Class frmP2AMain
         If Airlines.Count = 0 Then FlightData.ReadAirlineCodes()
     End Sub
 
-    ''' <summary>The map pane; joined in frmP2AMain.16.vb (frmP2AMainBetter_GlobalMapDisplaysRefresh).</summary>
-    Partial Private Sub ShowMapPanel()
+    ''' <summary>The saved preferences frmP2AMain.7.vb reads (empty while that piece is out of the build).</summary>
+    Partial Private Sub GetDBSettings()
     End Sub
 
-    ''' <summary>The connect-time binding; joined in frmP2AMain.16.vb (PerformSimConnect).</summary>
-    Partial Private Sub PerformSimConnectPartial()
+    ' Members of frmP2AMain.8.vb, which stays out of the build while it reads hidden constants:
+    ' the map pane, the connect-time binding and the direct-to dialog. Declared here as partial
+    ' methods, their calls do nothing until that piece is built.
+    Partial Private Sub frmP2AMainBetter_GlobalMapDisplaysRefresh(mapNum As Integer)
+    End Sub
+
+    Partial Private Sub PerformSimConnect()
+    End Sub
+
+    Partial Private Sub ShowDirecToDialog()
     End Sub
 
 #End Region
@@ -204,9 +225,11 @@ Partial Public Class frmP2AMain
         If gRadioStack IsNot Nothing Then
             RemoveHandler gRadioStack.PropertyChanged, AddressOf gRadioStack_PropertyChanged
             AddHandler gRadioStack.PropertyChanged, AddressOf gRadioStack_PropertyChanged
+            ' The radio displays (transponder, NAV, battery) are bound to bsRadioStack.
+            bsRadioStack.DataSource = gRadioStack
         End If
         LateBindControls()
-        PerformSimConnectPartial()
+        PerformSimConnect()
     End Sub
 
     ''' <summary>
@@ -400,6 +423,11 @@ Partial Public Class frmP2AMain
         End If
     End Sub
 
+    ''' <summary>Direct: the direct-to dialog (a second click hides it).</summary>
+    Private Sub btnDirect_Click(sender As Object, e As EventArgs) Handles btnDirect.Click
+        ShowDirecToDialog()
+    End Sub
+
     Private Sub OnConfigClosed(sender As Object, e As FormClosedEventArgs)
         btnConfig.ForeColor = Color.White
     End Sub
@@ -479,7 +507,7 @@ Partial Public Class frmP2AMain
 
     ''' <summary>FPL: the flight-plan panel in the right pane of the main splitter.</summary>
     Private Sub LaunchFlightPlannerWindow()
-        If objFlightPlanning Is Nothing OrElse objFlightPlanning.IsDisposed Then objFlightPlanning = New ucFltPln()
+        If objFlightPlanning Is Nothing OrElse objFlightPlanning.IsDisposed Then objFlightPlanning = New ucFltPln() With {.SynchContext = SynchContext}
 
         objFlightPlanning.LoadFlightPlan(gGPSFlightPlan)
 

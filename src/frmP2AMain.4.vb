@@ -127,7 +127,7 @@ Partial Public Class frmP2AMain
 
             Dim intSplit As Integer
 
-            intSplit = CInt(gAppDataMgr.GetValue(NameOf(splitMain), ""))
+            intSplit = CInt(Val(gAppDataMgr.GetValue(NameOf(splitMain), "")))
 
             ' A stored value of zero or less leaves the designer distance; positive values are
             ' raised to at least 620, so 500 becomes 620.

@@ -171,10 +171,10 @@ Partial Public Class frmP2AMain
         gSilenceConnectTone = gAppDataMgr.GetBooleanValue(acab("51c48881-4ee5-4353-8bec-9c693ed3e253"), False)
 
         gPauseOnSIMPause = gAppDataMgr.GetBooleanValue(acab("48228768-aead-422f-87e8-4d232b2af793"), False)
-        ' CInt throws if the stored text is not numeric. An absent value uses the default returned
-        ' by acab.
-        gAirspeedDisp = CInt(gAppDataMgr.GetValue(acab("3bd32548-3d7e-42a5-b674-9c3a418c1a32"), acab("223eb6f9-a6ea-482d-8659-d9ce7ae1c936")))
-        gAltitudeDisp = CInt(gAppDataMgr.GetValue(acab("2761439a-2b0e-470b-9db6-0ce4bad6003c"), acab("223eb6f9-a6ea-482d-8659-d9ce7ae1c936")))
+        ' An absent value gives the default returned by acab, which is hidden (not a number here):
+        ' then the mode keeps its first value (IAS, indicated MSL).
+        Integer.TryParse(gAppDataMgr.GetValue(acab("3bd32548-3d7e-42a5-b674-9c3a418c1a32"), acab("223eb6f9-a6ea-482d-8659-d9ce7ae1c936")), gAirspeedDisp)
+        Integer.TryParse(gAppDataMgr.GetValue(acab("2761439a-2b0e-470b-9db6-0ce4bad6003c"), acab("223eb6f9-a6ea-482d-8659-d9ce7ae1c936")), gAltitudeDisp)
 
         gExportSIDSTARWaypoints = gAppDataMgr.GetBooleanValue(acab("6569e155-90ce-4d7f-9849-9c7c80a5f9d8"), False)
 

@@ -248,7 +248,6 @@ Partial Class frmP2AMain
     Me.btnDestETE.BotHeightPercent = 60
     Me.btnDestETE.BotText = "MAYNB"
     Me.btnDestETE.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnDestETE.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.DITW.Name", True))
     Me.btnDestETE.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnDestETE.Location = New System.Drawing.Point(494, 2)
     Me.btnDestETE.Margin = New System.Windows.Forms.Padding(2)
@@ -275,7 +274,6 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay2.BotHeightPercent = 60
     Me.Btn2LineDisplay2.BotText = "MAYNB"
     Me.Btn2LineDisplay2.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.Btn2LineDisplay2.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.FROM.Name", True))
     Me.Btn2LineDisplay2.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay2.Location = New System.Drawing.Point(338, 2)
     Me.Btn2LineDisplay2.Margin = New System.Windows.Forms.Padding(2)
@@ -298,7 +296,6 @@ Partial Class frmP2AMain
     Me.btnTRK.BotHeightPercent = 60
     Me.btnTRK.BotText = "0.0"
     Me.btnTRK.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnTRK.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.DCT.Name", True))
     Me.btnTRK.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnTRK.Location = New System.Drawing.Point(260, 2)
     Me.btnTRK.Margin = New System.Windows.Forms.Padding(2)
@@ -321,7 +318,6 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay4.BotHeightPercent = 60
     Me.Btn2LineDisplay4.BotText = "   -   -   "
     Me.Btn2LineDisplay4.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.Btn2LineDisplay4.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.TO.Name", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "   -   -   ", "Invalid"))
     Me.Btn2LineDisplay4.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay4.Location = New System.Drawing.Point(182, 2)
     Me.Btn2LineDisplay4.Margin = New System.Windows.Forms.Padding(2)
@@ -344,7 +340,6 @@ Partial Class frmP2AMain
     Me.btnWPT.BotHeightPercent = 60
     Me.btnWPT.BotText = "0.0"
     Me.btnWPT.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnWPT.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.NextWP.Name", True))
     Me.btnWPT.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnWPT.Location = New System.Drawing.Point(104, 2)
     Me.btnWPT.Margin = New System.Windows.Forms.Padding(2)
@@ -367,7 +362,6 @@ Partial Class frmP2AMain
     Me.dispXPDR.BotHeightPercent = 50
     Me.dispXPDR.BotText = "0.0"
     Me.dispXPDR.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer))
-    Me.dispXPDR.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsRadioStack, "Transponder.Code", True))
     Me.dispXPDR.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispXPDR.Location = New System.Drawing.Point(1040, 2)
     Me.dispXPDR.Margin = New System.Windows.Forms.Padding(2)
@@ -410,7 +404,6 @@ Partial Class frmP2AMain
     Me.btnFLT.BotHeightPercent = 60
     Me.btnFLT.BotText = "0.1"
     Me.btnFLT.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnFLT.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Time.TimeInFlightString", True))
     Me.btnFLT.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnFLT.Location = New System.Drawing.Point(3, 3)
     Me.btnFLT.Margin = New System.Windows.Forms.Padding(2)
@@ -447,7 +440,6 @@ Partial Class frmP2AMain
     Me.btnAltimeter.BotHeightPercent = 50
     Me.btnAltimeter.BotText = "0.0"
     Me.btnAltimeter.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnAltimeter.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsAcft, "Altimeter.HGMSL", True))
     Me.btnAltimeter.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnAltimeter.Location = New System.Drawing.Point(884, 2)
     Me.btnAltimeter.Margin = New System.Windows.Forms.Padding(2)
@@ -473,7 +465,6 @@ Partial Class frmP2AMain
     Me.btnDestDist.BotHeightPercent = 60
     Me.btnDestDist.BotText = "   -   -   "
     Me.btnDestDist.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.btnDestDist.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.DITW", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "   -   -   ", "Invalid"))
     Me.btnDestDist.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnDestDist.Location = New System.Drawing.Point(416, 2)
     Me.btnDestDist.Margin = New System.Windows.Forms.Padding(2)
@@ -496,7 +487,6 @@ Partial Class frmP2AMain
     Me.dispTimeToTOD.BotHeightPercent = 60
     Me.dispTimeToTOD.BotText = "MAYNB"
     Me.dispTimeToTOD.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.dispTimeToTOD.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.TOD.ETE.ToString", True))
     Me.dispTimeToTOD.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispTimeToTOD.Location = New System.Drawing.Point(650, 2)
     Me.dispTimeToTOD.Margin = New System.Windows.Forms.Padding(2)
@@ -519,7 +509,6 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay6.BotHeightPercent = 60
     Me.Btn2LineDisplay6.BotText = "   -   -   "
     Me.Btn2LineDisplay6.BotTextColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-    Me.Btn2LineDisplay6.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsGPS, "Waypoints.ActiveWaypoint.ETE.ToString", True))
     Me.Btn2LineDisplay6.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay6.Location = New System.Drawing.Point(572, 2)
     Me.Btn2LineDisplay6.Margin = New System.Windows.Forms.Padding(2)
@@ -716,8 +705,6 @@ Partial Class frmP2AMain
     '
     'freqDisplaySTBYNav
     '
-    Me.freqDisplaySTBYNav.DataBindings.Add(New System.Windows.Forms.Binding("ToolTipHint", Me.bsRadioStack, "Nav1.Active.ToBearing", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F0"))
-    Me.freqDisplaySTBYNav.DataBindings.Add(New System.Windows.Forms.Binding("TextTitle", Me.bsRadioStack, "Nav1.ChannelForDisplay", True))
     Me.freqDisplaySTBYNav.DataBindings.Add(New System.Windows.Forms.Binding("ForecolorTitle", Me.bsSimStatus, "ComNavBtnColor", True))
     Me.freqDisplaySTBYNav.Dock = System.Windows.Forms.DockStyle.Fill
     Me.freqDisplaySTBYNav.FontFreq = New System.Drawing.Font("Microsoft Sans Serif", 10.8!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -749,9 +736,6 @@ Partial Class frmP2AMain
     '
     'freqDisplayActiveNav
     '
-    Me.freqDisplayActiveNav.DataBindings.Add(New System.Windows.Forms.Binding("ToolTipHint", Me.bsRadioStack, "Nav1.Active.ToBearing", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F0"))
-    Me.freqDisplayActiveNav.DataBindings.Add(New System.Windows.Forms.Binding("TextTitle", Me.bsRadioStack, "Nav1.ChannelForDisplay", True))
-    Me.freqDisplayActiveNav.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsRadioStack, "Nav1.Active", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F1"))
     Me.freqDisplayActiveNav.DataBindings.Add(New System.Windows.Forms.Binding("ForecolorTitle", Me.bsSimStatus, "ComNavBtnColor", True))
     Me.freqDisplayActiveNav.Dock = System.Windows.Forms.DockStyle.Fill
     Me.freqDisplayActiveNav.FontFreq = New System.Drawing.Font("Microsoft Sans Serif", 10.8!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -779,8 +763,6 @@ Partial Class frmP2AMain
     '
     'freqDispComSTBY
     '
-    Me.freqDispComSTBY.DataBindings.Add(New System.Windows.Forms.Binding("ToolTipHint", Me.bsRadioStack, "COM1.Active.ToBearing", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F0"))
-    Me.freqDispComSTBY.DataBindings.Add(New System.Windows.Forms.Binding("TextTitle", Me.bsRadioStack, "COM1.ChannelForDisplay", True))
     Me.freqDispComSTBY.DataBindings.Add(New System.Windows.Forms.Binding("ForecolorTitle", Me.bsSimStatus, "ComNavBtnColor", True))
     Me.freqDispComSTBY.Dock = System.Windows.Forms.DockStyle.Fill
     Me.freqDispComSTBY.FontFreq = New System.Drawing.Font("Microsoft Sans Serif", 10.8!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -808,9 +790,6 @@ Partial Class frmP2AMain
     '
     'freqDispComActive
     '
-    Me.freqDispComActive.DataBindings.Add(New System.Windows.Forms.Binding("ToolTipHint", Me.bsRadioStack, "COM1.Active.ToBearing", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F0"))
-    Me.freqDispComActive.DataBindings.Add(New System.Windows.Forms.Binding("TextTitle", Me.bsRadioStack, "COM1.ChannelForDisplay", True))
-    Me.freqDispComActive.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.bsRadioStack, "COM1.Active", True, System.Windows.Forms.DataSourceUpdateMode.OnValidation, "0.0", "F1"))
     Me.freqDispComActive.DataBindings.Add(New System.Windows.Forms.Binding("ForecolorTitle", Me.bsSimStatus, "ComNavBtnColor", True))
     Me.freqDispComActive.Dock = System.Windows.Forms.DockStyle.Fill
     Me.freqDispComActive.FontFreq = New System.Drawing.Font("Microsoft Sans Serif", 10.8!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

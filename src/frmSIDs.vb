@@ -321,8 +321,12 @@ Public Class frmSIDs
         ' Index 0 is a placeholder, not a SID. cbSIDs_SelectedIndexChanged and btnLoad_Click both
         ' rely on it being at position 0.
         AllSIDTrans.Insert(0, "None, Continue to SIDs Selection ... ")
+        ' mono's combo raises SelectedIndexChanged again for the new list, whose placeholder would
+        ' call this again without end; IsUpdating lets cbSIDs_SelectedIndexChanged skip that.
+        IsUpdating = True
         bsSIDs.DataSource = AllSIDTrans
         bsSIDs.Position = 0
+        IsUpdating = False
         tableRoute.Controls.Clear()
         bsPossibleTransPts.DataSource = Nothing
 
@@ -827,6 +831,7 @@ Public Class frmSIDs
 
     Private Sub cbSIDs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbSIDs.SelectedIndexChanged
 
+        If IsUpdating Then Exit Sub
         If cbSIDs.SelectedItem IsNot Nothing Then
 
             Cursor = Cursors.WaitCursor

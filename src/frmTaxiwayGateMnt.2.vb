@@ -35,7 +35,12 @@ Partial Public Class frmTaxiwayGateMnt
     Private c27b0e5ce187856eae275085f44ac6f1a As New List(Of Gate)
 
     Private ca7d75ab45d02a0de40960ec91d9328a5 As Gate = Nothing
-    Private cf48c768c188549749a408406bf2379b4 As String = A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(175193)
+    ' Looked up when read, not when the window is created (the hidden string table is not in this build).
+    Private ReadOnly Property cf48c768c188549749a408406bf2379b4 As String
+        Get
+            Return A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(175193)
+        End Get
+    End Property
 
     Private c0a119b8acaa1027b8ede985f4508b7b1 As Integer = 0
     Private c305cefd8fe77633ded7c67c7b65da3c8 As Integer = 0

@@ -1,6 +1,7 @@
 ' Members moved out of the class's other pieces because they call routines, or read names,
 ' that are declared nowhere and whose meaning the code does not give; this piece stays out
 ' of the build until they are written.
+Imports System.ComponentModel
 Imports GMap.NET.WindowsForms
 Imports Microsoft.Win32
 Imports System.Data.Entity

@@ -120,6 +120,12 @@ Partial Public Class frmTaxiwayGateMnt
                 bsAirports.DataSource = CurAirport
 
                 bsAirports.ResetBindings(False)
+                ' Mono's BindingSource drops the designer's DataMember when DataSource is set after it
+                ' (the lists then hold the airport itself): they are bound again to the new airport's.
+                bsTaxiPoints.DataMember = "" : bsTaxiPoints.DataMember = "TaxiPoints"
+                bsTaxiPaths.DataMember = "" : bsTaxiPaths.DataMember = "TaxiPaths"
+                bsGates.DataMember = "" : bsGates.DataMember = "Gates"
+                bsRunways.DataMember = "" : bsRunways.DataMember = "Runways"
 
                 RefreshMap()
 

@@ -509,7 +509,6 @@ Partial Class frmTaxiwayGateMnt
         '
         Me.bsTaxiPaths.DataMember = "TaxiPaths"
         Me.bsTaxiPaths.DataSource = Me.bsAirports
-        Me.bsTaxiPaths.Sort = "Name"
         '
         'txtTaxiPathWidth
         '
@@ -1062,7 +1061,6 @@ Partial Class frmTaxiwayGateMnt
         '
         Me.bsRunways.DataMember = "Runways"
         Me.bsRunways.DataSource = Me.bsAirports
-        Me.bsRunways.Sort = "Name"
         '
         'lblRwyDesc
         '

@@ -613,7 +613,7 @@ Partial Public Module modGlobalSpeech
         gPlayPTTPressedTone = modP2ADataGlobal.gAppDataMgr.GetBooleanValue("PlayPTTPressedTone", False).Value
 
         'PTT Tone Driectory first
-        If String.IsNullOrEmpty(gToneFileDir) Then gToneFileDir = System.IO.Path.GetPathRoot(Environment.SystemDirectory) & "windows\media"
+        If String.IsNullOrEmpty(gToneFileDir) Then gToneFileDir = System.IO.Path.GetPathRoot(Environment.SystemDirectory & System.IO.Path.DirectorySeparatorChar) & "windows\media"
 
         gPTTPressedToneFileName = modP2ADataGlobal.gAppDataMgr.GetValue("PTTPressedToneFileName", "")
 

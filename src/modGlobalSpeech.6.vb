@@ -7,8 +7,8 @@ Partial Public Module modGlobalSpeech
     Public Sub SetUpSpeechRecognizedToneInfo()
         gPlaySpeechTone = gAppDataMgr.GetBooleanValue(SpeechRecogOptionsForm.gPlaySpeechToneKey, False)
         ' The tone folder sits under the system drive root, for example "C:\" plus the form's
-        ' folder. Both setup subs overwrite gToneFileDir.
-        gToneFileDir = System.IO.Path.GetPathRoot(System.Environment.SystemDirectory) + SpeechRecogOptionsForm.gToneFileDir
+        ' folder (mono reports no system folder: the root is then "/"). Both setup subs overwrite gToneFileDir.
+        gToneFileDir = System.IO.Path.GetPathRoot(System.Environment.SystemDirectory & System.IO.Path.DirectorySeparatorChar) + SpeechRecogOptionsForm.gToneFileDir
         gSpeechRecognizedToneFileName = gAppDataMgr.GetValue(SpeechRecogOptionsForm.gSpeechRecognizedToneFileKey, "")
         gSpeechRecognizedToneVolume = gAppDataMgr.GetValue(SpeechRecogOptionsForm.gSpeechRecognizedToneVolumeKey, 1.0)
     End Sub
@@ -20,7 +20,7 @@ Partial Public Module modGlobalSpeech
         Else
             gPlayComRadioSwapTone = playtone
         End If
-        gToneFileDir = System.IO.Path.GetPathRoot(System.Environment.SystemDirectory) + SpeechSynthesisForm.gToneFileDir
+        gToneFileDir = System.IO.Path.GetPathRoot(System.Environment.SystemDirectory & System.IO.Path.DirectorySeparatorChar) + SpeechSynthesisForm.gToneFileDir
         gRadioSwapToneFileName = gAppDataMgr.GetValue(SpeechSynthesisForm.gRadioSwapToneFileKey, "")
         ' The default beep file is filled in only when the tone is enabled and no file is
         ' configured.

@@ -144,7 +144,9 @@ Partial Public Module modP2ADataGlobal
 
         If input Is Nothing Then Return Nothing
 
-        Dim LegalChars = input.ToCharArray.Where(Function(ch) " !#$%()*+,-./0123456789:;=?@ÀÁÂÃÄÅÆÇÈÉÊËÌÍÎÏÐÑÒÓÔÕÖØÙÚÛÜÝÞßàáâãäåæçèéêëìíîïðñòóôõöøùúûüýþÿ\_&[!]/^`{|}~'".Contains(ch))
+        ' The letters, the markup characters and line breaks are legal too (the list lacked them,
+        ' which left no XML to read).
+        Dim LegalChars = input.ToCharArray.Where(Function(ch) (" !#$%()*+,-./0123456789:;=?@ÀÁÂÃÄÅÆÇÈÉÊËÌÍÎÏÐÑÒÓÔÕÖØÙÚÛÜÝÞßàáâãäåæçèéêëìíîïðñòóôõöøùúûüýþÿ\_&[!]/^`{|}~'" & "ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz<>""" & vbCr & vbLf & vbTab).Contains(ch))
 
         Dim str As New StringBuilder
         str.Append(LegalChars.ToArray)
@@ -160,7 +162,7 @@ Partial Public Module modP2ADataGlobal
 
         If input Is Nothing Then Return Nothing
 
-        Dim LegalChars = input.ToCharArray.Where(Function(ch) "_ !$%()*+,-./0123456789:;=?@ÀÁÂÃÄÅÆÇÈÉÊËÌÍÎÏÐÑÒÓÔÕÖØÙÚÛÜÝÞßàáâãäåæçèéêëìíîïðñòóôõöøùúûüýþÿ[]{}'&^".Contains(ch))
+        Dim LegalChars = input.ToCharArray.Where(Function(ch) "_ !$%()*+,-./0123456789:;=?@ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyzÀÁÂÃÄÅÆÇÈÉÊËÌÍÎÏÐÑÒÓÔÕÖØÙÚÛÜÝÞßàáâãäåæçèéêëìíîïðñòóôõöøùúûüýþÿ[]{}'&^".Contains(ch))
 
         Dim str As New StringBuilder
         str.Append(LegalChars.ToArray)

@@ -400,6 +400,9 @@ Module modTTSGlobal
         Catch ex As Exception
             Trace.WriteLine("Init Cockpit Voices")
             Trace.WriteLine(ex.ToString)
+            ' Nothing could be played (e.g. no output device): the phrase ends here, so what the
+            ' end of playback releases (the audio interrupt, the speaking flag) is released now.
+            If SpeakCompleteEventHandler Is Nothing Then SpeakComplete(Nothing, Nothing) Else SpeakCompleteEventHandler(Nothing, Nothing)
         End Try
 
     End Sub
@@ -1346,11 +1349,20 @@ Module modTTSGlobal
             ' calls UnInterruptAudio.
             InterruptAudio()
             'Speaks what the pilot says and injects it into the pilot queue for analysis
-            SynthSpeakSayItPhrase(speechSynthesizerPilot, SayItPhrase, AddressOf Callback_BalloonSpeak)
+            Try
+                SynthSpeakSayItPhrase(speechSynthesizerPilot, SayItPhrase, AddressOf Callback_BalloonSpeak)
+            Catch ex As Exception
+                ' The pilot's voice could not be played (e.g. no output device): the phrase still
+                ' goes to the listener, as at the end of playback.
+                Trace.WriteLine("SayIt playback error " & ex.Message)
+                gLastSayItPhrase = SayItPhrase
+                gLastSayItTime = Now
+                Callback_BalloonSpeak(Nothing, Nothing)
+                Exit Sub
+            End Try
 
             ' Callback_BalloonSpeak injects gLastSayItPhrase, so it has to be set here; Play
-            ' returns while the audio is still playing, so this line runs before the callback. If
-            ' SynthSpeakSayItPhrase throws, the previous phrase and time are kept.
+            ' returns while the audio is still playing, so this line runs before the callback.
             gLastSayItPhrase = SayItPhrase
             gLastSayItTime = Now
 

@@ -60,12 +60,15 @@ Public Class ucAirwaySelect
     Public Property SelectedToWaypoint As NavFix
 
     Private Sub bsAirways_PositionChanged(sender As Object, e As EventArgs) Handles bsAirways.PositionChanged
+        ' mono raises this while a new list is being set, before the position is valid; it also
+        ' cannot take a sorted query as a source (it resets the query), so the lists are made lists.
+        If bsAirways.Position < 0 OrElse bsAirways.Position >= bsAirways.Count Then Exit Sub
         SelectedAirway = bsAirways.Current
         Select Case Action
             Case "LOAD"
                 Dim nextWpts = SelectedAirway.AirwaySegments.Where(Function(asg) asg.NavFix2_Id <> FromWaypoint.NavFix_Id).
                                 Select(Function(asg) asg.NavFix2).ToList
-                bsToWaypoints.DataSource = nextWpts.OrderBy(Function(x) x.Identifier)
+                bsToWaypoints.DataSource = nextWpts.OrderBy(Function(x) x.Identifier).ToList
                 bsToWaypoints.ResetBindings(False)
                 ' With no next waypoints, SelectedToWaypoint keeps its previous value.
                 If bsToWaypoints.Count > 0 Then
@@ -77,13 +80,14 @@ Public Class ucAirwaySelect
                 Dim wlist = gGPSFlightPlan.Route.Where(Function(fp) fp.Via = SelectedAirway.Identifier).
                     Select(Function(fp) fp.Fix)
                 ' Distinct collapses a fix that the route reaches more than once by this airway.
-                bsToWaypoints.DataSource = wlist.Distinct.OrderBy(Function(x) x.Identifier)
+                bsToWaypoints.DataSource = wlist.Distinct.OrderBy(Function(x) x.Identifier).ToList
                 bsToWaypoints.ResetBindings(False)
 
         End Select
     End Sub
 
     Private Sub bsToWaypoints_PositionChanged(sender As Object, e As EventArgs) Handles bsToWaypoints.PositionChanged
+        If bsToWaypoints.Position < 0 OrElse bsToWaypoints.Position >= bsToWaypoints.Count Then Exit Sub
         SelectedToWaypoint = bsToWaypoints.Current
     End Sub
 

@@ -82,7 +82,7 @@ Partial Public Class ucFltPln
                                     Cursor = Cursors.WaitCursor
                                     gFPlnGS = Val(dlgNumPad1.Value)
                                     gAppDataMgr.SetValue(c_FPlnGS, gFPlnGS, True) 'Save it to the app settings
-                                    bsFltPln.Current.GroundSpeed = gFPlnGS
+                                    bsFltPln.Current.PlanGrndSpeed = gFPlnGS
                                     ' Resetting the current item refreshes controls bound to the
                                     ' changed plan.
                                     UIBindingSourceAction(bsFltPln, Sub(bs) bs.ResetCurrentItem())

@@ -50,7 +50,9 @@ Partial Public Class ucFltPln
     End Sub
 
     Private Sub OnAirwaySelectButtonClicked(ByVal sender As Button, ByVal e As EventArgs)
-        AirwaySelect_Closing(sender, e)
+        ' The airway window's Load and Unload buttons stand for the VIA and DEL actions.
+        Dim act As String = If(sender.Name = "btnLoad", VIA_, If(sender.Name = "btnUnload", DEL_, sender.Name))
+        AirwaySelect_Closing(New Button With {.Name = act}, e)
     End Sub
 
     Private Sub OnDlgNumPadVisibleChanged(ByVal sender As Object, ByVal e As EventArgs)

@@ -18,6 +18,13 @@ Partial Public Class ucFltPln
         End Get
     End Property
 
+    ''' <summary>The UI thread's context, which the procedure windows post their display updates to.</summary>
+    Private Shared Function UIContext() As WindowsFormsSynchronizationContext
+        Dim ctx As WindowsFormsSynchronizationContext = TryCast(Threading.SynchronizationContext.Current, WindowsFormsSynchronizationContext)
+        If ctx Is Nothing Then ctx = New WindowsFormsSynchronizationContext
+        Return ctx
+    End Function
+
     ''' <summary>A plan changed here: the route is built again and the change announced.</summary>
     Private Sub PlanChanged(fp As FltPlan)
         If fp Is Nothing Then Exit Sub
@@ -104,7 +111,7 @@ Partial Public Class ucFltPln
     Private Sub btnSIDAdd_Click(sender As Object, e As EventArgs) Handles btnSIDAdd.Click
         Dim fp As FltPlan = CurrentFltPlan
         If fp Is Nothing OrElse fp.DepartureAirport Is Nothing Then Exit Sub
-        If SelectSID Is Nothing OrElse SelectSID.IsDisposed Then SelectSID = New frmSIDs
+        If SelectSID Is Nothing OrElse SelectSID.IsDisposed Then SelectSID = New frmSIDs With {.SynchContext = UIContext()}
         SelectSID.FlightPln = fp
         SelectSID.TopMost = True
         Select Case SelectSID.ShowDialog(Me)
@@ -145,7 +152,7 @@ Partial Public Class ucFltPln
     Private Sub btnAPPRAdd_Click(sender As Object, e As EventArgs) Handles btnAPPRAdd.Click
         Dim fp As FltPlan = CurrentFltPlan
         If fp Is Nothing OrElse fp.DestinationAirport Is Nothing Then Exit Sub
-        If SelectAPPR Is Nothing OrElse SelectAPPR.IsDisposed Then SelectAPPR = New frmAPPRs
+        If SelectAPPR Is Nothing OrElse SelectAPPR.IsDisposed Then SelectAPPR = New frmAPPRs With {.SynchContext = UIContext()}
         SelectAPPR.Airport = fp.DestinationAirport
         SelectAPPR.TopMost = True
         Select Case SelectAPPR.ShowDialog(Me)

@@ -132,7 +132,7 @@ Partial Class ucFltPln
         Me.dispClimbRate.BotHeightPercent = 50
         Me.dispClimbRate.BotText = " "
         Me.dispClimbRate.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispClimbRate.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,11,1,False,V.V11_FP_ClmbDbl,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispClimbRate.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "ClimbRate", True))
         Me.dispClimbRate.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispClimbRate.Location = New System.Drawing.Point(2, 2)
         Me.dispClimbRate.Margin = New System.Windows.Forms.Padding(2)
@@ -158,7 +158,7 @@ Partial Class ucFltPln
         Me.dispCruiseAlt.BotHeightPercent = 50
         Me.dispCruiseAlt.BotText = " "
         Me.dispCruiseAlt.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispCruiseAlt.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,16,1,False,V.V16_FP_ClmbCrzAlt,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispCruiseAlt.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "CruiseAltitudeString", True))
         Me.dispCruiseAlt.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispCruiseAlt.Location = New System.Drawing.Point(102, 2)
         Me.dispCruiseAlt.Margin = New System.Windows.Forms.Padding(2)
@@ -180,7 +180,7 @@ Partial Class ucFltPln
         Me.dispPlanGS.BotHeightPercent = 50
         Me.dispPlanGS.BotText = " "
         Me.dispPlanGS.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispPlanGS.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,28,1,False,V.V28_FP_CrzGS,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispPlanGS.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "PlanGrndSpeed", True))
         Me.dispPlanGS.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispPlanGS.Location = New System.Drawing.Point(162, 2)
         Me.dispPlanGS.Margin = New System.Windows.Forms.Padding(2)
@@ -202,7 +202,7 @@ Partial Class ucFltPln
         Me.dispDescentRate.BotHeightPercent = 50
         Me.dispDescentRate.BotText = " "
         Me.dispDescentRate.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispDescentRate.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,13,1,False,V.V13_FP_ArptDist,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispDescentRate.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "FormatedDescentRate", True))
         Me.dispDescentRate.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispDescentRate.Location = New System.Drawing.Point(332, 2)
         Me.dispDescentRate.Margin = New System.Windows.Forms.Padding(2)
@@ -224,7 +224,7 @@ Partial Class ucFltPln
         Me.dispETE.BotHeightPercent = 50
         Me.dispETE.BotText = " "
         Me.dispETE.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispETE.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,7,1,False,V.V7_GPS_ETE,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispETE.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "PlanETEString", True))
         Me.dispETE.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispETE.Location = New System.Drawing.Point(277, 2)
         Me.dispETE.Margin = New System.Windows.Forms.Padding(2)
@@ -245,7 +245,7 @@ Partial Class ucFltPln
         Me.dispPlanDistance.BotHeightPercent = 50
         Me.dispPlanDistance.BotText = " "
         Me.dispPlanDistance.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispPlanDistance.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,8,1,False,V.V8_GPS_DTK_nm,114,C.CLIMB_SPEED,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispPlanDistance.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "PlanDistanceString", True))
         Me.dispPlanDistance.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispPlanDistance.Location = New System.Drawing.Point(222, 2)
         Me.dispPlanDistance.Margin = New System.Windows.Forms.Padding(2)
@@ -354,7 +354,7 @@ Partial Class ucFltPln
         Me.dispTOD.BotHeightPercent = 50
         Me.dispTOD.BotText = " "
         Me.dispTOD.BotTextColor = System.Drawing.Color.Aqua
-        Me.dispTOD.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "StringByRef(0,0,1,1,1, TransferData.VOR_TYPE,82,0,73,1,False,V.V73_GPS_TOD_Time,114,C.CLOCK_TIME,_FppArptSpd,TransferData.LAT_TYPE,1,_FppNavType,TransferData.REC_TYPE,82)", True))
+        Me.dispTOD.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsFltPln, "FormatedTODDistance", True))
         Me.dispTOD.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispTOD.Location = New System.Drawing.Point(387, 2)
         Me.dispTOD.Margin = New System.Windows.Forms.Padding(2)
@@ -484,7 +484,7 @@ Partial Class ucFltPln
         '
         'Label3
         '
-        Me.Label3.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "StringArptNamePlaceHolder", True))
+        Me.Label3.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "ActiveApproachName", True))
         Me.Label3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Label3.ForeColor = System.Drawing.Color.Aqua
         Me.Label3.Location = New System.Drawing.Point(356, 39)
@@ -497,7 +497,7 @@ Partial Class ucFltPln
         '
         'Label2
         '
-        Me.Label2.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "StringSidPlaceHolder", True))
+        Me.Label2.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "ActiveSTARNameFull", True))
         Me.Label2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Label2.ForeColor = System.Drawing.Color.Aqua
         Me.Label2.Location = New System.Drawing.Point(274, 39)
@@ -690,7 +690,7 @@ Partial Class ucFltPln
         '
         'Label1
         '
-        Me.Label1.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "StringTransPlaceHolder", True))
+        Me.Label1.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsFltPln, "ActiveSIDPlanNameFull", True))
         Me.Label1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Label1.ForeColor = System.Drawing.Color.Aqua
         Me.Label1.Location = New System.Drawing.Point(192, 39)
@@ -862,7 +862,7 @@ Partial Class ucFltPln
         '
         'bsRoute
         '
-        Me.bsRoute.DataMember = "fpFlightLegs"
+        Me.bsRoute.DataMember = "Route"
         Me.bsRoute.DataSource = Me.bsFltPln
         '
         'DataGridViewImageColumn1

@@ -1,20 +1,83 @@
 ''' <summary>
-''' Runs a test body on its own STA thread and fails the test when it does not finish in time:
-''' the program shows a message box on some error paths, which would otherwise block the run.
+''' Runs test bodies on one STA thread of their own, the tests' UI thread (the program has one UI
+''' thread: its windows, timers and hotkeys live there), and fails a test whose body does not finish
+''' in time: the program shows a message box on some error paths, which would otherwise block the
+''' run. The box is then closed, so that the body's Finally blocks run, and its caption is named in
+''' the failure.
 ''' </summary>
 Friend Module TestSupport
+    Private Work As Concurrent.BlockingCollection(Of Action)
+    Private ui As Threading.Thread
+
     Friend Sub RunWithin(seconds As Integer, body As Action)
-        Dim failure As Exception = Nothing
-        Dim t As New Threading.Thread(Sub()
-                                          Try
-                                              body()
-                                          Catch ex As Exception
-                                              failure = ex
-                                          End Try
+        If ui Is Nothing Then
+            Work = New Concurrent.BlockingCollection(Of Action)
+            Dim queue = Work
+            ui = New Threading.Thread(Sub()
+                                          For Each job In queue.GetConsumingEnumerable()
+                                              job()
+                                          Next
                                       End Sub) With {.IsBackground = True}
-        t.SetApartmentState(Threading.ApartmentState.STA)
-        t.Start()
-        If Not t.Join(seconds * 1000) Then Throw New TimeoutException("blocked (a message box?) after " & seconds & " s")
+            ui.SetApartmentState(Threading.ApartmentState.STA)
+            ui.Start()
+        End If
+        Dim failure As Exception = Nothing
+        Dim done As New Threading.ManualResetEventSlim(False)
+        Work.Add(Sub()
+                     Try
+                         body()
+                     Catch ex As Exception
+                         failure = ex
+                     Finally
+                         done.Set()
+                     End Try
+                 End Sub)
+        If Not done.Wait(seconds * 1000) Then
+            Dim shown = Application.OpenForms.Cast(Of Form).ToList
+            For Each f In shown
+                Dim box = f
+                If box.IsHandleCreated Then
+                    box.BeginInvoke(New Action(Sub()
+                                                   box.DialogResult = DialogResult.Cancel
+                                                   box.Close()
+                                               End Sub))
+                End If
+            Next
+            ' Still stuck: the next tests get a fresh UI thread.
+            If Not done.Wait(5000) Then ui = Nothing
+            Throw New TimeoutException("blocked after " & seconds & " s; open: " & String.Join(", ", shown.Select(Function(f) f.Text)))
+        End If
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+End Module
+
+''' <summary>
+''' A simulator session as the Connect button starts it: the aircraft parked at San Francisco with
+''' COM1 on Clearance Delivery (118.2), the settings the main window's start-up loads, optionally a
+''' filed plan to San Jose in the GPS.
+''' </summary>
+Friend Module SessionSupport
+    Friend Sub StartSessionAtSanFrancisco(withPlan As Boolean)
+        Assert.True(P2A2021.FlightData.Init())
+        FSUIPC.SimulatedSim.Reset()
+        FSUIPC.SimulatedSim.Latitude = 37.6155
+        FSUIPC.SimulatedSim.Longitude = -122.3892
+        FSUIPC.SimulatedSim.Com1MHz = 118.2
+        P2A2021.gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(P2A2021.gGrammarDirectory)
+        P2A2021.gCallSign = New P2A2021.CallSign
+        P2A2021.gCallSign.Load()
+        P2A2021.gGPSFlightPlan = If(withPlan, FlightPlanTests.BayPlan(), Nothing)
+        P2A2021.gSim = New P2A2021.P2ASimulatorFSUIPC
+        P2A2021.gSim.Init()
+        Assert.True(P2A2021.StartSimSession())
+    End Sub
+
+    Friend Sub EndSession()
+        If P2A2021.gATCListener IsNot Nothing Then P2A2021.gATCListener.Disconnect()
+        If P2A2021.gSim IsNot Nothing Then P2A2021.gSim.ShutDown()
+        P2A2021.gSim = Nothing
+        P2A2021.gGPSFlightPlan = Nothing
+        FSUIPC.SimulatedSim.Reset()
     End Sub
 End Module

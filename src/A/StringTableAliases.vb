@@ -66,12 +66,13 @@ Partial Public Class FltPlan
 End Class
 
 ' acab("guid"): the look-up through which the start-up's settings (frmP2AMain.7.vb) and the
-' settings window name their settings keys. The key names behind the GUIDs are hidden and are not
-' recovered: each setting is kept under its GUID itself, so what the settings window saves is what
-' the start-up reads, while settings saved under the hidden names are not found.
+' settings window name their settings keys, and a few of their defaults. The texts behind the GUIDs
+' are hidden and are not recovered: each setting is kept under its GUID in braces, so what the
+' settings window saves is what the start-up reads, while settings saved under the hidden names are
+' not found; a hidden default reads as no number (Val gives 0).
 <Global.Microsoft.VisualBasic.HideModuleName()>
 Friend Module SettingsKeyLookup
     Friend Function acab(key As String) As String
-        Return key
+        Return "{" & key & "}"
     End Function
 End Module

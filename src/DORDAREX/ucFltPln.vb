@@ -93,6 +93,13 @@ Partial Public Class ucFltPln
         If FltPlan IsNot Nothing Then
             gLoadNewFltPln = True
             bsFltPln.DataSource = FltPlan
+            ' mono's BindingSource drops the route member the designer names before its source; it is
+            ' named again once a plan is there (on Windows it is kept, and this changes nothing).
+            ' mono's grid also keeps the columns it resolved against the plan, so it is bound again.
+            If bsRoute.DataMember <> "Route" Then
+                bsRoute.DataMember = "Route"
+                dgvFltPln.DataSource = Nothing : dgvFltPln.DataSource = bsRoute
+            End If
             gGPSFlightPlan = FltPlan
             ' Removing before adding keeps one subscription when the same plan is loaded again.
             RemoveHandler gGPSFlightPlan.FltPlanChanged, AddressOf OnFlightPlanChanged
@@ -209,7 +216,10 @@ Partial Public Class ucFltPln
             AddHandler gActiveATCWaypointChanged, AddressOf OnActiveATCWaypointChanged
         End If
 
-        ' frmWptOptions, frmAirwaySelect and dlgNumPad1 must already exist before Load runs.
+        ' frmWptOptions and frmAirwaySelect are the windows built with the panel, which the waypoint
+        ' actions use too; dlgNumPad1 must already exist before Load runs.
+        frmWptOptions = dlgWaypointOptions : _frmWptOptions = dlgWaypointOptions
+        frmAirwaySelect = dlgAirwaySelect : _frmAirwaySelect = dlgAirwaySelect
         AddHandler frmWptOptions.WaypointOptionsButtonClicked, AddressOf OnWaypointOptionsButtonClicked
         AddHandler frmAirwaySelect.ButtonClicked, AddressOf OnAirwaySelectButtonClicked
         AddHandler dlgNumPad1.VisibleChanged, AddressOf OnDlgNumPadVisibleChanged

@@ -100,7 +100,7 @@ Public Class ucWaypoint
         End Get
         Set(value As Integer)
             _BorderWidth = value
-            Invalidate(Region)
+            Invalidate()
         End Set
     End Property
 
@@ -116,7 +116,7 @@ Public Class ucWaypoint
         Set(value As Integer)
             If _CornerRadius <> value Then
                 _CornerRadius = value
-                Invalidate(Region)
+                Invalidate()
             End If
         End Set
     End Property
@@ -129,7 +129,7 @@ Public Class ucWaypoint
         End Get
         Set(value As Boolean)
             _GradientBackColor = value
-            Invalidate(Region)
+            Invalidate()
         End Set
     End Property
 

@@ -1,0 +1,53 @@
+Imports System.IO
+Imports P2A2021
+
+Public Class FlightPlanTests
+
+    ''' <summary>San Francisco, direct to the Woodside fix, then San Jose; 6000 ft at 120 kt.</summary>
+    Friend Shared Function BayPlan() As FltPlan
+        Assert.True(FlightData.Init())
+        Dim plan As New FltPlan With {.Name = "Bay hop", .Type = FlightPlanType.IFR, .PlanGrndSpeed = 120}
+        plan.CruiseAltitude = 6000
+        plan.DepartureAirport = FlightData.GetAirport("KSFO")
+        plan.DestinationAirport = FlightData.GetAirport("KSJC")
+        Assert.NotNull(plan.AddWaypoint("OSI", New GeoPoint(37.39F, -122.28F)))
+        Return plan
+    End Function
+
+    ' The route runs from the departure airport through the fix to the destination, each leg
+    ' with its magnetic track and distance.
+    <Fact>
+    Public Sub PlanRouteRunsFromDepartureToDestinationWithItsLegs()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                plan.CalcRouteSegmentTrackandDistances()
+
+                Assert.Equal({"KSFO", "OSI", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+                Dim osi = plan.Route.Single(Function(w) w.Identifier = "OSI")
+                Assert.Equal(14.3, osi.TrackDistance, 1)
+                Assert.InRange(osi.Track, 147, 149)
+            End Sub)
+    End Sub
+
+    ' A saved plan loads back with the same airports and waypoints.
+    <Fact>
+    Public Sub SavedPlanLoadsBackWithTheSameRoute()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".xml")
+                Try
+                    plan.Save(file)
+                    Dim loaded As New FltPlan
+                    loaded.Load(file)
+                    Assert.Equal("KSFO", loaded.DepartureAirportICAOCode)
+                    Assert.Equal("KSJC", loaded.DestinationAirportICAOCode)
+                    Assert.Contains(loaded.Route, Function(w) w.Identifier = "OSI")
+                    Assert.Equal(plan.Route.Select(Function(w) w.Identifier), loaded.Route.Select(Function(w) w.Identifier))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+End Class

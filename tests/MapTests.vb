@@ -1,0 +1,66 @@
+Imports System.Drawing
+Imports GMap.NET
+Imports GMap.NET.WindowsForms
+Imports P2A2021
+
+Public Class MapTests
+
+    Private Shared Function NewMap() As GMapControl
+        Dim map As New GMapControl With {.Size = New Size(800, 600)}
+        map.CreateControl()
+        Dim h = map.Handle
+        map.Position = New PointLatLng(37.6, -122.1)
+        map.Zoom = 9
+        Return map
+    End Function
+
+    Private Shared Function Wpt(ident As String, lat As Single, lon As Single) As FPWpt
+        Return New FPWpt(ident, New GeoPoint(lat, lon), FPWaypointType.Waypoint)
+    End Function
+
+    ' The map draws a route with a marker on each named waypoint; a marker's screen point
+    ' converts back to the marker's latitude and longitude.
+    <Fact>
+    Public Sub RouteMarkerScreenPointConvertsBackToItsPosition()
+        RunWithin(30, Sub() RouteMarkerScreenPointConvertsBackToItsPositionOnUIThread())
+    End Sub
+
+    Private Sub RouteMarkerScreenPointConvertsBackToItsPositionOnUIThread()
+        Using map = NewMap()
+            Dim overlay As New GMapOverlay("route")
+            GMapAddOverlay(map, overlay)
+            Dim route As New List(Of FPWpt) From {Wpt("KSFO", 37.619F, -122.375F), Wpt("SUNOL", 37.6F, -121.9F), Wpt("KSJC", 37.363F, -121.929F)}
+
+            DisplayRoute(route, overlay, map, Color.Magenta, 2, Brushes.Black)
+
+            Assert.Equal(3, overlay.Markers.Count)
+            Assert.Equal(3, overlay.Routes.Single.Points.Count)
+            Dim marker = overlay.Markers(1)
+            Dim pt = GMapFromPtLatLonToLocalXY(map, marker.Position)
+            Dim back = GMapFromLocalXYToPtLatLng(map, CInt(pt.X), CInt(pt.Y))
+            Assert.Equal(37.6, back.Lat, 2)
+            Assert.Equal(-121.9, back.Lng, 2)
+        End Using
+    End Sub
+
+    ' A route across the 180th meridian is drawn as two lines, one each side, so that no line
+    ' runs the long way round the world.
+    <Fact>
+    Public Sub RouteAcrossTheDateLineIsDrawnAsTwoLines()
+        RunWithin(30, Sub() RouteAcrossTheDateLineIsDrawnAsTwoLinesOnUIThread())
+    End Sub
+
+    Private Sub RouteAcrossTheDateLineIsDrawnAsTwoLinesOnUIThread()
+        Using map = NewMap()
+            Dim overlay As New GMapOverlay("route")
+            GMapAddOverlay(map, overlay)
+            Dim route As New List(Of FPWpt) From {Wpt("AAA", 20.0F, 170.0F), Wpt("BBB", 21.0F, 178.0F), Wpt("CCC", 22.0F, -178.0F), Wpt("DDD", 23.0F, -170.0F)}
+
+            DisplayRoute(route, overlay, map, Color.Magenta, 2, Brushes.Black)
+
+            Assert.Equal(2, overlay.Routes.Count)
+            Assert.All(overlay.Routes(0).Points, Sub(p) Assert.True(p.Lng > 0))
+            Assert.All(overlay.Routes(1).Points, Sub(p) Assert.True(p.Lng < 0))
+        End Using
+    End Sub
+End Class

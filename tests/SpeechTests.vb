@@ -1,0 +1,41 @@
+Imports P2A2021
+
+Public Class SpeechTests
+
+    ' Starting a session gives the ATC listener the pilot grammar with the flight's call sign,
+    ' built around the nearest airport when no plan is filed.
+    <Fact>
+    Public Sub SessionStartLoadsThePilotGrammar()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Assert.True(gATCListener.GrammarsLoaded())
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
+    ' A typed phrase the grammar accepts is recognised and handed to the tuned controller, which
+    ' shows the pilot's words; one the grammar does not accept is rejected and shown nowhere.
+    <Fact>
+    Public Sub TypedPhraseReachesTheControllerOnlyWhenTheGrammarAcceptsIt()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    Dim heard As New List(Of String)
+                    AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking) heard.Add(phrase)
+
+                    gATCListener.InjectPilotSpeech("the quick brown fox")
+                    Assert.Empty(heard)
+
+                    gATCListener.InjectPilotSpeech(getPhoneticCallSign(False) & " request IFR clearance")
+                    Assert.Contains(heard, Function(p) p.Contains("request IFR clearance"))
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+End Class
