@@ -227,7 +227,8 @@ Public Class FPWpt
     Public Property Type As FPWaypointType = FPWaypointType.Unknown
     Public Property OwnerType As FPWptOwnerType = FPWptOwnerType.Route
     Public Property WptType As enuWptType = enuWptType.normal
-    Public Property Via As String
+    ' A waypoint not reached by an airway or a procedure is a direct leg (the exporters test "DCT").
+    Public Property Via As String = FltPlan.DCT
     Public Property MagVar As Single
     Public Property CountryCode As String
     ' Saved as NavFixId: the plan loader (ScrubXMLString) turns "_" into spaces.

@@ -49,16 +49,16 @@ Partial Public Class FltPlan
         tRet.Status = Me.Status
 
         If Not Me.ActiveSIDPlan Is Nothing Then
-            tRet.mActiveSIDPlan = Me.ActiveSIDPlan.Clone
+            tRet.CSIDPlan = Me.ActiveSIDPlan.Clone
         End If
         If Not Me.ActiveRouteWpts Is Nothing Then
             tRet.ActiveRouteWpts = Me.ActiveRouteWpts
         End If
         If Not Me.ActiveSTARPlan Is Nothing Then
-            tRet.mActiveSTARPlan = Me.ActiveSTARPlan.Clone
+            tRet.p_ActiveSTARPlan = Me.ActiveSTARPlan.Clone
         End If
         If Not Me.ActiveApproachPlan Is Nothing Then
-            tRet.mActiveApproachPlan = Me.ActiveApproachPlan.Clone
+            tRet.p_ActiveApproachPlan = Me.ActiveApproachPlan.Clone
         End If
 
         If Validate Then tRet.Validate(True, 0, False)
@@ -227,15 +227,15 @@ Partial Public Class FltPlan
         ' is stored.
         If Not tDeserialized.SerializedSIDPlan Is Nothing Then
             tDeserialized.SerializedSIDPlan.Deserialize()
-            Me.mActiveSIDPlan = tDeserialized.SerializedSIDPlan
+            Me.CSIDPlan = tDeserialized.SerializedSIDPlan
         End If
         If Not tDeserialized.SerializedSTARPlan Is Nothing Then
             tDeserialized.SerializedSTARPlan.Deserialize()
-            Me.mActiveSTARPlan = tDeserialized.SerializedSTARPlan
+            Me.p_ActiveSTARPlan = tDeserialized.SerializedSTARPlan
         End If
         If Not tDeserialized.SerializedAPPRPlan Is Nothing Then
             tDeserialized.SerializedAPPRPlan.Deserialize()
-            Me.mActiveApproachPlan = tDeserialized.SerializedAPPRPlan
+            Me.p_ActiveApproachPlan = tDeserialized.SerializedAPPRPlan
         End If
 
         Me.ActiveRouteWpts = tDeserialized.ActiveRouteWpts

@@ -245,15 +245,15 @@ Partial Public Class FltPlan
 
     ' SID/STAR/APPR
     Public Sub SetActiveSTARPlan(STAR As STARPlan)
-        CSTARPlan = STAR
-        If CSTARPlan IsNot Nothing Then
-            If CSTARPlan.ActiveWaypoints IsNot Nothing Then
+        p_ActiveSTARPlan = STAR
+        If p_ActiveSTARPlan IsNot Nothing Then
+            If p_ActiveSTARPlan.ActiveWaypoints IsNot Nothing Then
                 ' A STAR is initialised only when it has no active waypoints, unlike a SID,
                 ' which needs at least 2. Unlike the ActiveSIDPlan setter, this neither
                 ' rebuilds the route nor raises an event.
-                If CSTARPlan.ActiveWaypoints.Count = 0 Then
+                If p_ActiveSTARPlan.ActiveWaypoints.Count = 0 Then
                     If DestinationAirport IsNot Nothing Then
-                        CSTARPlan.InitSTAR(DestinationAirport)
+                        p_ActiveSTARPlan.InitSTAR(DestinationAirport)
                     End If
                 End If
             End If

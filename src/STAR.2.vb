@@ -71,6 +71,9 @@ Partial Public Class STAR
                         If String.IsNullOrEmpty(s.TransitionName) OrElse s.TransitionName = "ALL" Then ret.Add("ALL RWYS")
                 End Select
             Next
+            ' A STAR with no runway transitions serves every runway of the airport by name too, so
+            ' the per-runway lists (Airport.STARNames, RwySTARs) find it.
+            If ret.Count = 1 AndAlso ret(0) = "ALL RWYS" AndAlso Airport.Runways IsNot Nothing Then ret.AddRange(Airport.Runways.Select(Function(r) r.Name))
             Return ret.Distinct.ToList
         End Get
     End Property

@@ -49,6 +49,9 @@ Public Class frmAPPRs
     End Get
     Set(ByVal value As Threading.SynchronizationContext)
       mSynchContext = value
+      ' The info panel posts through the same context (frmSIDs/frmSTARs give theirs one in the
+      ' designer); without it, setting Airport before the window loads fails.
+      UcMapInfo1.SynchContext = TryCast(value, WindowsFormsSynchronizationContext)
     End Set
   End Property
 

@@ -312,8 +312,12 @@ Public Class frmSTARs
         ' nbSTARs counts the header entry as well. Three STARs give 4, and a runway without STARs
         ' gives 1 (the message entry).
         nbSTARs = allSTARNames.Count
+        ' mono's combo raises SelectedIndexChanged again for the new list, whose header entry would
+        ' call this again without end; mIsUpdating lets cbSTARs_SelectedIndexChanged skip that.
+        mIsUpdating = True
         bsSTARs.DataSource = allSTARNames
         bsSTARs.Position = 0
+        mIsUpdating = False
 
         tableRoute.Controls.Clear()
         bsPossibleTransPts.DataSource = Nothing
@@ -754,7 +758,9 @@ Public Class frmSTARs
         Me.Cursor = Cursors.Default
     End Sub
 
+    Private mIsUpdating As Boolean
     Private Sub cbSTARs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbSTARs.SelectedIndexChanged
+        If mIsUpdating Then Exit Sub
         If cbSTARs.SelectedItem IsNot Nothing Then
             ' The header entry returns to the view of all STARs for the runway.
             If cbSTARs.SelectedItem <> "Download STARs ..." Then

@@ -167,10 +167,11 @@ Partial Public Module modSimGlobal
         End If
         Dim DirectWptIndex As Integer = -1
         Dim TmpWpts As New List(Of FPWpt)
-        ' This picks the first non-NavAid route waypoint at least 0.02 away, in
-        ' HSphereRangeBetween's units.
+        ' This picks the direct-to target where the route holds it (the first non-NavAid route
+        ' waypoint of that identifier at least 0.02 NM away); the branches below, which keep it as
+        ' the direct waypoint, need the target here, not merely the first waypoint ahead.
         Dim DirectWpt As FPWpt = (From wpt As FPWpt In TempFPL.Route
-                                  Where wpt.Type <> FPWaypointType.NavAid AndAlso wpt.Position.HSphereRangeBetween(gAcft.Position, wpt.Position) >= 0.02
+                                  Where wpt.Type <> FPWaypointType.NavAid AndAlso wpt.Identifier = DirectToWpt.Identifier AndAlso wpt.Position.HSphereRangeBetween(gAcft.Position, wpt.Position) >= 0.02
                                   Select wpt).FirstOrDefault
         If DirectWpt Is Nothing Then
             If DirectToWpt.Type = FPWaypointType.Airport Then

@@ -15,7 +15,8 @@ Public Class MapTests
     End Function
 
     Private Shared Function Wpt(ident As String, lat As Single, lon As Single) As FPWpt
-        Return New FPWpt(ident, New GeoPoint(lat, lon), FPWaypointType.Waypoint)
+        ' Reached by an airway: the map marks every waypoint not reached direct ("DCT").
+        Return New FPWpt(ident, New GeoPoint(lat, lon), FPWaypointType.Waypoint) With {.Via = "V27"}
     End Function
 
     ' The map draws a route with a marker on each named waypoint; a marker's screen point
