@@ -40,10 +40,12 @@ Public Class VoiceATCTests
 
                     gRadioStack.Com1Freq = 121.8F
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Ground " & cs & " ready to taxi"))
+                    Assert.Equal(ATCControllerType.Ground, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TaxiOut, gATCFlt.State.State)
 
                     gRadioStack.Com1Freq = 120.5F
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Tower " & cs & " ready for departure"))
+                    Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
                 Finally
                     gATCFlightPlan = Nothing
