@@ -382,7 +382,7 @@ Imports System.Xml.Serialization
         ' Without a SID name or runway, the plan is left unchanged.
         If String.IsNullOrEmpty(Name) Then Exit Sub
         If String.IsNullOrEmpty(RunwayName) Then Exit Sub
-        InitSID(Apt, Name, EnrouteTransitionName, RunwayName)
+        InitSID(Apt, Name, EnrouteTransitionName, RwyName)
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
@@ -537,7 +537,7 @@ Imports System.Xml.Serialization
         ' InitSID rebuilds the list, so the saved waypoints are copied first and restored whenever
         ' any were saved. The segments are resolved again by name, not by the stored Ids.
         WorkWPts.AddRange(ActiveWaypoints)
-        InitSID(Airport, Name, EnrouteTransitionName, RunwayName)
+        InitSID(Airport, Name, EnrouteTransitionName, RwyName)
         If WorkWPts.Count > 0 Then
             ActiveWaypoints.Clear()
             ActiveWaypoints.AddRange(WorkWPts)

@@ -31,6 +31,7 @@ Partial Public Class frmGrammarHelper
             Next
         End If
         ControllerInteractionSubjects = gATCListener.ATCController.ControllerInteractionSubjects
+        ControllerDefs = ControllerInteractionSubjects : GrmrMgr = ghData
         ' Distinct lists each controller role once, even though many subjects share a role.
         lstControllerContexts = ControllerInteractionSubjects.Select(Function(user) user.ControllerContext).Distinct()
         cbControllerNames.DataSource = lstControllerContexts.ToList

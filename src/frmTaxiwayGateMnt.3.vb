@@ -122,8 +122,10 @@ Partial Public Class frmTaxiwayGateMnt
                 bsAirports.ResetBindings(False)
                 ' Mono's BindingSource drops the designer's DataMember when DataSource is set after it
                 ' (the lists then hold the airport itself): they are bound again to the new airport's.
-                bsTaxiPoints.DataMember = "" : bsTaxiPoints.DataMember = "TaxiPoints"
-                bsTaxiPaths.DataMember = "" : bsTaxiPaths.DataMember = "TaxiPaths"
+                ' Taxi points and paths are bound as copied lists, as Windows copies a non-list collection
+                ' (the window adds and removes each item in both); mono keeps the old list when one is empty.
+                bsTaxiPoints.DataSource = CurAirport.TaxiPoints.ToList
+                bsTaxiPaths.DataSource = CurAirport.TaxiPaths.ToList
                 bsGates.DataMember = "" : bsGates.DataMember = "Gates"
                 bsRunways.DataMember = "" : bsRunways.DataMember = "Runways"
 
