@@ -408,7 +408,7 @@ Partial Class frmGrammarHelper
         '
         Me.lbPhrases.BackColor = System.Drawing.Color.Black
         Me.lbPhrases.DataSource = Me.bsPhrases
-        Me.lbPhrases.DisplayMember = "Grammer_Text"
+        Me.lbPhrases.DisplayMember = "Phrase"
         Me.lbPhrases.Dock = System.Windows.Forms.DockStyle.Fill
         Me.lbPhrases.ForeColor = System.Drawing.Color.Gold
         Me.lbPhrases.FormattingEnabled = True

@@ -30,6 +30,20 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' A departure and an arrival procedure of the navigation data give their legs as waypoints:
+    ' the SID from its runway transition, the STAR with all its fixes.
+    <Fact>
+    Public Sub ProceduresGiveTheirLegsAsWaypoints()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim sid = FlightData.GetAirport("KSFO").CreateSIDPlan("28R", "SSTIK4", "SSTIK")
+                Assert.Equal({"SAU", "SSTIK"}, sid.ActiveWaypoints.Select(Function(w) w.Identifier))
+                Dim star = FlightData.GetAirport("KSFO").CreateSTARPlan("28R", "SERFR4", "")
+                Assert.Equal({"SERFR", "NRRLI", "WWAVS", "EPICK", "EDDYY", "SWELS", "MENLO"}, star.ActiveWaypoints.Select(Function(w) w.Identifier).Where(Function(i) i <> "KSFO"))
+            End Sub)
+    End Sub
+
     ' A saved plan loads back with the same airports and waypoints.
     <Fact>
     Public Sub SavedPlanLoadsBackWithTheSameRoute()
