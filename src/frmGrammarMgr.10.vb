@@ -4,6 +4,7 @@
 Imports System.ComponentModel
 Imports System.Speech
 Imports System.Speech.Recognition
+Imports System.Speech.Recognition.SrgsGrammar
 Imports System.Speech.Synthesis
 Imports System.Text
 
