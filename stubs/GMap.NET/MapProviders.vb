@@ -40,8 +40,23 @@ Namespace GMap.NET.MapProviders
 
     ''' <summary>Base of the map tile providers.</summary>
     Public MustInherit Class GMapProvider
-        Public MustOverride ReadOnly Property Id As Guid
-        Public MustOverride ReadOnly Property Name As String
+        Private ReadOnly idValue As Guid = Guid.NewGuid()
+
+        ''' <summary>A new id for each provider object, unless the provider gives its own.</summary>
+        Public Overridable ReadOnly Property Id As Guid
+            Get
+                Return idValue
+            End Get
+        End Property
+
+        ''' <summary>The class name without "Provider" (OpenStreetMapProvider: "OpenStreetMap"), unless the
+        ''' provider gives its own.</summary>
+        Public Overridable ReadOnly Property Name As String
+            Get
+                Dim n = Me.GetType().Name
+                Return If(n.EndsWith("Provider"), n.Substring(0, n.Length - "Provider".Length), n)
+            End Get
+        End Property
 
         ''' <summary>The providers drawn as layers; by default the provider itself.</summary>
         Public Overridable ReadOnly Property Overlays As GMapProvider()
@@ -84,114 +99,37 @@ Namespace GMap.NET.MapProviders
 
     Public Class OpenStreetMapProvider
         Inherits OpenStreetMapProviderBase
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New OpenStreetMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "OpenStreetMap"
-            End Get
-        End Property
     End Class
 
     Public Class OpenCycleLandscapeMapProvider
         Inherits OpenStreetMapProviderBase
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New OpenCycleLandscapeMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "OpenCycleLandscapeMap"
-            End Get
-        End Property
     End Class
 
     Public Class BingMapProvider
         Inherits GMapProvider
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New BingMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "BingMap"
-            End Get
-        End Property
     End Class
 
     Public Class BingSatelliteMapProvider
         Inherits GMapProvider
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New BingSatelliteMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "BingSatelliteMap"
-            End Get
-        End Property
     End Class
 
     Public Class GoogleMapProvider
         Inherits GMapProvider
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New GoogleMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "GoogleMap"
-            End Get
-        End Property
     End Class
 
     Public Class GoogleSatelliteMapProvider
         Inherits GMapProvider
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New GoogleSatelliteMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "GoogleSatelliteMap"
-            End Get
-        End Property
     End Class
 
     Public Class GoogleTerrainMapProvider
         Inherits GMapProvider
-        Private ReadOnly idValue As Guid = Guid.NewGuid()
         Public Shared ReadOnly Property Instance As New GoogleTerrainMapProvider()
-        Public Overrides ReadOnly Property Id As Guid
-            Get
-                Return idValue
-            End Get
-        End Property
-        Public Overrides ReadOnly Property Name As String
-            Get
-                Return "GoogleTerrainMap"
-            End Get
-        End Property
     End Class
 
 End Namespace
