@@ -1008,14 +1008,6 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ResetToTaxiingToClearTakeoffAfterLineUpAndWait at " & Now.ToLongTimeString)
     End Sub
 
-    Public Class ResourceStringsEng
-        Public Const ATCNoFlightPlan As String = "No flight plan on file. "
-        Public Const ArmPTTCommand As String = "press the push-to-talk button"
-        Public Const GenericTest As String = "Processing ATC facility change at "
-        Public Const HandledTriggerPrefix As String = "Handled: "
-        Public Const HoldShortLanguage As String = "hold short"
-        Public Const PlanStateDoesNotPermitTransfer As String = "The flight plan state does not permit a transfer. "
-    End Class
 
     Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
         Trace.WriteLine("Controller step RespondAltitude at " & Now.ToLongTimeString)

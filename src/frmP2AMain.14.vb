@@ -181,20 +181,15 @@ Partial Public Class frmP2AMain
         If Airlines.Count = 0 Then FlightData.ReadAirlineCodes()
     End Sub
 
-    ''' <summary>The saved preferences frmP2AMain.7.vb reads (empty while that piece is out of the build).</summary>
+    ''' <summary>The saved preferences frmP2AMain.7.vb reads.</summary>
     Partial Private Sub GetDBSettings()
     End Sub
 
-    ' Members of frmP2AMain.8.vb, which stays out of the build while it reads hidden constants:
-    ' the map pane, the connect-time binding and the direct-to dialog. Declared here as partial
-    ' methods, their calls do nothing until that piece is built.
-    Partial Private Sub frmP2AMainBetter_GlobalMapDisplaysRefresh(mapNum As Integer)
-    End Sub
-
-    Partial Private Sub PerformSimConnect()
-    End Sub
-
-    Partial Private Sub ShowDirecToDialog()
+    ''' <summary>
+    ''' Called on connect (PerformSimConnect) and declared nowhere; what it updates is not given by
+    ''' the code, so the call does nothing.
+    ''' </summary>
+    Partial Private Sub UpdateTransientAirports()
     End Sub
 
 #End Region

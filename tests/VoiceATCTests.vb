@@ -28,6 +28,7 @@ Public Class VoiceATCTests
 
                     Assert.Contains("Say again", say(cs & " request purple monkey dishwasher"))
 
+                    gRadioStack.Com1Freq = 118.2F
                     Dim clearance = say("Clearance Delivery " & cs & " request IFR clearance")
                     Assert.Contains("Cleared to", clearance)
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, clearance)
