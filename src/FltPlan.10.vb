@@ -402,6 +402,7 @@ Partial Public Class FltPlan
 
 
         'Calculate distances, bearings and tracks for route segments
+        CalcRouteSegmentTrackandDistances()
         ValidateRouteSegments() 'NOTE that all the Timing stuff is within the scheduled route, so this applies to routes with a standard preroute, althernate routes
         '                        and standard routes.
         'If the STAR plan was "overwritten" with 0 waypoints then set it to nothing rather than cause an exception when trying to use it.

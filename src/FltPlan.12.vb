@@ -208,8 +208,9 @@ Partial Public Class FltPlan
         Me.PlanDistance = tDeserialized.PlanDistance
         Me.PlanETE = New TimeSpan(0, 0, tDeserialized.PlanETESeconds)
 
-        Me.mCruiseAltitude = tDeserialized.CruiseAltitude
-        Me.mDescentRate = tDeserialized.DescentRate
+        ' Stored in the field CruiseAltitude reads (p_CruiseAltitude), without the setter's adjustments.
+        Me.p_CruiseAltitude = tDeserialized.CruiseAltitude
+        Me.cDescentRate = tDeserialized.DescentRate
 
         Me.VectorStartWpt = tDeserialized.VectorStartWpt
         Me.ApprStartWpt = tDeserialized.ApprHeadingWpt

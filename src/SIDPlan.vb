@@ -501,10 +501,11 @@ Imports System.Xml.Serialization
                 EnrouteTransitionName = EnrouteTransitionSID.TransitionName
             End If
             If ActiveWaypoints.Count > 0 Then
-                ' The runway waypoint is prepended only when the first waypoint is more than 0.1
-                ' away. This stops it being added twice, for example after the vectors branch has
+                ' The runway waypoint is prepended when the first waypoint has no position (a
+                ' heading leg, placed from the runway by CreateFPRoute) or is more than 0.1 away.
+                ' This stops it being added twice, for example after the vectors branch has
                 ' already placed it first.
-                If tRwy IsNot Nothing AndAlso DepWpt IsNot Nothing AndAlso ActiveWaypoints.First.Position IsNot Nothing AndAlso ActiveWaypoints.First.Position(DepWpt.Position) > 0.1 Then
+                If tRwy IsNot Nothing AndAlso DepWpt IsNot Nothing AndAlso (ActiveWaypoints.First.Position Is Nothing OrElse ActiveWaypoints.First.Position(DepWpt.Position) > 0.1) Then
                     ActiveWaypoints.Insert(0, DepWpt)
                 End If
                 ActiveWaypoints = CreateFPRoute(ActiveWaypoints, Airport, RunwayName, FPWptOwnerType.SID)

@@ -533,7 +533,11 @@ Public Class frmAPPRs
       mCurrentApproachName = theApproachName
       If bsApproaches.Count > 0 Then
         bsApproaches.Position = bsApproaches.IndexOf(mCurrentApproachName)
+        ' Under mono a new list raises cbTransitions.SelectedIndexChanged, whose "None" case calls
+        ' back here: mLoading keeps that handler out while the list is replaced.
+        mLoading = True
         bsTransitions.DataSource = GetTransitions(mCurrentApproachName)
+        mLoading = False
         SelectedFINALApproach = GetFINALApproach(mCurrentApproachName)
         If SelectedFINALApproach IsNot Nothing Then
           DisplayExtendedCenterline(Airport.GetRunway(SelectedRunwayName), mTransitionOverlay, GMap1)

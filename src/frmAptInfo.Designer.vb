@@ -123,7 +123,7 @@ Partial Class frmAptInfo
         '
         'lblSurface
         '
-        Me.lblSurface.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsRunway, "RunwaySurfaceType", True))
+        Me.lblSurface.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsRunway, "SurfaceType", True))
         Me.lblSurface.Font = New System.Drawing.Font("Tahoma", 10.2!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblSurface.ForeColor = System.Drawing.Color.Aqua
         Me.lblSurface.Location = New System.Drawing.Point(74, 13)
@@ -264,7 +264,7 @@ Partial Class frmAptInfo
         '
         'lblCountryCode
         '
-        Me.lblCountryCode.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsAirport, "CityIdentifier", True))
+        Me.lblCountryCode.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsAirport, "CountryCode", True))
         Me.lblCountryCode.Font = New System.Drawing.Font("Tahoma", 10.2!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblCountryCode.ForeColor = System.Drawing.Color.Aqua
         Me.lblCountryCode.Location = New System.Drawing.Point(14, 51)
@@ -288,7 +288,7 @@ Partial Class frmAptInfo
         '
         'lblTransAlt
         '
-        Me.lblTransAlt.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsAirport, "TransitionAlt", True))
+        Me.lblTransAlt.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsAirport, "TransitionAltitude", True))
         Me.lblTransAlt.Font = New System.Drawing.Font("Tahoma", 10.2!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblTransAlt.ForeColor = System.Drawing.Color.Aqua
         Me.lblTransAlt.Location = New System.Drawing.Point(141, 110)

@@ -1,7 +1,6 @@
 Partial Public Class frmConfig
     Inherits System.Windows.Forms.Form
 
-    Private mAppSettings As AppSettings
 
 
 #Region "XP11.5"

@@ -10,9 +10,16 @@ Partial Public Class frmConfig
         InitSpeechOutputInfo()
     End Sub
 
-    ''' <summary>The Say It joystick button (with its hot key).</summary>
+    ''' <summary>
+    ''' The joystick buttons with their hot keys: Say It, PTT, copilot respond to radio,
+    ''' transponder and mini panel.
+    ''' </summary>
     Private Sub LoadJoystickSettings()
         InitSayItInfo()
+        LoadPTTValues()
+        LoadCopilotRespondToRadio()
+        ShowXPDRControls()
+        ShowMiniControls()
     End Sub
 
     ''' <summary>

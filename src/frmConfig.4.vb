@@ -178,7 +178,7 @@ Partial Public Class frmConfig
         If frmHotKeySetter Is Nothing Then
             frmHotKeySetter = New frmHotKeySet()
         End If
-        frmHotKeySetter.TargetName = "PTT"
+        frmHotKeySetter.TargetName = "ptt"
         frmHotKeySetter.TopMost = True
         Dim res As DialogResult = frmHotKeySetter.ShowDialog()
         If res = DialogResult.OK Then
@@ -254,7 +254,7 @@ Partial Public Class frmConfig
         If frmHotKeySetter Is Nothing Then
             frmHotKeySetter = New frmHotKeySet()
         End If
-        frmHotKeySetter.TargetName = "Copilot Respond To Radio"
+        frmHotKeySetter.TargetName = "CoPilotRespondToRadio"
         frmHotKeySetter.TopMost = True
         Dim res As DialogResult = frmHotKeySetter.ShowDialog()
         If res = DialogResult.OK Then
@@ -289,7 +289,7 @@ Partial Public Class frmConfig
         If frmJoystickButtonSetter Is Nothing OrElse frmJoystickButtonSetter.IsDisposed Then
             frmJoystickButtonSetter = New frmJoystickButtonSet
         End If
-        frmJoystickButtonSetter.TargetName = "Copilot Respond To Radio"
+        frmJoystickButtonSetter.TargetName = "RespondToRadio"
         frmJoystickButtonSetter.TopMost = True
         Dim res As DialogResult = frmJoystickButtonSetter.ShowDialog()
         If res = DialogResult.OK Then

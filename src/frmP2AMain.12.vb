@@ -282,6 +282,7 @@ Partial Public Class frmP2AMain
                                                                         End Sub)
             Else
                 Me.UIFormAction(Of frmSpeechAssistant)(frmSpchAsstHist, Sub(frm As Form)
+                                                                            frm.Show()
                                                                             If frm.WindowState = FormWindowState.Minimized Then
                                                                                 frm.WindowState = FormWindowState.Normal
                                                                             End If
@@ -340,7 +341,7 @@ Partial Public Class frmP2AMain
                 ' Clear comes before Add because Windows Forms throws if BotText is bound
                 ' twice on the same control.
                 dispAltitude.DataBindings.Clear()
-                dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedIndicatedAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAltitude.DataBindings.Add("BotText", bsAcft, "FormattedIndicatedAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "MSL"
                 dispAltitude.ToolTipHint = "I MSL"
 
@@ -349,7 +350,7 @@ Partial Public Class frmP2AMain
 
             Case AltitudeDisplay.ActualMSL
                 dispAltitude.DataBindings.Clear()
-                dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedActualAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAltitude.DataBindings.Add("BotText", bsAcft, "FormattedActualAltitudeMSL", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "MSL"
                 dispAltitude.ToolTipHint = "A MSL"
 
@@ -358,7 +359,7 @@ Partial Public Class frmP2AMain
 
             Case AltitudeDisplay.AGL
                 dispAltitude.DataBindings.Clear()
-                Dim bndGnd As Binding = dispAltitude.DataBindings.Add("BotText", gAcft, "FormattedAGLAltitude", False, DataSourceUpdateMode.OnPropertyChanged)
+                Dim bndGnd As Binding = dispAltitude.DataBindings.Add("BotText", bsAcft, "FormattedAGLAltitude", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAltitude.TopText = "AGL"
                 dispAltitude.ToolTipHint = "AGL"
 
@@ -388,7 +389,7 @@ Partial Public Class frmP2AMain
         Select Case gSpeedDisp
             Case SpeedDisplay.IAS
                 dispAirspeed.DataBindings.Clear()
-                dispAirspeed.DataBindings.Add("BotText", gAcft, "IASKts", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAirspeed.DataBindings.Add("BotText", bsAcft, "IASKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = modTextData.Airspeed
                 dispAirspeed.ToolTipHint = "IAS"
 
@@ -397,7 +398,7 @@ Partial Public Class frmP2AMain
 
             Case SpeedDisplay.TAS
                 dispAirspeed.DataBindings.Clear()
-                dispAirspeed.DataBindings.Add("BotText", gAcft, "TASKts", False, DataSourceUpdateMode.OnPropertyChanged)
+                dispAirspeed.DataBindings.Add("BotText", bsAcft, "TASKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = "TAS"
                 dispAirspeed.ToolTipHint = "TRUE"
 
@@ -407,7 +408,7 @@ Partial Public Class frmP2AMain
             Case SpeedDisplay.GS
                 dispAirspeed.DataBindings.Clear()
                 Dim ds As Binding
-                ds = dispAirspeed.DataBindings.Add("BotText", gAcft, "GSKts", False, DataSourceUpdateMode.OnPropertyChanged)
+                ds = dispAirspeed.DataBindings.Add("BotText", bsAcft, "GSKts", False, DataSourceUpdateMode.OnPropertyChanged)
                 dispAirspeed.TopText = "GS"
                 dispAirspeed.ToolTipHint = "GROUND"
 

@@ -162,7 +162,38 @@ Partial Public Class frmP2AMain
     ''' </summary>
     Private Sub InitMainFormData()
         LateBindControls()
+        BindLiveDisplays()
         If gCallSign IsNot Nothing Then UpdateCallSignDisplays(gCallSign.FullCallSign)
+    End Sub
+
+    ''' <summary>
+    ''' The radio, transponder and altimeter displays follow bsRadioStack and bsAcft (their sources
+    ''' are set on connect, and the half-second poll resets them). The altitude and speed displays
+    ''' are bound on connect, in the mode the pilot last chose (ApplySavedDisplayModes).
+    ''' </summary>
+    Private Sub BindLiveDisplays()
+        freqDispComActive.DataBindings.Add("TextFreq", bsRadioStack, "ActiveComFreq", True)
+        freqDispComActive.DataBindings.Add("TextFreqName", bsRadioStack, "ActiveComChnl", True)
+        freqDispComSTBY.DataBindings.Add("TextFreq", bsRadioStack, "StbyComFreq", True)
+        freqDispComSTBY.DataBindings.Add("TextFreqName", bsRadioStack, "StbyComChnl", True)
+        freqDisplayActiveNav.DataBindings.Add("TextFreq", bsRadioStack, "ActiveNavFreq", True)
+        freqDisplayActiveNav.DataBindings.Add("TextFreqName", bsRadioStack, "ActiveNavChnl", True)
+        freqDisplaySTBYNav.DataBindings.Add("TextFreq", bsRadioStack, "StbyNavFreq", True)
+        freqDisplaySTBYNav.DataBindings.Add("TextFreqName", bsRadioStack, "StbyNavChnl", True)
+        dispXPDR.DataBindings.Add("BotText", bsRadioStack, "TransponderCode", True, DataSourceUpdateMode.Never, "", "0000")
+        dispXPDRMode.DataBindings.Add("BotText", bsRadioStack, "TransponderMode", True, DataSourceUpdateMode.Never)
+        btnAltimeter.DataBindings.Add("BotText", bsAcft, "FormattedAltimeterSetting", True, DataSourceUpdateMode.Never)
+    End Sub
+
+    ''' <summary>
+    ''' Binds the altitude and speed displays in the saved modes (gAltitudeDisp, gAirspeedDisp, read
+    ''' by GetDBSettings): each click handler steps to the mode after the one it holds.
+    ''' </summary>
+    Private Sub ApplySavedDisplayModes()
+        mAltitudeDisp = CType(gAltitudeDisp - 1, AltitudeDisplay)
+        OnAltitudeDisplayClicked(dispAltitude, EventArgs.Empty)
+        gSpeedDisp = CType(gAirspeedDisp - 1, SpeedDisplay)
+        OnAirspeedDisplayClicked(dispAirspeed, EventArgs.Empty)
     End Sub
 
     ''' <summary>

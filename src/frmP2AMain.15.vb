@@ -5,7 +5,6 @@ Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 
     Private infoForm As frmAptInfo
-    Private gSayItForm As frmSpeechAssistant
 
     Private Sub infoForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
         btnInfo.ForeColor = Color.White
@@ -109,7 +108,7 @@ Partial Public Class frmP2AMain
         If btnSayItShow.ForeColor = Color.White Then
 
             If gATCListener IsNot Nothing Then
-                If gSayItForm Is Nothing OrElse Not gSayItForm.Visible Then
+                If frmSpchAsstHist Is Nothing OrElse Not frmSpchAsstHist.Visible Then
 
                     btnSayItShow.ForeColor = Color.Lime
                     btnSayIt.Visible = True

@@ -299,9 +299,9 @@ Partial Public Class frmP2AMain
         Dim sLeft = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormX, "100")
         Dim [sTop] = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormY, "100")
 
-        Dim sWidth = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormWidth, "100")
-        Dim sHeight = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormHeight, "100")
-        ' CType throws on a non-numeric saved value. A missing value gives 100.
+        Dim sWidth = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormWidth, CStr(frmSpeechAssist.Width))
+        Dim sHeight = gAppDataMgr.GetValue(My.Resources.ParmData_ConvFormHeight, CStr(frmSpeechAssist.Height))
+        ' CType throws on a non-numeric saved value. A missing value keeps the window's own size.
         Dim szSaved = New Size(CType(sWidth, Integer), CType(sHeight, Integer))
 
         Dim scrx = Screen.AllScreens
@@ -317,14 +317,14 @@ Partial Public Class frmP2AMain
         UIFormAction(Of frmSpeechAssistant)(frmSpeechAssist, Sub(f) f.Size = szSaved)
         UIFormAction(Of frmSpeechAssistant)(frmSpeechAssist, Sub(f) f.Location = ptSaved)
 
-        Dim sRestoredSplitterDist = gAppDataMgr.GetValue(My.Resources.P2AMain_SplitMain_Splitter_Value, "0")
-        ' A missing splitter setting restores a distance of 0.
+        Dim sRestoredSplitterDist = gAppDataMgr.GetValue(My.Resources.P2AMain_SplitMain_Splitter_Value, CStr(frmSpeechAssist.splitMain.SplitterDistance))
+        ' A missing splitter setting keeps the window's own distance.
         UIFormAction(Of frmSpeechAssistant)(frmSpeechAssist, Sub(f) CType(f, frmSpeechAssistant).splitMain.SplitterDistance = CInt(sRestoredSplitterDist))
 
         'Left pane on the phrase window.
-        Dim sSplitter2Dist = gAppDataMgr.GetValue(My.Resources.P2AMain_splitPhrases_Splitter_Value, "0")
+        Dim sSplitter2Dist = gAppDataMgr.GetValue(My.Resources.P2AMain_splitPhrases_Splitter_Value, CStr(frmSpeechAssist.splitPhrases.SplitterDistance))
         UIFormAction(Of frmSpeechAssistant)(frmSpeechAssist, Sub(f) CType(f, frmSpeechAssistant).splitPhrases.SplitterDistance = CInt(sSplitter2Dist))
-        Dim sSplitter3Dist = gAppDataMgr.GetValue(My.Resources.P2AMain_splitPhraseBuilder_Splitter_Value, "0")
+        Dim sSplitter3Dist = gAppDataMgr.GetValue(My.Resources.P2AMain_splitPhraseBuilder_Splitter_Value, CStr(frmSpeechAssist.splitPhraseBuilder.SplitterDistance))
         UIFormAction(Of frmSpeechAssistant)(frmSpeechAssist, Sub(f) CType(f, frmSpeechAssistant).splitPhraseBuilder.SplitterDistance = CInt(sSplitter3Dist))
 
     End Sub

@@ -263,6 +263,7 @@ Partial Public Class frmP2AMain
             AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
 
             Me.UIBindingSourceAction(bsAcft, Sub(bs As BindingSource) bs.DataSource = gAcft)
+            Me.UIAction(Of frmP2AMain)(Me, Sub(c As Control) ApplySavedDisplayModes())
 
 
             Dim lApt As Airport = gAcft.NearestLandAirport

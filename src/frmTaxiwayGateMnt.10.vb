@@ -15,7 +15,6 @@ Partial Public Class frmTaxiwayGateMnt
     Dim GateBeingMoved As Gate
     Dim bsGateAirlinesCurrentGate As Gate
     Private rbImportFromSelectedText As String
-    Private ImportFromSim As String
     Private FirstTimeThru As Boolean
 
     ''' <summary>
@@ -26,7 +25,8 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub bsGates_PositionChanged(sender As Object, e As EventArgs) Handles bsGates.PositionChanged
         Dim CurrentGate As Gate
 
-        If bsGates.Current IsNot Nothing Then
+        ' Mono raises PositionChanged at position -1 while a new list is set, where Current throws.
+        If bsGates.Position > -1 AndAlso bsGates.Current IsNot Nothing Then
             If bsGateAirlinesCurrentGate IsNot Nothing Then
                 ' Codes are stored only when the position really moves to another gate. A repeated
                 ' event for the same gate leaves them as they are.
@@ -75,11 +75,11 @@ Partial Public Class frmTaxiwayGateMnt
                     ' Nothing is done when the gate being moved is already the current gate.
                     If GateBeingMoved.Equals(bsGateAirlinesCurrentGate) Then
                     Else
-                        UpdateMiniMap(GateBeingMoved)
+                        GMapUpdateGate(GateBeingMoved)
 
                         'Now set current value of the gate being moved to the 
                         'current gate
-                        Dim newMarker = SetMyGMarker(bsGateAirlinesCurrentGate)
+                        Dim newMarker = LinkGateData(bsGateAirlinesCurrentGate)
                     End If
                 End If
 
@@ -209,9 +209,9 @@ Partial Public Class frmTaxiwayGateMnt
     ''' </summary>
     Private Sub rdoImportFromP3D_CheckedChanged(sender As Object, e As EventArgs) Handles rbImportFromP3D.CheckedChanged
         If rbImportFromP3D.Checked Then
-            ImportFromSim = Data.SIM_P3DV4
+            m_simulatorImportFolder = SIM_P3D
 
-            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, ImportFromSim, True)
+            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, m_simulatorImportFolder, True)
             btnImportGatesAllAirports.Visible = True
             btnImportTaxiwaysFromAllAirports.Visible = True
         End If
@@ -220,9 +220,9 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub rdoImportFromMSFS_CheckedChanged(sender As Object, e As EventArgs) Handles rbImportFromMSFS.CheckedChanged
         If rbImportFromMSFS.Checked Then
 
-            ImportFromSim = Data.SIM_MSFS2020
+            m_simulatorImportFolder = SIM_MSFS
 
-            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, ImportFromSim, True)
+            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, m_simulatorImportFolder, True)
             btnImportGatesAllAirports.Visible = True
             btnImportTaxiwaysFromAllAirports.Visible = True
         End If
@@ -231,9 +231,9 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub rdoImportFromFSX_CheckedChanged(sender As Object, e As EventArgs) Handles rbImportFromFSX.CheckedChanged
         If rbImportFromFSX.Checked Then
 
-            ImportFromSim = Data.SIM_FSX
+            m_simulatorImportFolder = SIM_FSX
 
-            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, ImportFromSim, True)
+            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, m_simulatorImportFolder, True)
             btnImportGatesAllAirports.Visible = True
             btnImportTaxiwaysFromAllAirports.Visible = True
         End If
@@ -242,8 +242,8 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub rdoImportFromXPlane_CheckedChanged(sender As Object, e As EventArgs) Handles rbImportFromXPlane.CheckedChanged
         If rbImportFromXPlane.Checked Then
 
-            ImportFromSim = Data.SIM_XPLANE10
-            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, ImportFromSim, True)
+            m_simulatorImportFolder = SIM_XPLANE
+            modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, m_simulatorImportFolder, True)
             ' For X-Plane the all-airports import buttons are hidden. Every other simulator choice
             ' shows them again.
             btnImportGatesAllAirports.Visible = False

@@ -86,7 +86,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Settings keys of this window.
     ''' </summary>
     Private NotInheritable Class P2AAPPREG
-        Public Const PREFERRED_SIMULATOR As String = gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "PreferredSimulator"
+        Public Const PREFERRED_SIMULATOR As String = IAppDataMgr.KeyValues.Sim_To_Import_From
         Public Const ALWAYS_ON_TOP As String = gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "AlwaysOnTop"
         Public Const FILTER_GATE_BY_AIRLINE As String = gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "FilterGateByAirline"
         Public Const FILTER_GATE_BY_GATE_TYPE As String = gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "FilterGateByGateType"

@@ -117,16 +117,17 @@ Partial Public Class frmTaxiwayGateMnt
             If CurAirport IsNot Nothing Then
                 CurAirport.baseDBContext = True
 
+                ' Gates are bound before the airport, so mono does not hand bsGates the airport itself.
+                bsGates.DataMember = "" : bsGates.DataSource = CurAirport.Gates.ToList
                 bsAirports.DataSource = CurAirport
 
                 bsAirports.ResetBindings(False)
                 ' Mono's BindingSource drops the designer's DataMember when DataSource is set after it
                 ' (the lists then hold the airport itself): they are bound again to the new airport's.
-                ' Taxi points and paths are bound as copied lists, as Windows copies a non-list collection
+                ' Taxi points, paths and gates are bound as copied lists, as Windows copies a non-list collection
                 ' (the window adds and removes each item in both); mono keeps the old list when one is empty.
                 bsTaxiPoints.DataSource = CurAirport.TaxiPoints.ToList
                 bsTaxiPaths.DataSource = CurAirport.TaxiPaths.ToList
-                bsGates.DataMember = "" : bsGates.DataMember = "Gates"
                 bsRunways.DataMember = "" : bsRunways.DataMember = "Runways"
 
                 RefreshMap()

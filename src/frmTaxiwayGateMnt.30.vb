@@ -2,9 +2,9 @@ Imports GMap.NET
 
 ''' <summary>
 ''' Handlers of the Save-Load tab, the airspace tab and the import options. The file import and
-''' export routines they call (DoImportFromFile, DoExportTaxiways) stand in frmTaxiwayGateMnt.29.vb;
-''' they are declared here as partial methods, so the buttons do nothing while that piece stays
-''' out of the build.
+''' export routines they call (DoImportFromFile, DoExportTaxiways) are declared here as partial
+''' methods and stand in frmTaxiwayGateMnt.31.vb. The files have no extension: the backup routines
+''' they use (frmTaxiwayGateMnt.22.vb) refuse any other.
 ''' </summary>
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
@@ -33,29 +33,29 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub btnSaveAptTaxiways_Click(sender As Object, e As EventArgs) Handles btnSaveAptTaxiways.Click
         If Not PrepareFileTransfer(IMPORT_TAXIWAYS) Then Exit Sub
-        dlgSaveFile.FileName = CurAirport.ICAO_Code & "_apt.dat"
-        dlgSaveFile.Filter = "X-Plane airport data (*.dat)|*.dat|All files (*.*)|*.*"
+        dlgSaveFile.FileName = CurAirport.ICAO_Code & "_Taxiways"
+        dlgSaveFile.Filter = "All files (*.*)|*.*"
         If dlgSaveFile.ShowDialog(Me) = DialogResult.OK Then DoExportTaxiways(dlgSaveFile.FileName)
     End Sub
 
     Private Sub btnSaveAptGates_Click(sender As Object, e As EventArgs) Handles btnSaveAptGates.Click
         If Not PrepareFileTransfer(IMPORT_GATES) Then Exit Sub
-        dlgSaveFile.FileName = CurAirport.ICAO_Code & ".xml"
-        dlgSaveFile.Filter = "Airport gates (*.xml)|*.xml|All files (*.*)|*.*"
+        dlgSaveFile.FileName = CurAirport.ICAO_Code & "_Gates"
+        dlgSaveFile.Filter = "All files (*.*)|*.*"
         If dlgSaveFile.ShowDialog(Me) = DialogResult.OK Then DoExportTaxiways(dlgSaveFile.FileName)
     End Sub
 
     Private Sub btnLoadAirportTaxiways_Click(sender As Object, e As EventArgs) Handles btnLoadAirportTaxiways.Click
         If Not PrepareFileTransfer(IMPORT_TAXIWAYS) Then Exit Sub
         dlgOpenFile.FileName = ""
-        dlgOpenFile.Filter = "X-Plane airport data (*.dat)|*.dat|All files (*.*)|*.*"
+        dlgOpenFile.Filter = "All files (*.*)|*.*"
         If dlgOpenFile.ShowDialog(Me) = DialogResult.OK Then DoImportFromFile(dlgOpenFile.FileName)
     End Sub
 
     Private Sub btnLoadAirportGates_Click(sender As Object, e As EventArgs) Handles btnLoadAirportGates.Click
         If Not PrepareFileTransfer(IMPORT_GATES) Then Exit Sub
         dlgOpenFile.FileName = ""
-        dlgOpenFile.Filter = "Airport gates (*.xml)|*.xml|All files (*.*)|*.*"
+        dlgOpenFile.Filter = "All files (*.*)|*.*"
         If dlgOpenFile.ShowDialog(Me) = DialogResult.OK Then DoImportFromFile(dlgOpenFile.FileName)
     End Sub
 

@@ -5,7 +5,7 @@ Partial Public Module modGlobalSpeech
     Private ATISLetterIndex As Integer	' private index of the ATIS id letter
     Private ATISAirport As Airport
     Private LastWeatherReadTime As DateTime
-    Private ATISLetters As Object
+    Private ATISLetters As Object = Split(" A B C D E F G H I J K L M N O P Q R S T U V W X Y Z", " ")	' index 1 to 26 is the letter A to Z
     Private ATISWeather As METAR
 
     Public Sub SayPhrase(CallSign As String, Phrase As String, SugRes As String, PlayBkgnd As Boolean)

@@ -454,6 +454,28 @@ Partial Public Class simRadioStack
         ActiveNavChannel = If(ActiveNavChannel = 1, 2, 1)
     End Sub
 
+    ' Texts for the main window's NAV display bindings (the radio ActiveNavChannel selects).
+    Public ReadOnly Property ActiveNavFreq As String
+        Get
+            Return FreqText(If(ActiveNavChannel = 2, Nav2Freq, Nav1Freq))
+        End Get
+    End Property
+    Public ReadOnly Property StbyNavFreq As String
+        Get
+            Return FreqText(If(ActiveNavChannel = 2, Nav2StandbyFreq, Nav1StandbyFreq))
+        End Get
+    End Property
+    Public ReadOnly Property ActiveNavChnl As String
+        Get
+            Return If(ActiveNavChannel = 2, "NAV2", "NAV1")
+        End Get
+    End Property
+    Public ReadOnly Property StbyNavChnl As String
+        Get
+            Return If(ActiveNavChannel = 2, "NAV2 STBY", "NAV1 STBY")
+        End Get
+    End Property
+
     Public Sub SwapNav1()
         Dim a = oNav1.Value
         oNav1.Value = oNav1Stby.Value

@@ -124,7 +124,7 @@ Partial Public Class ucMap
     End Sub
 
     ''' <summary>
-    ''' Creates the flight plan overlays; written in the piece that draws the flight plan.
+    ''' Creates the flight plan overlays (written in ucMap.12.vb); ucMap.7.vb draws the plan into them.
     ''' </summary>
     Partial Private Sub DefineFlightPlanOverlays()
     End Sub

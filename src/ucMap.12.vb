@@ -11,8 +11,8 @@ Partial Public Class ucMap
     Private Sub DefineFlightPlanOverlays()
         ExtendedRunwayCLOverlay = AddMapOverlay("extrwycl")
         MissedApprOverlay = AddMapOverlay("missedappr")
-        ' The id is the name btnCenterRte zooms to (GMapZoomAndCenterRoutes).
-        FltPlanOverlay = AddMapOverlay("Center Routes")
+        ' The id is the name the plan's zoom (ZoomOnCurrentFlightPlan) and btnCenterRte centre on.
+        FltPlanOverlay = AddMapOverlay(ConstantsP2A2021.gOverlays_FlightPlanOvl)
         FltPlanReshapeOverlay = AddMapOverlay("fltplanreshape")
         AISurfaceTrafficOverlay = AddMapOverlay("aisurface")
         FltPlanEdtMkrPrevPos = New List(Of PointLatLng)
@@ -20,9 +20,12 @@ Partial Public Class ucMap
     End Sub
 
     Private Sub GPSFlightPlanChanged(NewFltPlan As FltPlan)
-        ' The overlays of the plan are drawn by UpdateStatusOnNewGPSFlightPlan in ucMap.7.vb, which
-        ' stays out of the build (hidden constants); the plan still becomes the map's current one.
-        If NewFltPlan IsNot Nothing Then RefreshFlightPlan(NewFltPlan)
+        ' The plan joins the map's plan list, so that RefreshFlightPlan makes it the current one, and
+        ' its route and waypoints are drawn on the UI thread (the load worker raises this too).
+        If NewFltPlan IsNot Nothing Then
+            If Not bsFlightPlan.List.Contains(NewFltPlan) Then UIBindingSourceAction(Of BindingSource)(bsFlightPlan, Sub(bs) bs.Add(NewFltPlan))
+            UIAction(Of Control)(Me, Sub(c) UpdateStatusOnNewGPSFlightPlan(NewFltPlan))
+        End If
         OnGPSFlightPlanChanged(NewFltPlan)
     End Sub
 

@@ -242,7 +242,7 @@ Partial Public Class ucMap
                 btnCenterApt.BackColor = Color.Black
                 btnCenterRte.BackColor = Color.DarkGoldenrod
 
-                GMapZoomAndCenterRoutes(GMap1, "Center Routes")
+                GMapZoomAndCenterRoutes(GMap1, FltPlanOverlay.Id)
             End If
         Else
             btnCenterRte.BackColor = Color.Black

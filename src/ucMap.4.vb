@@ -239,7 +239,7 @@ Partial Public Class ucMap
         ' Fixes need a zoom strictly above ZOOM_THRSHLD_NAV, one level later than VORs and NDBs.
         If GMapGetZoom(GMap1) > ZOOM_THRSHLD_NAV And gShowFixesOverlay Then
             SyncLock GMap1
-                fixes = FlightData.GetNavFixesInRectangle(rectSel)
+                fixes = FlightData.GetNavFixesInRectangle(New RectangleF(rectSel.Left, rectSel.Bottom, rectSel.Width, -rectSel.Height)) ' anchored at the top, height negative, as it reads the rectangle
                 For Each the_fix In fixes
                     fixPos = New PointLatLng(the_fix.Position.Latitude.Value, the_fix.Position.Longitude.Value)
                     fixMarker = New GMapMarkerX(fixPos, fixSymbol, GMapGetZoom(GMap1))
@@ -354,7 +354,7 @@ Partial Public Class ucMap
                 If GMapGetZoom(GMap1) > ZOOM_THRSHLD_NAV And gShowFixesOverlay Then
                     Dim fixes As List(Of NavFix)
                     SyncLock GMap1
-                        fixes = FlightData.GetNavFixesInRectangle(rectSel)
+                        fixes = FlightData.GetNavFixesInRectangle(New RectangleF(rectSel.Left, rectSel.Bottom, rectSel.Width, -rectSel.Height)) ' anchored at the top, height negative, as it reads the rectangle
                         For Each the_fix In fixes
                             Dim fixPos = New PointLatLng(the_fix.Position.Latitude.Value, the_fix.Position.Longitude.Value)
                             Dim fixMarker = New GMapMarkerX(fixPos, fixSymbol, GMapGetZoom(GMap1))

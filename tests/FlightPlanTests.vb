@@ -31,25 +31,26 @@ Public Class FlightPlanTests
     End Sub
 
     ' A departure and an arrival procedure of the navigation data give their legs as waypoints:
-    ' the SID from its runway transition, the STAR with all its fixes.
+    ' the SID from its runway, its first (heading) leg included, the STAR with all its fixes.
     <Fact>
     Public Sub ProceduresGiveTheirLegsAsWaypoints()
         RunWithin(30,
             Sub()
                 Assert.True(FlightData.Init())
                 Dim sid = FlightData.GetAirport("KSFO").CreateSIDPlan("28R", "SSTIK4", "SSTIK")
-                Assert.Equal({"SAU", "SSTIK"}, sid.ActiveWaypoints.Select(Function(w) w.Identifier))
+                Assert.Equal({"KSFO", "CA520", "SAU", "SSTIK"}, sid.ActiveWaypoints.Select(Function(w) w.Identifier))
                 Dim star = FlightData.GetAirport("KSFO").CreateSTARPlan("28R", "SERFR4", "")
                 Assert.Equal({"SERFR", "NRRLI", "WWAVS", "EPICK", "EDDYY", "SWELS", "MENLO"}, star.ActiveWaypoints.Select(Function(w) w.Identifier).Where(Function(i) i <> "KSFO"))
             End Sub)
     End Sub
 
-    ' A saved plan loads back with the same airports and waypoints.
+    ' A saved plan with a SID loads back with the same airports, cruise altitude and waypoints.
     <Fact>
     Public Sub SavedPlanLoadsBackWithTheSameRoute()
         RunWithin(30,
             Sub()
                 Dim plan = BayPlan()
+                plan.ActiveSIDPlan = FlightData.GetAirport("KSFO").CreateSIDPlan("28R", "SSTIK4", "SSTIK")
                 Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".xml")
                 Try
                     plan.Save(file)
@@ -57,10 +58,40 @@ Public Class FlightPlanTests
                     loaded.Load(file)
                     Assert.Equal("KSFO", loaded.DepartureAirportICAOCode)
                     Assert.Equal("KSJC", loaded.DestinationAirportICAOCode)
-                    Assert.Contains(loaded.Route, Function(w) w.Identifier = "OSI")
+                    Assert.Equal(6000, loaded.CruiseAltitude)
+                    Assert.Contains(loaded.Route, Function(w) w.Identifier = "SAU")
                     Assert.Equal(plan.Route.Select(Function(w) w.Identifier), loaded.Route.Select(Function(w) w.Identifier))
                 Finally
                     IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
+    ' Direct to a fix further down the route: the fixes before it leave the route, and the new leg
+    ' to it carries its own track and distance.
+    <Fact>
+    Public Sub DirectToReplacesTheRouteUpToTheFix()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    ' Airborne over the bay (on the ground the plan check stops at the top of descent).
+                    FSUIPC.SimulatedSim.OnGround = False
+                    FSUIPC.SimulatedSim.AltitudeFeet = 3000
+                    Dim giveUp = Date.Now.AddSeconds(5)
+                    While gAcft.OnGround AndAlso Date.Now < giveUp
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(20)
+                    End While
+                    Dim plan = gGPSFlightPlan
+                    plan.AddWaypoint("SJC", New GeoPoint(37.37F, -121.95F))
+                    Dim sjc = plan.Route.Single(Function(w) w.Identifier = "SJC")
+                    CreateDirectToFPL(plan, gAcft.Position, gGPS.NextWaypoint, sjc, True)
+                    Assert.DoesNotContain(plan.Route, Function(w) w.Identifier = "OSI")
+                    Dim leg = plan.Route.First(Function(w) w.Identifier = "SJC")
+                    Assert.Equal(leg.PreviousWaypoint.Position.HSphereRangeBetween(leg.Position), leg.TrackDistance, 1)
+                Finally
+                    EndSession()
                 End Try
             End Sub)
     End Sub

@@ -64,4 +64,35 @@ Public Class MapTests
             Assert.All(overlay.Routes(1).Points, Sub(p) Assert.True(p.Lng < 0))
         End Using
     End Sub
+
+    ' The map pane follows the GPS flight plan: a new plan is drawn as one route line through its
+    ' waypoints, a marker on each waypoint reached by an airway, and the map zooms onto it.
+    <Fact>
+    Public Sub PlanChangeDrawsTheRouteOnTheMap()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGPSFlightPlan = Nothing
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
+                    f.Controls.Add(map)
+                    f.Show()
+                    ' The map's load worker defines its overlays, then joins the plan-changed event.
+                    Dim until = Now.AddSeconds(20)
+                    While map.GMap1.Overlays.Count = 0 AndAlso Now < until
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                    End While
+                    Threading.Thread.Sleep(500)
+                    Application.DoEvents()
+                    Dim plan = FlightPlanTests.BayPlan()
+                    plan.Route.Last.Via = "V27"
+                    gOnGPSFlightPlanChanged(plan)
+                    Dim ovl = map.GMap1.Overlays.Single(Function(o) o.Id = ConstantsP2A2021.gOverlays_FlightPlanOvl)
+                    Assert.Equal(3, ovl.Routes.Single.Points.Count)
+                    Assert.Equal({"KSJC"}, ovl.Markers.OfType(Of GMapMarkerX).Select(Function(m) m.Text))
+                    Assert.True(map.GMap1.Zoom >= 9)
+                End Using
+            End Sub)
+    End Sub
 End Class

@@ -119,7 +119,8 @@ Partial Public Class ucFltPln
     Private Sub OnFlightPlanChanged(ByVal FltPlan As FltPlan, ByVal e As PropertyChangedEventArgs)
         Try
             bsFltPln.DataSource = FltPlan
-            UIBindingSourceAction(bsFltPln, Sub(BS As BindingSource) BS.ResetCurrentItem())   ' Need to trigger DataGridView to refresh
+            ' ResetBindings, not ResetCurrentItem: under mono only a reset reaches the header's bindings and the route grid.
+            UIBindingSourceAction(bsFltPln, Sub(BS As BindingSource) BS.ResetBindings(False))   ' Need to trigger DataGridView to refresh
         Catch ex As Exception
 
         End Try

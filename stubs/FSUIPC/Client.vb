@@ -38,12 +38,30 @@ Namespace FSUIPC
         ''' into SimulatedSim first; fails as FSUIPC does when no simulator is running.</summary>
         Public Shared Sub Open()
             If _open Then Throw New FSUIPCException("FSUIPC Error #1: FSUIPC_ERR_OPEN. The connection to FSUIPC is already open.")
-            Dim path = Environment.GetEnvironmentVariable("P2A_SIM_STATE")
-            If Not String.IsNullOrEmpty(path) AndAlso IO.File.Exists(path) Then SimulatedSim.LoadFile(path)
+            _stateFileTime = Nothing
+            ReadStateFile()
             If Not SimulatedSim.Available Then Throw New FSUIPCException("FSUIPC Error #2: FSUIPC_ERR_NOFS. Cannot find FSUIPC or WideFS running on this machine.")
             _open = True
             _ai = New AITrafficServices()
             _wx = New WeatherServices()
+        End Sub
+
+        Private Shared _stateFileTime As Date
+
+        ''' <summary>Reads the P2A_SIM_STATE file into SimulatedSim when it was changed since the last
+        ''' read, so that editing it while connected changes the simulated state (its AI traffic
+        ''' replaces the traffic there was). A file caught half-written is read again on the next Process.</summary>
+        Private Shared Sub ReadStateFile()
+            Dim path = Environment.GetEnvironmentVariable("P2A_SIM_STATE")
+            If String.IsNullOrEmpty(path) OrElse Not IO.File.Exists(path) Then Return
+            Dim t = IO.File.GetLastWriteTimeUtc(path)
+            If t = _stateFileTime Then Return
+            Try
+                If _open Then SimulatedSim.AITraffic.Clear()
+                SimulatedSim.LoadFile(path)
+                _stateFileTime = t
+            Catch ex As Exception When _open
+            End Try
         End Sub
 
         Public Shared Sub Close()
@@ -75,6 +93,7 @@ Namespace FSUIPC
             If Not SimulatedSim.Available Then Throw New FSUIPCException("FSUIPC Error #13: FSUIPC_ERR_SENDMSG. The simulator is no longer running.")
             Dim g = If(groupName, "")
             SyncLock Offsets
+                ReadStateFile()
                 SimulatedSim.Encode()
                 Dim live As New List(Of IOffset)
                 Offsets.RemoveAll(Function(w) Not w.IsAlive)

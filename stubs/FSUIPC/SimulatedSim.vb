@@ -4,7 +4,8 @@
 ' encodes them into the standard FSUIPC offsets in the FSUIPC units the program's conversions expect,
 ' and decodes the offsets the program writes back into them.
 ' Set it from a test (FSUIPC.SimulatedSim.Latitude = ...) or from a file of key=value lines named by
-' the environment variable P2A_SIM_STATE, read at FSUIPCConnection.Open (keys are the property
+' the environment variable P2A_SIM_STATE, read at FSUIPCConnection.Open and again whenever it is
+' changed while connected (keys are the property
 ' names below, case-insensitive; "ai=ID,lat,lon,altFt,hdg,gsKts,onGround,ATCId" adds AI traffic;
 ' lines starting with # are comments).
 Imports System.Globalization

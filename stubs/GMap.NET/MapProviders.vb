@@ -68,6 +68,9 @@ Namespace GMap.NET.MapProviders
         ''' <summary>Highest zoom the provider serves; kept only as a setting.</summary>
         Public Property MaxZoom As Integer = 24
 
+        ''' <summary>Whether fetched tiles skip the tile cache; kept only as a setting.</summary>
+        Public Property DisableTileCache As Boolean
+
         ''' <summary>No tiles in the stand-in.</summary>
         Public Overridable Function GetTileImage(pos As GPoint, zoom As Integer) As PureImage
             Return Nothing

@@ -1,0 +1,47 @@
+Imports P2A2021
+
+Public Class MainWindowConnectTests
+
+    ' Connect (F7) with the simulated aircraft parked at San Francisco: the altitude, COM and
+    ' transponder displays show its values and follow it when it climbs; F7 again disconnects.
+    <Fact>
+    Public Sub ConnectShowsTheSimulatedAircraftAndFollowsIt()
+        RunWithin(90,
+            Sub()
+                Assert.True(FlightData.Init())
+                FSUIPC.SimulatedSim.Reset()
+                FSUIPC.SimulatedSim.Latitude = 37.6155
+                FSUIPC.SimulatedSim.Longitude = -122.3892
+                FSUIPC.SimulatedSim.AltitudeFeet = 13
+                FSUIPC.SimulatedSim.GroundElevationFeet = 13
+                gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
+                IO.Directory.CreateDirectory(gGrammarDirectory)
+                Using main As New frmP2AMain
+                    Try
+                        main.Show()
+                        Application.DoEvents()
+                        main.btnConnect.PerformClick()
+                        Assert.True(gSim.IsConnected)
+                        Assert.Equal("13", main.dispAltitude.BotText)
+                        Assert.Equal("1200", main.dispXPDR.BotText)
+
+                        FSUIPC.SimulatedSim.OnGround = False
+                        FSUIPC.SimulatedSim.AltitudeFeet = 5500
+                        FSUIPC.SimulatedSim.Com1MHz = 120.5
+                        Dim giveUp = Date.Now.AddSeconds(5)
+                        While main.dispAltitude.BotText <> "5500" AndAlso Date.Now < giveUp
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(20)
+                        End While
+                        Assert.Equal("5500", main.dispAltitude.BotText)
+                        Assert.Equal("120.500", main.freqDispComActive.TextFreq)
+
+                        main.btnConnect.PerformClick()
+                        Assert.False(gSim.IsConnected)
+                    Finally
+                        EndSession()
+                    End Try
+                End Using
+            End Sub)
+    End Sub
+End Class
