@@ -104,9 +104,17 @@ Partial Public Class Controller
     Private Sub cReport(ByRef phrase As String, SI As SpeechInteraction, ByRef irid As String)
         If SI.GetSubject(SubjCheckIn) IsNot Nothing OrElse
            (SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing AndAlso Not gAcft.OnGround) Then
-            ' The check-in handler (ProcessCommunicationATCFacilityChange) stands in Controller.24.vb,
-            ' which stays out of the build for its hidden constants.
-            ProcessSpeechRecognized(phrase, SI, irid)
+            ' The tuned controller takes the check-in (Controller.24.vb): a center the en-route one,
+            ' the departure airport's departure and radar controllers the departure one (it sets
+            ' DepartureIFR, so not an arrival's approach controller); others as any call.
+            If ATC.IsCenter Then
+                ProcessCommunicationATCFacilityChange(phrase, SI, irid)
+            ElseIf {ATCControllerType.Departure, ATCControllerType.App_Dep, ATCControllerType.Twr_Dep, ATCControllerType.RadarDirector, ATCControllerType.RadarControl, ATCControllerType.Approach}.Contains(ATC.Type.Value) AndAlso
+                   Airport?.ICAO_Code = gATCFlightPlan?.DepartureAirport?.ICAO_Code Then
+                ProcessCommunicationATCAirportFacilityChange(phrase, SI, irid)
+            Else
+                ProcessSpeechRecognized(phrase, SI, irid)
+            End If
         ElseIf SI.GetSubject(SubjLanding) IsNot Nothing Then
             RespondToLandingIntention(phrase, SI)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
@@ -139,7 +147,7 @@ Partial Public Class Controller
     Private Function GetControllerInteractions(CtlrType As ATCControllerType, Types As List(Of SpeechInteractionType), Subjects As List(Of PhraseSubject)) As List(Of ControllerInteractionSubject)
         If ControllerInteractionSubjects Is Nothing Then Return Nothing
         Dim names As List(Of String) = Subjects.Select(Function(s) s.Name.ToLower).ToList
-        Return ControllerInteractionSubjects.Where(Function(c) (c.CtlrType = CtlrType OrElse c.CtlrType = ATCControllerType.All) AndAlso
+        Return ControllerInteractionSubjects.Where(Function(c) c.CtlrType = CtlrType AndAlso
                                                        Types.Contains(c.InteractionType) AndAlso
                                                        names.Contains(c.Subject.ToLower)).ToList
     End Function
@@ -164,7 +172,7 @@ Partial Public Class Controller
                                             ATCControllerType.Info_Twr, ATCControllerType.Twr_Dep, ATCControllerType.Twr_FSS,
                                             ATCControllerType.UNICOM, ATCControllerType.CTAF, ATCControllerType.MULTICOM}
         Dim radar() As ATCControllerType = {ATCControllerType.Departure, ATCControllerType.Approach, ATCControllerType.App_Dep,
-                                            ATCControllerType.Center, ATCControllerType.RadarControl, ATCControllerType.RadarDirector,
+                                            ATCControllerType.Center, ATCControllerType.All, ATCControllerType.RadarControl, ATCControllerType.RadarDirector,
                                             ATCControllerType.AirportRadarControl, ATCControllerType.TerminalControlArea,
                                             ATCControllerType.FSS, ATCControllerType.Information, ATCControllerType.Info_FIS}
         Dim all() As ATCControllerType = ground.Concat(tower).Concat(radar).ToArray

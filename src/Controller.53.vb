@@ -322,9 +322,10 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ContactFAF at " & Now.ToLongTimeString)
     End Sub
 
+    ''' <summary>Sends an aircraft still on the ground to the tower for its take-off clearance; "" once airborne.</summary>
     Private Function ContactTowerForTakeoffClearance(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
         Dim a As Airport = If(Apt, Me.Airport)
-        If a Is Nothing OrElse Not gATC.AssignTowerController(a) Then Return ""
+        If a Is Nothing OrElse Not gAcft.OnGround OrElse Not gATC.AssignTowerController(a) Then Return ""
         Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & " when ready for departure."
     End Function
 

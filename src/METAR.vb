@@ -23,14 +23,22 @@ Public Class METAR
     Public Property QNH As Single
 
     ''' <summary>
-    ''' Starts this report from the simulator's weather at the station. The simulator link gives no
-    ''' decoded fields here, so only the station and the observation time are set; the caller's
-    ''' fallbacks (the METAR text of the station) fill the rest.
+    ''' Fills this report from the simulator's weather at the station (FSUIPC's FsWeather): wind,
+    ''' pressure, temperature, dew point and visibility.
     ''' </summary>
     Public Sub InitFromSimWX(SimWeather As Object, ICAOCode As String)
         ICAO = ICAOCode
         ObservationTime = DateTime.UtcNow
-        If SimWeather IsNot Nothing Then FullString = ICAOCode
+        If SimWeather Is Nothing Then Exit Sub
+        FullString = ICAOCode
+        WindDirection = CInt(SimWeather.WindDirectionDegrees)
+        WindDirStr = WindDirection.ToString("000")
+        WindSpeedKts = CInt(SimWeather.WindSpeedKnots)
+        QNH = CSng(SimWeather.PressureQNHMillibars)
+        Altimeter = CSng(Math.Round(QNH / 33.8639, 2))
+        Temperature = CInt(SimWeather.TemperatureCelsius)
+        DewPoint = CInt(SimWeather.DewPointCelsius)
+        VisibilitySM = CInt(SimWeather.VisibilityMetres / 1609.344).ToString
     End Sub
 
 End Class

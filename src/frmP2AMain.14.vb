@@ -169,7 +169,8 @@ Partial Public Class frmP2AMain
     ''' <summary>
     ''' The radio, transponder and altimeter displays follow bsRadioStack and bsAcft (their sources
     ''' are set on connect, and the half-second poll resets them). The altitude and speed displays
-    ''' are bound on connect, in the mode the pilot last chose (ApplySavedDisplayModes).
+    ''' are bound on connect, in the mode the pilot last chose (ApplySavedDisplayModes). The GPS
+    ''' displays follow bsGPS (gGPS, set by LateBindControls); FROM and TCT have no member on GPS.
     ''' </summary>
     Private Sub BindLiveDisplays()
         freqDispComActive.DataBindings.Add("TextFreq", bsRadioStack, "ActiveComFreq", True)
@@ -183,6 +184,13 @@ Partial Public Class frmP2AMain
         dispXPDR.DataBindings.Add("BotText", bsRadioStack, "TransponderCode", True, DataSourceUpdateMode.Never, "", "0000")
         dispXPDRMode.DataBindings.Add("BotText", bsRadioStack, "TransponderMode", True, DataSourceUpdateMode.Never)
         btnAltimeter.DataBindings.Add("BotText", bsAcft, "FormattedAltimeterSetting", True, DataSourceUpdateMode.Never)
+        btnFLT.DataBindings.Add("BotText", bsGPS, "ElapsedTimerString", True, DataSourceUpdateMode.Never)
+        btnWPT.DataBindings.Add("BotText", bsGPS, "NextWayPointIdentifier", True, DataSourceUpdateMode.Never)
+        btnTRK.DataBindings.Add("BotText", bsGPS, "DesiredTrackToNextWaypointString", True, DataSourceUpdateMode.Never)
+        btnDestDist.DataBindings.Add("BotText", bsGPS, "DistanceToDestination", True, DataSourceUpdateMode.Never, "", "F1")
+        btnDestETE.DataBindings.Add("BotText", bsGPS, "FormattedTimeToDestination", True, DataSourceUpdateMode.Never)
+        Btn2LineDisplay6.DataBindings.Add("BotText", bsGPS, "FormattedTimeToNextWaypoint", True, DataSourceUpdateMode.Never)
+        dispTimeToTOD.DataBindings.Add("BotText", bsGPS, "FormattedTimeToTOD", True, DataSourceUpdateMode.Never)
     End Sub
 
     ''' <summary>

@@ -157,7 +157,7 @@ gotatis:
             If ATISWeather Is Nothing OrElse ATISWeather.FullString = "XXXX" Then
                 ATISText.Append("Special Edition ATIS for " & Apt.SpokenName & ".")
             Else
-                ATISText.Append(Apt.SpokenName & " at " & ATISInfoName & " in zulu time " & GenerateTimePhonetic(ATISWeather.ObservationTime.ToUniversalTime, True))
+                ATISText.Append(Apt.SpokenName & " at " & ATISInfoName & " in zulu time " & GenerateTimePhonetic(ATISWeather.ObservationTime.ToUniversalTime.TimeOfDay.ToString, True))
                 Dim AptMagVar = Apt.MagVar
 
                 If Apt.ICAO_Code <> ATISWeather.ICAO Then

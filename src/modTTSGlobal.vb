@@ -402,7 +402,9 @@ Module modTTSGlobal
             Trace.WriteLine(ex.ToString)
             ' Nothing could be played (e.g. no output device): the phrase ends here, so what the
             ' end of playback releases (the audio interrupt, the speaking flag) is released now.
-            If SpeakCompleteEventHandler Is Nothing Then SpeakComplete(Nothing, Nothing) Else SpeakCompleteEventHandler(Nothing, Nothing)
+            ' A caller's own handler is not run: it may start the next phrase (the ATIS repeats
+            ' itself), which could not be played either.
+            SpeakComplete(Nothing, Nothing)
         End Try
 
     End Sub

@@ -2,8 +2,9 @@ Imports P2A2021
 
 Public Class MainWindowConnectTests
 
-    ' Connect (F7) with the simulated aircraft parked at San Francisco: the altitude, COM and
-    ' transponder displays show its values and follow it when it climbs; F7 again disconnects.
+    ' Connect (F7) with the simulated aircraft parked at San Francisco and a plan to San Jose: the
+    ' altitude, COM and transponder displays show its values and follow it when it climbs, the GPS
+    ' displays show the plan's next waypoint and distance; F7 again disconnects.
     <Fact>
     Public Sub ConnectShowsTheSimulatedAircraftAndFollowsIt()
         RunWithin(90,
@@ -20,6 +21,7 @@ Public Class MainWindowConnectTests
                     Try
                         main.Show()
                         Application.DoEvents()
+                        gGPSFlightPlan = FlightPlanTests.BayPlan()
                         main.btnConnect.PerformClick()
                         Assert.True(gSim.IsConnected)
                         Assert.Equal("13", main.dispAltitude.BotText)
@@ -35,6 +37,9 @@ Public Class MainWindowConnectTests
                         End While
                         Assert.Equal("5500", main.dispAltitude.BotText)
                         Assert.Equal("120.500", main.freqDispComActive.TextFreq)
+                        Assert.NotEqual("", main.btnWPT.BotText)
+                        Assert.Equal(gGPS.NextWayPointIdentifier, main.btnWPT.BotText)
+                        Assert.Equal(gGPS.DistanceToDestination.ToString("F1"), main.btnDestDist.BotText)
 
                         main.btnConnect.PerformClick()
                         Assert.False(gSim.IsConnected)

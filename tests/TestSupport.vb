@@ -25,6 +25,7 @@ Friend Module TestSupport
         Dim done As New Threading.ManualResetEventSlim(False)
         Work.Add(Sub()
                      Try
+                         ForgetEarlierWindows()
                          body()
                      Catch ex As Exception
                          failure = ex
@@ -48,6 +49,23 @@ Friend Module TestSupport
             Throw New TimeoutException("blocked after " & seconds & " s; open: " & String.Join(", ", shown.Select(Function(f) f.Text)))
         End If
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ' The program has one main window for its whole life, so its windows never leave the global
+    ' events they join; the disposed windows of earlier tests are taken off them before the next.
+    Private Sub ForgetEarlierWindows()
+        For Each t In GetType(P2A2021.frmP2AMain).Assembly.GetTypes()
+            If t.ContainsGenericParameters Then Continue For
+            For Each f In t.GetFields(Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+                If Not GetType(MulticastDelegate).IsAssignableFrom(f.FieldType) Then Continue For
+                Dim d = CType(f.GetValue(Nothing), [Delegate])
+                If d Is Nothing Then Continue For
+                For Each h In d.GetInvocationList()
+                    If TypeOf h.Target Is Control AndAlso CType(h.Target, Control).IsDisposed Then d = [Delegate].Remove(d, h)
+                Next
+                f.SetValue(Nothing, d)
+            Next
+        Next
     End Sub
 End Module
 

@@ -48,8 +48,53 @@ Public Class VoiceATCTests
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Tower " & cs & " ready for departure"))
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
+
+                    ' Airborne above the field the tower hands off to Departure; the check-ins with
+                    ' Departure and then with the center reach their handlers: the altitude reported
+                    ' is kept, and the flight goes en route on its activated plan.
+                    AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
+                    Dim fly = Function(feet As Integer) As String
+                                  FSUIPC.SimulatedSim.OnGround = False
+                                  FSUIPC.SimulatedSim.AltitudeFeet = feet
+                                  replies.Clear()
+                                  Dim t0 = Now
+                                  While (Now - t0).TotalSeconds < 1.5 ' the simulator link reads every half second
+                                      Application.DoEvents()
+                                      Threading.Thread.Sleep(20)
+                                  End While
+                                  gOnMainSecondTimerFired()
+                                  Return String.Join(" ", replies)
+                              End Function
+                    Assert.Contains("contact NorCal Departure One Three Five Point One", fly(2500))
+                    gRadioStack.Com1Freq = 135.1F
+                    Assert.DoesNotContain("initial contact", say("Departure " & cs & " with you climbing through two thousand five hundred for six thousand"))
+                    Assert.Equal(2500, CInt(gATCFlt.LastReportedAltitude))
+                    fly(6000)
+                    gRadioStack.Com1Freq = 127.8F
+                    Assert.DoesNotContain("Unable", say("Center " & cs & " with you at six thousand"))
+                    Assert.Equal(6000, CInt(gATCFlt.LastReportedAltitude))
+                    Assert.Equal(FlightState.EnRouteIFR, gATCFlt.State.State)
+                    Assert.Equal(FlightPlanStatus.Activated, gATCFlightPlan.Status)
                 Finally
+                    If gATCFlt IsNot Nothing Then RemoveHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                     gATCFlightPlan = Nothing
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
+    ' The airport's ATIS broadcast names the airport with its information letter and reads the
+    ' simulator's weather.
+    <Fact>
+    Public Sub AtisNamesTheAirportWithItsInformationLetter()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim atis = GetATIS(FlightData.GetAirport("KSFO"))
+                    Assert.Matches("(?i)^san francisco.* at [a-z]+ in zulu time", atis)
+                    Assert.Contains(" Wind ", atis)
+                Finally
                     EndSession()
                 End Try
             End Sub)
