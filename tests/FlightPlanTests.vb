@@ -95,4 +95,21 @@ Public Class FlightPlanTests
                 End Try
             End Sub)
     End Sub
+
+    ' A plan exported to the simulator's flight-plan file holds its airports and waypoints.
+    <Fact>
+    Public Sub ExportedSimulatorPlanHoldsTheRoute()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".PLN")
+                Try
+                    plan.ExportToMSFSFile(file)
+                    Dim ids = XDocument.Load(file).Descendants("ATCWaypoint").Select(Function(w) w.Attribute("id").Value)
+                    Assert.Equal({"KSFO", "OSI", "KSJC"}, ids)
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
 End Class
