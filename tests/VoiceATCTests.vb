@@ -92,7 +92,7 @@ Public Class VoiceATCTests
                 Try
                     StartSessionAtSanFrancisco(withPlan:=False)
                     Dim atis = GetATIS(FlightData.GetAirport("KSFO"))
-                    Assert.Matches("(?i)^san francisco.* at [a-z]+ in zulu time", atis)
+                    Assert.Matches("(?i)^san francisco.* at [a-z-]+ in zulu time", atis)
                     Assert.Contains(" Wind ", atis)
                 Finally
                     EndSession()
