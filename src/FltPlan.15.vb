@@ -448,12 +448,13 @@ Partial Public Class FltPlan
 
 		If sFilter <> "PLN" Then Return
 		Dim line As String = IO.File.ReadAllLines(filePath)(0)
-		' The header test is case-sensitive. Any other first line is handed to the FS9 reader.
+		' The header test is case-sensitive. An FS9 plan starts with it; any other first line (the
+		' XML of FSX and P3D) goes to the P3D reader.
 		If line.StartsWith("[flightplan]") Then
-			ImportFromP3DFile(filePath)
+			ImportFromFS9File(filePath)
 			Return
 		Else
-			ImportFromFS9File(filePath)
+			ImportFromP3DFile(filePath)
 			Return
 		End If
 

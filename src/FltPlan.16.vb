@@ -5,12 +5,6 @@ Imports System.Xml
 Partial Public Class FltPlan
 
     ''' <summary>
-    ''' Only this import sets it, from CruisingAltitude. A missing or unparsable value leaves it
-    ''' unchanged here.
-    ''' </summary>
-    Private _cruiseAltitude As Integer
-
-    ''' <summary>
     ''' Charge un plan de vol au format P3D (PLN)
     ''' </summary>
     Sub ImportFromP3DFile(filePath As String)
@@ -77,11 +71,11 @@ Partial Public Class FltPlan
             Try
                 ' A missing element gives Nothing from (0), so InnerText throws and the altitude
                 ' keeps its previous value. CInt rounds half to even, so "35000.5" gives 35000.
-                Dim cruiseAltNode As String = docXml.GetElementsByTagName("CruisingAltitude")(0).InnerText
+                Dim cruiseAltNode As String = docXml.GetElementsByTagName("CruisingAlt")(0).InnerText
                 If Not cruiseAltNode Is Nothing Then
-                    Me._cruiseAltitude = CInt(Double.Parse(cruiseAltNode))
+                    Me.CruiseAltitude = CInt(Double.Parse(cruiseAltNode))
                 Else
-                    Me._cruiseAltitude = 0
+                    Me.CruiseAltitude = 0
                 End If
 
             Catch ex As Exception
@@ -162,9 +156,9 @@ Partial Public Class FltPlan
                             wptCCode = icaoRegionNode.InnerText
                         End If
                     End If
-                    ' A waypoint without an ID attribute throws and ends the loop. The waypoints
+                    ' A waypoint without an id attribute throws and ends the loop. The waypoints
                     ' added so far stay, and the route is still built.
-                    Dim wptIdent As String = wpt.Attributes("ID").Value
+                    Dim wptIdent As String = wpt.Attributes("id").Value
                     Dim fpWpt As FPWpt = Nothing
 
                     Select Case wptTypeElmts(i).InnerText

@@ -2,8 +2,6 @@ Imports Microsoft.VisualBasic.FileIO
 
 Partial Public Class FltPlan
 
-    Private _Cruisealt As Integer
-
     ''' <summary>
     ''' Reads a semicolon-delimited plan with one key and value per row and rebuilds the current
     ''' plan from it; waypoint rows are added to the route in file order.
@@ -52,7 +50,7 @@ Partial Public Class FltPlan
                         End If
 
                     Case "cruisingAlt"
-                        _Cruisealt = Integer.Parse(currentRow(1))
+                        CruiseAltitude = Integer.Parse(currentRow(1))
 
                     Case "departureID"
 

@@ -85,7 +85,7 @@ Partial Public Class ucFltPln
             Case ".flp"
                 fp.ImportFromAerosoft_FLP(sFile)
             Case Else
-                If gSimVersion = P2ASimVersions.MSFS2020 Then fp.ImportFromMSFSFile(sFile) Else fp.ImportFromP3DFile(sFile)
+                fp.ImportFromFS_P3D(sFile)
         End Select
         gGPSFlightPlan = fp
         LoadFlightPlan(fp)

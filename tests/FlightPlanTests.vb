@@ -96,9 +96,10 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
-    ' A plan exported to the simulator's flight-plan file holds its airports and waypoints.
+    ' A plan exported to the simulator's flight-plan file holds its airports and waypoints, and
+    ' imports back with its airports and cruise altitude.
     <Fact>
-    Public Sub ExportedSimulatorPlanHoldsTheRoute()
+    Public Sub ExportedSimulatorPlanHoldsTheRouteAndImportsBack()
         RunWithin(30,
             Sub()
                 Dim plan = BayPlan()
@@ -107,6 +108,11 @@ Public Class FlightPlanTests
                     plan.ExportToMSFSFile(file)
                     Dim ids = XDocument.Load(file).Descendants("ATCWaypoint").Select(Function(w) w.Attribute("id").Value)
                     Assert.Equal({"KSFO", "OSI", "KSJC"}, ids)
+                    Dim imported As New FltPlan
+                    imported.ImportFromFS_P3D(file)
+                    Assert.Equal("KSFO", imported.DepartureAirportICAOCode)
+                    Assert.Equal("KSJC", imported.DestinationAirportICAOCode)
+                    Assert.Equal(6000, imported.CruiseAltitude)
                 Finally
                     IO.File.Delete(file)
                 End Try
