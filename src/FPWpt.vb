@@ -139,8 +139,22 @@ Public Class FPWpt
         Identifier = Nfx.Identifier
         Name = Nfx.Identifier
         If Nfx.Position IsNot Nothing Then Position = New GeoPoint(Nfx.Position)
+        ' The waypoint takes the fix's kind (NavFixType and FPWaypointType share values 1 to 10; a
+        ' VOR-DME or VORTAC is a VOR, an NDB-DME an NDB). A VOR or NDB waypoint carries the
+        ' station's record, as FlightData.GetWaypoint gives it (the FS9 export reads it); without
+        ' one, and for airport, runway and the other kinds, the waypoint stays a NavFix.
         Type = FPWaypointType.NavFix
-        Tag = Nfx
+        Select Case If(Nfx.Type, 0)
+            Case NavFixType.VOR, NavFixType.VORDME, NavFixType.VORTAC
+                Tag = FlightData.GetVOR(Nfx.Identifier, Nfx.CountryCode)
+                If Tag IsNot Nothing Then Type = FPWaypointType.VOR
+            Case NavFixType.NDB, NavFixType.Terminal_NDB, NavFixType.NDB_DME
+                Tag = FlightData.GetNDB(Nfx.Identifier, Nfx.CountryCode)
+                If Tag IsNot Nothing Then Type = FPWaypointType.NDB
+            Case NavFixType.UserDefined, NavFixType.Waypoint To NavFixType.UnNamed
+                Type = CType(Nfx.Type.Value, FPWaypointType)
+        End Select
+        If Tag Is Nothing Then Tag = Nfx
         Fix = Nfx
         NavFix_Id = Nfx.Id
         If Nfx.MagVar.HasValue Then MagVar = Nfx.MagVar.Value

@@ -352,9 +352,10 @@ Partial Public Class FltPlan
                     Me.Route.RemoveAll(Function(q) q.Bypass = True)
 
                     ' Waypoints with exactly zero ETE are dropped before the totals are summed; the
-                    ' route's first waypoint has no leg (so no ETE) and stays.
+                    ' route's first waypoint has no leg (so no ETE) and stays, and so does a waypoint
+                    ' with no target speed yet (a plan without cruise speed), whose ETE is unknown.
                     Dim firstWpt As FPWpt = Me.Route.FirstOrDefault
-                    Me.Route.RemoveAll(Function(w As FPWpt) w.TrackETE = TimeSpan.Zero AndAlso w IsNot firstWpt)
+                    Me.Route.RemoveAll(Function(w As FPWpt) w.TrackETE = TimeSpan.Zero AndAlso w.TargetSpeed > 0 AndAlso w IsNot firstWpt)
 
                     Me.PlanETE = TimeSpan.FromMinutes(Me.Route.Sum(Function(r) r.TrackETE.TotalMinutes))
 

@@ -96,8 +96,8 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
-    ' A plan exported to the simulator's flight-plan file holds its airports and waypoints, and
-    ' imports back with its airports and cruise altitude.
+    ' A plan exported to the simulator's flight-plan file holds its airports and waypoints, each
+    ' with its kind (the fix OSI is a VOR), and imports back with its airports and cruise altitude.
     <Fact>
     Public Sub ExportedSimulatorPlanHoldsTheRouteAndImportsBack()
         RunWithin(30,
@@ -108,6 +108,7 @@ Public Class FlightPlanTests
                     plan.ExportToMSFSFile(file)
                     Dim ids = XDocument.Load(file).Descendants("ATCWaypoint").Select(Function(w) w.Attribute("id").Value)
                     Assert.Equal({"KSFO", "OSI", "KSJC"}, ids)
+                    Assert.Equal({"Airport", "VOR", "Airport"}, XDocument.Load(file).Descendants("ATCWaypointType").Select(Function(t) t.Value))
                     Dim imported As New FltPlan
                     imported.ImportFromFS_P3D(file)
                     Assert.Equal("KSFO", imported.DepartureAirportICAOCode)
@@ -116,6 +117,24 @@ Public Class FlightPlanTests
                 Finally
                     IO.File.Delete(file)
                 End Try
+            End Sub)
+    End Sub
+
+    ' A plan pasted in the fix list format (entries two spaces apart) imports with its fix and both
+    ' airports, even without a cruise altitude or speed.
+    <Fact>
+    Public Sub PastedPlanImportsItsFixAndAirports()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New frmFPLPaste
+                    f.Show()
+                    f.cbSourceFormat.SelectedItem = "AirwayPackage"
+                    f.txtPastedInput.Text = "KSFO  OSI  KSJC"
+                    f.btnFPLImport.PerformClick()
+                End Using
+                Assert.Equal({"KSFO", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
+                gGPSFlightPlan = Nothing
             End Sub)
     End Sub
 End Class
