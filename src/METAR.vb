@@ -34,11 +34,21 @@ Public Class METAR
         WindDirection = CInt(SimWeather.WindDirectionDegrees)
         WindDirStr = WindDirection.ToString("000")
         WindSpeedKts = CInt(SimWeather.WindSpeedKnots)
-        QNH = CSng(SimWeather.PressureQNHMillibars)
-        Altimeter = CSng(Math.Round(QNH / 33.8639, 2))
+        SetQNH(CInt(Math.Round(SimWeather.PressureQNHMillibars)))
         Temperature = CInt(SimWeather.TemperatureCelsius)
         DewPoint = CInt(SimWeather.DewPointCelsius)
-        VisibilitySM = CInt(SimWeather.VisibilityMetres / 1609.344).ToString
+        SetVisibilityMeters(CInt(SimWeather.VisibilityMetres))
+    End Sub
+
+    ''' <summary>The pressure in millibars, and the altimeter setting in inches it gives.</summary>
+    Friend Sub SetQNH(Millibars As Integer)
+        QNH = Millibars
+        Altimeter = CSng(Math.Round(QNH * 0.02953, 2))
+    End Sub
+
+    ''' <summary>The visibility from metres, in statute miles; 9999 (10 km or more) is "10".</summary>
+    Friend Sub SetVisibilityMeters(Meters As Integer)
+        VisibilitySM = If(Meters >= 9999, "10", Math.Round(Meters / 1609.344, 1).ToString(Globalization.CultureInfo.InvariantCulture))
     End Sub
 
 End Class

@@ -175,8 +175,7 @@ Public Class XPWeather
             End If
             mt = Regex.Match(t, "^(\d{4})(NDV)?$")
             If mt.Success AndAlso String.IsNullOrEmpty(m.VisibilitySM) Then
-                Dim meters = CInt(mt.Groups(1).Value)
-                m.VisibilitySM = If(meters >= 9999, "10", Math.Round(meters / 1609.344, 1).ToString(CultureInfo.InvariantCulture))
+                m.SetVisibilityMeters(CInt(mt.Groups(1).Value))
                 Continue For
             End If
             mt = Regex.Match(t, "^(FEW|SCT|BKN|OVC|VV)(\d{3})")
@@ -204,8 +203,7 @@ Public Class XPWeather
             End If
             mt = Regex.Match(t, "^Q(\d{4})$")
             If mt.Success Then
-                m.QNH = CInt(mt.Groups(1).Value)
-                m.Altimeter = CSng(Math.Round(m.QNH * 0.02953, 2))
+                m.SetQNH(CInt(mt.Groups(1).Value))
                 Continue For
             End If
             mt = Regex.Match(t, "^(\+|-|VC)?(MI|PR|BC|DR|BL|SH|TS|FZ)?((DZ|RA|SN|SG|IC|PL|GR|GS|UP)+)$")

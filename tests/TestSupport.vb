@@ -53,18 +53,19 @@ Friend Module TestSupport
 
     ' The program has one main window for its whole life, so its windows never leave the global
     ' events they join; the disposed windows of earlier tests are taken off them before the next.
+    Private ReadOnly GlobalEvents As Reflection.FieldInfo() =
+        (From t In GetType(P2A2021.frmP2AMain).Assembly.GetTypes() Where Not t.ContainsGenericParameters
+         From f In t.GetFields(Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+         Where GetType(MulticastDelegate).IsAssignableFrom(f.FieldType) Select f).ToArray()
+
     Private Sub ForgetEarlierWindows()
-        For Each t In GetType(P2A2021.frmP2AMain).Assembly.GetTypes()
-            If t.ContainsGenericParameters Then Continue For
-            For Each f In t.GetFields(Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
-                If Not GetType(MulticastDelegate).IsAssignableFrom(f.FieldType) Then Continue For
-                Dim d = CType(f.GetValue(Nothing), [Delegate])
-                If d Is Nothing Then Continue For
-                For Each h In d.GetInvocationList()
-                    If TypeOf h.Target Is Control AndAlso CType(h.Target, Control).IsDisposed Then d = [Delegate].Remove(d, h)
-                Next
-                f.SetValue(Nothing, d)
+        For Each f In GlobalEvents
+            Dim d = CType(f.GetValue(Nothing), [Delegate])
+            If d Is Nothing Then Continue For
+            For Each h In d.GetInvocationList()
+                If TypeOf h.Target Is Control AndAlso CType(h.Target, Control).IsDisposed Then d = [Delegate].Remove(d, h)
             Next
+            f.SetValue(Nothing, d)
         Next
     End Sub
 End Module
