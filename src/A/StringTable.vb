@@ -31,6 +31,8 @@ Friend NotInheritable Class StringTable
         ' Index must be the offset where an entry's length prefix starts, or text bytes get read
         ' as a length.
         Dim length As Int32 = 0
+        ' No table (its decoder is not in the sources): an entry stands as its own number in braces.
+        If Data Is Nothing Then Return "{" & index & "}"
 
         ' A clear top bit means a one-byte length from 0 to 127.
         If ((Data(index) And &H80) = 0) Then

@@ -4,13 +4,13 @@ Namespace Global.A
 ''' <summary>
 ''' Stands in the place of the obfuscator's decoder for the string table, which is not part of the
 ''' first commit. It decodes nothing: the table's embedded resource is absent and no decoder is
-''' written, so every look-up fails with NotSupportedException (wrapped by StringTable's type
-''' initializer) and the strings stay unavailable at run time.
+''' written, so there is no table and StringTable.Lookup gives each entry as its own number in braces
+''' ("{264968}"), the way acab names settings keys; the strings stay unavailable at run time.
 ''' </summary>
 Friend NotInheritable Class StringTableDecoder
 
     Friend Shared Function Decode(key As Long, stream As System.IO.Stream) As Byte()
-        Throw New NotSupportedException("The hidden string table is not available in this build.")
+        Return Nothing
     End Function
 End Class
 
