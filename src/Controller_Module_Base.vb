@@ -70,8 +70,13 @@ Partial Public Class Controller
     Public Sub New(FrmHandle As IntPtr)
 
         m_FrmHndle = FrmHandle
-        ' Mute and volume events go to the shared speech module. Only controller volume changes
-        ' are handled by this instance.
+        ' Mute and volume events go to the shared speech module, once whatever the number of
+        ' controllers made (removing first). Only controller volume changes are handled by this
+        ' instance.
+        RemoveHandler gAudioMuted, AddressOf modGlobalSpeech.OnAudioMuted
+        RemoveHandler gAudioUnmuted, AddressOf modGlobalSpeech.OnAudioUnmuted
+        RemoveHandler gAudioVolumeUp, AddressOf modGlobalSpeech.OnAudioVolumeUp
+        RemoveHandler gAudioVolumeDown, AddressOf modGlobalSpeech.OnAudioVolumeDown
         AddHandler gAudioMuted, AddressOf modGlobalSpeech.OnAudioMuted
         AddHandler gAudioUnmuted, AddressOf modGlobalSpeech.OnAudioUnmuted
         AddHandler gAudioVolumeUp, AddressOf modGlobalSpeech.OnAudioVolumeUp

@@ -70,10 +70,10 @@ Public Class dlgNumPad
     End Sub
 
     Private Sub Numbers_Click(sender As Object, e As EventArgs) Handles btnPlusMinus.Click, btnNum1.Click, btnNum9.Click, btnNum8.Click, btnNum7.Click, btnNum6.Click, btnNum5.Click, btnNum4.Click, btnNum3.Click, btnNum2.Click, btnNum0.Click
-        ' The dispatch reads Tag, not Text; a Tag that is neither numeric nor "+/-" does nothing.
-        If IsNumeric(sender.Tag) Then
-            AddByte(Val(sender.Tag))
-        ElseIf sender.Tag = "+/-" Then
+        ' The dispatch reads the key's caption: a digit or "+/-".
+        If IsNumeric(sender.Text) Then
+            AddByte(Val(sender.Text))
+        ElseIf sender.Text = "+/-" Then
             If txtFreqEnter.Text.StartsWith("-") Then
                 ' Replace drops every minus sign, not just the leading one.
                 txtFreqEnter.Text = txtFreqEnter.Text.Replace("-", "")

@@ -176,8 +176,9 @@ Partial Public Class frmAutoPilot
 
         'restore to full decimals
         dispAltitude.DataBindings.Clear()
-        ' Formatting is enabled with "0" for null, so a missing value shows as 0 instead of blank.
-        Dim altBind As Binding = dispAltitude.DataBindings.Add("Text", bsRadioStack, "AutopilotAltitude", True, DataSourceUpdateMode.OnPropertyChanged, "0", "#,0")
+        ' Formatting is enabled with "0" for null, so a missing value shows as 0 instead of blank;
+        ' no group separator, which Val would stop at on the next step.
+        Dim altBind As Binding = dispAltitude.DataBindings.Add("Text", bsRadioStack, "AutopilotAltitude", True, DataSourceUpdateMode.OnPropertyChanged, "0", "0")
         gbolAltitudeDisplayIsWholeNumber = True
     End Sub
 
@@ -186,7 +187,7 @@ Partial Public Class frmAutoPilot
 
         'restore to full decimals
         dispAltitude.DataBindings.Clear()
-        Dim altBind As Binding = dispAltitude.DataBindings.Add("Text", bsRadioStack, "AutopilotAltitude", True, DataSourceUpdateMode.OnPropertyChanged, "0", "#,0")
+        Dim altBind As Binding = dispAltitude.DataBindings.Add("Text", bsRadioStack, "AutopilotAltitude", True, DataSourceUpdateMode.OnPropertyChanged, "0", "0")
         gbolAltitudeDisplayIsWholeNumber = True
     End Sub
 
@@ -263,7 +264,7 @@ Partial Public Class frmAutoPilot
 
         'restore to full decimals
         dispVS.DataBindings.Clear()
-        Dim vsBnd As Binding = dispVS.DataBindings.Add("Text", bsRadioStack, "AutopilotVS", True, DataSourceUpdateMode.OnPropertyChanged, "0", "#,0 fpm")
+        Dim vsBnd As Binding = dispVS.DataBindings.Add("Text", bsRadioStack, "AutopilotVS", True, DataSourceUpdateMode.OnPropertyChanged, "0", "0 fpm")
         gbolVSDisplayIsWholeNumber = True
     End Sub
 
@@ -277,7 +278,7 @@ Partial Public Class frmAutoPilot
 
         'restore to full decimals
         dispVS.DataBindings.Clear()
-        Dim vsBnd As Binding = dispVS.DataBindings.Add("Text", bsRadioStack, "AutopilotVS", True, DataSourceUpdateMode.OnPropertyChanged, "0", "#,0 fpm")
+        Dim vsBnd As Binding = dispVS.DataBindings.Add("Text", bsRadioStack, "AutopilotVS", True, DataSourceUpdateMode.OnPropertyChanged, "0", "0 fpm")
         gbolVSDisplayIsWholeNumber = True
     End Sub
     Private Sub btnCourseValueUp_Click(sender As Object, e As EventArgs) Handles btnCourseValueUp.Click

@@ -201,7 +201,7 @@ Partial Public Class frmAutoPilot
             ' CInt then rounds to the nearest Integer and throws on values outside the Integer
             ' range.
             Dim value = Val(dlgNumericPad.Value)
-            If Me.isAircraftDescending = False Then value *= -1
+            If Me.isAircraftDescending Then value *= -1
             gRadioStack.AutopilotVS = CInt(value)
         End If
 

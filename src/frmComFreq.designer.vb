@@ -974,7 +974,7 @@ Partial Class frmComFreq
         Me.dispSearchFreq.BotHeightPercent = 50
         Me.dispSearchFreq.BotText = "117.9000"
         Me.dispSearchFreq.BotTextColor = System.Drawing.Color.White
-        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsControllers, "Position", True))
+        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsControllers, "ShortName", True))
         Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsControllers, "FreqMHS", True))
         Me.dispSearchFreq.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispSearchFreq.Location = New System.Drawing.Point(47, 2)

@@ -423,8 +423,7 @@ Public Class frmComFreq
 
     Private Sub btnSetFrequency_Click(sender As Object, e As EventArgs) Handles btnSetFreq.Click
         Result = DialogResult.OK 'For Tuning comm frequency based on nearest controllers
-        ' This copies the position text shown on the display, not the frequency.
-        lblFreqEntry.Text = dispSearchFreq.TopText
+        lblFreqEntry.Text = dispSearchFreq.BotText
         If bsControllers.Current IsNot Nothing Then
             ' The channel comes from the last character of the label, e.g. "RadioStack COM2" gives
             ' "2". Anything other than "1" writes COM2.
@@ -453,12 +452,11 @@ Public Class frmComFreq
     Private Sub btnVolumeDn_Click(sender As Object, e As EventArgs) Handles btnVolumeDn.Click
         If gATCListener IsNot Nothing Then
             If gATCListener.ATCController IsNot Nothing Then
-                ' Volume only changes while a controller is selected. The bar is redrawn after
-                ' VolumeDown so it shows the new gVolume.
-                VolumeDown()
+                ' Volume only changes while a controller is selected; the event's handler steps it
+                ' (VolumeDown) and the bar is redrawn after, so it shows the new gVolume.
+                gOnAudioVolumeDown()
                 SetATCVolume()
                 pbVolume.Value = CInt(gVolume * 100)
-                gOnAudioVolumeDown()
             End If
         End If
 
@@ -467,10 +465,9 @@ Public Class frmComFreq
     Private Sub btnVolumeUp_Click(sender As Object, e As EventArgs) Handles btnVolumeUp.Click
         If gATCListener IsNot Nothing Then
             If gATCListener.ATCController IsNot Nothing Then
-                VolumeUp()
+                gOnAudioVolumeUp()
                 SetATCVolume()
                 pbVolume.Value = CInt(gVolume * 100)
-                gOnAudioVolumeUp()
             End If
         End If
     End Sub

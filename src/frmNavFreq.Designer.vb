@@ -1098,8 +1098,8 @@ Partial Class frmNavFreq
         Me.dispSearchFreq.BotHeightPercent = 50
         Me.dispSearchFreq.BotText = "VOR"
         Me.dispSearchFreq.BotTextColor = System.Drawing.Color.White
-        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsNavAids, "Type", True))
-        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsNavAids, "Freq", True))
+        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsNavAids, "FullName", True))
+        Me.dispSearchFreq.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsNavAids, "Frequency", True))
         Me.dispSearchFreq.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dispSearchFreq.Location = New System.Drawing.Point(40, 2)
         Me.dispSearchFreq.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
@@ -1173,7 +1173,7 @@ Partial Class frmNavFreq
         Me.freqDisplayActive.BotHeightPercent = 50
         Me.freqDisplayActive.BotText = "Label2"
         Me.freqDisplayActive.BotTextColor = System.Drawing.Color.White
-        Me.freqDisplayActive.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsRadioStack, "Nav2StandbyFreq", True))
+        Me.freqDisplayActive.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsRadioStack, "ActiveNavFreq", True))
         Me.freqDisplayActive.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsRadioStack, "Null", True))
         Me.freqDisplayActive.Location = New System.Drawing.Point(9, 40)
         Me.freqDisplayActive.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
@@ -1194,7 +1194,7 @@ Partial Class frmNavFreq
         Me.freqDisplaySTBY.BotHeightPercent = 50
         Me.freqDisplaySTBY.BotText = "Label2"
         Me.freqDisplaySTBY.BotTextColor = System.Drawing.Color.White
-        Me.freqDisplaySTBY.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsRadioStack, "AdfStandbyFreq", True))
+        Me.freqDisplaySTBY.DataBindings.Add(New System.Windows.Forms.Binding("TopText", Me.bsRadioStack, "StbyNavFreq", True))
         Me.freqDisplaySTBY.DataBindings.Add(New System.Windows.Forms.Binding("BotText", Me.bsRadioStack, "Null", True))
         Me.freqDisplaySTBY.Location = New System.Drawing.Point(200, 40)
         Me.freqDisplaySTBY.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)

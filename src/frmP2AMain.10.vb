@@ -126,17 +126,17 @@ Partial Public Class frmP2AMain
             Dim tValue As String = dlgNumericPad.Value
             If gUnitsOfMeasure = UnitsOfMeasure.English Then
                 ' English input typed without a point gets one after the second character, so
-                ' "2992" becomes "29.92".
+                ' "2992" becomes "29.92"; a shorter entry, padded with blanks, does not parse.
                 If tValue.IndexOf(".") = -1 Then
-                    tValue = tValue.Insert(2, ".")
+                    tValue = tValue.PadRight(2).Insert(2, ".")
                 End If
             End If
             Dim aF As Single
             Dim xaF As Boolean
-            ' If parsing fails, aF stays 0 and 0 is written as the altimeter setting.
+            ' An entry that does not parse is refused: the setting stays as it was.
             xaF = Single.TryParse(tValue, aF)
             ' Rounded to two places, so 29.923 is stored as 29.92.
-            gAcft.AltimeterSetting = CSng(Math.Round(aF, 2))
+            If xaF Then gAcft.AltimeterSetting = CSng(Math.Round(aF, 2))
         End If
     End Sub
 

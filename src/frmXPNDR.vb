@@ -284,7 +284,7 @@ Public Class frmXPNDR
                 ' reloaded from it.
                 btnFlightID.Text = gDlgAlphaPad.Value.ToUpper
                 gCallSign.FlightTailNumber = btnFlightID.Text
-                gAppDataMgr.SetValue("FlightTailNumber", gCallSign.FlightTailNumber, True)
+                gAppDataMgr.SetValue(CallSignSettingKey.FlightTailNumber, gCallSign.FlightTailNumber, True)
                 gCallSign.Load()
             End If
         End If

@@ -346,19 +346,22 @@ Public Class simAcft
         End Get
     End Property
 
+    ''' <summary>In the units of measure: inches of mercury for units 0, hPa (millibars) otherwise.</summary>
     Public Property AltimeterSetting() As Single
         Get
             If gSim Is Nothing Then
                 ' Standard pressure in inches is returned when there is no sim. Setting the value
                 ' without a sim does nothing.
                 Return 29.92
-            Else
+            ElseIf gUnitsOfMeasure = 0 Then
                 Return gSim.AltimeterSetting
+            Else
+                Return CSng(Math.Round(gSim.KohlsmanMillibars / 16.0, 2))
             End If
         End Get
         Set(ByVal value As Single)
             If gSim IsNot Nothing Then
-                gSim.AltimeterSetting = value
+                gSim.AltimeterSetting = If(gUnitsOfMeasure = 0, value, CSng(value * 0.02953))
             End If
         End Set
     End Property

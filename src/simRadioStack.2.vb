@@ -615,7 +615,7 @@ Partial Public Class simRadioStack
             Return If(h = 0, 360, h)
         End Get
         Set(value As Integer)
-            oAPHdg.Value = CUShort((CInt(Math.Round(((value Mod 360) + 360) Mod 360 * 65536.0 / 360.0))) And &HFFFF)
+            oAPHdg.Value = CUShort((CInt(Math.Round((((value Mod 360) + 360) Mod 360) * 65536.0 / 360.0))) And &HFFFF)
             Send(NameOf(AutopilotHeading))
         End Set
     End Property

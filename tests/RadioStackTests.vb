@@ -1,0 +1,86 @@
+Imports P2A2021
+
+Public Class RadioStackTests
+
+    ' A mouse click on one of the program's button controls (user controls, no PerformClick):
+    ' Click, then MouseUp, as Windows Forms raises them.
+    Private Shared Sub Press(c As Control)
+        Raise(c, "OnClick", EventArgs.Empty)
+        Raise(c, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    Private Shared Sub Raise(c As Control, name As String, e As EventArgs)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {e})
+    End Sub
+
+    ' Opens the number pad through a display's click and types the keys on it ("-" is the +/- key).
+    Private Shared Sub EnterOnPad(display As Control, keys As String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               For Each k In keys
+                                   Press(If(k = "-"c, CType(dlgNumericPad.btnPlusMinus, Control), dlgNumericPad.Controls("btnNum" & k)))
+                               Next
+                               Press(dlgNumericPad.btnEnter)
+                           End Sub
+        t.Start()
+        Press(display)
+    End Sub
+
+    ' The autopilot window: heading 270 and V/S +700 typed on the number pad reach the simulator
+    ' as typed, V/S -700 with the pad's +/- key; an altitude bump up, then one down, each step from
+    ' the altitude shown.
+    <Fact>
+    Public Sub AutopilotValuesTypedOnThePadReachTheSimulator()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Using frm As New frmAutoPilot
+                        frm.Show()
+                        EnterOnPad(frm.dispHeading, "270")
+                        Assert.Equal(270, FSUIPC.SimulatedSim.APHeading, 0)
+                        EnterOnPad(frm.dispVS, "700")
+                        Assert.Equal(700, FSUIPC.SimulatedSim.APVerticalSpeedFPM)
+                        EnterOnPad(frm.dispVS, "-700")
+                        Assert.Equal(-700, FSUIPC.SimulatedSim.APVerticalSpeedFPM)
+
+                        gRadioStack.AutopilotAltitude = 6000
+                        frm.bsRadioStack.ResetBindings(False)
+                        Press(frm.btnAltitudeValueUp)
+                        Press(frm.btnAltitudeValueDn)
+                        Assert.Equal(5950, FSUIPC.SimulatedSim.APAltitudeFeet, 0) ' 6050, then down to the hundred less 50
+                    End Using
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
+    ' The NAV window: the nearest VOR chosen from its list is tuned on the selected channel's
+    ' standby at the VOR's frequency, and the window's displays follow that channel.
+    <Fact>
+    Public Sub VorChosenFromTheNavListIsTuned()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Using frm As New frmNavFreq
+                        frm.Show()
+                        Press(frm.btnNav2)
+                        Press(frm.btnFind)
+                        frm.btnVORs.PerformClick()
+                        Dim vor = CType(frm.bsNavAids.Current, VOR)
+                        Assert.Equal("SFO", vor.Identifier)
+                        frm.btnSetFreq.PerformClick()
+                        Assert.Equal(115.8, FSUIPC.SimulatedSim.Nav2StandbyMHz, 2)
+                        frm.bsRadioStack.ResetBindings(False)
+                        Assert.Equal(gRadioStack.StbyNavFreq, frm.freqDisplaySTBY.TopText)
+                        Assert.Equal(gRadioStack.ActiveNavFreq, frm.freqDisplayActive.TopText)
+                    End Using
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+End Class
