@@ -5,6 +5,9 @@
 ' provider services, and maps each .mdf file to Name.sqlite in the data folder (appSettings key
 ' P2ADataFolder, else the .mdf's own folder). A missing .sqlite file is created from the seed
 ' script P2ANavData.sql (appSettings key P2ANavDataScript, else the data folder or <exe>/Data).
+' The store connection's string names the SQLite file first and keeps the SQL Server keys after it
+' (its server as Server), so code that hands it to SqlClient reaches the same file through the SQL
+' Server stand-in (stubs/TdsServer). The program's own SQL may name tables as SQL Server does (dbo.X).
 ' App.config selects it: <entityFramework codeConfigurationType="P2ASQLite.SQLiteDbConfiguration, SQLiteEF6">.
 Imports System.Configuration
 Imports System.Data.Common
@@ -16,6 +19,7 @@ Imports System.Data.Entity.Infrastructure.Interception
 Imports System.Data.SQLite
 Imports System.Data.SQLite.EF6
 Imports System.IO
+Imports System.Text.RegularExpressions
 
 Namespace P2ASQLite
 
@@ -34,6 +38,7 @@ Namespace P2ASQLite
             SetDefaultConnectionFactory(New SQLiteFileConnectionFactory)
             SetManifestTokenResolver(New SqlServerManifestTokenResolver)
             AddInterceptor(New LocalDBToSQLiteInterceptor)
+            AddInterceptor(New SqlServerNamesInterceptor)
         End Sub
     End Class
 
@@ -99,6 +104,16 @@ Namespace P2ASQLite
         End Function
 
         ''' <summary>
+        ''' The file that stands for a database file (X.mdf) the program looks for or copies: the
+        ''' SQLite file, created from the seed script when missing, as on opening it.
+        ''' </summary>
+        Public Shared Function DatabaseFileFor(mdfPath As String) As String
+            Dim file = SQLiteFileFor(mdfPath)
+            EnsureDatabase(file)
+            Return file
+        End Function
+
+        ''' <summary>
         ''' Turns a SQL Server connection string into a SQLite one: AttachDbFilename (else Initial
         ''' Catalog, else Data Source) names the database. A SQLite connection string passes unchanged.
         ''' </summary>
@@ -118,8 +133,13 @@ Namespace P2ASQLite
             EnsureDatabase(file)
             Dim s As New SQLiteConnectionStringBuilder
             s.DataSource = file
-            s.ForeignKeys = False
-            Return s.ConnectionString
+            ' SQLite reads its Data Source and passes over the SQL Server keys; SqlClient takes the
+            ' last of Data Source and Server. The password is left out, as SQL Server leaves it out
+            ' of an opened connection's string (and SQLite would take it for an encryption key).
+            If b.ContainsKey("Data Source") AndAlso Not b.ContainsKey("Server") Then b("Server") = b("Data Source")
+            b.Remove("Data Source")
+            b.Remove("Password")
+            Return s.ConnectionString & ";" & b.ConnectionString
         End Function
 
         ''' <summary>Creates a missing database from the seed script, once per file.</summary>
@@ -157,6 +177,33 @@ Namespace P2ASQLite
             Next
             Return Nothing
         End Function
+    End Class
+
+    ''' <summary>
+    ''' The program's own SQL (Database.ExecuteSqlCommand, SqlQuery) names tables as SQL Server does
+    ''' (DELETE FROM dbo.BoundaryPoints); SQLite gets the table names alone. The SQL that Entity
+    ''' Framework writes for SQLite names no schema and passes unchanged.
+    ''' </summary>
+    Public Class SqlServerNamesInterceptor
+        Inherits DbCommandInterceptor
+
+        Private Shared ReadOnly DboQualified As New Regex("(\bdbo|\[dbo\])\s*\.", RegexOptions.IgnoreCase)
+
+        Private Shared Sub Rewrite(command As DbCommand)
+            Dim cn = TryCast(command.Connection, SQLiteConnection)
+            If cn Is Nothing OrElse Not DboQualified.IsMatch(command.CommandText) Then Return
+            command.CommandText = SqlServerNames.Rewrite(command.CommandText, SqlServerNames.TableNames(cn))
+        End Sub
+
+        Public Overrides Sub NonQueryExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Integer))
+            Rewrite(command)
+        End Sub
+        Public Overrides Sub ReaderExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of DbDataReader))
+            Rewrite(command)
+        End Sub
+        Public Overrides Sub ScalarExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Object))
+            Rewrite(command)
+        End Sub
     End Class
 
     ''' <summary>

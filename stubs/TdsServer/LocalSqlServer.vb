@@ -39,8 +39,19 @@ Namespace P2ATds
         Public Shared Function RedirectGrammar(sqlConnStr As String) As String
             If String.IsNullOrEmpty(ConfigurationManager.AppSettings(DataSourceKey)) Then Return sqlConnStr
             Dim mdf = New SqlConnectionStringBuilder(sqlConnStr).AttachDBFilename
-            If Not String.IsNullOrEmpty(mdf) Then EnsureGrammarDatabase(P2ASQLite.SQLiteFiles.SQLiteFileFor(mdf))
+            If Not String.IsNullOrEmpty(mdf) Then GrammarDatabaseFile(mdf)
             Return Redirect(sqlConnStr)
+        End Function
+
+        ''' <summary>
+        ''' The file that stands for a grammar database file (X.mdf) the program looks for: with the
+        ''' setting, the SQLite file, created and seeded when missing as on opening it; else the .mdf.
+        ''' </summary>
+        Public Shared Function GrammarDatabaseFile(mdf As String) As String
+            If String.IsNullOrEmpty(ConfigurationManager.AppSettings(DataSourceKey)) Then Return mdf
+            Dim file = P2ASQLite.SQLiteFiles.SQLiteFileFor(mdf)
+            EnsureGrammarDatabase(file)
+            Return file
         End Function
 
         ''' <summary>Starts the listener here when the data source is 127.0.0.1/localhost,port.</summary>

@@ -3,7 +3,8 @@
 ' without encryption, takes the login (its AttachDbFilename, else its database, names the database:
 ' X.mdf stands for X.sqlite, mapped by the SQLite stand-in's SQLiteFiles), hands each SQL batch to
 ' SQLite and returns rows, row counts and errors the way SQL Server does. Only what the program's
-' direct SqlClient statements need: no encryption, no MARS, no RPC calls, no bulk load, no transactions.
+' direct SqlClient statements need, and the bulk load of SqlBulkCopy (BulkLoad.vb): no encryption, no
+' MARS, no RPC calls, no transactions.
 Imports System.Data.SQLite
 Imports System.IO
 Imports System.Net
@@ -68,7 +69,7 @@ Namespace P2ATds
     End Class
 
     ''' <summary>One client connection: reads TDS messages and answers them.</summary>
-    Friend Class TdsSession
+    Partial Friend Class TdsSession
         Private Const PktSqlBatch As Byte = &H1, PktRpc As Byte = &H3, PktReply As Byte = &H4,
             PktAttention As Byte = &H6, PktBulkLoad As Byte = &H7, PktTransaction As Byte = &HE, PktLogin7 As Byte = &H10, PktPreLogin As Byte = &H12
         Private Const PacketSize As Integer = 4096
@@ -102,8 +103,7 @@ Namespace P2ATds
                             Dim w As New TdsWriter : w.Done(&H20, 0, 0) : Send(w)
                         Case PktRpc
                             Send(ErrorReply(2812, "Could not find stored procedure: remote procedure calls (parameterised commands) are not served here."))
-                        Case PktBulkLoad
-                            Send(ErrorReply(4861, "Bulk load is not served here."))
+                        Case PktBulkLoad : Send(BulkLoad(msg))
                         Case PktTransaction
                             Send(ErrorReply(3910, "Transactions are not served here."))
                         Case Else
@@ -240,7 +240,8 @@ Namespace P2ATds
             ' written once the next one is known.
             Dim pending As Tuple(Of Integer, Long, Integer) = Nothing
             Try
-                sql = SqlRewriter.Rewrite(sql, TableNames())
+                If BulkCopyBatch(sql, w) Then Return w
+                sql = P2ASQLite.SqlServerNames.Rewrite(sql, P2ASQLite.SqlServerNames.TableNames(_db))
                 Using cmd = _db.CreateCommand()
                     cmd.CommandText = sql
                     Using rdr = cmd.ExecuteReader()
@@ -268,19 +269,6 @@ Namespace P2ATds
                 w.Done(&H2, 0, 0)
             End Try
             Return w
-        End Function
-
-        Private Function TableNames() As HashSet(Of String)
-            Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            Using cmd = _db.CreateCommand()
-                cmd.CommandText = "SELECT name FROM sqlite_master WHERE type IN ('table','view')"
-                Using r = cmd.ExecuteReader()
-                    While r.Read()
-                        names.Add(r.GetString(0))
-                    End While
-                End Using
-            End Using
-            Return names
         End Function
 
         Private Function ErrorReply(number As Integer, text As String) As TdsWriter

@@ -1,6 +1,6 @@
 ' Part of the SQL Server stand-in (see TdsServer.vb): writes TDS tokens (ENVCHANGE, LOGINACK,
 ' COLMETADATA, ROW, ERROR, DONE) for the column types the program reads: NVARCHAR(MAX), INT, BIGINT,
-' FLOAT, BIT and DATETIME.
+' FLOAT, BIT and DATETIME (and VARBINARY, which the bulk copy's collation query returns).
 Imports System.Data.SQLite
 Imports System.IO
 Imports System.Text
@@ -14,6 +14,7 @@ Namespace P2ATds
         Float
         Bit
         DateTime
+        VarBinary
     End Enum
 
     ''' <summary>One SQLite result read whole, with the SQL Server type chosen for each column.</summary>
@@ -21,6 +22,8 @@ Namespace P2ATds
         Public Names As New List(Of String)
         Public Kinds As New List(Of ColKind)
         Public Rows As New List(Of Object())
+        ''' <summary>COLMETADATA flags of each column (nullable when not given).</summary>
+        Public Flags As New List(Of Integer)
 
         Public Shared Function Read(rdr As SQLiteDataReader) As ResultSet
             Dim rs As New ResultSet
@@ -53,7 +56,7 @@ Namespace P2ATds
             Return rs
         End Function
 
-        Private Shared Function KindOf(declared As String, values As IEnumerable(Of Object)) As ColKind
+        Friend Shared Function KindOf(declared As String, values As IEnumerable(Of Object)) As ColKind
             Dim k As ColKind
             If declared.Contains("BIGINT") Then
                 k = ColKind.BigInt
@@ -95,8 +98,9 @@ Namespace P2ATds
 
     Friend Class TdsWriter
         Private ReadOnly _ms As New MemoryStream
-        ' Latin1_General_CI_AS
-        Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+        ' SQL_Latin1_General_CP1_CI_AS
+        Friend Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+        Friend Const FlagNullable As Integer = &H1, FlagIdentity As Integer = &H10
 
         Public Function ToArray() As Byte()
             Return _ms.ToArray()
@@ -165,7 +169,7 @@ Namespace P2ATds
             Byte1(&H81) : UInt16(rs.Names.Count)
             For i = 0 To rs.Names.Count - 1
                 Int32(0)        ' user type
-                UInt16(&H1)     ' nullable
+                UInt16(If(i < rs.Flags.Count, rs.Flags(i), FlagNullable))
                 Select Case rs.Kinds(i)
                     Case ColKind.NVarChar : Byte1(&HE7) : UInt16(&HFFFF) : Bytes(Collation)
                     Case ColKind.Int : Byte1(&H26) : Byte1(4)
@@ -173,6 +177,7 @@ Namespace P2ATds
                     Case ColKind.Float : Byte1(&H6D) : Byte1(8)
                     Case ColKind.Bit : Byte1(&H68) : Byte1(1)
                     Case ColKind.DateTime : Byte1(&H6F) : Byte1(8)
+                    Case ColKind.VarBinary : Byte1(&HA5) : UInt16(8000)
                 End Select
                 BVarChar(rs.Names(i))
             Next
@@ -184,6 +189,8 @@ Namespace P2ATds
                 Dim v = values(i)
                 Dim isNull = v Is Nothing OrElse TypeOf v Is DBNull
                 Select Case rs.Kinds(i)
+                    Case ColKind.VarBinary
+                        If isNull Then UInt16(&HFFFF) Else UInt16(CType(v, Byte()).Length) : Bytes(CType(v, Byte()))
                     Case ColKind.NVarChar
                         If isNull Then
                             Int64(-1L)
