@@ -378,8 +378,9 @@ EndWhile:
             If System.IO.Directory.Exists(Path.GetDirectoryName(dp)) = False Then dirinfo = System.IO.Directory.CreateDirectory(Path.GetDirectoryName(dp))
 
             ' File.Copy does not overwrite, so an existing backup file makes this throw. The
-            ' exception is only traced.
-            File.Copy(sp, dp)
+            ' exception is only traced. The database is the SQLite file that stands for the .mdf
+            ' (stubs/SQLiteEF6); its copy goes beside the backup's .mdf name.
+            File.Copy(P2ASQLite.SQLiteFiles.DatabaseFileFor(sp), Path.ChangeExtension(dp, ".sqlite"))
 
             Select Case sc.Status
                 Case ServiceProcess.ServiceControllerStatus.StartPending, ServiceProcess.ServiceControllerStatus.Running

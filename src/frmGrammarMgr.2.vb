@@ -70,7 +70,7 @@ Partial Public Class frmGrammarMgr
         defaultGrxmlfile = txtGRXMLFile.Text
         txtP2ABinFolder.Text = appData.GetValue("P2ABinFolder", "")
         releaseDataFolder = txtP2ABinFolder.Text
-        grxmlfile = System.IO.Path.GetDirectoryName(defaultGrxmlfile)
+        If defaultGrxmlfile <> "" Then grxmlfile = System.IO.Path.GetDirectoryName(defaultGrxmlfile)
     End Sub
 
     Public Sub GenerateValidPhoCallSigns()

@@ -24,7 +24,7 @@ Partial Public Class frmGrammarMgr
             Dim sqlConnStr As String
 
             ' When the database file is missing, the method does nothing and shows no message.
-            If File.Exists(P2ADBFileName) Then
+            If File.Exists(P2ATds.LocalSqlServer.GrammarDatabaseFile(P2ADBFileName)) Then
 
                 ' Initialize the SqlConnectionStringBuilder.
                 sqlConnStr = CreateLocalDBGrmrConnStr(P2ADBFileName)

@@ -98,6 +98,7 @@ Partial Public Class frmP2AMain
         LoadATCVoices()
 
         Trace.WriteLine("Loading navigation data")
+        FlightData.BackupBaseDBFile()
         FlightData.Init()
 
         P2AMain_Load()
@@ -514,6 +515,12 @@ Partial Public Class frmP2AMain
             frm.ShowDialog(Me)
             If frm.DlgResult = DialogResult.OK AndAlso apt IsNot Nothing Then apt.RefreshControllers()
         End Using
+    End Sub
+
+    ''' <summary>DB Maint: the grammar manager (the phrases and the grammar database).</summary>
+    Private Sub btnDBMnt_Click(sender As Object, e As EventArgs) Handles btnDBMnt.Click
+        Dim frm As New frmGrammarMgr
+        frm.Show(Me)
     End Sub
 
     ''' <summary>
