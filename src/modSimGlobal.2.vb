@@ -7,9 +7,6 @@ Imports System.Threading.Thread
 
 Partial Public Module modSimGlobal
 
-    Private tmpAITraffic_Airborne As New List(Of simAIAcft)
-    Private tmpAITraffic As New List(Of simAIAcft)
-
     Public Sub RefreshAITrafficMSFS()
 
         If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
@@ -34,20 +31,20 @@ Partial Public Module modSimGlobal
                                      Select t).ToList
 
                         'remove aircraft no longer visible to the sim (left the scene)
-                        Dim GroundKnown = From t In tmpAITraffic
+                        Dim GroundKnown = From t In gTrafficGround
                                           Select CType(t, FSUIPC.AIPlaneInfo)
                         Dim GroundOut = From t In GroundKnown
                                         Where AITraffic.Contains(t) = False
                                         Select t
                         ' The removed set is materialised with ToList before RemoveAll changes
-                        ' tmpAITraffic, because the queries above read that list lazily.
-                        gRemovedGroundTraffic = (From m In tmpAITraffic
+                        ' gTrafficGround, because the queries above read that list lazily.
+                        gRemovedGroundTraffic = (From m In gTrafficGround
                                                  Where GroundOut.Contains(CType(m, FSUIPC.AIPlaneInfo))
                                                  Select m).ToList
                         ' Each refresh replaces these lists, so handlers see only the changes from
                         ' this refresh, and events fire only when something changed.
                         If gRemovedGroundTraffic.Count > 0 Then
-                            tmpAITraffic.RemoveAll(Function(k) gRemovedGroundTraffic.Contains(k))
+                            gTrafficGround.RemoveAll(Function(k) gRemovedGroundTraffic.Contains(k))
                             If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                                 RaiseEvent gAIGroundTrafficRemoved()
                             End If
@@ -55,7 +52,7 @@ Partial Public Module modSimGlobal
 
                         ' Removals run before additions, so the new-aircraft test compares against
                         ' the list with departed aircraft already gone.
-                        GroundKnown = From t In tmpAITraffic
+                        GroundKnown = From t In gTrafficGround
                                       Select CType(t, FSUIPC.AIPlaneInfo)
                         gNewGroundTraffic = (From n In AITraffic
                                              Where GroundKnown.Contains(n) = False
@@ -63,7 +60,7 @@ Partial Public Module modSimGlobal
                                              Select CType(n, simAIAcft)).ToList
 
                         If gNewGroundTraffic.Count > 0 Then
-                            tmpAITraffic.AddRange(gNewGroundTraffic)
+                            gTrafficGround.AddRange(gNewGroundTraffic)
                             If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                                 RaiseEvent gAIGroundTrafficAdded()
                             End If
@@ -73,7 +70,7 @@ Partial Public Module modSimGlobal
                     Else
                         ' Above 2500 ft the ground list is emptied without a removed event, so
                         ' after descending every ground aircraft is reported as new.
-                        tmpAITraffic.Clear()
+                        gTrafficGround.Clear()
                     End If
 
 
@@ -83,16 +80,16 @@ Partial Public Module modSimGlobal
                                 Select t).ToList
 
                     'remove aircraft no longer visible to the sim (left the scene)
-                    Dim AirborneKnown = (From t In tmpAITraffic_Airborne
+                    Dim AirborneKnown = (From t In gTrafficAirborne
                                          Select CType(t, FSUIPC.AIPlaneInfo)).ToList
                     Dim AirborneOut = From t In AirborneKnown
                                       Where AAIT.Contains(t) = False
                                       Select t
-                    gRemovedAirborneTraffic = (From m In tmpAITraffic_Airborne
+                    gRemovedAirborneTraffic = (From m In gTrafficAirborne
                                                Where AirborneOut.Contains(CType(m, FSUIPC.AIPlaneInfo))
                                                Select m).ToList
                     If gRemovedAirborneTraffic.Count > 0 Then
-                        tmpAITraffic_Airborne.RemoveAll(Function(k) gRemovedAirborneTraffic.Contains(k))
+                        gTrafficAirborne.RemoveAll(Function(k) gRemovedAirborneTraffic.Contains(k))
                         If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                             RaiseEvent gAIAirborneTrafficRemoved()
                         End If
@@ -100,14 +97,14 @@ Partial Public Module modSimGlobal
 
                     ' AirborneKnown is a snapshot taken with ToList, so it must be rebuilt after
                     ' the removals above.
-                    AirborneKnown = (From t In tmpAITraffic_Airborne
+                    AirborneKnown = (From t In gTrafficAirborne
                                      Select CType(t, FSUIPC.AIPlaneInfo)).ToList
                     gNewAirborneTraffic = (From n In AAIT
                                            Where AirborneKnown.Contains(n) = False
                                            Select n
                                            Select CType(n, simAIAcft)).ToList
                     If gNewAirborneTraffic.Count > 0 Then
-                        tmpAITraffic_Airborne.AddRange(gNewAirborneTraffic)
+                        gTrafficAirborne.AddRange(gNewAirborneTraffic)
                         If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                             RaiseEvent gAIAirborneTrafficAdded()
                         End If

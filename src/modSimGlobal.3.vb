@@ -6,8 +6,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Module modSimGlobal
 
 #Region "------------------------- AI TRAFFIC MANAGEMENT --------------------------------------------------------------------------------------"
-    Private gAIAirborneACFS As New List(Of simAIAcft)
-    Private gAIGroundACFS As New List(Of simAIAcft)
 
     Public Sub RefreshAITrafficXP()
         If Not (gSim.MonitorAITraffic OrElse ForceAITrafficRefresh) Then Exit Sub
@@ -38,14 +36,14 @@ Partial Public Module modSimGlobal
                 Dim AIGroundRemoved As IEnumerable(Of FSUIPC.AIPlaneInfo)
                 AITrafficFromFSUIPC = CType(FSUIPCConnection.AITrafficServices.AllTraffic, IEnumerable(Of AIPlaneInfo)).Where(Function(x) x.Pointer IsNot Nothing).Select(Function(x) New AIPlaneInfo(x.Pointer)).ToList
                 '-------------------traffic from SimConnect -------------------------------------------------------------------------------------------
-                AIGroundFromSIMCONNECT = gAIGroundACFS.Select(Function(a) a.Acft)
+                AIGroundFromSIMCONNECT = gTrafficGround.Select(Function(a) a.Acft)
                 AIGroundRemoved = From a In AIGroundFromSIMCONNECT Where AITrafficFromFSUIPC.Where(Function(b) b.ObjectID = a.ObjectID AndAlso b.SimulatedObjectTypeCode = a.SimulatedObjectTypeCode).Count = 0 Select a
-                ' AIGroundRemoved is a deferred query over gAIGroundACFS, so ToList here fixes the
+                ' AIGroundRemoved is a deferred query over gTrafficGround, so ToList here fixes the
                 ' removed set before that list is pruned below.
-                gRemovedGroundTraffic = (From a In gAIGroundACFS Where AIGroundRemoved.Contains(a.Acft) Select a).ToList
+                gRemovedGroundTraffic = (From a In gTrafficGround Where AIGroundRemoved.Contains(a.Acft) Select a).ToList
                 ' Events are raised only when the list is non-empty.
                 If gRemovedGroundTraffic.Count > 0 Then
-                    gAIGroundACFS.RemoveAll(Function(x) x.IsActive = False)
+                    gTrafficGround.RemoveAll(Function(x) x.IsActive = False)
                     If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                         RaiseEvent gAIGroundTrafficRemoved()
                     End If
@@ -54,14 +52,14 @@ Partial Public Module modSimGlobal
                 ' Rebuilt after the pruning so the added check compares the scan only with what is
                 ' still tracked. The next query is materialised by ToList before AddRange grows
                 ' the list.
-                AIGroundFromSIMCONNECT = gAIGroundACFS.Select(Function(a) a.Acft)
+                AIGroundFromSIMCONNECT = gTrafficGround.Select(Function(a) a.Acft)
                 ' An entry counts as already tracked only when ObjectID, SimulatedObjectTypeCode
                 ' and AircraftTitle all match. The removal check above does not compare the title.
                 Dim AIGroundAdded = From a In AITrafficFromFSUIPC Where AIGroundFromSIMCONNECT.Where(Function(b) b.ObjectID = a.ObjectID AndAlso b.SimulatedObjectTypeCode = a.SimulatedObjectTypeCode AndAlso b.AircraftTitle.CompareTo(a.AircraftTitle) = 0).Count = 0 Select a
                 gNewGroundTraffic = AIGroundAdded.Select(Function(a) New simAIAcft(a.Pointer)).ToList
 
                 If gNewGroundTraffic.Count > 0 Then
-                    gAIGroundACFS.AddRange(gNewGroundTraffic)
+                    gTrafficGround.AddRange(gNewGroundTraffic)
                     If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                         RaiseEvent gAIGroundTrafficAdded()
                     End If
@@ -71,33 +69,33 @@ Partial Public Module modSimGlobal
                 ' Above 2500 ft AGL, ground tracking is dropped in one step. No
                 ' gAIGroundTrafficRemoved event is raised, and gRemovedGroundTraffic keeps the
                 ' previous scan's value.
-                gAIGroundACFS.Clear()
+                gTrafficGround.Clear()
             End If
 
 
             '-------------------Airborne Traffic--------------------------------------------------------------------------------------------
             AIAirborneTrafficFromFSUIPC = CType(FSUIPCConnection.AITrafficServices.AllTraffic, IEnumerable(Of AIPlaneInfo)).Where(Function(x) x.Pointer IsNot Nothing).Select(Function(x) New AIPlaneInfo(x.Pointer.ToInt64())).ToList
 
-            AITrafficFromSIMCONNECT = gAIAirborneACFS.Select(Function(a) a.Acft).ToList
+            AITrafficFromSIMCONNECT = gTrafficAirborne.Select(Function(a) a.Acft).ToList
             AIAirborneRemoved = From a In AITrafficFromSIMCONNECT Where AIAirborneTrafficFromFSUIPC.Where(Function(b) b.ObjectID = a.ObjectID AndAlso b.SimulatedObjectTypeCode = a.SimulatedObjectTypeCode).Count = 0 Select a
             '------------------- Process removed traffic --------------------------------------------------------------------------------------------
-            gRemovedAirborneTraffic = (From a In gAIAirborneACFS Where AIAirborneRemoved.Contains(a.Acft) Select a).ToList
+            gRemovedAirborneTraffic = (From a In gTrafficAirborne Where AIAirborneRemoved.Contains(a.Acft) Select a).ToList
             If gRemovedAirborneTraffic.Count > 0 Then
-                Dim nr As Integer = gAIAirborneACFS.RemoveAll(Function(x) x.IsActive = False)
+                Dim nr As Integer = gTrafficAirborne.RemoveAll(Function(x) x.IsActive = False)
                 If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                     RaiseEvent gAIAirborneTrafficRemoved()
                 End If
             End If
 
             '-------------------traffic from SimConnect -------------------------------------------------------------------------------------------
-            AITrafficFromSIMCONNECT = gAIAirborneACFS.Select(Function(a) a.Acft).ToList
+            AITrafficFromSIMCONNECT = gTrafficAirborne.Select(Function(a) a.Acft).ToList
 
             '------------------- Process new traffic --------------------------------------------------------------------------------------
             Dim AIAirboneACFsAdded = From a In AIAirborneTrafficFromFSUIPC Where AITrafficFromSIMCONNECT.Where(Function(b) b.ObjectID = a.ObjectID AndAlso b.SimulatedObjectTypeCode = a.SimulatedObjectTypeCode AndAlso b.AircraftTitle.CompareTo(a.AircraftTitle) = 0).Count = 0 Select a
             gNewAirborneTraffic = AIAirboneACFsAdded.Select(Function(a) New simAIAcft(a.Pointer)).ToList
 
             If gNewAirborneTraffic.Count > 0 Then
-                gAIAirborneACFS.AddRange(gNewAirborneTraffic)
+                gTrafficAirborne.AddRange(gNewAirborneTraffic)
                 If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
                     RaiseEvent gAIAirborneTrafficAdded()
                 End If

@@ -8,9 +8,6 @@ Imports P2A2021.P2A_XPLink
 
 Partial Public Module modSimGlobal
 
-    Private gTrafficApproachingThisRunway As New List(Of simAIAcft)
-    Private gTrafficApproachingFromOp As New List(Of simAIAcft)
-
     Public Sub RefreshAITrafficXP115()
 
         'This routine is called to gather XP11.5+ AITraffic info and update AllAITraffic list accordingly
@@ -136,15 +133,14 @@ Partial Public Module modSimGlobal
 
     Public Sub UpdateAITrafficOnOppositeFinal(ByVal Rwy As Runway)
 
-        'This routine is called to update gTrafficApproachingFromOp with details of all aircraft on the opposite runway final
+        'This routine is called to update gAITrafficOnOppositeFinal with details of all aircraft on the opposite runway final
 
         'Ensure no other thread can access the approach lists while we are determining the list..
-        SyncLock gTrafficApproachingThisRunway
+        SyncLock gAITrafficOnFinal
 
             If Rwy Is Nothing Then
-                ' A missing runway gives an empty list rather than Nothing, so readers can always
-                ' enumerate it.
-                gTrafficApproachingFromOp = New List(Of simAIAcft)
+                ' A missing runway empties the list, so readers can always enumerate it.
+                gAITrafficOnOppositeFinal.Clear()
                 Exit Sub
             End If
 
@@ -161,9 +157,10 @@ Partial Public Module modSimGlobal
             ' Distance is rounded up before the comparison. For example, 4.2 NM counts as 5, so it
             ' passes a transfer distance of 5, but 5.1 NM counts as 6 and fails. Aircraft below
             ' MinVASpeed are left out, and the nearest aircraft comes first.
-            gTrafficApproachingFromOp = (From ac In tmpList
-                                         Where Math.Ceiling(ac.DistanceFromRwyOpp(Rwy)) <= Rwy.AILandingApproachTransferDistance AndAlso ac.IasKts >= ac.MinVASpeed
-                                         Select ac Order By ac.DistanceFromRwyOpp(Rwy)).ToList
+            gAITrafficOnOppositeFinal.Clear()
+            gAITrafficOnOppositeFinal.AddRange(From ac In tmpList
+                                               Where Math.Ceiling(ac.DistanceFromRwyOpp(Rwy)) <= Rwy.AILandingApproachTransferDistance AndAlso ac.IasKts >= ac.MinVASpeed
+                                               Select ac Order By ac.DistanceFromRwyOpp(Rwy))
 
         End SyncLock
 
@@ -171,13 +168,13 @@ Partial Public Module modSimGlobal
 
     Public Sub UpdateAITrafficOnFinal(ByVal Rwy As Runway)
 
-        'This routine is called to update gTrafficApproachingThisRunway with details of all aircraft on final
+        'This routine is called to update gAITrafficOnFinal with details of all aircraft on final
 
         'Ensure no other thread can access the approach lists while we are determining the list..
-        SyncLock gTrafficApproachingThisRunway
+        SyncLock gAITrafficOnFinal
 
             If Rwy Is Nothing Then
-                gTrafficApproachingThisRunway = New List(Of simAIAcft)
+                gAITrafficOnFinal.Clear()
                 Exit Sub
             End If
 
@@ -191,9 +188,10 @@ Partial Public Module modSimGlobal
 
             ' The same rounding, speed filter and nearest-first order apply as for the opposite
             ' end.
-            gTrafficApproachingThisRunway = (From ac In tmpList
-                                             Where Math.Ceiling(ac.DistanceFromRwy(Rwy)) <= Rwy.AILandingApproachTransferDistance AndAlso ac.IasKts >= ac.MinVASpeed
-                                             Select ac Order By ac.DistanceFromRwy(Rwy)).ToList
+            gAITrafficOnFinal.Clear()
+            gAITrafficOnFinal.AddRange(From ac In tmpList
+                                       Where Math.Ceiling(ac.DistanceFromRwy(Rwy)) <= Rwy.AILandingApproachTransferDistance AndAlso ac.IasKts >= ac.MinVASpeed
+                                       Select ac Order By ac.DistanceFromRwy(Rwy))
 
         End SyncLock
 

@@ -9,44 +9,44 @@ Imports NAudio.Wave
 
 Partial Public Module modSimGlobal
 
-    Private _gTrafficOnTakeoff As New List(Of simAIAcft)
-    Private _gTrafficOverRwy As New List(Of simAIAcft)
 
     ''' <summary>
     ''' A Nothing runway empties the takeoff-leg list. Otherwise the flag is raised only around this
     ''' one RefreshAITraffic call, so the filter reads freshly refreshed airborne traffic.
     ''' </summary>
     Public Sub UpdateAITrafficOnTakeoffLeg(Rwy As Runway)
-        SyncLock _gTrafficOnTakeoff
+        SyncLock gAITrafficOnTakeoff
             If Rwy Is Nothing Then
-                _gTrafficOnTakeoff = New List(Of simAIAcft)
+                gAITrafficOnTakeoff.Clear()
             Else
                 ForceAITrafficRefresh = True
                 RefreshAITraffic()
                 ForceAITrafficRefresh = False
 
-                _gTrafficOnTakeoff = (From ac As simAIAcft In gTrafficAirborne
-                                   Where ac.OnTakeoffLeg(Rwy)).ToList
-                If _gTrafficOnTakeoff.Count > 0 Then
-                    Dim s = From ac As simAIAcft In _gTrafficOnTakeoff Order By ac.DistanceFrom(gAcft)
+                gAITrafficOnTakeoff.Clear()
+                gAITrafficOnTakeoff.AddRange(From ac As simAIAcft In gTrafficAirborne
+                                             Where ac.OnTakeoffLeg(Rwy))
+                If gAITrafficOnTakeoff.Count > 0 Then
+                    Dim s = From ac As simAIAcft In gAITrafficOnTakeoff Order By ac.DistanceFrom(gAcft)
                 End If
             End If
         End SyncLock
     End Sub
 
     Public Sub UpdateAITrafficOverRunway(rwy As Runway)
-        SyncLock _gTrafficOverRwy
+        SyncLock gAITrafficOnOrOverRunway
             If rwy Is Nothing Then
-                _gTrafficOverRwy = New List(Of simAIAcft)
+                gAITrafficOnOrOverRunway.Clear()
             Else
                 ForceAITrafficRefresh = True
                 RefreshAITraffic()
                 ForceAITrafficRefresh = False
 
-                _gTrafficOverRwy = (From ac As simAIAcft In gTrafficAirborne
-                                   Where ac.OverRunway(rwy)).ToList
-                If _gTrafficOverRwy.Count > 0 Then
-                    Dim s1 = From ac As simAIAcft In _gTrafficOverRwy Order By ac.DistanceFrom(gAcft)
+                gAITrafficOnOrOverRunway.Clear()
+                gAITrafficOnOrOverRunway.AddRange(From ac As simAIAcft In gTrafficAirborne
+                                                  Where ac.OverRunway(rwy))
+                If gAITrafficOnOrOverRunway.Count > 0 Then
+                    Dim s1 = From ac As simAIAcft In gAITrafficOnOrOverRunway Order By ac.DistanceFrom(gAcft)
                 End If
             End If
         End SyncLock
@@ -54,33 +54,35 @@ Partial Public Module modSimGlobal
 
 
     ''' <summary>
-    ''' A Nothing runway empties both the ground list and the over-runway list.
+    ''' A Nothing runway empties both the on-runway list and the over-runway list.
     ''' </summary>
     Public Sub UpdateAITrafficOnRunway(rwy As Runway)
-        SyncLock _gTrafficGround
+        SyncLock gAITrafficOnRunway
             If rwy Is Nothing Then
-                _gTrafficGround = New List(Of simAIAcft)
-                _gTrafficOverRwy = New List(Of simAIAcft)
+                gAITrafficOnRunway.Clear()
+                gAITrafficOnOrOverRunway.Clear()
             Else
                 ForceAITrafficRefresh = True
                 RefreshAITraffic()
                 ForceAITrafficRefresh = False
 
-                _gTrafficGround = (From ac As simAIAcft In gTrafficGround
-                                   Where ac.OnRunway(rwy)).ToList
+                gAITrafficOnRunway.Clear()
+                gAITrafficOnRunway.AddRange(From ac As simAIAcft In gTrafficGround
+                                            Where ac.OnRunway(rwy))
 
-                _gTrafficOverRwy = (From ac As simAIAcft In gTrafficAirborne
-                                   Where ac.OverRunway(rwy)).ToList
+                gAITrafficOnOrOverRunway.Clear()
+                gAITrafficOnOrOverRunway.AddRange(From ac As simAIAcft In gTrafficAirborne
+                                                  Where ac.OverRunway(rwy))
 
                 ' Aircraft on the runway surface are added here, so the over-runway list holds
                 ' both airborne and ground traffic for the runway.
-                _gTrafficOverRwy.AddRange(_gTrafficGround)
+                gAITrafficOnOrOverRunway.AddRange(gAITrafficOnRunway)
 
-                If _gTrafficGround.Count > 0 Then
-                    Dim s = From ac As simAIAcft In _gTrafficGround Order By ac.DistanceFrom(gAcft)
+                If gAITrafficOnRunway.Count > 0 Then
+                    Dim s = From ac As simAIAcft In gAITrafficOnRunway Order By ac.DistanceFrom(gAcft)
                 End If
-                If _gTrafficOverRwy.Count > 0 Then
-                    Dim s1 = From ac As simAIAcft In _gTrafficOverRwy Order By ac.DistanceFrom(gAcft)
+                If gAITrafficOnOrOverRunway.Count > 0 Then
+                    Dim s1 = From ac As simAIAcft In gAITrafficOnOrOverRunway Order By ac.DistanceFrom(gAcft)
                 End If
             End If
         End SyncLock

@@ -49,20 +49,20 @@ Partial Public Module modSimGlobal
                 Dim RemovedGroundInfo As IEnumerable(Of FSUIPC.AIPlaneInfo)
 
                 'Check for removed traffic
-                GroundTrafficInfo = mAIGroundTraffic.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
+                GroundTrafficInfo = gTrafficGround.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
                 .Select(Function(x) x.AIPlaneInfo).ToList
 
                 RemovedGroundInfo = GroundTrafficInfo.Where(Function(x) Not TrafficList.Any(Function(y) x.ID = y.ID)) _
                 .Select(Function(z) z)
 
-                ' ToList builds the removed list before RemoveAll changes mAIGroundTraffic.
+                ' ToList builds the removed list before RemoveAll changes gTrafficGround.
                 ' Removed entries are matched by ObjectID against the simulator's plane ID.
-                gRemovedGroundTraffic = mAIGroundTraffic.Where(Function(x) RemovedGroundInfo.Any(Function(y) x.ObjectID = y.ID)) _
+                gRemovedGroundTraffic = gTrafficGround.Where(Function(x) RemovedGroundInfo.Any(Function(y) x.ObjectID = y.ID)) _
                 .Select(Function(z) z).ToList
 
                 'Remove aircraft from list
                 If gRemovedGroundTraffic.Count > 0 Then
-                    mAIGroundTraffic.RemoveAll(Function(x) gRemovedGroundTraffic.Any(Function(y) y.ObjectID = x.ObjectID))
+                    gTrafficGround.RemoveAll(Function(x) gRemovedGroundTraffic.Any(Function(y) y.ObjectID = x.ObjectID))
 
                     'Fire Event
                     If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
@@ -71,7 +71,7 @@ Partial Public Module modSimGlobal
                 End If
 
                 'Check for added traffic
-                GroundTrafficInfo = mAIGroundTraffic.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
+                GroundTrafficInfo = gTrafficGround.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
                 .Select(Function(x) x.AIPlaneInfo).ToList
 
                 ' The stored IDs are rebuilt after removal. Any ID not yet held becomes a new
@@ -82,7 +82,7 @@ Partial Public Module modSimGlobal
 
                 'Add new traffic
                 If gNewGroundTraffic.Count > 0 Then
-                    mAIGroundTraffic.AddRange(gNewGroundTraffic)
+                    gTrafficGround.AddRange(gNewGroundTraffic)
 
                     'Fire event
                     If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
@@ -95,7 +95,7 @@ Partial Public Module modSimGlobal
 
             Else  'Empty traffic list when aircraft altitude is >= maxAGL
                 ' Ground entries are dropped here without raising gAIGroundTrafficRemoved.
-                mAIGroundTraffic.Clear()
+                gTrafficGround.Clear()
 
             End If
             'Get airborne traffic list
@@ -105,18 +105,18 @@ Partial Public Module modSimGlobal
 
 
             'record removed and added Airborne traffic
-            AirborneTrafficInfo = mAIAirborneTraffic.Select(Function(x) x.AIPlaneInfo).ToList
+            AirborneTrafficInfo = gTrafficAirborne.Select(Function(x) x.AIPlaneInfo).ToList
 
             RemovedAirborneInfo = AirborneTrafficInfo.Where(Function(x) Not AirborneTrafficList.Any(Function(y) x.ID = y.ID)) _
             .Select(Function(z) z)
 
-            ' ToList builds the removed list before mAIAirborneTraffic is changed.
-            gRemovedAirborneTraffic = mAIAirborneTraffic.Where(Function(x) RemovedAirborneInfo.Any(Function(y) x.ObjectID = y.ID)) _
+            ' ToList builds the removed list before gTrafficAirborne is changed.
+            gRemovedAirborneTraffic = gTrafficAirborne.Where(Function(x) RemovedAirborneInfo.Any(Function(y) x.ObjectID = y.ID)) _
             .Select(Function(z) z).ToList
 
             'Remove aircraft from list
             If gRemovedAirborneTraffic.Count > 0 Then
-                mAIAirborneTraffic.RemoveAll(Function(x) gRemovedAirborneTraffic.Any(Function(y) y.ObjectID = x.ObjectID))
+                gTrafficAirborne.RemoveAll(Function(x) gRemovedAirborneTraffic.Any(Function(y) y.ObjectID = x.ObjectID))
 
                 'Fire event
                 If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
@@ -126,7 +126,7 @@ Partial Public Module modSimGlobal
 
 
             'Check for added traffic
-            AirborneTrafficInfo = mAIAirborneTraffic.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
+            AirborneTrafficInfo = gTrafficAirborne.Where(Function(x) x.AIPlaneInfo IsNot Nothing) _
             .Select(Function(x) x.AIPlaneInfo).ToList
 
             ' Each airborne plane whose ID is not already held is wrapped in a new simAIAcft.
@@ -136,7 +136,7 @@ Partial Public Module modSimGlobal
 
             'Add new traffic
             If gNewAirborneTraffic.Count > 0 Then
-                mAIAirborneTraffic.AddRange(gNewAirborneTraffic)
+                gTrafficAirborne.AddRange(gNewAirborneTraffic)
 
                 'Fire event
                 If gSim.MonitorAITraffic OrElse ForceAITrafficRefresh Then
@@ -156,9 +156,6 @@ Partial Public Module modSimGlobal
             gAITrafficRefreshInProgress = False
         End Try
     End Sub
-
-    Private mAIAirborneTraffic As New List(Of simAIAcft)
-    Private mAIGroundTraffic As New List(Of simAIAcft)
 
     ''' <summary>
     ''' This flag lets refresh and events run while monitoring is off. Nothing in this module resets

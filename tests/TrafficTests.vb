@@ -1,0 +1,63 @@
+Imports P2A2021
+
+Public Class TrafficTests
+
+    ' Lets the simulator link read the AI traffic (it does every second).
+    Private Shared Sub LetTheSimulatorLinkRun()
+        Dim t0 = Now
+        While (Now - t0).TotalSeconds < 1.5
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    Private Shared Function Runway28R() As Runway
+        Return FlightData.GetAirport("KSFO").GetRunway("28R")
+    End Function
+
+    ' An AI aircraft standing on 28R keeps the runway occupied for the tower's take-off checks
+    ' until it has taxied off it.
+    <Fact>
+    Public Sub RunwayIsOccupiedUntilTheTrafficHasLeftIt()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim ai As New FSUIPC.SimulatedAIPlane With {.ID = 7, .Latitude = 37.6211, .Longitude = -122.3752, .AltitudeFeet = 13, .HeadingTrue = 298, .OnGround = True, .ATCIdentifier = "UAL12"}
+                    FSUIPC.SimulatedSim.AITraffic.Add(ai)
+                    LetTheSimulatorLinkRun()
+                    Assert.False(gATCFlt.State.IsRunwayClear(Runway28R(), True))
+
+                    ai.Latitude = 37.6235 ' on the taxiway north of the runway
+                    LetTheSimulatorLinkRun()
+                    Assert.True(gATCFlt.State.IsRunwayClear(Runway28R(), True))
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
+    ' With the settings' final separation at three minutes, an AI aircraft on a 5 NM final to
+    ' 28R leaves the final occupied; one en route 30 NM away does not count.
+    <Fact>
+    Public Sub FinalIsOccupiedByTrafficWithinTheSeparation()
+        RunWithin(30,
+            Sub()
+                Dim separation = AITrafficFinalSeparationSeconds
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    AITrafficFinalSeparationSeconds = 180
+                    FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 8, .Latitude = 37.5744, .Longitude = -122.2642, .AltitudeFeet = 1600, .HeadingTrue = 298, .GroundSpeedKnots = 140, .ATCIdentifier = "UAL34"})
+                    FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 9, .Latitude = 37.9, .Longitude = -121.8, .AltitudeFeet = 8000, .HeadingTrue = 60, .GroundSpeedKnots = 250, .ATCIdentifier = "DAL56"})
+                    LetTheSimulatorLinkRun()
+                    ' The check samples the traffic on its first call and every third call after.
+                    Dim clear = Enumerable.Range(0, 3).Select(Function(i) gATCFlt.State.IsFinalClear(Runway28R())).Last
+                    Assert.False(clear)
+                    Assert.Equal({"UAL34"}, gAITrafficOnFinal.Select(Function(a) a.ATCIdentifier))
+                Finally
+                    AITrafficFinalSeparationSeconds = separation
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+End Class
