@@ -23,9 +23,9 @@ Public Module modWXGlobals
 End Module
 
 ''' <summary>
-''' The weather of airports for ATC, from the simulator while it is connected. Reports are kept for
-''' gWXRefreshTime minutes; a report that differs from the one kept raises WeatherChanged, and each
-''' refresh period ends with WeatherRefreshed.
+''' The weather of airports for ATC, from the source chosen in the settings (the simulator unless
+''' another is chosen). Reports are kept for gWXRefreshTime minutes; a report that differs from the
+''' one kept raises WeatherChanged, and each refresh period ends with WeatherRefreshed.
 ''' </summary>
 Public Class XPWeather
 
@@ -57,9 +57,22 @@ Public Class XPWeather
 
         Dim wx As METAR = Nothing
         Try
-            If gSim IsNot Nothing AndAlso gSim.IsConnected AndAlso SIMWeather.IsConnectedToSim Then
-                wx = New SIMWeather().GetSimWeather(ICAO)
-            End If
+            ' The source chosen in the settings (frmConfig's weather buttons); the add-ons' readers
+            ' read their files in the folders the settings name. NOAA's reports are downloaded
+            ' (METARXMLDoc): no download is made, so that source fails as a failed download, with no
+            ' report. Any other value (none chosen, "SIM") takes the simulator's weather.
+            Select Case gCurWxSource
+                Case "ASN" : wx = New SIMWeather().GetASNWeather(ICAO)
+                Case "OPUS" : wx = New SIMWeather().GetOPUSWeather(ICAO)
+                Case "FSGRW" : wx = New SIMWeather().GetFSGRWeather(ICAO)
+                Case "REX" : wx = New SIMWeather().GetREXWeather(ICAO)
+                Case "NOAA"
+                    Trace.WriteLine("Weather for " & ICAO & ": no NOAA download")
+                Case Else
+                    If gSim IsNot Nothing AndAlso gSim.IsConnected AndAlso SIMWeather.IsConnectedToSim Then
+                        wx = New SIMWeather().GetSimWeather(ICAO)
+                    End If
+            End Select
         Catch ex As Exception
             Trace.WriteLine("Weather for " & ICAO & " failed: " & ex.Message)
             wx = Nothing
@@ -74,8 +87,22 @@ Public Class XPWeather
         Return wx
     End Function
 
-    ''' <summary>The station's terminal forecast text; no source of forecasts is joined, so "".</summary>
+    ''' <summary>
+    ''' The station's terminal forecast text from the chosen source's forecast reader (ASN, OPUS,
+    ''' REX files); "" for the others: the simulator gives no forecast, FSGRW has no forecast
+    ''' reader, and NOAA's forecasts would be downloaded.
+    ''' </summary>
     Public Shared Function GetTAF(ICAO As String) As String
+        If String.IsNullOrEmpty(ICAO) Then Return ""
+        Try
+            Select Case gCurWxSource
+                Case "ASN" : Return New SIMWeather().GetASNTAF(ICAO)
+                Case "OPUS" : Return New SIMWeather().GetOPUSTAF(ICAO)
+                Case "REX" : Return New SIMWeather().GetREXTAF(ICAO)
+            End Select
+        Catch ex As Exception
+            Trace.WriteLine("Forecast for " & ICAO & " failed: " & ex.Message)
+        End Try
         Return ""
     End Function
 

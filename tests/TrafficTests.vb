@@ -60,4 +60,26 @@ Public Class TrafficTests
                 End Try
             End Sub)
     End Sub
+
+    ' The airport information window's METAR line is the simulator's weather in METAR form.
+    <Fact>
+    Public Sub MetarLineShowsTheSimulatorsWeather()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    FSUIPC.SimulatedSim.WindDirection = 280
+                    FSUIPC.SimulatedSim.TemperatureC = -3
+                    FSUIPC.SimulatedSim.VisibilityMeters = 4000
+                    gForceWxUpdate = True
+                    Using f As New frmAptInfo
+                        f.Show()
+                        f.Airport = FlightData.GetAirport("KSFO", True, True)
+                        Assert.Matches("^KSFO \d{6}Z 28005KT 4000 M03/08 A2992$", f.lblMETARStr.Text)
+                    End Using
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
 End Class
