@@ -284,7 +284,7 @@ Namespace FSUIPC
     ''' <summary>One AI plane, its values taken from the simulated traffic at the last refresh and
     ''' relative ones (bearing, distance) from the simulated user aircraft.</summary>
     Public Class AIPlaneInfo
-        Private _src As SimulatedAIPlane
+        Friend _src As SimulatedAIPlane
 
         Public Sub New(pointer As Long)
             _src = SimulatedSim.AITraffic.Find(Function(a) a.ID = pointer)
@@ -456,14 +456,15 @@ Namespace FSUIPC
             RefreshAITrafficInformation(True, True)
         End Sub
 
-        ''' <summary>Takes the simulated traffic; planes keep their AIPlaneInfo between refreshes.</summary>
+        ''' <summary>Takes the simulated traffic; planes keep their AIPlaneInfo between refreshes, with the latest state.</summary>
         Public Sub RefreshAITrafficInformation(includeGroundTraffic As Boolean, includeAirborneTraffic As Boolean)
             _ground = includeGroundTraffic
             _air = includeAirborneTraffic
             Dim now = SimulatedSim.AITraffic.ToList()
             _planes.RemoveAll(Function(p) Not now.Any(Function(a) a.ID = p.ID))
             For Each a In now
-                If Not _planes.Any(Function(p) p.ID = a.ID) Then _planes.Add(New AIPlaneInfo(a))
+                Dim known = _planes.Find(Function(p) p.ID = a.ID)
+                If known Is Nothing Then _planes.Add(New AIPlaneInfo(a)) Else known._src = a
             Next
         End Sub
 
