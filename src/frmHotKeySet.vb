@@ -394,11 +394,11 @@ Public Class frmHotKeySet
                 m_modVal = 0
                 txtKeyCode.Text = ""
             Case Else
-                ' KeyData is KeyCode combined with the modifier bits, and KeyValue is the KeyCode
-                ' number, so the difference leaves only the modifiers. Ctrl+F5 gives 0x20074 -
-                ' 0x74 = 0x20000, which is Keys.Control. Ctrl+Alt gives 0x60000, which matches no
-                ' case below, so the box shows the bare key name but m_modVal keeps both bits.
-                m_modVal = e.KeyData - e.KeyValue
+                ' The modifier bits of KeyData (KeyValue carries them too under mono, so KeyData
+                ' less KeyValue would lose them). Ctrl+F5 gives 0x20000, which is Keys.Control.
+                ' Ctrl+Alt gives 0x60000, which matches no case below, so the box shows the bare
+                ' key name but m_modVal keeps both bits.
+                m_modVal = e.Modifiers
                 m_keycodeVal = e.KeyCode
                 m_keycode = e.KeyCode.ToString
                 ' Right marks Control and Left marks Alt, the same labels SetFormValues uses for

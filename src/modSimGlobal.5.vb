@@ -90,7 +90,14 @@ Partial Public Module modSimGlobal
         Dim strTitle As String = String.Empty
         ' Get the handle of the foreground window.
 
-        Dim intHandle As IntPtr = GetForegroundWindow()
+        Dim intHandle As IntPtr
+        Try
+            intHandle = GetForegroundWindow()
+        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            ' No user32 (mono on Linux): hotkeys are seen only while this program has focus, so the
+            ' foreground window is its active form.
+            Return If(Form.ActiveForm Is Nothing, strTitle, Form.ActiveForm.Text)
+        End Try
         ' Obtain the length of the text in the window.
 
         Dim intLength As Integer = GetWindowTextLength(intHandle) + 1
