@@ -2,13 +2,14 @@ Partial Public Class frmConfig
 
     ''' <summary>
     ''' The copilot-respond-to-radio key or joystick button was pressed while the settings window is
-    ''' open: the Copilot Responds To Radio option is switched (its CheckedChanged saves it).
+    ''' open: the main window has switched the Copilot Responds To Radio option, and the box follows
+    ''' it (its CheckedChanged applies the option's rules).
     ''' </summary>
     Private Sub CopilotRespondToRadioBtn_Checked(sender As Object, e As EventArgs)
         If chkCopilotRespondsToRadio.InvokeRequired Then
-            chkCopilotRespondsToRadio.Invoke(New Action(Sub() chkCopilotRespondsToRadio.Checked = Not chkCopilotRespondsToRadio.Checked))
+            chkCopilotRespondsToRadio.Invoke(New Action(Sub() chkCopilotRespondsToRadio.Checked = gCopilotRespondsToRadio))
         Else
-            chkCopilotRespondsToRadio.Checked = Not chkCopilotRespondsToRadio.Checked
+            chkCopilotRespondsToRadio.Checked = gCopilotRespondsToRadio
         End If
     End Sub
 

@@ -141,11 +141,12 @@ Partial Public Class frmP2AMain
     End Sub
 
     ''' <summary>
-    ''' Restores the saved size, place and splitters, then puts the moving map in the left pane.
+    ''' Puts the moving map in the left pane (which places the splitter for it), then restores the
+    ''' saved size, place and splitters.
     ''' </summary>
     Private Sub InitMainFormLayout()
-        LoadFormSettings()
         frmP2AMainBetter_GlobalMapDisplaysRefresh(1)
+        LoadFormSettings()
     End Sub
 
     ''' <summary>

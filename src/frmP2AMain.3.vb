@@ -173,6 +173,7 @@ Partial Public Class frmP2AMain
 
             SavePhraseWindowData()
             SaveSpeechAssistantData()
+            frmP2AMain_Closing()
 
             ' This goes after the owned windows are closed. When the conversation file is enabled,
             ' the closing message is appended to it as well.
@@ -226,7 +227,7 @@ Partial Public Class frmP2AMain
             mCenterScreenPos.Y = Val(gAppDataMgr.GetValue(My.Resources.ParmData_MainY, ""))
             mLastFormPosChangedBottom = Val(gAppDataMgr.GetValue(My.Resources.ParmData_ShrinkerBottom, ""))
             mLastFormPosChangedLeft = Val(gAppDataMgr.GetValue(My.Resources.ParmData_ShrinkerLeft, ""))
-            miBottomSplitterSavedDist = Val(gAppDataMgr.GetValue(My.Resources.ParmData_MainX_BottomSplitterDist, ""))
+            miBottomSplitterSavedDist = Val(gAppDataMgr.GetValue(My.Resources.ParmData_ParentFormBottom, ""))
             miLeftRightSplitterSavedDist = Val(gAppDataMgr.GetValue(My.Resources.ParmData_MainX_LeftRightSplitterDist, ""))
             ' The bottom splitter is at least 620. The left-right distance falls back to it when
             ' unsaved.

@@ -26,55 +26,57 @@ Partial Public Class frmP2AMain
         gAppDataMgr.SetValue(NameOf(splitMain), IIf(splitMain.Visible, "1", "0"), True)
 
         ' Saved sizes are floored at 100 pixels, so a saved height of 80 is written as "100".
+        ' The keys are those LoadFormSettings (frmP2AMain.3) reads back: the width under
+        ' ParentFormLeft and the height under ParentFormTop.
         If mSavedHeight > 0 Then
-            gAppDataMgr.SetValue("", CStr(Max(100, mSavedHeight)), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormTop, CStr(Max(100, mSavedHeight)), True)
         Else
-            gAppDataMgr.SetValue("", CStr(Max(100, Me.Height)), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormTop, CStr(Max(100, Me.Height)), True)
         End If
 
         If mSavedWidth > 0 Then
-            gAppDataMgr.SetValue("", CStr(Max(100, mSavedWidth)), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormLeft, CStr(Max(100, mSavedWidth)), True)
         Else
-            gAppDataMgr.SetValue("", CStr(Max(100, Me.Width)), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormLeft, CStr(Max(100, Me.Width)), True)
         End If
 
-        gAppDataMgr.SetValue("", CStr(splitMain.SplitterDistance), True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_MainSplitter, CStr(splitMain.SplitterDistance), True)
 
         If gAllowNegativeScreenLocations Then
             ' Point.IsEmpty is true only at (0,0), so a saved location exactly at the screen
             ' origin falls back to the current Location.
             If Not mSavedLocation.IsEmpty Then
-                gAppDataMgr.SetValue("", CStr(mSavedLocation.X), True)
-                gAppDataMgr.SetValue("", CStr(mSavedLocation.Y), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormX, CStr(mSavedLocation.X), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormY, CStr(mSavedLocation.Y), True)
             Else
-                gAppDataMgr.SetValue("", CStr(Location.X), True)
-                gAppDataMgr.SetValue("", CStr(Location.Y), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormX, CStr(Location.X), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormY, CStr(Location.Y), True)
             End If
-            gAppDataMgr.SetValue("", CStr(mSavedLocation2.X), True)
-            gAppDataMgr.SetValue("", CStr(mSavedLocation2.Y), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_MainX, CStr(mSavedLocation2.X), True)
+            gAppDataMgr.SetValue(My.Resources.ParmData_MainY, CStr(mSavedLocation2.Y), True)
         Else
             If Not mSavedLocation.IsEmpty Then
-                gAppDataMgr.SetValue("", CStr(Max(0, mSavedLocation.X)), True)
-                gAppDataMgr.SetValue("", CStr(Max(0, mSavedLocation.Y)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormX, CStr(Max(0, mSavedLocation.X)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormY, CStr(Max(0, mSavedLocation.Y)), True)
             Else
-                gAppDataMgr.SetValue("", CStr(Max(0, Location.X)), True)
-                gAppDataMgr.SetValue("", CStr(Max(0, Location.Y)), True)
-                gAppDataMgr.SetValue("", CStr(Max(0, mSavedLocation2.X)), True)
-                gAppDataMgr.SetValue("", CStr(Max(0, mSavedLocation2.Y)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormX, CStr(Max(0, Location.X)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormY, CStr(Max(0, Location.Y)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_MainX, CStr(Max(0, mSavedLocation2.X)), True)
+                gAppDataMgr.SetValue(My.Resources.ParmData_MainY, CStr(Max(0, mSavedLocation2.Y)), True)
             End If
         End If
 
-        gAppDataMgr.SetValue("", CStr(Max(100, mSavedExtent1)), True)
-        gAppDataMgr.SetValue("", CStr(Max(100, mSavedExtent2)), True)
-        gAppDataMgr.SetValue("", CStr(mSavedValue1), True)
-        gAppDataMgr.SetValue("", CStr(mSavedValue2), True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_ShrinkerBottom, CStr(Max(100, mSavedExtent1)), True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_ShrinkerLeft, CStr(Max(100, mSavedExtent2)), True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_MainX_BottomSplitterDist, CStr(mSavedValue1), True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_MainX_LeftRightSplitterDist, CStr(mSavedValue2), True)
 
         gAppDataMgr.SetValue(NameOf(splitSpeechAssistant), CStr(splitSpeechAssistant.SplitterDistance), True)
 
         ' Screen.FromControl picks the screen holding the largest part of the form, so its device
         ' name is the monitor the window mostly sits on.
         s = Screen.FromControl(Me)
-        gAppDataMgr.SetValue("", s.DeviceName, True)
+        gAppDataMgr.SetValue(My.Resources.ParmData_FirstMonName, s.DeviceName, True)
 
     End Sub
 
@@ -127,7 +129,8 @@ Partial Public Class frmP2AMain
 
             Dim intSplit As Integer
 
-            intSplit = CInt(Val(gAppDataMgr.GetValue(NameOf(splitMain), "")))
+            ' The bottom splitter as the window's closing saved it (frmP2AMain_FormClosing).
+            intSplit = CInt(Val(gAppDataMgr.GetValue(My.Resources.ParmData_ParentFormBottom, "")))
 
             ' A stored value of zero or less leaves the designer distance; positive values are
             ' raised to at least 620, so 500 becomes 620.
@@ -145,6 +148,16 @@ Partial Public Class frmP2AMain
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' The copilot-respond-to-radio key or joystick button switches the copilot's answering to the
+    ''' radio, kept under the key the start-up reads it with (GetDBSettings); an open settings window's
+    ''' box follows it (frmConfig.19).
+    ''' </summary>
+    Private Sub OnCopilotRespondToRadioButtonPressed(sender As Object, e As EventArgs)
+        gCopilotRespondsToRadio = Not gCopilotRespondsToRadio
+        gAppDataMgr.SetBooleanValue(acab("577a3d08-6bfc-45aa-8c7a-7ee14a72e2bc"), gCopilotRespondsToRadio, True)
     End Sub
 
     Private Sub SimPausedChanged(paused As Boolean)

@@ -54,7 +54,7 @@ Partial Public Class frmP2AMain
         gLaunchSpeechAssistantAsChildWindow = gAppDataMgr.GetBooleanValue(NameOf(gLaunchSpeechAssistantAsChildWindow), False)
 
 
-        Dim PlaceOnTop As Boolean? = gAppDataMgr.GetBooleanValue(NameOf(PlaceOnTop), False)
+        Dim PlaceOnTop As Boolean? = gAppDataMgr.GetBooleanValue("BROUGHT_TO_FRONT", False)
         ' A Nothing value takes the Else branch, leaving the window not topmost.
         If PlaceOnTop Then
             ' The button colour shows whether the window is topmost.
@@ -92,14 +92,12 @@ Partial Public Class frmP2AMain
 
         InitSpeechOutputKey()
 
-        InitCopilotRespondToRadioKey()
-
         InitCopilotRespondToRadioJoyStick()
 
         AddHandler SpeechOutputKeyPressed, AddressOf OnSpeechOutputKeyPressed
         AddHandler PublishRequestReceived, AddressOf OnPublishRequestReceived
 
-        Dim ysnStayCentered As Boolean? = gAppDataMgr.GetBooleanValue(NameOf(gStayCenteredOnZoom), False)
+        Dim ysnStayCentered As Boolean? = gAppDataMgr.GetBooleanValue("StayCenteredOnZoom", False)
         ' A missing value is treated as False.
         If Not ysnStayCentered.HasValue Then
             gStayCenteredOnZoom = False
@@ -131,7 +129,7 @@ Partial Public Class frmP2AMain
         gMinChatterPause = Math.Max(Math.Min(Val(gAppDataMgr.GetValue(NameOf(gMinChatterPause), "15")), gMaxChatterPause), 1)
 
         ' Val returns 0 for a missing or non-numeric value, so no stored units gives 0.
-        gUnitsOfMeasure = CInt(Val(gAppDataMgr.GetValue(NameOf(gUnitsOfMeasure), "")))
+        gUnitsOfMeasure = CInt(Val(gAppDataMgr.GetValue("UnitsOfMeasure", "")))
 
         Dim sVal As String = gAppDataMgr.GetValue(NameOf(gVFRPatternSizeAdjustment), "")
 
@@ -218,6 +216,10 @@ Partial Public Class frmP2AMain
 
         gEnableCopilotRespondToRadioBtn = CBool(gAppDataMgr.GetBooleanValue(NameOf(gEnableCopilotRespondToRadioBtn), False))
         gEnableCopilotRespondToRadioHotKey = CBool(gAppDataMgr.GetBooleanValue(NameOf(gEnableCopilotRespondToRadioHotKey), False))
+        ' The key is registered once its enable flag is read; the key and the joystick button switch
+        ' the copilot's answering (OnCopilotRespondToRadioButtonPressed).
+        InitCopilotRespondToRadioKey()
+        AddHandler CopilotRespondToRadioButtonPressed, AddressOf OnCopilotRespondToRadioButtonPressed
 
         gSayItBtnNum = CShort(Val(gAppDataMgr.GetValue(NameOf(gSayItBtnNum), "0")))
         gSayItJoyNum = CShort(Val(gAppDataMgr.GetValue(NameOf(gSayItJoyNum), "0")))
@@ -287,8 +289,8 @@ Partial Public Class frmP2AMain
             gMiniJoyName = ""
         End If
         gMiniJoyGuid = Guid.Parse(gAppDataMgr.GetValue(NameOf(gMiniJoyGuid), Guid.Empty.ToString()))
-        gMiniKeyCode = CInt(Val(gAppDataMgr.GetValue(NameOf(gMiniKeyCode), "")))
-        gMiniKeyMod = CInt(Val(gAppDataMgr.GetValue(NameOf(gMiniKeyMod), "")))
+        gMiniKeyCode = CInt(Val(gAppDataMgr.GetValue("MiniKeyValue", "")))
+        gMiniKeyMod = CInt(Val(gAppDataMgr.GetValue("MiniKeyModifier", "")))
 
         gMinimizeToTaskBar = CBool(gAppDataMgr.GetBooleanValue(NameOf(gMinimizeToTaskBar), False))
         gMinimizeBtnToTaskBar = CBool(gAppDataMgr.GetBooleanValue(NameOf(gMinimizeBtnToTaskBar), False))

@@ -16,8 +16,8 @@ Public Module modControlsGlobal
 		Dim gMiniKeyModifiers As Integer
 
 		If Not gMiniKey Is Nothing Then
-			gMiniKeyCode = Val(gAppDataMgr.GetValue("MiniKeyCode", ""))
-			gMiniKeyModifiers = CInt(Val(gAppDataMgr.GetValue("MiniKeyModifiers", "")))
+			gMiniKeyCode = Val(gAppDataMgr.GetValue("MiniKeyValue", ""))
+			gMiniKeyModifiers = CInt(Val(gAppDataMgr.GetValue("MiniKeyModifier", "")))
 			gMiniKey.RegisterHotKey(CType(CInt(gMiniKeyCode), Keys), CType(gMiniKeyModifiers, ModifierKeys), True)
 		End If
 	End Sub

@@ -520,7 +520,7 @@ Module modP2AEventGlobal
             If gEnableCopilotRespondToRadioHotKey Then
                 ' The values are kept in globals, so other code sees the same code and modifier
                 ' that were registered here.
-                gCopilotRespondToRadioKeyCode = Val(gAppDataMgr.GetValue("CopilotRespondToRadioKeyCode", ""))
+                gCopilotRespondToRadioKeyCode = Val(gAppDataMgr.GetValue("CopilotRespondToRadioKeyVal", ""))
                 gCopilotRespondToRadioKeyMod = Val(gAppDataMgr.GetValue("CopilotRespondToRadioKeyMod", ""))
                 ' Remove-then-add keeps repeated initialisation from raising the event twice per
                 ' key press.
