@@ -218,16 +218,15 @@ Partial Public Class frmP2AMain
         ' The geometry being left is saved first so that the other branch can restore it on the
         ' next toggle.
         If Not splitMain.Visible Then
-            FullSizeHeight = Me.Height
-            FullSizeLocation = Location
-            FullSizeWidth = Me.Width
-            BottomSplitterDistance = CInt(splitBottom.SplitterDistance)
-            ' The restored size is capped at 600 by 600.
-            Height = CInt(Math.Min(MiniSizeHeight, 600))
-            Width = CInt(Math.Min(MiniSizeWidth, 600))
-            Location = MiniSizeLocation
+            MiniSizeHeight = Me.Height
+            MiniSizeLocation = Location
+            MiniSizeWidth = Me.Width
+            MiniSizeBottomSplitterDistance = CInt(splitBottom.SplitterDistance)
+            Height = FullSizeHeight
+            Width = FullSizeWidth
+            Location = FullSizeLocation
             ' Max(0, ...) keeps the splitter distance from going negative.
-            splitBottom.SplitterDistance = CInt(Math.Max(0, MiniSizeBottomSplitterDistance))
+            splitBottom.SplitterDistance = CInt(Math.Max(0, BottomSplitterDistance))
 
             splitMain.Visible = True
             panelRight.Visible = True
@@ -236,23 +235,29 @@ Partial Public Class frmP2AMain
         Else
             ' Any error here is traced and swallowed, so the layout may be left half switched.
             Try
-                MiniSizeHeight = Me.Height
-                MiniSizeLocation = Me.Location
-                MiniSizeWidth = Me.Width
-                MiniSizeBottomSplitterDistance = CInt(Math.Max(0, splitBottom.SplitterDistance))
+                FullSizeHeight = Me.Height
+                FullSizeLocation = Me.Location
+                FullSizeWidth = Me.Width
+                BottomSplitterDistance = CInt(Math.Max(0, splitBottom.SplitterDistance))
+                ' Never minimised yet: the strip is the window without its map pane.
+                If MiniSizeHeight = 0 Then
+                    MiniSizeHeight = Me.Height - splitMain.Height
+                    MiniSizeWidth = Me.Width
+                    MiniSizeBottomSplitterDistance = BottomSplitterDistance
+                End If
                 splitMain.Visible = False
                 panelRight.Visible = False
 
-                Height = FullSizeHeight
-                Width = FullSizeWidth
+                Height = MiniSizeHeight
+                Width = MiniSizeWidth
                 ' A saved location of (0,0) counts as unset. The window is then dropped so its
                 ' bottom meets the screen bottom, e.g. screen height 1080 and height 200 give Y =
                 ' 880.
-                If FullSizeLocation.X = 0 AndAlso FullSizeLocation.Y = 0 Then
-                    FullSizeLocation.Y = Screen.FromControl(Me).Bounds.Height - FullSizeHeight
+                If MiniSizeLocation.X = 0 AndAlso MiniSizeLocation.Y = 0 Then
+                    MiniSizeLocation.Y = Screen.FromControl(Me).Bounds.Height - MiniSizeHeight
                 End If
-                Location = FullSizeLocation
-                splitBottom.SplitterDistance = CInt(Math.Max(0, BottomSplitterDistance))
+                Location = MiniSizeLocation
+                splitBottom.SplitterDistance = CInt(Math.Max(0, MiniSizeBottomSplitterDistance))
                 btnMini.Image = Resources.UpArrow16TransLtBlue
             Catch ex As Exception
                 Trace.WriteLine("Minimizing (Bottom) Left")

@@ -13,7 +13,12 @@ Imports NAudio.Wave
 Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 
-    Private uc_fltpln As ucFltPln
+    ''' <summary>The flight planner the FPL button opens (Nothing until it is first opened).</summary>
+    Private ReadOnly Property uc_fltpln As ucFltPln
+        Get
+            Return objFlightPlanning
+        End Get
+    End Property
 
     Private frmConfig As frmConfig
 
@@ -514,7 +519,7 @@ Partial Public Class frmP2AMain
                     Case 3
                         ucMap1.btnSearch.Select()
                     Case 4
-                        uc_fltpln.dispClimbRate.Select()
+                        If uc_fltpln IsNot Nothing Then uc_fltpln.dispClimbRate.Select()
                 End Select
             Else
                 Dim focusedControl As Control = FindFocusedControl(Me.ActiveControl)

@@ -134,8 +134,9 @@ Partial Public Class frmP2AMain
     End Sub
     Private Sub btnClearSpeechText_Click(sender As Object, e As EventArgs) Handles btnClearSpeechText.Click
 
-        ' Recent communications are saved before the speech text is cleared.
+        ' Recent communications are saved before the conversation and the speech text are cleared.
         SaveRecentCommumications()
+        ClearConversationText()
 
         If gATCListener IsNot Nothing Then
             If gATCListener.ATCController IsNot Nothing Then
