@@ -33,7 +33,7 @@ Partial Public Class frmConfig
         Dim xpRoot As String = lblXP115RootDir.Text
         ' The chosen folder may be the simulator root or its drop folder itself, so the drop
         ' folder is appended only when it is not already the last part.
-        If Not xpRoot.ToLower.EndsWith(AC_DROP_DIR) Then xpRoot &= AC_DROP_DIR
+        If Not xpRoot.ToLower.EndsWith(AC_DROP_DIR.ToLower) Then xpRoot &= AC_DROP_DIR
         If Not IO.Directory.Exists(xpRoot) Then
             ' When the drop folder is absent, the click ends here and nothing is copied.
             Dim dr As DialogResult = MessageBox.Show(Me, "Missing Aircraft Folder; default installation used.", gAppName, MessageBoxButtons.OK)
@@ -69,7 +69,7 @@ Partial Public Class frmConfig
 
     Private Sub btnDeactivate_Click(sender As Object, e As EventArgs) Handles btnDeactivate.Click
         Dim sCurHwId As String = LicHelper.GetCurrentHardwareId
-        Dim sUserKey As String = mAppSettings.GetProperty(P2ALicMgr.AppSetting.LicenseKey.ToString)
+        Dim sUserKey As String = mAppSettings.GetProperty(LicenceSettings.kLicenseKeyValue)
 
         ' Keys that are not exactly 29 characters return silently without contacting the licence
         ' service.
@@ -129,7 +129,8 @@ Partial Public Class frmConfig
                 End If
             End Using
         Catch ex As Exception
-
+            ' A server that refuses or cannot be reached is reported as the licence dialog reports it.
+            MessageBox.Show("Could not deactivate this license : " & ex.Message, gAppName, MessageBoxButtons.OK)
         End Try
     End Sub
 

@@ -76,8 +76,8 @@ Partial Public Class frmConfig
     Private Const ATC_VOICES_FILE As String = "ATCVoices.xml"
 
     ' The folder under the X-Plane root the plugin is copied into ("Missing Aircraft Folder" when
-    ' absent); lower case, as the chosen path is lowered before it is compared with it.
-    Private Const AC_DROP_DIR As String = "\aircraft"
+    ' absent), named as X-Plane names it; the chosen path is compared with it in lower case.
+    Private Const AC_DROP_DIR As String = "\Aircraft"
 #End Region
 
 End Class
