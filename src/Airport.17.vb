@@ -71,11 +71,11 @@ Partial Public Class Airport
             ' Without an ENTRY point, the next waypoint is picked from the aircraft's bearing to
             ' each leg; with one, the route starts at its first point.
             If (From w In Appr.ActiveApproachRoute Where w.Identifier = "ENTRY" Select w).FirstOrDefault Is Nothing Then
-              Dim UpwindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "UPWIND" Select w).FirstOrDefault
-              Dim DownwindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "DOWNWIND" Select w).FirstOrDefault
-              Dim FinalPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "FINAL" Select w).FirstOrDefault
-              Dim BasePt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "BASE" Select w).FirstOrDefault
-              Dim CrosswindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "CROSSWIND" Select w).FirstOrDefault
+              Dim UpwindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "PtPerp2Rwy" Select w).FirstOrDefault
+              Dim DownwindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "PtDownwind" Select w).FirstOrDefault
+              Dim FinalPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "PtTurntoFinal" Select w).FirstOrDefault
+              Dim BasePt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "PtBase" Select w).FirstOrDefault
+              Dim CrosswindPt As FPWpt = (From w In Appr.ActiveApproachRoute Where w.Identifier = "XwindLine" Select w).FirstOrDefault
               Dim CrsToUpwind As Integer = Geo.GetMagneticCourseDegrees(CurPos, UpwindPt.Position, MagVar.Value)
               Dim CrsToDownwind As Integer = Geo.GetMagneticCourseDegrees(CurPos, DownwindPt.Position, MagVar.Value)
               Dim CrsToBase As Integer = Geo.GetMagneticCourseDegrees(CurPos, BasePt.Position, MagVar.Value)

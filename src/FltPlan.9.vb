@@ -206,7 +206,7 @@ Partial Public Class FltPlan
                             End If
 
                             If Me.Route.Count > 0 Then
-                                Dim waybefore = Me.Route.Where(Function(q) q.OwnerType <> FPWptOwnerType.APPR).FirstOrDefault
+                                Dim waybefore = Me.Route.Where(Function(q) q.OwnerType = FPWptOwnerType.APPR).FirstOrDefault
                                 If waybefore Is Nothing Then
                                     waybefore = Me.ActiveApproachPlan.ActiveWaypoints.Where(Function(q) q.OwnerType <> FPWptOwnerType.APPR).FirstOrDefault
                                 End If

@@ -60,8 +60,9 @@ Public Class frmWptOptions
         btnRemove.Click, btnInsertAfter.Click, btnInsertBefore.Click
 
         RaiseEvent WaypointOptionsButtonClicked(CType(sender, Button), e)
-        ' Only hidden, not closed, so this instance can be shown again for another waypoint.
-        Me.Hide()
+        ' Only hidden, not closed, so this instance can be shown again for another waypoint: setting
+        ' DialogResult ends ShowDialog and gives the owner back its input (hiding a modal form does not).
+        Me.DialogResult = If(sender Is btnCancel, DialogResult.Cancel, DialogResult.OK)
     End Sub
 #End Region
 

@@ -21,12 +21,18 @@ Public Class ucAirwaySelect
                 btnLoad.Visible = False
                 btnUnload.Visible = True
             End If
+            If value Is Nothing Then
+                ' Validate and File may open the dialog before a waypoint was chosen: no airways.
+                bsAirways.DataSource = Nothing
+                ResumeLayout()
+                Exit Property
+            End If
             dispFromWpt.RightText = value.Identifier
 
             Dim fromID As Integer = 0
             ' A NavFix_Id of 0 means the waypoint is not linked to a nav fix, so the nearest match
             ' by identifier and position is used. If none is found, the airway list is cleared.
-            If value.NavFix_Id = 0 Then
+            If Not value.NavFix_Id.HasValue OrElse value.NavFix_Id = 0 Then
                 Dim fromNF = FlightData.GetNearestNavFix(value.Identifier, value.Position)
                 If fromNF IsNot Nothing Then fromID = fromNF.Id
             Else
@@ -66,7 +72,7 @@ Public Class ucAirwaySelect
         SelectedAirway = bsAirways.Current
         Select Case Action
             Case "LOAD"
-                Dim nextWpts = SelectedAirway.AirwaySegments.Where(Function(asg) asg.NavFix2_Id <> FromWaypoint.NavFix_Id).
+                Dim nextWpts = SelectedAirway.AirwaySegments.Where(Function(asg) asg.NavFix2_Id <> FromWaypoint.NavFix_Id.GetValueOrDefault).
                                 Select(Function(asg) asg.NavFix2).ToList
                 bsToWaypoints.DataSource = nextWpts.OrderBy(Function(x) x.Identifier).ToList
                 bsToWaypoints.ResetBindings(False)

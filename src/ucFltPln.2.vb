@@ -195,6 +195,10 @@ Partial Public Class ucFltPln
 
             Case MAP_
                 gOnMapCenterRequest(_frmWptOptions.ActiveWaypoint.Position)
+
+            Case _frmWptOptions.btnInsertAfter.Name, _frmWptOptions.btnInsertBefore.Name
+                InsertUserWaypoint(_frmWptOptions.ActiveWaypoint, Btn.Name = _frmWptOptions.btnInsertAfter.Name)
+                gOnGPSFlightPlanChanged(bsFltPln.Current)
         End Select
 
         ' The options form is hidden after every action, including refused ones.

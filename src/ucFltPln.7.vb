@@ -12,9 +12,10 @@ Partial Public Class ucFltPln
     Private Const DCT_ As String = "btnRemoveAirway"
     Private Const DEL_ As String = "btnRemove"
     Private Const MAP_ As String = "btnShowOnMap"
-    ' Actions of the airway dialog: load (add) or unload (remove) an airway.
-    Private Const VALIDATE_ As String = "LOAD"
-    Private Const FILE_ As String = "UNLOAD"
+    ' Actions of the airway dialog: Validate (the plan is validated; an airway may be loaded) and
+    ' File (the plan is filed with ATC; an airway may be unloaded).
+    Private Const VALIDATE_ As String = frmAirwaySelect.VALIDATE_
+    Private Const FILE_ As String = frmAirwaySelect.FILE_
 
     ' Numpad titles, which tell what an entry sets.
     Private Const c_Flight_Plan_Cruise_Altitude As String = "Flight Plan Cruise Altitude"
@@ -91,6 +92,23 @@ Partial Public Class ucFltPln
         fp.SetActiveSTARPlan(Nothing)
         fp.ActiveApproachPlan = Nothing
         If Announce Then gOnGPSFlightPlanChanged(fp)
+    End Sub
+
+    ''' <summary>
+    ''' Inserts after or before the waypoint the fix whose identifier is entered on the alpha pad
+    ''' (the one of that name nearest the waypoint), among the plan's own route waypoints.
+    ''' </summary>
+    Private Sub InsertUserWaypoint(ByVal Wpt As FPWpt, ByVal After As Boolean)
+        Dim fp As FltPlan = TryCast(bsFltPln.Current, FltPlan)
+        If Wpt Is Nothing OrElse fp Is Nothing Then Exit Sub
+        dlgAlphaPad.Text = "Enter Waypoint ID"
+        dlgAlphaPad.Clear()
+        If dlgAlphaPad.ShowDialog(Me) <> DialogResult.OK OrElse String.IsNullOrWhiteSpace(dlgAlphaPad.Value) Then Exit Sub
+        Dim Fix As NavFix = FlightData.GetNearestNavFix(dlgAlphaPad.Value.Trim.ToUpper, Wpt.Position)
+        If Fix Is Nothing Then Exit Sub
+        ' The route waypoints that come before the new one in the route give its place among them.
+        Dim i As Integer = fp.Route.Take(fp.Route.IndexOf(Wpt) + If(After, 1, 0)).Count(Function(w) fp.ActiveRouteWpts.Contains(w))
+        fp.InsertActiveRouteWaypoint(i, New FPWpt(Fix) With {.OwnerType = FPWptOwnerType.Route})
     End Sub
 
     ''' <summary>

@@ -198,14 +198,23 @@ Partial Public Class ucFltPln
         FPLAction_Click(New Button With {.Name = DEL_}, e)
     End Sub
 
-    ''' <summary>Up / Dn: the previous or next waypoint of the route becomes the selected one.</summary>
+    ''' <summary>Up / Dn: the selected route waypoint moves one place up or down the plan and stays selected.</summary>
     Private Sub btnWptUp_Click(sender As Object, e As EventArgs) Handles btnWptUp.Click
-        bsRoute.MovePrevious()
-        UIAction(dgvFltPln, AddressOf SetFirstDisplayedScrolling)
+        MoveSelectedWaypoint(True)
     End Sub
 
     Private Sub btnWptDn_Click(sender As Object, e As EventArgs) Handles btnWptDn.Click
-        bsRoute.MoveNext()
+        MoveSelectedWaypoint(False)
+    End Sub
+
+    Private Sub MoveSelectedWaypoint(Up As Boolean)
+        Dim fp As FltPlan = CurrentFltPlan
+        Dim wpt As FPWpt = TryCast(bsRoute.Current, FPWpt)
+        If fp Is Nothing OrElse wpt Is Nothing Then Exit Sub
+        ' Airports and procedure fixes are not the plan's own waypoints: they do not move.
+        If If(Up, fp.MoveWaypointUp(wpt), fp.MoveWaypointDn(wpt)) < 0 Then Exit Sub
+        gOnGPSFlightPlanChanged(fp)
+        bsRoute.Position = bsRoute.IndexOf(wpt)
         UIAction(dgvFltPln, AddressOf SetFirstDisplayedScrolling)
     End Sub
 

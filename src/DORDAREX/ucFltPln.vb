@@ -148,7 +148,7 @@ Partial Public Class ucFltPln
         If gGPS.NextWaypoint.Type = FPWaypointType.ArcSegment Then Exit Sub
 
         For Each p As Object In dgvFltPln.Rows
-            p.Passed = dgvCellStyleNormal
+            p.DefaultCellStyle = dgvCellStyleNormal
         Next
 
         gFPLNextWaypoint = gGPS.NextWaypoint
