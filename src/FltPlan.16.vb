@@ -100,13 +100,13 @@ Partial Public Class FltPlan
             Try
                 ' Anything other than exactly "IFR" gives VFR. A missing element leaves Type
                 ' unchanged.
-                If docXml.GetElementsByTagName("FlightRules")(0).InnerText = "IFR" Then
+                If docXml.GetElementsByTagName("FPType")(0).InnerText = "IFR" Then
                     Type = FlightPlanType.IFR
                 Else
                     Type = FlightPlanType.VFR
                 End If
             Catch ex As Exception
-                Trace.WriteLine("Trouvé pas FlightRules PMS")
+                Trace.WriteLine("Trouvé pas FPType PMS")
                 Trace.WriteLine(ex.ToString)
             End Try
 

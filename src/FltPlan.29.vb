@@ -210,8 +210,10 @@ Partial Public Class FltPlan
     End Sub
 
     ''' <summary>
-    ''' Reads a space-delimited X-Plane 11 FMS file. Each line's first field is the key, the second
-    ''' is the identifier, and later fields hold the altitude and coordinates.
+    ''' Reads a space-delimited X-Plane 11 FMS file. Each line's first field is the key (the file's
+    ''' own keys, ADEP, ADES, ..., and its numbered fix lines: 1 airport, 2 NDB, 3 VOR, 11 fix, 28
+    ''' lat/lon), the second is the identifier, and later fields hold the via, the altitude and
+    ''' coordinates.
     ''' </summary>
     Public Sub ImportFromXPlane11FMSFile(ByVal filePath As String)
 
@@ -260,27 +262,27 @@ Partial Public Class FltPlan
                             End If
                             Select Case pairs(0)
 
-                                Case "DEPARTURE"
+                                Case "DEPARTURE", "ADEP"
                                     SetDepartureAirportByCode(pairs(1), False)
-                                Case "DESTINATION"
+                                Case "DESTINATION", "ADES"
                                     SetDestinationAirportByCode(pairs(1), False)
-                                Case "TRANSITION"
+                                Case "TRANSITION", "SIDTRANS"
                                     SIDEntry = pairs(1)
                                 Case "SID"
                                     SIDName = pairs(1)
-                                Case "RUNWAY"
+                                Case "RUNWAY", "DEPRWY"
                                     DepartureRW = pairs(1)
-                                Case "APPRWY"
+                                Case "APPRWY", "DESRWY"
                                     ApproachRW = pairs(1)
                                 Case "STAR"
                                     STARName = pairs(1)
-                                Case "APPTRANS"
+                                Case "APPTRANS", "STARTRANS"
                                     STAREntry = pairs(1)
-                                Case "APPROACH"
+                                Case "APPROACH", "APP"
                                     ApproachName = pairs(1)
                                 Case "APPTRANS"
                                     ApproachEntry = pairs(1)
-                                Case "ENRTRTE"
+                                Case "ENRTRTE", "1"
 
                                     ' The departure and destination airports are not added as
                                     ' en-route points. This only works when the DEPARTURE and
@@ -299,7 +301,7 @@ Partial Public Class FltPlan
                                             End If
                                         End If
                                     End If
-                                Case "ENRTFIX"
+                                Case "ENRTFIX", "11"
                                     Dim eWpt As GeoPoint = New GeoPoint
                                     eWpt.Latitude = CSng(pairs(4))
                                     eWpt.Longitude = CSng(pairs(5))
@@ -326,12 +328,12 @@ Partial Public Class FltPlan
                                             thisFix.Via = Terminator
                                         End If
                                     End If
-                                Case ""
+                                Case "", "28"
                                     Dim llPos As GeoPoint = New GeoPoint With {.Latitude = CSng(pairs(4)), .Longitude = CSng(pairs(5))}
                                     Dim llWpt As FPWpt = New FPWpt With {.Identifier = pairs(1), .TargetAltitude = CInt(pairs(3)), .Position = llPos}
                                     llWpt.Via = Terminator
                                     ActiveRouteWpts.Add(llWpt)
-                                Case "ENRTVOR"
+                                Case "ENRTVOR", "3"
                                     Dim eWpt As GeoPoint = New GeoPoint
                                     eWpt.Latitude = CSng(pairs(4))
                                     eWpt.Longitude = CSng(pairs(5))
@@ -349,7 +351,7 @@ Partial Public Class FltPlan
                                         End If
                                     End If
 
-                                Case "ENRTNDB"
+                                Case "ENRTNDB", "2"
                                     Dim eWpt As GeoPoint = New GeoPoint
                                     eWpt.Latitude = CSng(pairs(4))
                                     eWpt.Longitude = CSng(pairs(5))

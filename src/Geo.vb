@@ -180,23 +180,28 @@ Public Class Geo
         End If
         Return sb.ToString
     End Function
+    ''' <summary>The digits, point and sign of a coordinate part, without its marks.</summary>
+    Private Shared Function NumberPart(ByVal Part As String) As String
+        Return New String(Part.Where(Function(c) Char.IsDigit(c) OrElse c = "."c OrElse c = "-"c).ToArray)
+    End Function
     Public Shared Function DegLatToDec(ByVal StrLat As String) As Double
         Dim Parts() As String = StrLat.Trim.Split(" "c)
         Dim iSign As Integer = Math.Sign(1)
         Dim Deg As Double
-        Dim DegStr As String = Parts(0).Replace("", "").Replace("", "")
-        If Not IsNumeric(DegStr) Then
-            If DegStr.Contains("") Then iSign = Math.Sign(-1)
-            DegStr = DegStr.Replace("", "").Replace("", "")
+        ' The marks of the degrees, minutes and seconds are left out by taking each part's number
+        ' (a plan file writes N37° 37' 12.00"); a leading hemisphere letter gives the sign.
+        Dim DegStr As String = NumberPart(Parts(0))
+        If Char.IsLetter(Parts(0)(0)) Then
+            If Char.ToUpper(Parts(0)(0)) = "S"c Then iSign = Math.Sign(-1)
             Deg = Val(DegStr) * iSign
         Else
             Deg = Val(DegStr)
             iSign = Math.Sign(Deg)
         End If
-        Dim Mins As Double = CDbl(Parts(1).Replace("", ""))
+        Dim Mins As Double = CDbl(NumberPart(Parts(1)))
         Dim Secs As Double
         If Parts.Count > 2 Then
-            Secs = CDbl(Parts(2).Replace("", ""))
+            Secs = CDbl(NumberPart(Parts(2)))
         End If
         Return (Math.Abs(Deg) + Mins / 60 + Secs / 3600) * iSign
     End Function
@@ -204,19 +209,19 @@ Public Class Geo
         Dim Parts() As String = StrLon.Trim.Split(" "c)
         Dim iSign As Integer = Math.Sign(1)
         Dim Deg As Double
-        Dim DegStr As String = Parts(0).Replace("", "").Replace("", "")
-        If Not IsNumeric(DegStr) Then
-            If DegStr.Contains("") Then iSign = Math.Sign(-1)
-            DegStr = DegStr.Replace("", "").Replace("", "")
+        ' As in DegLatToDec: each part's number, the sign from a leading hemisphere letter.
+        Dim DegStr As String = NumberPart(Parts(0))
+        If Char.IsLetter(Parts(0)(0)) Then
+            If Char.ToUpper(Parts(0)(0)) = "W"c Then iSign = Math.Sign(-1)
             Deg = Val(DegStr)
         Else
             Deg = Val(DegStr)
             iSign = Math.Sign(Deg)
         End If
-        Dim Mins As Double = CDbl(Parts(1).Replace("", ""))
+        Dim Mins As Double = CDbl(NumberPart(Parts(1)))
         Dim Secs As Double
         If Parts.Count > 2 Then
-            Secs = CDbl(Parts(2).Replace("", ""))
+            Secs = CDbl(NumberPart(Parts(2)))
         End If
         Return (Math.Abs(Deg) + Mins / 60 + Secs / 3600) * iSign
     End Function

@@ -82,16 +82,16 @@ Partial Public Class ucFltPln
     End Sub
 
     ''' <summary>
-    ''' Takes the SID, STAR and approach off the current plan (ATC or the recommendation then gives
-    ''' new ones); with Announce the change is announced.
+    ''' Unloads the procedure windows (SID, STAR, approach), whose choices were made for the plan's
+    ''' earlier flight rules (the plan keeps the procedures it was given): they are made anew on
+    ''' their next use. With Announce the plan change is announced.
     ''' </summary>
     Private Sub unloadProcs(ByVal Announce As Boolean)
+        For Each frm As Form In {SelectSID, SelectSTAR, SelectAPPR}
+            If frm IsNot Nothing Then frm.Dispose()
+        Next
         Dim fp As FltPlan = TryCast(bsFltPln.Current, FltPlan)
-        If fp Is Nothing Then Exit Sub
-        fp.ActiveSIDPlan = Nothing
-        fp.SetActiveSTARPlan(Nothing)
-        fp.ActiveApproachPlan = Nothing
-        If Announce Then gOnGPSFlightPlanChanged(fp)
+        If Announce AndAlso fp IsNot Nothing Then gOnGPSFlightPlanChanged(fp)
     End Sub
 
     ''' <summary>
