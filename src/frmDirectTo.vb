@@ -688,7 +688,8 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
     End Sub
 
     ''' <summary>
-    ''' Hide, not Close, keeps this instance and its DirectFPL for the next show.
+    ''' The dialog result hides the window, not Close, which keeps this instance and its DirectFPL
+    ''' for the next show.
     ''' </summary>
     Private Sub btnLoad_Click(sender As Object, e As EventArgs) Handles btnLoad.Click
 
@@ -698,7 +699,9 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
             gOnGPSFlightPlanChanged(gGPSFlightPlan)
         End If
         Me.Result = DialogResult.OK
-        Me.Hide()
+        ' Shown by ShowDialog: its result hides it and gives the main window back its input
+        ' (hiding a modal window does not).
+        Me.DialogResult = Me.Result
 
     End Sub
 
@@ -860,6 +863,6 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
     ''' </summary>
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Result = DialogResult.Cancel
-        Me.Hide()
+        Me.DialogResult = Me.Result
     End Sub
 End Class

@@ -74,6 +74,7 @@ Public Class FlightPlanPanelTests
     Public Sub VFRGivesThePatternApproach()
         RunWithin(60,
             Sub()
+                gAcft = Nothing ' not connected (as after a disconnect): the pattern is planned from the departure
                 Dim plan = DirectPlan()
                 Dim panel = ShowPanel(plan)
                 gAutoLoadRecommendedProcedures = True ' the start-up's default
