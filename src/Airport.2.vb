@@ -227,6 +227,9 @@ Partial Public Class Airport
     End Sub
 
     Public Sub InitCtlrs(Optional ByVal ForceInit As Boolean = False)
+        ' An airport of the base database keeps the controllers of its own context, which saves it:
+        ' the lists below hold other contexts' controllers.
+        If baseDBContext Then Exit Sub
         If _ATCControllers Is Nothing OrElse _ATCControllers.Count = 0 OrElse ForceInit Then
             Dim CtlrList = FlightData.GetUserDefinedCtlrs(ICAO_Code)
             If CtlrList.Count > 0 Then

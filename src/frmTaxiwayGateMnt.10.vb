@@ -44,8 +44,8 @@ Partial Public Class frmTaxiwayGateMnt
             'Now change the gate airlines
             CurrentGate = CType(bsGateAirlinesCurrentGate, Gate)
 
-            'First uncheck all the airlines
-            For Each i In chklbGateAirlines.CheckedIndices
+            'First uncheck all the airlines (from a copy: unchecking changes CheckedIndices)
+            For Each i In chklbGateAirlines.CheckedIndices.Cast(Of Integer).ToList
                 chklbGateAirlines.SetItemChecked(i, False)
 
             Next

@@ -139,9 +139,12 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub btnAddCtlr_Click(sender As Object, e As EventArgs) Handles btnAddCtlr.Click
         If CurAirport IsNot Nothing Then
-            Dim newCtlr As New ATCController
+            ' Created by the context, as the controllers listed from the database are.
+            Dim newCtlr As ATCController = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.Create()
             With newCtlr
                 .Airport = CurAirport
+                ' The user-defined controllers are kept and found by the airport's code.
+                .AptICAO = CurAirport.ICAO_Code
                 .Position = CurAirport.Position
                 .Position_Latitude = CurAirport.Position_Latitude
                 .Position_Longitude = CurAirport.Position_Longitude
@@ -191,7 +194,9 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub btnAddAirline_Click(sender As Object, e As EventArgs) Handles btnAddAirline.Click
         Dim newRec As New Airline
         ' New airlines go at the top, and Position 0 selects them so they can be edited at once.
-        bsAirlines.Insert(0, newRec)
+        ' The airline goes to the view itself, which adds it to the list under it: the binding
+        ' source holds the view's ObjectView items, not airlines.
+        bsAirlines.List.Insert(0, newRec)
         bsAirlines.ResetBindings(False)
 
         bsAirlines.Position = 0

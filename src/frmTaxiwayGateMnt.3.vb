@@ -128,6 +128,9 @@ Partial Public Class frmTaxiwayGateMnt
                 ' (the window adds and removes each item in both); mono keeps the old list when one is empty.
                 bsTaxiPoints.DataSource = CurAirport.TaxiPoints.ToList
                 bsTaxiPaths.DataSource = CurAirport.TaxiPaths.ToList
+                ' The controllers tab: the airport's user-defined controllers, else those of its database.
+                Dim userCtlrs As List(Of ATCController) = FlightData.GetUserDefinedCtlrs(CurAirport.ICAO_Code)
+                bsAptCtlrs.DataMember = "" : bsAptCtlrs.DataSource = If(userCtlrs.Count > 0, userCtlrs, CurAirport.ATCControllers.ToList)
                 bsRunways.DataMember = "" : bsRunways.DataMember = "Runways"
 
                 RefreshMap()

@@ -110,9 +110,10 @@ Partial Public Class frmTaxiwayGateMnt
                 MsgBox("Airport could not be found in tracked airport data. Is tracking data loaded?", CType(&H40000, MsgBoxStyle), "Airport not found")
                 Exit Sub
             End If
-            ' This only applies to airports outside the base context. Runways already stored get a
+            ' This only applies to a window airport outside the base context (the one the window
+            ' saves, whose names would be stored with the star). Runways already stored get a
             ' trailing "*". The EndsWith check keeps repeated refreshes from adding a second star.
-            If Not ap.baseDBContext Then
+            If Not Me.CurAirport.baseDBContext Then
                 Dim ownRwys = (From rw In Me.CurAirport.Runways
                                Where Not rw.Id = 0).ToList
                 For Each rw In ownRwys
@@ -175,7 +176,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Diagnostics.Trace.WriteLine("Save by Enter: " & ex.ToString)
             End Try
 
-            Me.CurAirport = FlightData.GetAirport(Me.txtICAO.Text)
+            Me.CurAirport = FetchAptFromSQL(Me.txtICAO.Text)
             ' The airport is not in the local data, so it is built as a copy from the base
             ' tracking database. After saving, it is fetched again so CurAirport is the stored
             ' instance.
@@ -286,7 +287,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                     Me.c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Add(newAp)
                     c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
-                    Me.CurAirport = FlightData.GetAirport(Me.txtICAO.Text)
+                    Me.CurAirport = FetchAptFromSQL(Me.txtICAO.Text)
                 End If
 
             End If
@@ -354,10 +355,11 @@ Partial Public Class frmTaxiwayGateMnt
         End If
 
         If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
+            ' The airport is marked modified in the same save, so it is listed below.
+            If CurAirport IsNot Nothing Then CurAirport.UserModified = True
             c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
 
             If CurAirport IsNot Nothing Then
-                CurAirport.UserModified = True
                 Dim a = FlightData.GetAirport(CurAirport.ICAO_Code)
                 ' Copies the landing, takeoff and modified flags onto the instance that GetAirport
                 ' returns, matching runways by Id. Runways without a match are left alone.

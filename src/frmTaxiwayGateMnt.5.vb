@@ -207,10 +207,13 @@ Partial Public Class frmTaxiwayGateMnt
         bsGates.Position = bsGates.IndexOf(mg)
     End Sub
     Private Function AddMyGate(gP As GeoPoint) As Gate
-        Dim newGate = New Gate With {
-            .GateName = "New Gate",
-            .Position = gP,
-            .Type = ParkingAreaType.Gate_Medium}
+        ' Created by the context, as its gates in bsGates are.
+        Dim newGate As Gate = c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Create()
+        With newGate
+            .GateName = "New Gate"
+            .Position = gP
+            .Type = ParkingAreaType.Gate_Medium
+        End With
         ' The gate goes into both the binding source and the airport's Gates, so the two lists
         ' must be kept in step.
         Dim idx = bsGates.Add(newGate)

@@ -1671,7 +1671,7 @@ Partial Class frmTaxiwayGateMnt
         '
         'DataGridViewTextBoxColumn1
         '
-        Me.DataGridViewTextBoxColumn1.DataPropertyName = "Code_Icao"
+        Me.DataGridViewTextBoxColumn1.DataPropertyName = "ICAO_Code"
         Me.DataGridViewTextBoxColumn1.HeaderText = "Code_Icao"
         Me.DataGridViewTextBoxColumn1.MinimumWidth = 22
         Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
