@@ -12,7 +12,6 @@ Partial Public Class frmTaxiwayGateMnt
 
     Dim CurPath As TaxiPath
 
-    Dim bsAirlinesSource As BindingListView(Of Airline)
     Dim LastFiltertext As String
 
     Dim OpenTileMapProvider As Object
@@ -92,7 +91,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                 ' This is a case-insensitive substring match on name, ICAO code, call sign or
                 ' country. Any one match keeps the row.
-                bsAirlinesSource.ApplyFilter(Function(o As Airline) _
+                _blvAirlines.ApplyFilter(Function(o As Airline) _
                                                  o.Name.ToLower.Contains(LastFiltertext.ToLower) =
                                                  True OrElse
                                                  o.ICAO_Code.ToLower.Contains(LastFiltertext.ToLower) =
@@ -125,7 +124,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub btnClearFilter_Click(sender As Object, e As EventArgs) Handles btnClearFilter.Click
         LastFiltertext = ""
-        bsAirlinesSource.RemoveFilter()
+        _blvAirlines.RemoveFilter()
 
         bsAirlines.ResetBindings(False)
     End Sub
