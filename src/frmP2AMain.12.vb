@@ -430,7 +430,7 @@ Partial Public Class frmP2AMain
                                           e As EventArgs) Handles btnDBMnt.Click
         Dim rwy As String = "NONE"
 
-        If gGPSFlightPlan Is Nothing Then Return
+        If gGPSFlightPlan Is Nothing OrElse uc_fltpln Is Nothing Then Return
 
         'Get the departure airport from the flight plan
         Dim fltPln As FltPlan = CType(uc_fltpln.bsFltPln.Current, FltPlan)

@@ -1475,7 +1475,7 @@ Partial Class frmP2AMain
     Me.btnDBMnt.TabStop = False
     Me.btnDBMnt.Text = "DB Maint"
     Me.btnDBMnt.UseVisualStyleBackColor = True
-    Me.btnDBMnt.Visible = False
+    Me.btnDBMnt.Visible = True
     '
     'btnAutoPilot
     '
