@@ -215,14 +215,14 @@ Partial Public Class FltPlan
             If FltPlanWptsStrList.Count > 0 AndAlso (wHold Is Nothing OrElse String.IsNullOrEmpty(wHold.Trim)) Then
                 If FltPlanWptsStrList(index).Contains("/") Then
                     ' A four-character code before the slash is expected. For example, "EGLL/27R"
-                    ' gives "EGLL" and runway "RW27R". A shorter entry makes Substring throw
+                    ' gives "EGLL" and runway "27R". A shorter entry makes Substring throw
                     ' outside the inner Try, so the import returns False.
                     DepartureAirportICAOCode = FltPlanWptsStrList(index).Substring(0, 4).ToUpper()
                     DepartureAirport = FlightData.GetAirport(DepartureAirportICAOCode, False, True)
                     If DepartureAirport IsNot Nothing Then
                         Try
                             ' A runway lookup failure is only logged; the airport is still used.
-                            DepartureAirport.ActiveDepartureRunway = DepartureAirport.GetRunway("RW" & FltPlanWptsStrList(0).Substring(5))
+                            DepartureAirport.ActiveDepartureRunway = DepartureAirport.GetRunway(FltPlanWptsStrList(0).Substring(5))
                         Catch ex As Exception
                             Trace.WriteLine("")
                             Trace.WriteLine(ex.ToString)
@@ -286,10 +286,10 @@ Partial Public Class FltPlan
                             ' runway set here.
                             Dim SimbArrival As String = wS.Substring(5)
                             ' A leading digit means a runway. For example, "EGLL/27L" gives
-                            ' "RW27L".
+                            ' "27L".
                             If IsNumeric(SimbArrival.First) Then
                                 'we have a runway change, plan modified
-                                Dim wRW As Runway = DestinationAirport.GetRunway("RW" & SimbArrival)
+                                Dim wRW As Runway = DestinationAirport.GetRunway(SimbArrival)
                                 DestinationAirport.SetIFRArrivalRunway(wRW, True)
                             Else
                                 Dim wTransition As String

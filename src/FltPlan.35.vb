@@ -4,12 +4,6 @@ Option Infer Off
 
 Partial Public Class FltPlan
     ''' <summary>
-    ''' Records which pass produced the last result: Forward before the first search, Backward once
-    ''' the reverse search runs. It stays Backward even when that pass also finds nothing.
-    ''' </summary>
-    Private mAirwaySegmentDirection As AirwaySegmentDirection
-
-    ''' <summary>
     ''' Returns Nothing when any argument is missing, an empty list when no chain links the fixes,
     ''' and otherwise the segments in travel order starting at FromNavFix. It removes FromNavFix
     ''' from Route first, whether or not a chain is found.
@@ -37,10 +31,8 @@ Partial Public Class FltPlan
         ' Sorting by direction name decides which segment FirstOrDefault picks when several leave
         ' the same fix.
         Dim vSegments As List(Of AirwaySegment) = Airway.AirwaySegments.OrderBy(Function(Item) Item.Direction.ToString).Where(Function(Item) Item IsNot Nothing).Select(Function(Segment) Segment).ToList
-        ' Start segments are matched by object reference, while later links compare identifiers
-        ' only.
-        Dim vStartSegments As List(Of AirwaySegment) = vSegments.Where(Function(Item) Item.Fix1 Is FromNavFix OrElse Item.Fix2 Is FromNavFix).Select(Function(Segment) Segment).ToList
-        Me.mAirwaySegmentDirection = AirwaySegmentDirection.Forward
+        Dim vStartSegments As List(Of AirwaySegment) = vSegments.Where(Function(Item) Item.Fix1Identifier = FromNavFix.Identifier OrElse Item.Fix2Identifier = FromNavFix.Identifier).Select(Function(Segment) Segment).ToList
+        Me.CurrentDirection = AirwaySegmentDirection.Forward
         For Each vObj As AirwaySegment In vStartSegments
             vList.Clear()
             vList.Add(vObj)
@@ -68,10 +60,10 @@ Partial Public Class FltPlan
         ' We have now added all airways segments from the fromNavFix, moving along the airway, until we reach the toNavFix. IF we have not yet reached the toNavFix, we choose 
         ' the other direction and add all airway segments in that direction
         If (vList.Count = 0 OrElse vList.Last.Fix2Identifier <> ToNavFix.Identifier) Then
-            Me.mAirwaySegmentDirection = AirwaySegmentDirection.Backward
+            Me.CurrentDirection = AirwaySegmentDirection.Backward
             ' The reverse pass walks each segment from Fix2 to Fix1, so here a chain ends when a
             ' segment's Fix1 is ToNavFix.
-            vStartSegments = vSegments.Where(Function(Item) Item.Fix2 Is FromNavFix).Select(Function(Segment) Segment).ToList
+            vStartSegments = vSegments.Where(Function(Item) Item.Fix2Identifier = FromNavFix.Identifier).Select(Function(Segment) Segment).ToList
             For Each vObj As AirwaySegment In vStartSegments
                 vList.Clear()
                 vList.Add(vObj)
@@ -117,8 +109,8 @@ Partial Public Class FltPlan
 
         Dim vList As New List(Of AirwaySegment)
         Dim vSegments As List(Of AirwaySegment) = Airway.AirwaySegments.Where(Function(Item) Item IsNot Nothing).Select(Function(Segment) Segment).ToList
-        Dim vStartSegments As List(Of AirwaySegment) = vSegments.Where(Function(Item) Item.Fix1 Is FromNavFix OrElse Item.Fix2 Is FromNavFix).Select(Function(Segment) Segment).ToList
-        Me.mAirwaySegmentDirection = AirwaySegmentDirection.Forward
+        Dim vStartSegments As List(Of AirwaySegment) = vSegments.Where(Function(Item) Item.Fix1Identifier = FromNavFix.Identifier OrElse Item.Fix2Identifier = FromNavFix.Identifier).Select(Function(Segment) Segment).ToList
+        Me.CurrentDirection = AirwaySegmentDirection.Forward
         For Each vObj As AirwaySegment In vStartSegments
             vList.Clear()
             vList.Add(vObj)
@@ -142,8 +134,8 @@ Partial Public Class FltPlan
         ' We have now added all airways segments from the fromNavFix, moving along the airway, until we reach the toNavFix. IF we have not yet reached the toNavFix, we choose 
         ' the other direction and add all airway segments in that direction
         If (vList.Count = 0 OrElse vList.Last.Fix2Identifier <> ToNavFix.Identifier) Then
-            Me.mAirwaySegmentDirection = AirwaySegmentDirection.Backward
-            vStartSegments = vSegments.Where(Function(Item) Item.Fix2 Is FromNavFix).Select(Function(Segment) Segment).ToList
+            Me.CurrentDirection = AirwaySegmentDirection.Backward
+            vStartSegments = vSegments.Where(Function(Item) Item.Fix2Identifier = FromNavFix.Identifier).Select(Function(Segment) Segment).ToList
             For Each vObj As AirwaySegment In vStartSegments
                 vList.Clear()
                 vList.Add(vObj)

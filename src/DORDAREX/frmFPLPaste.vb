@@ -58,8 +58,8 @@ Public Class frmFPLPaste
                 If bResult Then
                     gOnGPSFlightPlanChanged(iNewFPL)
                     If gGPS IsNot Nothing Then gGPS.SetNearestActiveWaypoint()
-                    ' Hide keeps the form and its pasted text alive. Cancel closes it.
-                    Me.Hide()
+                    ' OK ends the dialog and keeps the form and its pasted text alive. Cancel closes it.
+                    Me.DialogResult = DialogResult.OK
                 Else
                     MsgBox(STR_FPL_Import_Failure, MsgBoxStyle.MsgBoxSetForeground)
                 End If
@@ -340,7 +340,7 @@ Public Class frmFPLPaste
                 gGPSFlightPlan.BuildFPRoute(False)
                 gOnGPSFlightPlanChanged(gGPSFlightPlan)
                 If gGPS IsNot Nothing Then gGPS.SetNearestActiveWaypoint()
-                Me.Hide()
+                Me.DialogResult = DialogResult.OK
             Catch ex As Exception
                 ' A WebException for an HTTP 404 carries "(404)" in its message. All other errors
                 ' are only traced.
