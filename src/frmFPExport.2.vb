@@ -19,7 +19,7 @@ Partial Public Class frmFPExport
             gFSXFltPlanPath = lblFSXFltPlanPath.Text
             ' The choice is persisted as soon as it is made, so it survives a restart even if this
             ' form is later cancelled.
-            gAppDataMgr.SetValue("", gFSXFltPlanPath, True)
+            gAppDataMgr.SetValue("FSXFltPlanPath", gFSXFltPlanPath, True)
         End If
     End Sub
 
@@ -31,7 +31,7 @@ Partial Public Class frmFPExport
         If dlgFolders.ShowDialog() = DialogResult.OK Then
             Me.lblP3DFltPlanPath.Text = dlgFolders.SelectedPath
             gP3DFltPlanPath = Me.lblP3DFltPlanPath.Text
-            gAppDataMgr.SetValue("", gP3DFltPlanPath, True)
+            gAppDataMgr.SetValue("P3DFltPlanPath", gP3DFltPlanPath, True)
         End If
     End Sub
 #End Region
@@ -45,7 +45,7 @@ Partial Public Class frmFPExport
         If dlgFolders.ShowDialog() = DialogResult.OK Then
             Me.lblMSFSFltPlanPath.Text = dlgFolders.SelectedPath
             gMSFSFltPlanPath = Me.lblMSFSFltPlanPath.Text
-            gAppDataMgr.SetValue("", gMSFSFltPlanPath, True)
+            gAppDataMgr.SetValue("MSFSFltPlanPath", gMSFSFltPlanPath, True)
         End If
     End Sub
 #End Region
@@ -59,7 +59,7 @@ Partial Public Class frmFPExport
         If dlgFolders.ShowDialog() = DialogResult.OK Then
             Me.lblXPlane10FltPlanPath.Text = dlgFolders.SelectedPath
             gXPlane10FltPlanPath = Me.lblXPlane10FltPlanPath.Text
-            gAppDataMgr.SetValue("", gXPlane10FltPlanPath, True)
+            gAppDataMgr.SetValue("XPlane10FltPlanPath", gXPlane10FltPlanPath, True)
         End If
     End Sub
 #End Region
@@ -73,7 +73,7 @@ Partial Public Class frmFPExport
         If dlgFolders.ShowDialog() = DialogResult.OK Then
             Me.lblXPlane11FltPlanPath.Text = dlgFolders.SelectedPath
             gXPlane11FltPlanPath = Me.lblXPlane11FltPlanPath.Text
-            gAppDataMgr.SetValue("", gXPlane11FltPlanPath, True)
+            gAppDataMgr.SetValue("XPlane11FltPlanPath", gXPlane11FltPlanPath, True)
         End If
     End Sub
 #End Region
@@ -87,7 +87,7 @@ Partial Public Class frmFPExport
         If dlgFolders.ShowDialog() = DialogResult.OK Then
             Me.lblAerosoftFltPlanPath.Text = dlgFolders.SelectedPath
             gAerosoftFltPlanPath = Me.lblAerosoftFltPlanPath.Text
-            gAppDataMgr.SetValue("", gAerosoftFltPlanPath, True)
+            gAppDataMgr.SetValue("AerosoftFltPlanPath", gAerosoftFltPlanPath, True)
         End If
     End Sub
 #End Region

@@ -98,7 +98,12 @@ Partial Public Class frmFPExport
                     FName = gXPlane11FltPlanPath & String.Concat("\", BaseName)
                 End If
                 FName = FName.Replace(".fms", ".fms")
-                fp.ExportToXPlane11FMSFile(FName & IIf(FName.EndsWith(".fms") = True, "", ".fms"))
+                ' A format that cannot be written shows why, and the formats after it are still written.
+                Try
+                    fp.ExportToXPlane11FMSFile(FName & IIf(FName.EndsWith(".fms") = True, "", ".fms"))
+                Catch ex As Exception
+                    MsgBox("X-Plane 11 Flight Plan Not Written: " & ex.Message, MsgBoxStyle.MsgBoxSetForeground, "Export")
+                End Try
             Else
                 MsgBox("Flight Plan Path Not Found. Please Check Configuration Settings.", MsgBoxStyle.MsgBoxSetForeground, "Export Path")
             End If
