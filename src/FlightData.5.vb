@@ -24,8 +24,8 @@ Partial Public Class FlightData
 	Public Shared Function GetNavFixesInRectangle(RectF As RectangleF) As List(Of NavFix)
 		' Both bounds are exclusive. Y must lie between Top + Height and Top, so Height must be
 		' negative: Top 52 with Height -2 keeps Y between 50 and 52. Only CIFP fixes of type FIX
-		' are returned.
-		Dim listNFs = NavFixes.ToList.Where(Function(z) z.Source = CIFP_DATASOURCE AndAlso z.Type = NavType.FIX AndAlso z.LL.X > RectF.Left AndAlso z.LL.X < RectF.Right AndAlso z.LL.Y < RectF.Top AndAlso z.LL.Y > RectF.Top + RectF.Height).
+		' (en-route or terminal waypoints) are returned.
+		Dim listNFs = NavFixes.ToList.Where(Function(z) z.Source = CIFP_DATASOURCE AndAlso (z.Type = NavType.FIX OrElse z.Type = NavFixType.Terminal_Waypoint) AndAlso z.LL.X > RectF.Left AndAlso z.LL.X < RectF.Right AndAlso z.LL.Y < RectF.Top AndAlso z.LL.Y > RectF.Top + RectF.Height).
 				Select(Function(y) y)
 		Return listNFs.ToList
 	End Function

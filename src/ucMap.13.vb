@@ -72,8 +72,8 @@ Partial Public Class ucMap
         ' update.
         UIAction(GMap1, Sub(c) c.SuspendLayout())
 
-        ' Only aircraft whose numeric Type is 7 through 13 inclusive get a marker.
-        For Each CurSimAcft As simAIAcft In gNewGroundTraffic.Where(Function(Acft) CInt(Acft.Type) >= 7 AndAlso CInt(Acft.Type) <= 13)
+        ' Every aircraft on the ground (parked, taxiing or crossing) gets a marker.
+        For Each CurSimAcft As simAIAcft In gNewGroundTraffic.Where(Function(Acft) Acft.Type <> AITrafficType.Airborne)
             Dim mk As New GMapMarkerX(CurSimAcft.Position.GMapPoint, LghtBlue, 14, CurSimAcft.HeadingTrue)
             CurSimAcft.Marker = mk
             mk.Tag = CurSimAcft
@@ -89,8 +89,7 @@ Partial Public Class ucMap
         GMapUpdate(GMap1)
         ' Clearing the queue after the loop means each aircraft gets one marker and one pair of
         ' handlers. Running the loop again over the same list would add duplicate markers and
-        ' attach the handlers twice. Aircraft outside the type range are dropped here without a
-        ' marker.
+        ' attach the handlers twice.
         gNewGroundTraffic.Clear()
 
     End Sub

@@ -416,7 +416,7 @@ Partial Class ucMap
         Me.btnShowAirborneTraffic.TabIndex = 21
         Me.btnShowAirborneTraffic.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.myToolTips.SetToolTip(Me.btnShowAirborneTraffic, "btnShowAirborneTraffic")
-        Me.btnShowAirborneTraffic.UseVisualStyleBackColor = True
+        Me.btnShowAirborneTraffic.BackColor = System.Drawing.Color.DarkGoldenrod
         '
         'btnShowGndTraffic
         '
@@ -433,7 +433,7 @@ Partial Class ucMap
         Me.btnShowGndTraffic.TabIndex = 22
         Me.btnShowGndTraffic.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.myToolTips.SetToolTip(Me.btnShowGndTraffic, "btnShowGndTraffic")
-        Me.btnShowGndTraffic.UseVisualStyleBackColor = True
+        Me.btnShowGndTraffic.BackColor = System.Drawing.Color.DarkGoldenrod
         '
         'TableLayoutPanel3
         '
