@@ -154,6 +154,18 @@ Partial Public Class frmAptInfo
         LoadGateMarkers()
     End Sub
 
+    ''' <summary>
+    ''' Mono's BindingSource neither keeps the designer's DataMember of bsILSs nor follows the
+    ''' runway shown: the ILS list is bound to the ILSs of the current runway, and the grid bound
+    ''' again, since mono's grid maps its columns to the list's properties only when it is bound.
+    ''' </summary>
+    Private Sub bsRunway_CurrentChanged(sender As Object, e As EventArgs) Handles bsRunway.CurrentChanged
+        Dim rwy = TryCast(bsRunway.Current, Runway)
+        bsILSs.DataSource = If(rwy Is Nothing, New List(Of ILS), rwy.ILSs.ToList)
+        dgvILSs.DataSource = Nothing
+        dgvILSs.DataSource = bsILSs
+    End Sub
+
     Private Sub AirportSource_DataSourceChanged(sender As Object, e As EventArgs) Handles bsAirport.DataSourceChanged
         If bsAirport.Current IsNot Nothing Then
             LoadMarkers(CType(bsAirport.Current, Airport))

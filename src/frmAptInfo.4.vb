@@ -45,8 +45,8 @@ Partial Public Class frmAptInfo
             ' The gate details below are read from cbGates after this position change.
             Me.bsGates.Position = Me.bsGates.IndexOf(marker.Tag)
             If Me.cbGates.SelectedItem IsNot Nothing Then
-                If Me.cbGates.SelectedItem.Gate IsNot Nothing Then
-                    gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Gate, Gate)
+                If Me.cbGates.SelectedItem.Object IsNot Nothing Then
+                    gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Object, Gate)
 
                     Me.lbGateAirlines.DataSource = gSelectedGate.AssignedAirlines
                     Me.lbGateAirlines.DisplayMember = "DisplayName"
@@ -160,7 +160,7 @@ Partial Public Class frmAptInfo
         End If
 
         If Me.cbGates.SelectedItem IsNot Nothing Then
-            gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Gate, Gate)
+            gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Object, Gate)
             If gSelectedGate IsNot Nothing Then
                 Me.lbGateAirlines.DataSource = gSelectedGate.AssignedAirlines
                 Me.lbGateAirlines.DisplayMember = "DisplayName"
@@ -168,7 +168,7 @@ Partial Public Class frmAptInfo
                 If Me.mGMapOverlay IsNot Nothing Then
                     ' A gate hidden by the filter has no marker, so FirstOrDefault gives Nothing
                     ' and HighlightGateMarker does nothing.
-                    Dim gm As GMapMarker = Me.mGMapOverlay.Markers.Where(Function(x) CType(x.Tag, Object).Equals(Me.cbGates.SelectedItem.Gate)).Select(Function(x) x).FirstOrDefault
+                    Dim gm As GMapMarker = Me.mGMapOverlay.Markers.Where(Function(x) CType(x.Tag, Object).Equals(Me.cbGates.SelectedItem.Object)).Select(Function(x) x).FirstOrDefault
                     Me.HighlightGateMarker(CType(gm, GMarkerGoogle))
                 End If
 
@@ -243,13 +243,13 @@ Partial Public Class frmAptInfo
 
 
         If Me.cbGates.SelectedItem IsNot Nothing Then
-            If Me.cbGates.SelectedItem.Gate IsNot Nothing Then
-                gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Gate, Gate)
+            If Me.cbGates.SelectedItem.Object IsNot Nothing Then
+                gSelectedGate = DirectCast(Me.cbGates.SelectedItem.Object, Gate)
 
                 Me.lbGateAirlines.DataSource = gSelectedGate.AssignedAirlines
                 Me.lbGateAirlines.DisplayMember = "DisplayName"
 
-                Dim gm As GMapMarker = Me.mGMapOverlay.Markers.Where(Function(x) CType(x.Tag, Object).Equals(Me.cbGates.SelectedItem.Gate)).Select(Function(x) x).FirstOrDefault
+                Dim gm As GMapMarker = Me.mGMapOverlay.Markers.Where(Function(x) CType(x.Tag, Object).Equals(Me.cbGates.SelectedItem.Object)).Select(Function(x) x).FirstOrDefault
 
                 Me.HighlightGateMarker(CType(gm, GMarkerGoogle))
 

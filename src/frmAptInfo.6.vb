@@ -1,3 +1,4 @@
+Imports Equin.ApplicationFramework
 Imports GMap.NET
 Imports GMap.NET.WindowsForms
 Imports GMap.NET.WindowsForms.Markers
@@ -106,11 +107,12 @@ Partial Public Class frmAptInfo
     End Sub
 
     ''' <summary>
-    ''' Binds the airport's gates to the gate list.
+    ''' Binds the airport's gates to the gate list, as a view like the one EnableDisableGateTab
+    ''' sorts and filters (its items are ObjectView(Of Gate)).
     ''' </summary>
     Private Sub LoadGates(apt As Airport)
         If apt Is Nothing Then Exit Sub
-        bsGates.DataSource = apt.GateList
+        bsGates.DataSource = New BindingListView(Of Gate)(apt.GateList)
     End Sub
 
     ''' <summary>

@@ -560,7 +560,7 @@ Partial Class frmAptInfo
         '
         Me.cbGates.BackColor = System.Drawing.Color.Black
         Me.cbGates.DataSource = Me.bsGates
-        Me.cbGates.DisplayMember = "Identifier"
+        Me.cbGates.DisplayMember = "GateName"
         Me.cbGates.ForeColor = System.Drawing.Color.Aqua
         Me.cbGates.FormattingEnabled = True
         Me.cbGates.Location = New System.Drawing.Point(9, 35)
