@@ -76,13 +76,25 @@ Public Class frmTERPs
         End If
     End Sub
 
+    ''' <summary>
+    ''' Shows a chart (or clears the browser with Nothing). Mono's WebBrowser has no browser engine
+    ''' and throws on every navigation: the chart is then not shown, and the chart list and buttons
+    ''' go on working.
+    ''' </summary>
+    Private Sub NavigateChart(url As Uri)
+        Try
+            WebBrowser11.Url = url
+        Catch ex As NullReferenceException
+        End Try
+    End Sub
+
     Private Sub btnSelectApt_Click(sender As Object, e As EventArgs) Handles btnSelectApt.Click
         gDlgAlphaPad.Clear()
         If gDlgAlphaPad.ShowDialog() = DialogResult.OK Then
             If Not String.IsNullOrEmpty(gDlgAlphaPad.Value) Then
                 ' Clearing myURL keeps LoadChartChoices from reopening a previously opened file
                 ' for the new airport.
-                WebBrowser11.Url = Nothing
+                NavigateChart(Nothing)
                 myURL = Nothing
                 layoutBrowse.Visible = False
                 ICAO_Code = gDlgAlphaPad.Value.ToUpper
@@ -135,7 +147,7 @@ Public Class frmTERPs
         ' Navigation happens only while the form is visible; VisibleChanged calls this again when
         ' it is shown.
         If Not myURL Is Nothing Then
-            If Me.Visible Then WebBrowser11.Navigate(myURL)
+            If Me.Visible Then NavigateChart(myURL)
         End If
 
 
@@ -154,7 +166,7 @@ Public Class frmTERPs
             End If
         End If
         cbChartList.DataSource = Nothing
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
 
     End Sub
 
@@ -193,7 +205,7 @@ Public Class frmTERPs
             If Not String.IsNullOrEmpty(ICAO_ChartFolder) Then
                 Dim sfile = ICAO_ChartFolder & "/" & cbChartList.SelectedItem & ".pdf"
                 myURL = New Uri(sfile)
-                WebBrowser11.Url = myURL
+                NavigateChart(myURL)
             End If
         Else
             If ICAO_Code IsNot Nothing Then
@@ -269,7 +281,7 @@ Public Class frmTERPs
             MsgBox("There are no local charts for " & ICAO & " in folder " & ICAO_ChartFolder & "." & vbCrLf & _
                    "Either uncheck 'local charts' to view charts on the internet or retrieve charts on network.",
                    MsgBoxStyle.MsgBoxSetForeground Or CType(262144, MsgBoxStyle), "No Local Charts")
-            WebBrowser11.Url = Nothing
+            NavigateChart(Nothing)
             chartsAreAvailable = False
             cbChartList.Text = "No charts available"
         Else
@@ -399,7 +411,7 @@ Public Class frmTERPs
             Else
                 ResetChartButtonColors()
                 Me.cbChartList.DataSource = Nothing
-                WebBrowser11.Url = Nothing
+                NavigateChart(Nothing)
                 cbChartList.Text = "No charts available"
                 chartsAreAvailable = False
             End If
@@ -462,7 +474,7 @@ Public Class frmTERPs
     ''' </summary>
     Private Sub btnApt_Click(sender As Object, e As EventArgs) Handles btnAirportDiagram.Click
         layoutBrowse.Visible = False
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
         ResetChartButtonColors()
         btnAirportDiagram.BackColor = Color.Lime
         myChartType = ChartType.AirportDiagram
@@ -471,7 +483,7 @@ Public Class frmTERPs
 
     Private Sub btnStar_Click(sender As Object, e As EventArgs) Handles btnSTAR.Click
         layoutBrowse.Visible = False
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
         ResetChartButtonColors()
         Me.btnSTAR.BackColor = Color.Lime
         myChartType = ChartType.STAR
@@ -480,7 +492,7 @@ Public Class frmTERPs
 
     Private Sub btnSid_Click(sender As Object, e As EventArgs) Handles btnSID.Click
         layoutBrowse.Visible = False
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
         ResetChartButtonColors()
         btnSID.BackColor = Color.Lime
         myChartType = ChartType.SID
@@ -489,7 +501,7 @@ Public Class frmTERPs
 
     Private Sub btnAppr_Click(sender As Object, e As EventArgs) Handles btnInstAppr.Click
         layoutBrowse.Visible = False
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
         ResetChartButtonColors()
         btnInstAppr.BackColor = Color.Lime
         myChartType = ChartType.InstrumentApproach
@@ -498,7 +510,7 @@ Public Class frmTERPs
 
     Private Sub btnInfo_Click(sender As Object, e As EventArgs) Handles btnInfo.Click
         layoutBrowse.Visible = False
-        WebBrowser11.Url = Nothing
+        NavigateChart(Nothing)
         ResetChartButtonColors()
         myChartType = ChartType.Info
         LoadChartChoices()
