@@ -47,8 +47,9 @@ Partial Public Class Airport
             Return Nothing
         End If
 
-        ' Names are compared upper-cased, so "09l" finds runway "09L".
-        Dim tmp = (From r In Runways Where r.Name.ToUpper = RunwayName.ToUpper Select r).FirstOrDefault()
+        ' Names are compared upper-cased, so "09l" finds runway "09L"; procedures name runways with
+        ' the "RW" prefix ("RW09L"), which finds it too.
+        Dim tmp = (From r In Runways Where r.Name.ToUpper = RunwayName.ToUpper OrElse "RW" & r.Name.ToUpper = RunwayName.ToUpper Select r).FirstOrDefault()
 
         Return tmp
 
