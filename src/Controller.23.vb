@@ -25,7 +25,7 @@ Partial Public Class Controller
             ' This is appended to whatever the reply already holds. Storing the frequency makes
             ' the announcement happen once per frequency change. During landing clearances and the
             ' pattern it is held back and repeated on a later call.
-            ReplyWILCO &= ", United 4 5 seven L D is on " & GetSpokenATCFreq() & " now, initial contact. "
+            ReplyWILCO &= ", " & ATC.SpokenName & " is on " & GetSpokenATCFreq() & " now, initial contact. "
             mLastAnnouncedFreq = ATC.Freq
 
         ElseIf mLastAnnouncedFreq = ATC.Freq AndAlso

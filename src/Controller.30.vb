@@ -21,9 +21,9 @@ Partial Public Class Controller
 
     'ATC
 
-    Private SpokenAirportTaxiNames As Dictionary(Of String, String)
+    Private SpokenAirportTaxiNames As New Dictionary(Of String, String)
 
-    Private IFR_ReadbackErrors As Dictionary(Of String, String)
+    Private IFR_ReadbackErrors As New Dictionary(Of String, String)
     Private TempReadbackCorrect As String
 
 #End Region

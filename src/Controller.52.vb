@@ -41,9 +41,10 @@ Partial Public Class Controller
             ControllerIsCallingPilot(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
             ClearReadbacks()
-            ' AtpHandler clears IFR and VFR flights alike; TakeoffRequestIFRHandler (Controller.32)
+            ' The tower sequences the flight at its runway (Controller.39) and clears it through
+            ' AtpHandler once runway and final are clear; TakeoffRequestIFRHandler (Controller.32)
             ' reads its words from the hidden string table, which this build does not have.
-            AtpHandler(phrase, SI, irid)
+            ATCClearedForDepartureWhenReady(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjFlightFollowing) IsNot Nothing Then
             ProcessVFRFlightFollowingRequest(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjApproach) IsNot Nothing Then
@@ -86,6 +87,9 @@ Partial Public Class Controller
             CALLSIGNLandingClearanceReadback(phrase, SI)
         ElseIf SI.GetSubject(PhraseSubject.PhraseSubjectKeyATCSQK) IsNot Nothing Then
             ATCSquawkHandler(phrase, SI, False, irid)
+        ElseIf SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing AndAlso ControllerIsApproach() AndAlso SpokenAirportTaxiNames.ContainsKey("InitialAltitude") Then
+            ' The crew reads back the altitude the approach controller gave at check-in.
+            APP_CTL_CREW_CONFIRMATION(phrase, SI, irid)
         ElseIf SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing OrElse SI.GetSubject(PhraseSubject.Heading) IsNot Nothing OrElse
                SI.GetSubject(PhraseSubject.Speed) IsNot Nothing OrElse SI.GetSubject(PhraseSubject.FlightLevel) IsNot Nothing Then
             If SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing Then ProcessFirstReadBack(phrase, SI, False)
@@ -178,6 +182,7 @@ Partial Public Class Controller
         Dim all() As ATCControllerType = ground.Concat(tower).Concat(radar).ToArray
 
         add(all, SpeechInteractionType.Request, {SubjSayAgain})
+        add(all, SpeechInteractionType.Report, {My.UIText.CALL_ATC_NAME_SPOKEN})
         add(ground.Concat(tower).ToArray, SpeechInteractionType.Request, {SubjIFRClearance, SubjVFRDeparture, SubjTaxi})
         add(ground.Concat(tower).ToArray, SpeechInteractionType.Readback, {SubjFlightPlan, PhraseSubject.PhraseSubjectKeyATCSQK, SubjTaxi, "RUNWAY"})
         add(tower, SpeechInteractionType.Request, {SubjTakeoff, SubjLanding})

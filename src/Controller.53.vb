@@ -9,16 +9,56 @@ Partial Public Class Controller
 
     Private Const ALTITUDE As String = "ALTITUDE"
 
-    Private Sub APP_CTL_CREW_CONFIRMATION(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step APP_CTL_CREW_CONFIRMATION at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The crew reads back the approach controller's instruction: a wrong altitude is corrected; a right
+    ''' one is confirmed with the approach clearance and the hand-off to the tower.
+    ''' </summary>
+    Private Sub APP_CTL_CREW_CONFIRMATION(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim rule As String = ""
+        ATCAltitudeSpokenReadbackCorrect(msg, si, True, rule)
+        If rule = "Error" Then
+            ocResponse = msg
+            Return
+        End If
+        TempReadbackCorrect = ""
+        RemoveNeedsReadback(PhraseSubject.Altitude)
+        RemoveSubjectConverted(PhraseSubject.Altitude)
+        msg &= " read-back correct,"
+        Instruct_Approach_Clearance(msg, si, ocResponse)
+        APP_CTL_INIT_FAREWELL(msg, si, ocResponse)
     End Sub
 
-    Private Sub APP_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step APP_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
+    ''' <summary>The approach controller hands the flight to the destination's tower and signs off.</summary>
+    Private Sub APP_CTL_INIT_FAREWELL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, If(gATCFlightPlan Is Nothing, Me.Airport, gATCFlightPlan.DestinationAirport))
+        If dest IsNot Nothing AndAlso gATC.AssignTowerController(dest) Then
+            msg &= " Contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & "."
+            ocResponse &= If(String.IsNullOrEmpty(ocResponse), "", ", ") & "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+            AddRequestToLog("ATCHandoff", CStr(gATC.AssignedFreq))
+        End If
+        msg &= GetATCSignoff()
     End Sub
 
-    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step ATCAltitudeSpokenReadbackCorrect at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The altitude read back against the one ATC gave ("InitialAltitude"): a wrong one is recorded as a
+    ''' read-back error with the altitude to read back (ValidationRule "Error"), a right one marks the
+    ''' read-back correct.
+    ''' </summary>
+    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef NewReadback As String, ATCMessageReceived As SpeechInteraction, Spoken As Boolean, ByRef ValidationRule As String)
+        If Not SpokenAirportTaxiNames.ContainsKey("InitialAltitude") Then Return
+        Dim InitialAltitude As PhraseSubject = ATCMessageReceived.GetSubject(PhraseSubject.Altitude)
+        If InitialAltitude Is Nothing OrElse String.IsNullOrEmpty(InitialAltitude.Value) Then Return
+        If IFR_ReadbackErrors.ContainsKey("InitialAltitude") Then DeleteReadbackError("InitialAltitude")
+        Dim InitialAltitude1 As Integer = CInt(Val(SpokenAirportTaxiNames("InitialAltitude")))
+        If Math.Abs(SpokenAltitudeToInteger(InitialAltitude.Value) - InitialAltitude1) > 100 Then
+            Dim ReadbackError As String = " Negative, maintain " & If(Spoken, GenerateAltitudePhonetic(InitialAltitude1, TransitionAltitude), CStr(InitialAltitude1)) & ". "
+            AddReadbackError("InitialAltitude", ReadbackError)
+            NewReadback &= ReadbackError
+            ValidationRule = "Error"
+        Else
+            DeleteSpokenValue("InitialAltitude")
+            TempReadbackCorrect = "InitialAltitude"
+        End If
     End Sub
 
     Private Const ATCClearedForDepartureWhenReadBack As String = "ATCClearedForDepartureWhenReadBack"
@@ -31,20 +71,37 @@ Partial Public Class Controller
         Public Const kVisualApproachrequested As String = "kVisualApproachrequested"
     End Class
 
-    Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCGroundControlClearsToMoveAcftTo at " & Now.ToLongTimeString)
+    ''' <summary>Ground clears the flight to move to the runway the request names: the taxi instructions to it.</summary>
+    Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
-    Private Sub ATCIsNumberOneForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCIsNumberOneForTakeoff at " & Now.ToLongTimeString)
+    ''' <summary>Ready at the runway while the traffic about it holds short: the flight goes first, holding short until the runway is clear.</summary>
+    Private Sub ATCIsNumberOneForTakeoff(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= If(msg.TrimEnd.EndsWith(","), "", ", ") & "number one"
+        ATCIsNumberOneForDeparture(msg, si, ocResponse)
+        ocResponse = "number one, " & ocResponse
     End Sub
 
-    Private Sub ATCLinedUpAndWaitingForDeparture(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCLinedUpAndWaitingForDeparture at " & Now.ToLongTimeString)
+    ''' <summary>Runway and final clear: the flight lines up and waits; the take-off clearance follows once it is in position.</summary>
+    Private Sub ATCLinedUpAndWaitingForDeparture(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If Not msg.TrimEnd.EndsWith(",") Then msg &= ", "
+        LineUpAndWait(msg, si, ocResponse, False)
     End Sub
 
-    Private Sub ATC_NOT_AVAIL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATC_NOT_AVAIL at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A call that only names a facility: this controller asks to stand by when it is the one called, or
+    ''' says that the facility called is not available on its frequency.
+    ''' </summary>
+    Private Sub ATC_NOT_AVAIL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim called As String = si.GetSubjectValue(My.UIText.CALL_ATC_NAME_SPOKEN)
+        If String.IsNullOrEmpty(called) OrElse (ATC.Name & " " & ATC.TypeName).ToLower.Contains(called.Trim.ToLower) Then
+            msg &= " " & ATC.SpokenName & ", standby."
+            ocResponse = "Standby"
+        Else
+            msg &= " " & called.Trim & " is not available on this frequency, this is " & ATC.SpokenName & " on " & ATC.SpokenFrequency & "."
+            ocResponse = called.Trim & " not available"
+        End If
     End Sub
 
     Private Const ATIS As String = "ATIS"
@@ -55,9 +112,9 @@ Partial Public Class Controller
         Public Const NumberOneForDeparture As String = "NumberOneForDeparture"
     End Class
 
-    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
-    Private Sub AddReadbackError(Name As Object, Optional Value As Object = Nothing)
-        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
+    ''' <summary>Records a read-back error for the named item of a clearance (Controller.30).</summary>
+    Private Sub AddReadbackError(Name As String, Value As String)
+        IFR_ReadbackErrors(Name) = Value
     End Sub
 
     ''' <summary>Requests and handoffs of this flight, oldest first, as "time name=value".</summary>
@@ -73,9 +130,9 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step AddShortFlightRemark at " & Now.ToLongTimeString)
     End Sub
 
-    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
-    Private Sub AddSpokenValue(Name As Object, Optional Value As Object = Nothing)
-        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
+    ''' <summary>Keeps what ATC said for the named item of a clearance, to check its read-back against.</summary>
+    Private Sub AddSpokenValue(Name As String, Value As String)
+        SpokenAirportTaxiNames(Name) = Value
     End Sub
 
     Private Sub AddTransmissionText(ByRef p1 As String, p2 As Object)
@@ -187,8 +244,15 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step CTOWER_CTL_CTOWER_CONTROL at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
+    ''' <summary>The tower hands the landed flight to ground for taxi in and signs off.</summary>
+    Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignGroundController(Me.Airport) Then
+            msg &= " Contact ground " & gATC.SpokenAssignedFreq & "."
+            ocResponse = "Contact ground " & gATC.SpokenAssignedFreq
+            AddRequestToLog("ATCHandoff", CStr(gATC.AssignedFreq))
+        End If
+        If gAcft.OnGround Then gATCFlt.State.State = FlightState.TaxiIn
+        msg &= GetATCSignoff()
     End Sub
 
     Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -226,8 +290,10 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ChangedApproachTransitionInstruction at " & Now.ToLongTimeString)
     End Sub
 
+    ''' <summary>A flight that reports ready for departure is at its departure runway.</summary>
     Private Sub CheckAcftForATCClearedForDeparture()
-        Trace.WriteLine("Controller step CheckAcftForATCClearedForDeparture at " & Now.ToLongTimeString)
+        If {FlightState.Initialized, FlightState.FlightPlanFiled, FlightState.FlightPlanDelivered, FlightState.FlightPlanReadbackCorrect,
+            FlightState.TaxiOut, FlightState.TaxiUnmonitored}.Contains(gATCFlt.State.State) Then gATCFlt.State.State = FlightState.AtDepartureRunway
     End Sub
 
     Private Function CheckAltimeterEntry(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -374,12 +440,12 @@ Partial Public Class Controller
 
     Private Const DCT_Wpt As String = "DCT_Wpt"
 
-    Private Sub DeleteReadbackError(Name As Object)
-        SpeechVariables.Remove(CStr(Name))
+    Private Sub DeleteReadbackError(Name As String)
+        IFR_ReadbackErrors.Remove(Name)
     End Sub
 
-    Private Sub DeleteSpokenValue(Name As Object)
-        SpeechVariables.Remove(CStr(Name))
+    Private Sub DeleteSpokenValue(Name As String)
+        SpokenAirportTaxiNames.Remove(Name)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -499,24 +565,29 @@ Partial Public Class Controller
         If Not Silent Then AtcText &= "."
     End Sub
 
-    Private Sub FlightOnCenter(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnCenter at " & Now.ToLongTimeString)
+    Private Sub FlightOnCenter(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnGround(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnGround at " & Now.ToLongTimeString)
+    Private Sub FlightOnGround(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnPNI(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnPNI at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A call to this controller outside its own departure or ground work: the call kinds (ProcessVerbs)
+    ''' and then the subjects of the call (PopulateRadioReadback) get their replies.
+    ''' </summary>
+    Private Sub FlightOnPNI(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        ProcessVerbs(ReplyWILCO, R, CallSign)
+        PopulateRadioReadback(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnTWR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnTWR at " & Now.ToLongTimeString)
+    Private Sub FlightOnTWR(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnUnicom(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step FlightOnUnicom at " & Now.ToLongTimeString)
+    Private Sub FlightOnUnicom(ByRef ReplyWILCO As String, R As SpeechInteraction)
+        FlightOnPNI(ReplyWILCO, R, "")
     End Sub
 
     Public Class FlightStateConditions
@@ -550,8 +621,10 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step GCTL_CTL_PARKING_ON_FINAL at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY at " & Now.ToLongTimeString)
+    ''' <summary>The controller answers a call made to it: its name and "go ahead".</summary>
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " " & ATC.SpokenName & ", go ahead."
+        ocResponse = "Go ahead"
     End Sub
 
     Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -648,7 +721,7 @@ Partial Public Class Controller
     Private Const GetScratchPad As String = "GetScratchPad"
 
     Private Function GetSpokenATCFreq() As String
-        Return ""
+        Return ATC.SpokenFrequency
     End Function
 
     Private Const GetTrafficPattern As String = "GetTrafficPattern"
@@ -666,8 +739,9 @@ Partial Public Class Controller
         Return " " & Apt.SpokenName & " weather, " & gATCFlt.SpokenWinds(Apt) & ", altimeter " & gATCFlt.SpokenAltimeterSetting & "."
     End Function
 
-    Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        Trace.WriteLine("Controller step GoAheadForDepartureFromRunway at " & Now.ToLongTimeString)
+    ''' <summary>Nothing on the runway or its final: the take-off clearance.</summary>
+    Private Sub GoAheadForDepartureFromRunway(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String, ClearOfTraffic As Boolean)
+        AtpHandler(msg, si, ocResponse, ClearOfTraffic)
     End Sub
 
     Private Sub HandleGetInformationRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -708,8 +782,10 @@ Partial Public Class Controller
 
     Private Const INPUTVAR_ASSIGNEDALTITUDE As String = "INPUTVAR_ASSIGNEDALTITUDE"
 
-    Private Sub IdentifyNextAircraftToDepart(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step IdentifyNextAircraftToDepart at " & Now.ToLongTimeString)
+    ''' <summary>Traffic is departing from the runway while the line-up position is free: the flight lines up behind it.</summary>
+    Private Sub IdentifyNextAircraftToDepart(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= ", behind the departing traffic, "
+        LineUpOnRunway(msg, si, ocResponse)
     End Sub
 
     Private Const Inbound As String = "Inbound"
@@ -718,8 +794,13 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step InboundPopup at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub Instruct_Approach_Clearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Instruct_Approach_Clearance at " & Now.ToLongTimeString)
+    ''' <summary>The approach clearance for the assigned approach and runway; the flight is cleared for the approach.</summary>
+    Private Sub Instruct_Approach_Clearance(ByRef transmit As String, si As SpeechInteraction, ByRef displayInstructionText As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        Dim appr As String = If(gATC.AssignedApproach Is Nothing, "", gATC.AssignedApproach.TypeName & " ")
+        transmit &= gATCApprClearedTo & appr & "approach runway " & gATC.SpokenAssignedRunway & "."
+        displayInstructionText = "CLEARED " & appr & "APPROACH RUNWAY " & gATC.SpokenAssignedRunway
+        gATCFlt.State.State = FlightState.ClearedForApproach
     End Sub
 
     Private Function IntentionCommand(p1 As Object) As String
@@ -935,8 +1016,25 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ReadbackDirectTo at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ReadbackFrequency(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackFrequency at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The pilot reads back a hand-off: a wrong frequency gets the assigned one again, a right one the
+    ''' controller's sign-off.
+    ''' </summary>
+    Private Sub ReadbackFrequency(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignedATCController Is Nothing OrElse ReferenceEquals(gATC.AssignedATCController, ATC) Then
+            msg &= kRogerMsg
+            Return
+        End If
+        ' The digits said ("one two four point zero") against the assigned frequency's (124.000).
+        Dim said As String = CStr(SpokenSmallNumberToSingle(si.GetSubjectValue(gsPhraseTypeFrequency))).TrimEnd("0"c)
+        If said <> gATC.AssignedFreq.ToString("0.000", Globalization.CultureInfo.InvariantCulture).Replace(".", "").TrimEnd("0"c) Then
+            msg &= " Negative," & HandoffToPreviouslyAssignedController()
+            ocResponse = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+            AddNeedsReadBack(gsPhraseTypeFrequency, gATC.SpokenAssignedFreq)
+            Return
+        End If
+        RemoveNeedsReadback(gsPhraseTypeFrequency)
+        msg &= GetATCSignoff()
     End Sub
 
     Private Sub ReadbackHeading(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -1005,8 +1103,15 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ResetCallSign at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ResetToTaxiingToClearTakeoffAfterLineUpAndWait at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' Traffic on final: the flight holds short and is taxiing again; the state machine calls it number
+    ''' one once it is back at the runway.
+    ''' </summary>
+    Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.State.State = FlightState.TaxiOut
+        gATCFlt.State.LongHandledTriggers.Add(AcselsTriggers.NumberOneForDeparture)
+        ATCHoldShortOfRunway(gATC.AssignedRunway, msg, si, ocResponse)
+        msg &= ", traffic on final"
     End Sub
 
 
@@ -1018,8 +1123,10 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step RespondCancelIFR at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub RespondCheckIn(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondCheckIn at " & Now.ToLongTimeString)
+    ''' <summary>A later check-in on the same frequency: the reported altitude is noted and acknowledged.</summary>
+    Private Sub RespondCheckIn(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        msg &= kRogerMsg
     End Sub
 
     Private Sub RespondClearedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -1042,8 +1149,39 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step RespondHoldShort at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub RespondInitialContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondInitialContact at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The first check-in on this frequency: the controller answers with its name and the altimeter. The
+    ''' destination's approach controller tells an arrival the approach to expect and the altitude to
+    ''' descend to, which the crew reads back (APP_CTL_CREW_CONFIRMATION).
+    ''' </summary>
+    Private Sub RespondInitialContact(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        mReadbackValues(gsPhraseTypeWithYou) = ATC.Name
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, gATCFlightPlan?.DestinationAirport)
+        msg &= " " & ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
+        ocResponse = ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
+        If Not ControllerIsApproach() OrElse dest Is Nothing OrElse ATC.Airport Is Nothing OrElse ATC.Airport.ICAO_Code <> dest.ICAO_Code Then
+            msg &= "."
+            Return
+        End If
+        If gATC.AssignedRunway Is Nothing OrElse gATC.AssignedRunway.Airport Is Nothing OrElse gATC.AssignedRunway.Airport.ICAO_Code <> dest.ICAO_Code Then
+            dest.SetUpForArrival(gATCFlightPlan, True, False)
+        End If
+        Dim alt As Integer = gATCFlt.FlightMinAltitude
+        If gATC.AssignedApproach IsNot Nothing AndAlso gATC.AssignedApproach.ActiveWaypoints.Count > 0 Then alt = Math.Max(alt, CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude))
+        alt = CInt(Math.Ceiling(alt / 1000.0) * 1000)
+        If gATC.AssignedAltitude > 0 AndAlso alt >= gATC.AssignedAltitude Then alt = gATC.AssignedAltitude
+        gATC.AssignedAltitude = alt
+        gATCFlt.State.State = FlightState.APPRDescent
+        msg &= "," & GetAllowDescentText(True, Nothing, False)
+        ocResponse &= ", descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
+        If gATC.AssignedApproach IsNot Nothing Then
+            msg &= " Expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway & "."
+            ocResponse &= ", expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway
+        End If
+        AddSubjectConverted(PhraseSubject.Altitude, CStr(alt))
+        AddNeedsReadBack(PhraseSubject.Altitude, gATC.SpokenAssignedAltitude(TransitionAltitude))
+        AddSpokenValue("InitialAltitude", CStr(alt))
     End Sub
 
     Private Sub RespondLandingRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
@@ -1521,7 +1659,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeChangeFrequency As String = "gsPhraseTypeChangeFrequency"
 
-    Private Const gsPhraseTypeCheckingIn As String = "gsPhraseTypeCheckingIn"
+    Private Const gsPhraseTypeCheckingIn As String = SubjCheckIn
 
     Private Const gsPhraseTypeClearanceType As String = "gsPhraseTypeClearanceType"
 
@@ -1539,7 +1677,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeFlightFollowing As String = "gsPhraseTypeFlightFollowing"
 
-    Private Const gsPhraseTypeFrequency As String = "gsPhraseTypeFrequency"
+    Private Const gsPhraseTypeFrequency As String = SubjFrequency
 
     Private Const gsPhraseTypeHeading As String = "gsPhraseTypeHeading"
 
@@ -1591,7 +1729,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeWeather As String = "gsPhraseTypeWeather"
 
-    Private Const gsPhraseTypeWithYou As String = "gsPhraseTypeWithYou"
+    Private Const gsPhraseTypeWithYou As String = SubjCheckIn
 
     Private Const gsRadarCheckIn As String = "gsRadarCheckIn"
 

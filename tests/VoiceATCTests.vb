@@ -44,6 +44,14 @@ Public Class VoiceATCTests
                     Assert.Equal(ATCControllerType.Ground, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TaxiOut, gATCFlt.State.State)
 
+                    ' Ready at the runway's threshold with nothing on the runway or its final.
+                    FSUIPC.SimulatedSim.Latitude = gATC.AssignedRunway.Position.Latitude
+                    FSUIPC.SimulatedSim.Longitude = gATC.AssignedRunway.Position.Longitude
+                    Dim t1 = Now
+                    While (Now - t1).TotalSeconds < 1.5 ' the simulator link reads every half second
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(20)
+                    End While
                     gRadioStack.Com1Freq = 120.5F
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Tower " & cs & " ready for departure"))
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)

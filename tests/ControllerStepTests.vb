@@ -1,0 +1,124 @@
+Imports P2A2021
+
+Public Class ControllerStepTests
+
+    ' The controllers' answers to typed (Say It) calls, as the conversation log gets them.
+    Private ReadOnly replies As New List(Of String)
+
+    Private Function Say(text As String) As String
+        replies.Clear()
+        gLastSayItTime = Date.MinValue
+        SayItSpeak(text)
+        gOnMainSecondTimerFired()
+        Return String.Join(" ", replies)
+    End Function
+
+    ' A session at San Francisco with the plan to San Jose filed; the body runs in it.
+    Private Sub InSession(body As Action)
+        RunWithin(60,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    gATCFlightPlan = gGPSFlightPlan
+                    gATCFlightPlan.FileFltPlan()
+                    AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
+                                                                         If Not pilotTalking Then replies.Add(phrase)
+                                                                     End Sub
+                    body()
+                Finally
+                    gAITrafficOnOrOverRunway.Clear()
+                    gATCFlightPlan = Nothing
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
+    Private Sub MoveTo(pos As GeoPoint, Optional feet As Integer = 13)
+        FSUIPC.SimulatedSim.OnGround = feet < 100
+        FSUIPC.SimulatedSim.AltitudeFeet = feet
+        FSUIPC.SimulatedSim.Latitude = pos.Latitude
+        FSUIPC.SimulatedSim.Longitude = pos.Longitude
+        Dim t0 = Now
+        While (Now - t0).TotalSeconds < 1.5 ' the simulator link reads every half second
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ' Ready for departure at the runway, off its threshold, while traffic holds short of it: number
+    ' one, holding short. Once the traffic is gone the same call lines the flight up, and the state
+    ' machine's next pass clears it for take-off.
+    <Fact>
+    Public Sub ReadyAtTheRunwayIsNumberOneThenLinesUpAndIsClearedForTakeoff()
+        InSession(
+            Sub()
+                Dim ksfo = FlightData.GetAirport("KSFO")
+                ksfo.SetUpForDeparture(gATCFlightPlan, "", False)
+                Dim rwy = gATC.AssignedRunway
+                Dim hdg = CSng(rwy.Heading.Value + ksfo.MagVar.Value)
+                MoveTo(Geo.GetLatLonOfRadialDistanceNM(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 0.3F), hdg + 90, 0.05F))
+                Dim holding = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg - 90, 0.05F)
+                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 77, .Latitude = holding.Latitude, .Longitude = holding.Longitude, .OnGround = True, .AltitudeFeet = 13})
+                gAITrafficOnOrOverRunway.Add(New FSUIPC.AIPlaneInfo(77L))
+                gRadioStack.Com1Freq = 120.5F
+                Dim cs = getPhoneticCallSign(False)
+
+                Assert.Contains("number one, hold short of runway " & rwy.SpokenName, Say("Tower " & cs & " ready for departure"))
+                Assert.Equal(FlightState.NumberOneForDeparture, gATCFlt.State.State)
+
+                gAITrafficOnOrOverRunway.Clear()
+                FSUIPC.SimulatedSim.AITraffic.Clear()
+                Assert.Contains("cleared to line up and wait " & rwy.SpokenName, Say("Tower " & cs & " ready for departure runway " & rwy.SpokenName))
+                Assert.Equal(FlightState.ClearedToLineUpAndWait, gATCFlt.State.State)
+
+                replies.Clear()
+                gATCFlt.onSecondTimerFired()
+                gOnMainSecondTimerFired()
+                Assert.Contains("cleared for take-off runway " & rwy.SpokenName, String.Join(" ", replies))
+                Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
+            End Sub)
+    End Sub
+
+    ' The destination's approach controller answers the check-in with the descent and the approach
+    ' to expect; a wrong altitude read back is corrected, the right one confirmed with the approach
+    ' clearance and the hand-off to the tower, whose read-back gets the farewell.
+    <Fact>
+    Public Sub ApproachCheckInReadBackAndFarewell()
+        InSession(
+            Sub()
+                MoveTo(New GeoPoint(37.37F, -121.97F), 4000)
+                gATCFlt.State.State = FlightState.EnRouteIFR
+                gRadioStack.Com1Freq = 120.1F
+                Dim cs = getPhoneticCallSign(False)
+
+                Dim checkIn = Say("Approach " & cs & " with you at four thousand")
+                Assert.Contains("NorCal Approach, altimeter", checkIn)
+                Assert.Contains("descend and maintain " & gATC.SpokenAssignedAltitude(18000), checkIn)
+                Assert.Equal(FlightState.APPRDescent, gATCFlt.State.State)
+                Dim assigned = gATC.SpokenAssignedAltitude(18000)
+
+                Assert.Contains("Negative, maintain " & assigned, Say("descend and maintain nine thousand " & cs))
+                Assert.Equal(FlightState.APPRDescent, gATCFlt.State.State)
+
+                Dim confirmed = Say("descend and maintain " & assigned & " " & cs)
+                Assert.Contains("read-back correct, cleared approach runway " & gATC.SpokenAssignedRunway, confirmed)
+                Assert.Contains("Contact San Jose Tower", confirmed)
+                Assert.Equal(FlightState.ClearedForApproach, gATCFlt.State.State)
+
+                Assert.Contains("Good day", Say("contact tower one two four point zero " & cs))
+            End Sub)
+    End Sub
+
+    ' A call that only names a facility: the ground controller answers for itself with "standby" and
+    ' says an approach controller is not on its frequency.
+    <Fact>
+    Public Sub CallingAControllerThatIsNotThereIsAnswered()
+        InSession(
+            Sub()
+                gRadioStack.Com1Freq = 121.8F
+                Dim cs = getPhoneticCallSign(False)
+                Assert.Contains("approach is not available on this frequency, this is San Francisco Ground", Say("Approach " & cs))
+                Assert.Contains("San Francisco Ground, standby", Say("Ground " & cs))
+            End Sub)
+    End Sub
+End Class
