@@ -395,6 +395,13 @@ Partial Public Class Controller
         Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & " when ready for departure."
     End Function
 
+    ''' <summary>The assigned approach and runway as spoken ("ILS approach runway Three Zero Left").</summary>
+    Private Function ApproachSpokenName() As String
+        Dim s As String = If(gATC.AssignedApproach Is Nothing, "", gATC.AssignedApproach.TypeName & " ") & "approach"
+        If gATC.AssignedRunway IsNot Nothing Then s &= " runway " & gATC.SpokenAssignedRunway
+        Return s
+    End Function
+
     Private Function ControlTypeToString(Optional Brief As Boolean = False) As String
         If gATC.AssignedATCController Is Nothing OrElse Not gATC.AssignedATCController.Type.HasValue Then Return ""
         Return [Enum].GetName(GetType(ATCControllerType), gATC.AssignedATCController.Type.Value)
@@ -797,9 +804,8 @@ Partial Public Class Controller
     ''' <summary>The approach clearance for the assigned approach and runway; the flight is cleared for the approach.</summary>
     Private Sub Instruct_Approach_Clearance(ByRef transmit As String, si As SpeechInteraction, ByRef displayInstructionText As String)
         If gATC.AssignedRunway Is Nothing Then Return
-        Dim appr As String = If(gATC.AssignedApproach Is Nothing, "", gATC.AssignedApproach.TypeName & " ")
-        transmit &= gATCApprClearedTo & appr & "approach runway " & gATC.SpokenAssignedRunway & "."
-        displayInstructionText = "CLEARED " & appr & "APPROACH RUNWAY " & gATC.SpokenAssignedRunway
+        transmit &= gATCApprClearedTo & ApproachSpokenName() & "."
+        displayInstructionText = "CLEARED " & ApproachSpokenName().ToUpper
         gATCFlt.State.State = FlightState.ClearedForApproach
     End Sub
 
@@ -1175,10 +1181,8 @@ Partial Public Class Controller
         gATCFlt.State.State = FlightState.APPRDescent
         msg &= "," & GetAllowDescentText(True, Nothing, False)
         ocResponse &= ", descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
-        If gATC.AssignedApproach IsNot Nothing Then
-            msg &= " Expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway & "."
-            ocResponse &= ", expect " & gATC.AssignedApproach.TypeName & " approach runway " & gATC.SpokenAssignedRunway
-        End If
+            msg &= " Expect " & ApproachSpokenName() & "."
+        ocResponse &= ", expect " & ApproachSpokenName()
         AddSubjectConverted(PhraseSubject.Altitude, CStr(alt))
         AddNeedsReadBack(PhraseSubject.Altitude, gATC.SpokenAssignedAltitude(TransitionAltitude))
         AddSpokenValue("InitialAltitude", CStr(alt))
@@ -1872,8 +1876,9 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnDirectToWaitOver(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnDirectToWaitOver at " & Now.ToLongTimeString)
+    ''' <summary>The pause after a direct-to is over: the off-course checks watch the flight again.</summary>
+    Private Sub rOnDirectToWaitOver(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.StopDirectToWait()
     End Sub
 
     Private Sub rOnFinalClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1905,16 +1910,24 @@ Partial Public Class Controller
         PrntStr = "Runway " & gATC.SpokenAssignedRunway & ", cleared to land"
     End Sub
 
-    Private Sub rOnReachedApproachDelayedDescent(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachDelayedDescent at " & Now.ToLongTimeString)
+    ''' <summary>The point of the delayed descent: down to the assigned altitude now.</summary>
+    Private Sub rOnReachedApproachDelayedDescent(ByRef CallSignStr As String, ByRef PrntStr As String)
+        CallSignStr &= "," & GetAllowDescentText(True, Nothing, False)
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub rOnReachedApproachIAF(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachIAF at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the approach's initial fix: direct to it, expecting the approach.</summary>
+    Private Sub rOnReachedApproachIAF(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim iaf As FPWpt = gATC.AssignedApproach.IAFWpt
+        CallSignStr &= ", proceed direct " & GeneratePhonetic(iaf.Identifier) & ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Proceed direct " & iaf.Identifier
     End Sub
 
-    Private Sub rOnReachedApproachInitialFix(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachInitialFix at " & Now.ToLongTimeString)
+    ''' <summary>At the approach's initial fix: the approach clearance, once.</summary>
+    Private Sub rOnReachedApproachInitialFix(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If {FlightState.ClearedForApproach, FlightState.ClearedForVectoredApproach}.Contains(gATCFlt.State.State) Then Return
+        CallSignStr &= ", cross " & GeneratePhonetic(gATC.AssignedApproach.InitialFixWpt.Identifier) & " at or above " & gATC.SpokenAssignedAltitude(TransitionAltitude) & ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
     End Sub
 
     Private Sub rOnReachedApproachRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1926,16 +1939,23 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedApproachStartWpt(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachStartWpt at " & Now.ToLongTimeString)
+    ''' <summary>The approach's start fix is near: the approach clearance.</summary>
+    Private Sub rOnReachedApproachStartWpt(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("ApproachStartWpt")
+        CallSignStr &= ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
     End Sub
 
     Private Sub rOnReachedApproachTransitionZone(ByRef p1 As String, ByRef p2 As String)
         Trace.WriteLine("Controller step rOnReachedApproachTransitionZone at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReachedArrivalManualTermination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedArrivalManualTermination at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's vector leg begins: the flight keeps its heading and expects vectors for the approach.</summary>
+    Private Sub rOnReachedArrivalManualTermination(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATC.AssignedHeading = CInt(gAcft.MagHeading)
+        CallSignStr &= ", fly heading " & GenerateHeadingPhonetic(gATC.AssignedHeading) & ", vectors for the " & ApproachSpokenName() & "."
+        PrntStr = "Fly heading " & gATC.AssignedHeading & ", vectors for the " & ApproachSpokenName()
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
     ''' <summary>
@@ -1959,8 +1979,14 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedDepartureManualTermination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedDepartureManualTermination at " & Now.ToLongTimeString)
+    ''' <summary>The departure's heading or vector leg ends: the flight proceeds direct to its next fix.</summary>
+    Private Sub rOnReachedDepartureManualTermination(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("DepartureMT")
+        If gATCFlt.NextWaypoint Is Nothing Then gATCFlt.SetNearestActiveWaypoint()
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", proceed direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        PrntStr = "Proceed direct " & gATCFlt.NextWaypoint.Identifier
     End Sub
 
     Private Sub rOnReachedDepartureRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1976,8 +2002,13 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step rOnReachedFinalApproachZoneRadius at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReachedFinalGoAroundDistance(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFinalGoAroundDistance at " & Now.ToLongTimeString)
+    ''' <summary>Close in on final without a landing clearance: the flight goes around.</summary>
+    Private Sub rOnReachedFinalGoAroundDistance(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If {FlightState.ClearedToLand, FlightState.ClearedTouchAndGo}.Contains(gATCFlt.State.State) Then Return
+        gATCFlt.State.State = FlightState.MissedApproach
+        gATC.AssignedAltitude = gATCFlt.FlightMinAltitude
+        CallSignStr &= ", go around, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        PrntStr = "Go around, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
     Private Sub rOnReachedFinalTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1989,48 +2020,87 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedFirstApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the approach's first fix: the approach to expect and the descent to its altitude.</summary>
+    Private Sub rOnReachedFirstApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("FirstApproachWaypoint")
+        Dim alt As Integer = CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude)
+        CallSignStr &= ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Expect the " & ApproachSpokenName()
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        CallSignStr &= GetAllowDescentText(False, Nothing, False)
     End Sub
 
-    Private Sub rOnReachedFirstSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the arrival's first fix: the flight descends via the arrival.</summary>
+    Private Sub rOnReachedFirstSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("FirstSTARWaypoint")
+        gATCFlt.State.State = FlightState.STARArrival
+        CallSignStr &= ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        PrntStr = "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival"
     End Sub
 
-    Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>On the vectored approach's first fix: a turn to the next leg of the approach.</summary>
+    Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("ReachedFirstVectoredApprWpt")
+        rOnReachedNextVectoredApproachWaypoint(CallSignStr, PrntStr)
     End Sub
 
     Private Sub rOnReachedFlightPlanSetupZone(ByRef p1 As String, ByRef p2 As String)
         Trace.WriteLine("Controller step rOnReachedFlightPlanSetupZone at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReachedLastApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>The approach's last fix: an arrival still with approach goes to the destination's tower.</summary>
+    Private Sub rOnReachedLastApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        rOnReachedFinalTowerRadius(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedLastSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's last fix: the approach to expect, once.</summary>
+    Private Sub rOnReachedLastSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.LongHandledTriggers.Contains("LastSTARWaypoint") Then Return
+        gATCFlt.State.LongHandledTriggers.Add("LastSTARWaypoint")
+        CallSignStr &= ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Expect the " & ApproachSpokenName()
     End Sub
 
-    Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Vectored onto final: the altitude until established and the approach clearance.</summary>
+    Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.HandledTriggers.Add("ReachedLastVectoredApprWpt")
+        CallSignStr &= "," & gATCUntil & gATC.SpokenAssignedAltitude(TransitionAltitude) & ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
+        gATCFlt.State.State = FlightState.ClearedForVectoredApproach
     End Sub
 
-    Private Sub rOnReachedNextApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the approach passed: down to the next fix's altitude.</summary>
+    Private Sub rOnReachedNextApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.HandledTriggers.Add("ReachedNextApprWpt")
+        Dim alt As Integer = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        CallSignStr &= "," & GetAllowDescentText(True, Nothing, False)
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub rOnReachedNextFltPlanWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextFltPlanWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the plan passed while on a vector: the flight resumes its own navigation to the next fix.</summary>
+    Private Sub rOnReachedNextFltPlanWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedHeading = 0 OrElse gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", resume own navigation, direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        PrntStr = "Resume own navigation, direct " & gATCFlt.NextWaypoint.Identifier
     End Sub
 
-    Private Sub rOnReachedNextSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the arrival passed: the assigned altitude follows the arrival's next restriction.</summary>
+    Private Sub rOnReachedNextSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim alt As Integer = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        If alt > 0 AndAlso alt < gATC.AssignedAltitude Then gATC.AssignedAltitude = alt
     End Sub
 
-    Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the vectored approach reached: a turn onto the track of the next leg.</summary>
+    Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.NextWaypoint Is Nothing OrElse gATCFlt.NextWaypoint.Track <= 0 Then Return
+        gATC.NewAssignedHeading = gATCFlt.NextWaypoint.Track
+        CallSignStr &= ","
+        DoTurnToNewHeading(CallSignStr, PrntStr)
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
     ''' <summary>The next step of the descent: down to the next altitude of the route, not below the minimum.</summary>
@@ -2059,20 +2129,36 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedVectorStartPoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedVectorStartPoint at " & Now.ToLongTimeString)
+    ''' <summary>Vectors for the approach begin: a turn toward the approach's first fix.</summary>
+    Private Sub rOnReachedVectorStartPoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("VectorStart")
+        If gATC.AssignedApproach Is Nothing OrElse gATC.AssignedApproach.ActiveWaypoints.Count = 0 Then Return
+        gATCFlt.State.State = FlightState.IFRVectoredArrival
+        gATC.NewAssignedHeading = CInt(gAcft.GetBearingToFix(gATC.AssignedApproach.ActiveWaypoints.First.Position))
+        CallSignStr &= ","
+        DoTurnToNewHeading(CallSignStr, PrntStr)
+        CallSignStr &= " Vectors for the " & ApproachSpokenName() & "."
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
-    Private Sub rOnReachedVectoredApproachTODDistance(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedVectoredApproachTODDistance at " & Now.ToLongTimeString)
+    ''' <summary>The descent point of a vectored approach: down to the approach's first altitude.</summary>
+    Private Sub rOnReachedVectoredApproachTODDistance(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedApproach Is Nothing OrElse gATC.AssignedApproach.ActiveWaypoints.Count = 0 Then Return
+        Dim alt As Integer = CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude)
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        rOnReachedApproachDelayedDescent(CallSignStr, PrntStr)
     End Sub
 
     Private Sub rOnReachedZoneAwayFromDestination(ByRef p1 As String, ByRef p2 As String)
         Trace.WriteLine("Controller step rOnReachedZoneAwayFromDestination at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub rOnReturnedToCourse(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReturnedToCourse at " & Now.ToLongTimeString)
+    ''' <summary>Back on course after a vector: the flight resumes its own navigation.</summary>
+    Private Sub rOnReturnedToCourse(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", on course, resume own navigation."
+        PrntStr = "Resume own navigation"
     End Sub
 
     Private Sub rOnRunwayClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
