@@ -135,8 +135,9 @@ Partial Public Class Controller
         SpokenAirportTaxiNames(Name) = Value
     End Sub
 
-    Private Sub AddTransmissionText(ByRef p1 As String, p2 As Object)
-        Trace.WriteLine("Controller step AddTransmissionText at " & Now.ToLongTimeString)
+    ''' <summary>The held part of the transmission, with what the caller adds, completes the reply.</summary>
+    Private Sub AddTransmissionText(ByRef Text As String, Extra As String)
+        Text &= " " & lastSimulatorShortString & If(String.IsNullOrEmpty(Extra), "", " " & Extra)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -204,8 +205,9 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub AssignSquawkCode(p1 As Object)
-        Trace.WriteLine("Controller step AssignSquawkCode at " & Now.ToLongTimeString)
+    ''' <summary>Gives the flight a discrete code.</summary>
+    Private Sub AssignSquawkCode(Force As Boolean)
+        AssignIFRSquawkCode(Force)
     End Sub
 
     Private Const AtFacilityIsNotAvailable As String = " , service at this facility is not available."
@@ -218,8 +220,11 @@ Partial Public Class Controller
 
     Private Const BlockRunway As String = " runway "
 
-    Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CALLSIGNInstrumentLandingClearance4ATC at " & Now.ToLongTimeString)
+    ''' <summary>A landing request naming an instrument approach: the clearance for the plan's approach.</summary>
+    Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef ATCSpeechOutput As String, rci As SpeechInteraction, ByRef TTSPhrase As String)
+        If gATC.AssignedApproach Is Nothing AndAlso gATCFlightPlan IsNot Nothing Then gATC.AssignedApproach = gATCFlightPlan.ActiveApproachPlan
+        If gATC.AssignedApproach IsNot Nothing Then gATC.AssignedRunway = gATC.AssignedApproach.Runway
+        Instruct_Approach_Clearance(ATCSpeechOutput, rci, TTSPhrase)
     End Sub
 
     Private Const CFAltHoldAtFixDueToTraffic As String = "CFAltHoldAtFixDueToTraffic"
@@ -751,12 +756,19 @@ Partial Public Class Controller
         AtpHandler(msg, si, ocResponse, ClearOfTraffic)
     End Sub
 
-    Private Sub HandleGetInformationRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step HandleGetInformationRequest at " & Now.ToLongTimeString)
+    ''' <summary>A question without a subject the controller knows: the current conditions.</summary>
+    Private Sub HandleGetInformationRequest(ByRef pMsg As String, si As SpeechInteraction, ByRef pQuickTip As String)
+        GetInformationResponse(pMsg, ATC, CONDITIONS, "", Nothing)
     End Sub
 
-    Private Sub HandleNoComController(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step HandleNoComController at " & Now.ToLongTimeString)
+    ''' <summary>A check-in while the flight is still another controller's: it is sent back there.</summary>
+    Private Sub HandleNoComController(ByRef strTmp As String, ByRef strATCHOT As String)
+        If gATC.AssignedATCController Is Nothing Then
+            strTmp &= " unable, no radar service on this frequency."
+            Return
+        End If
+        strTmp &= HandoffToPreviouslyAssignedController()
+        strATCHOT = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
     End Sub
 
     Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
@@ -974,8 +986,10 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ProcessSTARDescentRequest at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ProcessTowerHandoff(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ProcessTowerHandoff at " & Now.ToLongTimeString)
+    ''' <summary>A flight-following flight still in the tower's airspace stays with the tower until clear of it.</summary>
+    Private Sub ProcessTowerHandoff(ByRef response As String, ByRef displayText As String)
+        response &= ", " & VFRStayOnTower(False)
+        displayText &= " REMAIN THIS FREQUENCY"
     End Sub
 
     Private Sub PronunciationCorrect(p1 As Object, ByRef p2 As String)
@@ -996,16 +1010,31 @@ Partial Public Class Controller
 
     Private Const REQFIX_AIRCRAFT As String = " reqfix aircraft "
 
-    Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step REQUESTCurrentConditionsAtArrivalAirport at " & Now.ToLongTimeString)
+    ''' <summary>The weather at the destination: its wind and altimeter.</summary>
+    Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef ATCSpeechOutput As String, ByRef TTSPhrase As String)
+        Dim dest As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If dest Is Nothing Then Return
+        ATCSpeechOutput &= GetWeatherPhrase(False, dest, False)
+        TTSPhrase = dest.SpokenName & GetAltimeterPhrase(False, dest, False)
     End Sub
 
     Private Const REQUEST_ALTIMETER As String = "REQUEST_ALTIMETER"
 
     Private Const REQUEST_RWY_NUMBER As String = "REQUEST_RWY_NUMBER"
 
-    Private Sub RadarAtpHandler(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RadarAtpHandler at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A take-off call to a radar controller: at a towered field the flight is sent to the tower, elsewhere
+    ''' it is released for departure.
+    ''' </summary>
+    Private Sub RadarAtpHandler(ByRef sRsp As String, si As SpeechInteraction, ByRef sReadOnBak As String)
+        If Airport IsNot Nothing AndAlso Airport.TowerControllers.Count > 0 AndAlso gATC.AssignTowerController(Airport) Then
+            sRsp &= " contact tower on " & gATC.SpokenAssignedFreq & "."
+            sReadOnBak = "Contact tower on " & gATC.SpokenAssignedFreq
+            Return
+        End If
+        gATCFlt.State.State = If(gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.IFR, FlightState.TakeoffIFR, FlightState.TakeoffVFR)
+        sRsp &= " released for departure runway " & gATC.SpokenAssignedRunway & ", report airborne."
+        sReadOnBak = "Released for departure runway " & gATC.SpokenAssignedRunway
     End Sub
 
     Private Const RadarContact As String = "RadarContact"
@@ -1062,8 +1091,12 @@ Partial Public Class Controller
 
     Private Const ReadyForDeparture As String = "ReadyForDeparture"
 
+    ''' <summary>After a clearance the flight talks to the controller it is assigned to, once its radio is on that frequency.</summary>
     Private Sub RefreshControllerState()
-        Trace.WriteLine("Controller step RefreshControllerState at " & Now.ToLongTimeString)
+        If gATC.AssignedATCController Is Nothing OrElse ReferenceEquals(ATC, gATC.AssignedATCController) Then Return
+        If gRadioStack.ActiveComFrequency <> gATC.AssignedATCController.FreqFull Then Return
+        ATC = gATC.AssignedATCController
+        InitSpeechSynth()
     End Sub
 
     Private Sub RemoveATCValue(Name As String)
@@ -1105,8 +1138,10 @@ Partial Public Class Controller
         SpeechVariables("Request_" & CStr(Name)) = CStr(Question)
     End Sub
 
-    Private Sub ResetCallSign(ByRef p1 As String, p2 As Object)
-        Trace.WriteLine("Controller step ResetCallSign at " & Now.ToLongTimeString)
+    ''' <summary>Every read-back is complete: the reply is the call sign with the given words, and the call sign stands confirmed.</summary>
+    Private Sub ResetCallSign(ByRef Buffer As String, Text As String)
+        mCallSignMustBeConfirmed = False
+        Buffer = GetReadbackCallsign() & Text
     End Sub
 
     ''' <summary>
@@ -1275,8 +1310,23 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step SendTaxiToRunway at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub SendToAtc(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step SendToAtc at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The first words of the answer to a landing request: the destination's tower clears an IFR arrival
+    ''' to land on its runway; another controller names the runway to expect there.
+    ''' </summary>
+    Private Sub SendToAtc(ByRef ATCSpeechOutput As String, ByRef TTSPhrase As String)
+        Dim dest As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If dest Is Nothing OrElse gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type <> FlightPlanType.IFR Then Return
+        If gATC.AssignedRunway Is Nothing OrElse gATC.AssignedRunway.Airport Is Nothing OrElse gATC.AssignedRunway.Airport.ICAO_Code <> dest.ICAO_Code Then gATC.AssignedRunway = dest.GetArrivalRunway()
+        If gATC.AssignedRunway Is Nothing Then Return
+        If ControllerIsTower() AndAlso Airport IsNot Nothing AndAlso Airport.ICAO_Code = dest.ICAO_Code Then
+            ATCSpeechOutput &= ClearedToLand(True, dest, True)
+            TTSPhrase = "Cleared to land runway " & gATC.SpokenAssignedRunway
+            gATCFlt.State.LongHandledTriggers.Add(FlightTrigger.ClearedToLand.ToString)
+        Else
+            ATCSpeechOutput &= " expect runway " & gATC.SpokenAssignedRunway & " at " & dest.SpokenName & "."
+            TTSPhrase = "Expect runway " & gATC.SpokenAssignedRunway
+        End If
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>

@@ -81,9 +81,10 @@ Public Class ControllerStepTests
 
     ' The destination's approach controller answers the check-in with the descent and the approach
     ' to expect; a wrong altitude read back is corrected, the right one confirmed with the approach
-    ' clearance and the hand-off to the tower, whose read-back gets the farewell.
+    ' clearance and the hand-off to the tower, whose read-back gets the farewell; the tower then clears
+    ' the flight to land.
     <Fact>
-    Public Sub ApproachCheckInReadBackAndFarewell()
+    Public Sub ApproachCheckInReadBackFarewellAndLandingClearance()
         InSession(
             Sub()
                 MoveTo(New GeoPoint(37.37F, -121.97F), 4000)
@@ -106,6 +107,10 @@ Public Class ControllerStepTests
                 Assert.Equal(FlightState.ClearedForApproach, gATCFlt.State.State)
 
                 Assert.Contains("Good day", Say("contact tower one two four point zero " & cs))
+
+                gRadioStack.Com1Freq = 124.0F
+                Assert.Contains("runway " & gATC.SpokenAssignedRunway & ", cleared to land", Say("Tower " & cs & " inbound for landing"))
+                Assert.Equal(FlightState.ClearedToLand, gATCFlt.State.State)
             End Sub)
     End Sub
 
