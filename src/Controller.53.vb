@@ -153,12 +153,13 @@ Partial Public Class Controller
 
     Private Const Approach As String = "Approach"
 
-    Private Sub ApproachRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ApproachRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for an approach.</summary>
+    Private Sub ApproachRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        Instruct_Request_Approach(Readback, sCall, Chime)
     End Sub
 
-    Private Sub Approach_LNAV(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Approach_LNAV at " & Now.ToLongTimeString)
+    Private Sub Approach_LNAV(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        Instruct_Request_Approach(sMsgText, Ix, gETX)
     End Sub
 
     Private Sub Arrival_IFR(ByRef p1 As String, ByRef p2 As String)
@@ -241,12 +242,13 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step CTAFHeadingSpokenReadbackCorrect at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        CALLSIGNLandingClearanceRequest(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_CTOWER_CONTROL at " & Now.ToLongTimeString)
+    ''' <summary>The tower takes the call of a flight it now controls, as a check-in.</summary>
+    Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        RespondInitialContact(sMsgText, Ix, gETX)
     End Sub
 
     ''' <summary>The tower hands the landed flight to ground for taxi in and signs off.</summary>
@@ -260,16 +262,17 @@ Partial Public Class Controller
         msg &= GetATCSignoff()
     End Sub
 
-    Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_DEPARTURE at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ATCClearedForDepartureWhenReady(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ATCClearedForDepartureWhenReady(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_TAKE_A_BREAK at " & Now.ToLongTimeString)
+    ''' <summary>The pilot stands by: acknowledged.</summary>
+    Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        sMsgText &= kRogerMsg
     End Sub
 
     Private Const CallSignIn As String = "CallSignIn"
@@ -366,8 +369,8 @@ Partial Public Class Controller
 
     Private Const ClimbOut As String = "ClimbOut"
 
-    Private Sub ClimbOutReport(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step ClimbOutReport at " & Now.ToLongTimeString)
+    Private Sub ClimbOutReport(ByRef Readback As String, sCall As SpeechInteraction)
+        rOnReachedTowerRadius(Readback, "")
     End Sub
 
     Private Function ClosingPhrase(Optional Brief As Boolean = False) As String
@@ -389,8 +392,17 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ConfirmPosition at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ContactFAF(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ContactFAF at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The pilot reports at the final approach fix: the tower clears the flight to land, the approach
+    ''' controller hands it to the tower.
+    ''' </summary>
+    Private Sub ContactFAF(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If ControllerIsTower() Then
+            msg &= ClearedToLand(True, Airport, True)
+            ocResponse = "Cleared to land runway " & gATC.SpokenAssignedRunway
+        Else
+            APP_CTL_INIT_FAREWELL(msg, si, ocResponse)
+        End If
     End Sub
 
     ''' <summary>Sends an aircraft still on the ground to the tower for its take-off clearance; "" once airborne.</summary>
@@ -477,8 +489,12 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step DoCleared4StraightInApproach at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub DoHoldInstructions(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step DoHoldInstructions at " & Now.ToLongTimeString)
+    ''' <summary>Hold as published at the next fix, with a time to expect further clearance.</summary>
+    Private Sub DoHoldInstructions(ByRef msg As String, ByRef ocResponse As String)
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        msg &= ", hold at " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & " as published, maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) &
+               ", expect further clearance at " & Now.ToUniversalTime.AddMinutes(10).ToString("HHmm") & " zulu."
+        ocResponse = "Hold at " & gATCFlt.NextWaypoint.Identifier & " as published"
     End Sub
 
     Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
@@ -518,8 +534,8 @@ Partial Public Class Controller
 
     Private Const ExitCircuit As String = "ExitCircuit"
 
-    Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step ExitCircuitReport at " & Now.ToLongTimeString)
+    Private Sub ExitCircuitReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object)
+        LocalCircuitExit(Readback, sCall, "")
     End Sub
 
     Private Sub ExportFlightPlanInProgress()
@@ -543,8 +559,9 @@ Partial Public Class Controller
 
     Private Const Final As String = "Final"
 
-    Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step FinalReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports final: the landing clearance.</summary>
+    Private Sub FinalReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object)
+        Readback &= ClearedToLand(True, Airport, True)
     End Sub
 
     ''' <summary>
@@ -625,12 +642,12 @@ Partial Public Class Controller
         Return ""
     End Function
 
-    Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_LOADED_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_PARKING_ON_FINAL at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
     ''' <summary>The controller answers a call made to it: its name and "go ahead".</summary>
@@ -639,12 +656,12 @@ Partial Public Class Controller
         ocResponse = "Go ahead"
     End Sub
 
-    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY_CARGO at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        GCTL_CTL_SHUTDOWN_DELIVERY(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_TAXI_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
     Private Function GetATCValue(Name As String) As String
@@ -789,8 +806,9 @@ Partial Public Class Controller
         Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & "."
     End Function
 
-    Private Sub HoldPointTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step HoldPointTakeOffClearance at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports at the holding point: the tower's sequencing at the runway.</summary>
+    Private Sub HoldPointTakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ATCClearedForDepartureWhenReady(Readback, sCall, Chime)
     End Sub
 
     Private Const HoldingShort As String = "HoldingShort"
@@ -809,8 +827,9 @@ Partial Public Class Controller
 
     Private Const Inbound As String = "Inbound"
 
-    Private Sub InboundPopup(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step InboundPopup at " & Now.ToLongTimeString)
+    ''' <summary>The pilot calls inbound to land.</summary>
+    Private Sub InboundPopup(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        CALLSIGNLandingClearanceRequest(Readback, sCall, Chime)
     End Sub
 
     ''' <summary>The approach clearance for the assigned approach and runway; the flight is cleared for the approach.</summary>
@@ -840,8 +859,10 @@ Partial Public Class Controller
 
     Private Const JoinCircuit As String = "JoinCircuit"
 
-    Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step JoinCircuitReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot joins the circuit: in the pattern, to report on final.</summary>
+    Private Sub JoinCircuitReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object, Chime As Object)
+        gATCFlt.State.State = FlightState.LandingPattern
+        Readback &= kRogerMsg & " Report final runway " & gATC.SpokenAssignedRunway & "."
     End Sub
 
     Private Const JoinWithSpaces As String = " "
@@ -875,18 +896,29 @@ Partial Public Class Controller
         NoDelayLineUpAndWait(AtcText, si, DisplayText)
     End Sub
 
-    Private Sub LineUpTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LineUpTakeOffClearance at " & Now.ToLongTimeString)
+    Private Sub LineUpTakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ATCClearedForDepartureWhenReady(Readback, sCall, Chime)
     End Sub
 
     Private Const LinedUp As String = "LinedUp"
 
-    Private Sub LinedUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LinedUpOnRunway at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports lined up: at the take-off point, cleared once runway and final are clear.</summary>
+    Private Sub LinedUpOnRunway(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        gATCFlt.State.State = FlightState.AtTakeoffPoint
+        If gATCFlt.State.IsRunwayClear(gATC.AssignedRunway, True) AndAlso gATCFlt.State.IsFinalClear(gATC.AssignedRunway, 1D) Then
+            Readback &= If(Readback.TrimEnd.EndsWith(","), "", ", ")
+            ClearedForTakeoff(Readback, sCall, Chime)
+        Else
+            Readback &= ", hold position."
+            Chime = "Hold position"
+        End If
     End Sub
 
-    Private Sub LocalCircuitExit(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LocalCircuitExit at " & Now.ToLongTimeString)
+    ''' <summary>The pilot leaves the circuit: the frequency change is approved.</summary>
+    Private Sub LocalCircuitExit(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        gATCFlt.State.State = FlightState.DepartureVFR
+        Readback &= ", frequency change approved." & GetATCSignoff()
+        Chime = "Frequency change approved"
     End Sub
 
     Private Const LocalCircuitsExit As String = "LocalCircuitsExit"
@@ -961,8 +993,10 @@ Partial Public Class Controller
 
     Private Const Position As String = "Position"
 
-    Private Sub PositionReport(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step PositionReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports position: the reported altitude is noted and acknowledged.</summary>
+    Private Sub PositionReport(ByRef Readback As String, sCall As SpeechInteraction)
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        Readback &= kRogerMsg
     End Sub
 
     Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As String
@@ -1043,12 +1077,20 @@ Partial Public Class Controller
         Trace.WriteLine("Controller step ReadBackFlightAssignmentsVFR at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ReadbackApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackApproach at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back an approach clearance: the altitude given is checked, else the read-back stands.</summary>
+    Private Sub ReadbackApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If SpokenAirportTaxiNames.ContainsKey("InitialAltitude") AndAlso ControllerIsApproach() Then
+            APP_CTL_CREW_CONFIRMATION(msg, si, ocResponse)
+        Else
+            ResetCallSign(msg, "")
+        End If
     End Sub
 
-    Private Sub ReadbackDirectTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackDirectTo at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a direct-to: the off-course checks wait while the flight turns.</summary>
+    Private Sub ReadbackDirectTo(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATC.AssignedHeading = 0
+        gATCFlt.State.StartDirectToWait(gDirectToPauseSeconds)
+        ResetCallSign(msg, "")
     End Sub
 
     ''' <summary>
@@ -1072,8 +1114,10 @@ Partial Public Class Controller
         msg &= GetATCSignoff()
     End Sub
 
-    Private Sub ReadbackHeading(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackHeading at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a heading: checked against the assigned one.</summary>
+    Private Sub ReadbackHeading(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        RemoveNeedsReadback(PhraseSubject.Heading)
+        ProcessHeadingReadBack(msg, si)
     End Sub
 
     ''' <summary>The tone that marks a readback the controller expects.</summary>
@@ -1081,12 +1125,14 @@ Partial Public Class Controller
         If gPlaySpeechTone Then PlaySpeechRecognizedTone()
     End Sub
 
-    Private Sub ReadbackSpeed(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackSpeed at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a speed: checked against the active restriction.</summary>
+    Private Sub ReadbackSpeed(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ProcessSpeedRestriction(msg, si, False)
     End Sub
 
-    Private Sub ReadbackSquawk(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackSquawk at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a squawk: checked against the assigned code.</summary>
+    Private Sub ReadbackSquawk(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ATCSquawkHandler(msg, si, False, ocResponse)
     End Sub
 
     Private Const ReadyForDeparture As String = "ReadyForDeparture"
@@ -1110,16 +1156,17 @@ Partial Public Class Controller
 
     Private Const ReportAtDescentPoint As String = "ReportAtDescentPoint"
 
-    Private Sub ReportEstablishedOnLocalizer(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReportEstablishedOnLocalizer at " & Now.ToLongTimeString)
+    Private Sub ReportEstablishedOnLocalizer(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ContactFAF(msg, si, ocResponse)
     End Sub
 
     Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef p1 As String, ByRef p2 As String)
         Trace.WriteLine("Controller step ReportInitialDescentAtSameAlertAltitude at " & Now.ToLongTimeString)
     End Sub
 
-    Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        Trace.WriteLine("Controller step ReportOverhead at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports overhead the field: to join the circuit.</summary>
+    Private Sub ReportOverhead(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String, Silent As Object)
+        JoinCircuitReport(Readback, sCall, Silent, Chime)
     End Sub
 
     Public Class Request
@@ -1156,12 +1203,18 @@ Partial Public Class Controller
     End Sub
 
 
-    Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondAltitude at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for an altitude.</summary>
+    Private Sub RespondAltitude(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        DoSpokenCommandDescendSpokenAltitude(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondCancelIFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondCancelIFR at " & Now.ToLongTimeString)
+    ''' <summary>The pilot cancels IFR: the flight goes on VFR with the VFR code.</summary>
+    Private Sub RespondCancelIFR(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATCFlightPlan IsNot Nothing Then gATCFlightPlan.Type = FlightPlanType.VFR
+        gATCFlt.SetVFRSquawkCode()
+        gATCFlt.State.State = FlightState.EnRouteVFR
+        msg &= " IFR" & gsTextCancelReply & " Squawk " & gATCFlt.SpokenSquawkCode & "."
+        ocResponse = "Squawk " & gATCFlt.SpokenSquawkCode
     End Sub
 
     ''' <summary>A later check-in on the same frequency: the reported altitude is noted and acknowledged.</summary>
@@ -1170,24 +1223,30 @@ Partial Public Class Controller
         msg &= kRogerMsg
     End Sub
 
-    Private Sub RespondClearedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondClearedApproach at " & Now.ToLongTimeString)
+    Private Sub RespondClearedApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ReadbackApproach(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondClearedToLand(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondClearedToLand at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back the landing clearance: the flight is cleared to land and nothing more is said.</summary>
+    Private Sub RespondClearedToLand(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATCFlt.State.State <> FlightState.ClearedTouchAndGo Then gATCFlt.State.State = FlightState.ClearedToLand
+        ResetCallSign(msg, "")
     End Sub
 
-    Private Sub RespondFlightFollowing(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondFlightFollowing at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for flight following.</summary>
+    Private Sub RespondFlightFollowing(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ProcessVFRFlightFollowingRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondHold(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondHold at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to hold: the holding instructions.</summary>
+    Private Sub RespondHold(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        DoHoldInstructions(msg, ocResponse)
     End Sub
 
-    Private Sub RespondHoldShort(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondHoldShort at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports holding short: the flight holds short of the assigned runway.</summary>
+    Private Sub RespondHoldShort(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        ATCHoldShortOfRunway(gATC.AssignedRunway, msg, si, ocResponse)
     End Sub
 
     ''' <summary>
@@ -1223,40 +1282,58 @@ Partial Public Class Controller
         AddSpokenValue("InitialAltitude", CStr(alt))
     End Sub
 
-    Private Sub RespondLandingRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondLandingRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to land.</summary>
+    Private Sub RespondLandingRequest(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        CALLSIGNLandingClearanceRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondMissedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondMissedApproach at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports a missed approach: climb to the minimum altitude, runway heading.</summary>
+    Private Sub RespondMissedApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.State.State = FlightState.MissedApproach
+        gATCFlt.State.LongHandledTriggers.Add("AbortedApproach")
+        gATC.AssignedAltitude = gATCFlt.FlightMinAltitude
+        msg &= ", go around," & FlyRunwayHeading & "climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        ocResponse = "Go around, fly runway heading, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub RespondPushback(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondPushback at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to push back: approved.</summary>
+    Private Sub RespondPushback(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " push back approved."
+        ocResponse = "Push back approved"
     End Sub
 
-    Private Sub RespondRadarCheckYourRadarContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondRadarCheckYourRadarContact at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for radar contact: confirmed with the flight's position from the nearest airport.</summary>
+    Private Sub RespondRadarCheckYourRadarContact(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim apt As Airport = gAcft.NearestAirport
+        msg &= " radar contact"
+        If apt IsNot Nothing Then msg &= ", " & CInt(gAcft.GetDistanceToAirport(apt)) & " miles " & gAcft.getCompassBearingFromPosition(apt.Position) & " of " & apt.SpokenName
+        msg &= "."
+        ocResponse = "Radar contact"
     End Sub
 
-    Private Sub RespondReadyForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondReadyForTakeoff at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports ready for take-off: the tower's sequencing at the runway.</summary>
+    Private Sub RespondReadyForTakeoff(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ATCClearedForDepartureWhenReady(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondReportingLanding(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondReportingLanding at " & Now.ToLongTimeString)
+    Private Sub RespondReportingLanding(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        CALLSIGNLandingClearanceRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondStartEngines(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondStartEngines at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to start: approved, with the altimeter.</summary>
+    Private Sub RespondStartEngines(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " start up approved" & GetAltimeterPhrase(False, Airport, False) & "."
+        ocResponse = "Start up approved"
     End Sub
 
-    Private Sub RespondWeatherRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondWeatherRequest at " & Now.ToLongTimeString)
+    Private Sub RespondWeatherRequest(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        GetInformationResponse(msg, ATC, WEATHER_REQUEST, "", Nothing)
     End Sub
 
-    Private Sub ResumeOwnNorm(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ResumeOwnNorm at " & Now.ToLongTimeString)
+    ''' <summary>The pilot resumes own navigation: the assigned heading ends.</summary>
+    Private Sub ResumeOwnNorm(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATC.AssignedHeading = 0
+        msg &= kRogerMsg
     End Sub
 
     Private Const RoMCPDLC As String = ""
@@ -1278,8 +1355,13 @@ Partial Public Class Controller
 
     Private Const STARTag As String = "STARTag"
 
-    Private Sub SayAgain(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SayAgain at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to repeat: the last transmission again.</summary>
+    Private Sub SayAgain(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        If gLastTransmissions.ContainsKey(gATCFlt.CallSign) Then
+            sMsgText = gLastTransmissions(gATCFlt.CallSign)
+        Else
+            sMsgText &= " Say again."
+        End If
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1302,12 +1384,13 @@ Partial Public Class Controller
         Return Wpt
     End Function
 
-    Private Sub SendTaxi(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SendTaxi at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to taxi: the taxi instructions.</summary>
+    Private Sub SendTaxi(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
-    Private Sub SendTaxiToRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SendTaxiToRunway at " & Now.ToLongTimeString)
+    Private Sub SendTaxiToRunway(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
     ''' <summary>
@@ -1415,8 +1498,8 @@ Partial Public Class Controller
 
     Private Const Simtype As String = "Simtype"
 
-    Private Sub SimtypeRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SimtypeRequest at " & Now.ToLongTimeString)
+    Private Sub SimtypeRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
     Private Function SpeakSTARClearance() As String
@@ -1441,8 +1524,10 @@ Partial Public Class Controller
 
     Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = " VFR services are not available."
 
-    Private Sub StartPushRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step StartPushRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to start and push back: both approved.</summary>
+    Private Sub StartPushRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        RespondStartEngines(Readback, sCall, Chime)
+        RespondPushback(Readback, sCall, Chime)
     End Sub
 
     Private Const StartUp As String = "StartUp"
@@ -1460,24 +1545,27 @@ Partial Public Class Controller
 
     Private Const TakeOff2 As String = "TakeOff2"
 
-    Private Sub TakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step TakeOffClearance at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for the take-off clearance.</summary>
+    Private Sub TakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction)
+        AtpHandler(Readback, sCall, "")
     End Sub
 
-    Private Sub TakeOffReport(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step TakeOffReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports airborne: the tower releases the flight as it leaves its airspace.</summary>
+    Private Sub TakeOffReport(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        rOnReachedTowerRadius(Readback, Chime)
     End Sub
 
     Private Const Takeoff1 As String = "Takeoff1"
 
     Private Const Taxi As String = "Taxi"
 
-    Private Sub TaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step TaxiRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to taxi: the taxi instructions.</summary>
+    Private Sub TaxiRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
-    Private Sub Taxi_Instr_Rwy(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Taxi_Instr_Rwy at " & Now.ToLongTimeString)
+    Private Sub Taxi_Instr_Rwy(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
     Private Const ToAirport As String = "ToAirport"
@@ -1555,8 +1643,8 @@ Partial Public Class Controller
         Return If(Brief, "", "remain this frequency until clear of the class delta airspace.")
     End Function
 
-    Private Sub VFRTaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step VFRTaxiRequest at " & Now.ToLongTimeString)
+    Private Sub VFRTaxiRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
     Private Const VISIBILITY As String = "VISIBILITY"
@@ -2055,10 +2143,7 @@ Partial Public Class Controller
     ''' <summary>Close in on final without a landing clearance: the flight goes around.</summary>
     Private Sub rOnReachedFinalGoAroundDistance(ByRef CallSignStr As String, ByRef PrntStr As String)
         If {FlightState.ClearedToLand, FlightState.ClearedTouchAndGo}.Contains(gATCFlt.State.State) Then Return
-        gATCFlt.State.State = FlightState.MissedApproach
-        gATC.AssignedAltitude = gATCFlt.FlightMinAltitude
-        CallSignStr &= ", go around, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
-        PrntStr = "Go around, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
+        RespondMissedApproach(CallSignStr, Nothing, PrntStr)
     End Sub
 
     Private Sub rOnReachedFinalTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
