@@ -126,8 +126,10 @@ Partial Public Class Controller
         Trace.WriteLine("ATC request log: " & entry)
     End Sub
 
-    Private Sub AddShortFlightRemark(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step AddShortFlightRemark at " & Now.ToLongTimeString)
+    ''' <summary>A flight still near its departure: the landing request stays with this controller.</summary>
+    Private Sub AddShortFlightRemark(ByRef pLandingMsg As String, ByRef pLandingReadback As String)
+        pLandingMsg &= " Short flight, remain this frequency."
+        pLandingReadback &= " Remain this frequency."
     End Sub
 
     ''' <summary>Keeps what ATC said for the named item of a clearance, to check its read-back against.</summary>
@@ -162,32 +164,33 @@ Partial Public Class Controller
         Instruct_Request_Approach(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub Arrival_IFR(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_IFR at " & Now.ToLongTimeString)
+    ''' <summary>An arrival's new fix: the approach to expect.</summary>
+    Private Sub Arrival_IFR(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpArrivalStrings(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_ILS(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_ILS at " & Now.ToLongTimeString)
+    Private Sub Arrival_ILS(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_NDB(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_NDB at " & Now.ToLongTimeString)
+    Private Sub Arrival_NDB(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_VFROverheadPatternApproach(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VFROverheadPatternApproach at " & Now.ToLongTimeString)
+    Private Sub Arrival_VFROverheadPatternApproach(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVFRApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False)
     End Sub
 
-    Private Sub Arrival_VFRPattern(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VFRPattern at " & Now.ToLongTimeString)
+    Private Sub Arrival_VFRPattern(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVFRApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False)
     End Sub
 
-    Private Sub Arrival_VOR(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VOR at " & Now.ToLongTimeString)
+    Private Sub Arrival_VOR(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_Visual(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_Visual at " & Now.ToLongTimeString)
+    Private Sub Arrival_Visual(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVisualApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False, False, True)
     End Sub
 
     Private Const AssignController As String = "contact "
@@ -238,8 +241,23 @@ Partial Public Class Controller
 
     Private Const CONTINUE_PER_THE_APPROACH As String = " continue per the approach "
 
-    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step CTAFHeadingSpokenReadbackCorrect at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The heading read back against the one ATC gave ("Heading"): a wrong one is recorded as a read-back
+    ''' error with the heading to fly, a right one marks the read-back correct.
+    ''' </summary>
+    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef NewReadback As String, ATCMessageReceived As SpeechInteraction, Spoken As Boolean)
+        Dim Heading As PhraseSubject = ATCMessageReceived.GetSubject(PhraseSubject.Heading)
+        If Heading Is Nothing OrElse String.IsNullOrEmpty(Heading.Value) Then Return
+        If IFR_ReadbackErrors.ContainsKey("Heading") Then DeleteReadbackError("Heading")
+        Dim Heading1 As Integer = CInt(Val(SpokenAirportTaxiNames("Heading")))
+        If Not HeadingMatches(SpokenHeadingToInteger(Heading.Value), Heading1, 0) Then
+            Dim ReadbackError As String = " Negative, fly heading " & If(Spoken, GenerateHeadingPhonetic(Heading1), CStr(Heading1)) & ". "
+            AddReadbackError("Heading", ReadbackError)
+            NewReadback &= ReadbackError
+        Else
+            DeleteSpokenValue("Heading")
+            TempReadbackCorrect = "Heading"
+        End If
     End Sub
 
     Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
@@ -294,8 +312,8 @@ Partial Public Class Controller
         AddRequestToLog("ChangeFreq", ControllerName & " " & Freq)
     End Sub
 
-    Private Sub ChangedApproachTransitionInstruction(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ChangedApproachTransitionInstruction at " & Now.ToLongTimeString)
+    Private Sub ChangedApproachTransitionInstruction(ByRef sMsg As String, ByRef sAtcSemMsg As String)
+        rOnReachedDepartureManualTermination(sMsg, sAtcSemMsg)
     End Sub
 
     ''' <summary>A flight that reports ready for departure is at its departure runway.</summary>
@@ -308,12 +326,18 @@ Partial Public Class Controller
         Return " altimeter " & gATCFlt.SpokenAltimeterSetting
     End Function
 
-    Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step CheckAssignedHeading at " & Now.ToLongTimeString)
+    Private Sub CheckAssignedHeading(ByRef AtcText As String, ByRef PilotText As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection)
+        DoTurnToNewHeading(AtcText, PilotText, Immediate, SpeakHeading, Silent, Direction)
     End Sub
 
-    Private Sub CheckDirectToAirport(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step CheckDirectToAirport at " & Now.ToLongTimeString)
+    ''' <summary>A flight going to its destination: direct to the airport, to advise with the field in sight.</summary>
+    Private Sub CheckDirectToAirport(ByRef ATCText As String, ByRef ATCRadioText As String)
+        gATCFlt.State.HandledTriggers.Add("DirectToAirport")
+        Dim apt As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If apt Is Nothing OrElse gAcft.GetDistanceToAirport(apt) < 10 Then Return
+        gATCFlt.State.LongHandledTriggers.Add(NOTIFY_DIRECT_TO_AIRPORT)
+        ATCText &= " proceed direct " & apt.SpokenName & ", advise if you have field in sight."
+        ATCRadioText = "Proceed direct " & apt.SpokenName
     End Sub
 
     ''' <summary>True when the trigger text was already handled for this flight; marks it handled.</summary>
@@ -345,12 +369,19 @@ Partial Public Class Controller
         mSquawkAssigned = True
     End Sub
 
-    Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step CheckVFRFlightPlanVectors at " & Now.ToLongTimeString)
+    ''' <summary>Vectors along the VFR plan: the heading to its next fix and, when asked, its altitude.</summary>
+    Private Sub CheckVFRFlightPlanVectors(ByRef ATCText As String, ByRef ATCRadioText As String, WithAltitude As Boolean)
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.NewAssignedHeading = CInt(gAcft.GetBearingToFix(gATCFlt.NextWaypoint.Position))
+        DoTurnToNewHeading(ATCText, ATCRadioText)
+        If Not WithAltitude OrElse gATCFlt.NextWaypoint.TargetAltitude <= 0 Then Return
+        gATC.NewAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
+        CheckAssignedAltitude(ATCText, ATCRadioText, True)
     End Sub
 
-    Private Sub ClearForArrival(p1 As Object, p2 As Object, p3 As Object)
-        Trace.WriteLine("Controller step ClearForArrival at " & Now.ToLongTimeString)
+    ''' <summary>A VFR arrival at the airport: its VFR arrival operations and runway are set up.</summary>
+    Private Sub ClearForArrival(Apt As Airport, Remark As String, Position As GeoPoint)
+        SetUpVFRArrival(Apt, Remark, Position)
     End Sub
 
     Private Function ClearedLandingMsg(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = False) As String
@@ -388,8 +419,11 @@ Partial Public Class Controller
         Public Const RadarContact As String = "RadarContact"
     End Class
 
-    Private Sub ConfirmPosition(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ConfirmPosition at " & Now.ToLongTimeString)
+    ''' <summary>Flight following ends: radar service terminated, the VFR code.</summary>
+    Private Sub ConfirmPosition(ByRef NewSpeech As String, ByRef NewHotWord As String)
+        gATCFlt.SetVFRSquawkCode()
+        NewSpeech &= " Radar service terminated, squawk " & gATCFlt.SpokenSquawkCode & "."
+        NewHotWord = "Squawk " & gATCFlt.SpokenSquawkCode
     End Sub
 
     ''' <summary>
@@ -485,8 +519,13 @@ Partial Public Class Controller
         Return True
     End Function
 
-    Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoCleared4StraightInApproach at " & Now.ToLongTimeString)
+    ''' <summary>A straight-in approach to the runway: cleared.</summary>
+    Private Sub DoCleared4StraightInApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = If(Vectors, FlightState.ClearedForVectoredApproach, FlightState.ClearedForApproach)
+        msg &= " cleared straight in approach runway " & Rwy.SpokenName & "."
+        cMsg = "Cleared straight in approach runway " & Rwy.SpokenName
     End Sub
 
     ''' <summary>Hold as published at the next fix, with a time to expect further clearance.</summary>
@@ -497,24 +536,24 @@ Partial Public Class Controller
         ocResponse = "Hold at " & gATCFlt.NextWaypoint.Identifier & " as published"
     End Sub
 
-    Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoNdbApproach at " & Now.ToLongTimeString)
+    Private Sub DoNdbApproach(ByRef msg As String, ByRef cMsg As String, JustRunway As Boolean, Vectors As Boolean)
+        SetUpNDBApproach(msg, cMsg, JustRunway, Vectors)
     End Sub
 
     Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As Integer
         Return ""
     End Function
 
-    Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step DoVisualApproach at " & Now.ToLongTimeString)
+    Private Sub DoVisualApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean, Spoken As Boolean)
+        SetUpVisualApproach(msg, cMsg, Rwy, Vectors, StartApproachNow, Spoken)
     End Sub
 
-    Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoVorApproach at " & Now.ToLongTimeString)
+    Private Sub DoVorApproach(ByRef msg As String, ByRef cMsg As String, JustRunway As Boolean, Vectors As Boolean)
+        SetUpVORApproach(msg, cMsg, JustRunway, Vectors)
     End Sub
 
-    Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoVorDmeApproach at " & Now.ToLongTimeString)
+    Private Sub DoVorDmeApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean)
+        SetUpVORApproach(msg, cMsg, False, Vectors)
     End Sub
 
     Private Const DotSpace As String = ". "
@@ -528,8 +567,9 @@ Partial Public Class Controller
         Public Const ManItemTakeoffNorth As String = "ManItemTakeoffNorth"
     End Class
 
-    Private Sub EnteringApproach(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step EnteringApproach at " & Now.ToLongTimeString)
+    ''' <summary>An arrival entering its destination's approach airspace: the hand-off to approach.</summary>
+    Private Sub EnteringApproach(ByRef sMsg As String, ByRef sAtcSemMsg As String)
+        rOnReachedApproachRadius(sMsg, sAtcSemMsg)
     End Sub
 
     Private Const ExitCircuit As String = "ExitCircuit"
@@ -538,8 +578,9 @@ Partial Public Class Controller
         LocalCircuitExit(Readback, sCall, "")
     End Sub
 
+    ''' <summary>The plan being flown goes to the simulator's flight-plan folder.</summary>
     Private Sub ExportFlightPlanInProgress()
-        Trace.WriteLine("Controller step ExportFlightPlanInProgress at " & Now.ToLongTimeString)
+        ExportFlightPlan()
     End Sub
 
     Private Function ExtractApproachType(p1 As SpeechInteraction) As String
@@ -788,8 +829,8 @@ Partial Public Class Controller
         strATCHOT = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
     End Sub
 
-    Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step HandleTriggerTurnToHeading at " & Now.ToLongTimeString)
+    Private Sub HandleTriggerTurnToHeading(ByRef AtcText As String, ByRef PilotText As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection)
+        DoTurnToNewHeading(AtcText, PilotText, Immediate, SpeakHeading, Silent, Direction)
     End Sub
 
     Public Class HandledTrigger
@@ -869,8 +910,17 @@ Partial Public Class Controller
 
     Private Const Land As String = "Land"
 
-    Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Object, Optional p4 As Object = Nothing, Optional p5 As Object = Nothing, Optional p6 As Object = Nothing)
-        Trace.WriteLine("Controller step LandingMsg at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's STAR in the landing request: a turn toward it when asked, direct to its first fix or descending via it.</summary>
+    Private Sub LandingMsg(ByRef pLandingMsg As String, ByRef pLandingReadback As String, DirectToSTAR As Boolean, Optional Turn As Boolean = False, Optional SpeakHeading As Boolean = True, Optional Direction As TurnDirection = TurnDirection.ShortestTurn)
+        If Turn Then DoTurnToNewHeading(pLandingMsg, pLandingReadback, False, SpeakHeading, False, Direction)
+        Dim star As STARPlan = gATC.AssignedSTAR
+        If star Is Nothing Then Return
+        If DirectToSTAR Then
+            pLandingMsg &= " proceed direct " & GeneratePhonetic(star.ActiveWaypoints.First.Identifier) & ","
+            pLandingReadback &= " proceed direct " & GeneratePhonetic(star.ActiveWaypoints.First.Identifier) & ","
+        End If
+        pLandingMsg &= " descend via the " & star.SpokenName & " arrival"
+        pLandingReadback &= " descend via the " & star.SpokenName & " arrival"
     End Sub
 
     ''' <summary>After touchdown: the landing roll state and the instruction to vacate the runway.</summary>
@@ -966,8 +1016,9 @@ Partial Public Class Controller
         Return gATC.AssignedATCController.SpokenName
     End Function
 
-    Private Sub NoApproachAssignedInstruction(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step NoApproachAssignedInstruction at " & Now.ToLongTimeString)
+    Private Sub NoApproachAssignedInstruction(ByRef cAnswer As String, ByRef cTriggerStr As String)
+        cAnswer &= gNoFinalApproachFound
+        cTriggerStr = gNoFinalApproachFound.Trim
     End Sub
 
     Private Const NoAvailableControllersCPDLC As String = "NO CONTROLLER AVAILABLE, REMAIN THIS FREQUENCY"
@@ -1003,8 +1054,9 @@ Partial Public Class Controller
         Return ""
     End Function
 
-    Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step ProcessApproachTransitionDescent at " & Now.ToLongTimeString)
+    ''' <summary>Down to the approach's first altitude.</summary>
+    Private Sub ProcessApproachTransitionDescent(ByRef rs As String, ByRef rst As String, Spoken As Boolean)
+        rOnReachedVectoredApproachTODDistance(rs, rst)
     End Sub
 
     Private Function ProcessMETARCloudConditions(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -1012,12 +1064,20 @@ Partial Public Class Controller
         Return ", " & SpokenSkyCondition(Apt.CurrentWeather.SkyCondition)
     End Function
 
-    Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step ProcessSTARCrossingDescent at " & Now.ToLongTimeString)
+    ''' <summary>Cross the arrival's next fix at its altitude.</summary>
+    Private Sub ProcessSTARCrossingDescent(ByRef rs As String, ByRef rst As String, Spoken As Boolean)
+        If gATCFlt.NextWaypoint Is Nothing OrElse gATCFlt.NextWaypoint.FirstAltitude <= 0 Then Return
+        gATC.AssignedAltitude = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        rs &= ", cross " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & " at " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        rst = "Cross " & gATCFlt.NextWaypoint.Identifier & " at " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub ProcessSTARDescentRequest(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ProcessSTARDescentRequest at " & Now.ToLongTimeString)
+    ''' <summary>A descent request on an arrival: descend via it.</summary>
+    Private Sub ProcessSTARDescentRequest(ByRef rs As String, ByRef rst As String)
+        If gATC.AssignedSTAR Is Nothing Then Return
+        gATCFlt.State.State = FlightState.STARDescent
+        rs &= ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        rst = "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival"
     End Sub
 
     ''' <summary>A flight-following flight still in the tower's airspace stays with the tower until clear of it.</summary>
@@ -1026,8 +1086,9 @@ Partial Public Class Controller
         displayText &= " REMAIN THIS FREQUENCY"
     End Sub
 
-    Private Sub PronunciationCorrect(p1 As Object, ByRef p2 As String)
-        Trace.WriteLine("Controller step PronunciationCorrect at " & Now.ToLongTimeString)
+    ''' <summary>The word is spoken in its plain form wherever the text has it in another case.</summary>
+    Private Sub PronunciationCorrect(Word As Object, ByRef Text As String)
+        Text = Text.Replace(" " & StrConv(CStr(Word), VbStrConv.ProperCase) & " ", " " & CStr(Word) & " ")
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1073,8 +1134,8 @@ Partial Public Class Controller
 
     Private Const RadarContact As String = "RadarContact"
 
-    Private Sub ReadBackFlightAssignmentsVFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadBackFlightAssignmentsVFR at " & Now.ToLongTimeString)
+    Private Sub ReadBackFlightAssignmentsVFR(ByRef Readback As String, interaction As SpeechInteraction, ByRef Callback As String)
+        ReadBackVFRDeparture(Readback, interaction, Callback)
     End Sub
 
     ''' <summary>The pilot reads back an approach clearance: the altitude given is checked, else the read-back stands.</summary>
@@ -1160,8 +1221,8 @@ Partial Public Class Controller
         ContactFAF(msg, si, ocResponse)
     End Sub
 
-    Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ReportInitialDescentAtSameAlertAltitude at " & Now.ToLongTimeString)
+    Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef inResults As String, ByRef inPilotResults As String)
+        ReportAlert2AlertAltitude(inResults, inPilotResults)
     End Sub
 
     ''' <summary>The pilot reports overhead the field: to join the circuit.</summary>
@@ -1451,36 +1512,84 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetUpArrivalStrings(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step SetUpArrivalStrings at " & Now.ToLongTimeString)
+    ''' <summary>The arrival changed: the approach to expect.</summary>
+    Private Sub SetUpArrivalStrings(ByRef ReplyPhrase As String, ByRef Instructions As String)
+        ReplyPhrase &= ", expect the " & ApproachSpokenName() & "."
+        Instructions = "Expect the " & ApproachSpokenName()
     End Sub
 
-    Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpContactApproach at " & Now.ToLongTimeString)
+    '''<summary>
+    ''' The runway's approach of the given kind (as SetUpILSApproach does for an ILS) becomes the flight's
+    ''' approach in its plan and, when asked, starts now: by vectors or along its fixes.
+    ''' </summary>
+    Private Sub SetUpRunwayApproach(ApprType As String, ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        If Rwy Is Nothing OrElse Rwy.Airport Is Nothing Then Return
+        Dim appr As ApproachPlan = Rwy.Airport.GetRecommendedApproachPlan(Rwy.Name, ApprType, gATCFlightPlan, gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.ActiveSTARPlan IsNot Nothing)
+        If appr Is Nothing OrElse gATCFlightPlan Is Nothing Then
+            tRtn &= "Unable to find an " & ApprType & " approach to runway " & Rwy.SpokenName & "."
+            SugRes = "ATC_Runways"
+            Return
+        End If
+        If appr.ActiveWaypoints Is Nothing OrElse appr.ActiveWaypoints.Count = 0 Then appr.Init()
+        gATC.AssignedApproach = appr
+        gATCFlightPlan.ActiveApproachPlan = appr
+        gATCFlightPlan.BuildFPRoute()
+        gATC.AssignedRunway = appr.Runway
+        If Not StartApproachNow Then Return
+        If Not Vectors Then
+            SetUpNonVectoredApproach(tRtn, SugRes)
+        ElseIf appr.SetUpVectoredApproach(gAcft.Position, If(gATCFlt.NextWaypoint Is Nothing, CInt(gAcft.MagHeading), gATCFlt.NextWaypoint.Track), gATCFlightPlan) Then
+            gApproachIsVectored = True
+            SetupVectorsApproach(tRtn, SugRes, False)
+            gATCFlt.State.State = FlightState.IFRVectoredArrival
+            gATCFlt.IsAwaitingVectorStart = False
+        End If
     End Sub
 
-    Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        Trace.WriteLine("Controller step SetUpGPSApproach at " & Now.ToLongTimeString)
+    ''' <summary>A contact approach to the runway: cleared at once.</summary>
+    Private Sub SetUpContactApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = FlightState.ClearedForApproach
+        tRtn &= " cleared contact approach runway " & Rwy.SpokenName & "."
+        SugRes = "Cleared contact approach runway " & Rwy.SpokenName
     End Sub
 
-    Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        Trace.WriteLine("Controller step SetUpRNAVApproach at " & Now.ToLongTimeString)
+    Private Sub SetUpGPSApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        SetUpRunwayApproach("GPS", tRtn, SugRes, Rwy, Vectors, StartApproachNow)
     End Sub
 
-    Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpVFRApproach at " & Now.ToLongTimeString)
+    ''' <summary>The runway's RNAV approach becomes the flight's approach and, when asked, starts now.</summary>
+    Private Sub SetUpRNAVApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        SetUpRunwayApproach("RNAV", tRtn, SugRes, Rwy, Vectors, StartApproachNow)
     End Sub
 
-    Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpVORApproach at " & Now.ToLongTimeString)
+    ''' <summary>A VFR arrival to the runway: the traffic pattern to enter.</summary>
+    Private Sub SetUpVFRApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = If(Vectors, FlightState.VFRVectoredArrival, FlightState.VFRArrival)
+        tRtn &= " enter " & Rwy.CurrentPatternDirection & " for runway " & Rwy.SpokenName & "."
+        SugRes = "Enter " & Rwy.CurrentPatternDirection & " for runway " & Rwy.SpokenName
     End Sub
 
-    Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step SetUpVisualApproach at " & Now.ToLongTimeString)
+    Private Sub SetUpVORApproach(ByRef sResp As String, ByRef sDirectToResp As String, bJustRunway As Boolean, bVector As Boolean)
+        SetUpVOROrGPSApproach(sResp, sDirectToResp, bJustRunway, bVector)
     End Sub
 
-    Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step SetupIntermediateDirection at " & Now.ToLongTimeString)
+    ''' <summary>A visual approach to the runway: the flight reports the field in sight.</summary>
+    Private Sub SetUpVisualApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean, Spoken As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATC.AssignedApproachType = ApproachType.VisualStraightIn
+        If StartApproachNow Then gATCFlt.State.State = FlightState.VectoredVisualApproach
+        tRtn &= " expect visual approach runway " & Rwy.SpokenName & ", report the field in sight."
+        SugRes = "Expect visual approach runway " & Rwy.SpokenName
+    End Sub
+
+    ''' <summary>The vectored approach just set up starts: the heading to its first fix.</summary>
+    Private Sub SetupIntermediateDirection(ByRef sResp As String, ByRef sDirectToResp As String, Brief As Boolean)
+        SetupVectorsApproach(sResp, sDirectToResp, Brief)
     End Sub
 
     Private Function SignOffPhrase(Optional Brief As Boolean = False) As String
@@ -1607,8 +1716,9 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub UpdateICAOCodes(ByRef p1 As String)
-        Trace.WriteLine("Controller step UpdateICAOCodes at " & Now.ToLongTimeString)
+    ''' <summary>The runway the named item now stands for.</summary>
+    Private Sub UpdateICAOCodes(Key As String)
+        If gATC.AssignedRunway IsNot Nothing Then UpdatePhrase(Key, gATC.AssignedRunway.SpokenName)
     End Sub
 
     ''' <summary>
@@ -2084,8 +2194,8 @@ Partial Public Class Controller
         Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rOnReachedApproachTransitionZone(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachTransitionZone at " & Now.ToLongTimeString)
+    Private Sub rOnReachedApproachTransitionZone(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedLastSTARWaypoint(Rtn, SugRes)
     End Sub
 
     ''' <summary>The arrival's vector leg begins: the flight keeps its heading and expects vectors for the approach.</summary>
@@ -2136,8 +2246,8 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedFinalApproachZoneRadius(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFinalApproachZoneRadius at " & Now.ToLongTimeString)
+    Private Sub rOnReachedFinalApproachZoneRadius(ByRef Rtn As String, ByRef SugRes As String)
+        If gATC.AssignedSTAR IsNot Nothing AndAlso Not gATCFlt.State.LongHandledTriggers.Contains("FirstSTARWaypoint") Then rOnReachedFirstSTARWaypoint(Rtn, SugRes)
     End Sub
 
     ''' <summary>Close in on final without a landing clearance: the flight goes around.</summary>
@@ -2180,8 +2290,8 @@ Partial Public Class Controller
         rOnReachedNextVectoredApproachWaypoint(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedFlightPlanSetupZone(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFlightPlanSetupZone at " & Now.ToLongTimeString)
+    Private Sub rOnReachedFlightPlanSetupZone(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedArrivalSetup(Rtn, SugRes)
     End Sub
 
     ''' <summary>The approach's last fix: an arrival still with approach goes to the destination's tower.</summary>
@@ -2264,15 +2374,13 @@ Partial Public Class Controller
         End If
     End Sub
 
-    ''' <summary>Vectors for the approach begin: a turn toward the approach's first fix.</summary>
+    ''' <summary>Vectors for the approach begin: the heading to the approach's first fix.</summary>
     Private Sub rOnReachedVectorStartPoint(ByRef CallSignStr As String, ByRef PrntStr As String)
         gATCFlt.State.LongHandledTriggers.Add("VectorStart")
         If gATC.AssignedApproach Is Nothing OrElse gATC.AssignedApproach.ActiveWaypoints.Count = 0 Then Return
         gATCFlt.State.State = FlightState.IFRVectoredArrival
-        gATC.NewAssignedHeading = CInt(gAcft.GetBearingToFix(gATC.AssignedApproach.ActiveWaypoints.First.Position))
-        CallSignStr &= ","
-        DoTurnToNewHeading(CallSignStr, PrntStr)
-        CallSignStr &= " Vectors for the " & ApproachSpokenName() & "."
+        SetupVectorsApproach(CallSignStr, PrntStr, False)
+        CallSignStr &= "."
         AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
@@ -2285,8 +2393,8 @@ Partial Public Class Controller
         rOnReachedApproachDelayedDescent(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedZoneAwayFromDestination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedZoneAwayFromDestination at " & Now.ToLongTimeString)
+    Private Sub rOnReachedZoneAwayFromDestination(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedTODNextAltitude(Rtn, SugRes)
     End Sub
 
     ''' <summary>Back on course after a vector: the flight resumes its own navigation.</summary>
@@ -2306,8 +2414,9 @@ Partial Public Class Controller
         UpdatePhrase(ControllerName & "Freq", Freq)
     End Sub
 
-    Private Sub rResolveSpeechInteraction(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step rResolveSpeechInteraction at " & Now.ToLongTimeString)
+    ''' <summary>A call the controller makes up for the pilot is answered as a spoken one.</summary>
+    Private Sub rResolveSpeechInteraction(ByRef Rtn As String, si As SpeechInteraction, ByRef SugRes As String)
+        ProcessSpeechRecognized(Rtn, si, SugRes)
     End Sub
 
     Private Function sGetSignOff(Optional Brief As Boolean = False) As String
