@@ -147,8 +147,9 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function AircraftCallsign(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    ''' <summary>The pilot's call sign at the end of an instruction.</summary>
+    Private Function AircraftCallsign(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return ", " & GetReadbackCallsign(Brief)
     End Function
 
     Private Const AndSpace As String = " and "
@@ -216,8 +217,10 @@ Partial Public Class Controller
 
     Private Const AtFacilityIsNotAvailable As String = " , service at this facility is not available."
 
-    Private Function AuthorizeTakeoffStr(p1 As Object) As String
-        Return ""
+    ''' <summary>The runway the take-off will be from, after "when ready for take off".</summary>
+    Private Function AuthorizeTakeoffStr(Brief As Boolean) As String
+        If Brief OrElse gATC.AssignedRunway Is Nothing Then Return ""
+        Return "Runway " & gATC.SpokenAssignedRunway & "."
     End Function
 
     Private Const BlockFrequency As String = " on "
@@ -349,14 +352,14 @@ Partial Public Class Controller
         Return False
     End Function
 
-    Private Function CheckInFlightLevel(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    Private Function CheckInFlightLevel(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return If(Brief, " Check in with your level.", " On the next frequency check in with your level.")
     End Function
 
     Private Const CheckResults As String = "CheckResults"
 
-    Private Function CheckServiceAvailability(p1 As Object) As String
-        Return ""
+    Private Function CheckServiceAvailability(Brief As Boolean) As String
+        Return If(Brief, "", AtFacilityIsNotAvailable)
     End Function
 
     ''' <summary>Asks for the assigned squawk when the transponder shows another code.</summary>
@@ -477,8 +480,9 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function CreateClearedVFRFlightSayKey(p1 As Object, Optional p2 As Object = Nothing, Optional p3 As Object = Nothing) As String
-        Return ""
+    ''' <summary>The end of a VFR clearance: the flight stays VFR, departing the airport when one is given.</summary>
+    Private Function CreateClearedVFRFlightSayKey(Brief As Boolean, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return ", maintain VFR" & If(Apt Is Nothing, "", " departing " & Apt.SpokenName) & "."
     End Function
 
     Private Function CurrentAirportName(Optional Brief As Boolean = False) As String
@@ -493,7 +497,7 @@ Partial Public Class Controller
     End Function
 
     Private Function CurrentPrevious() As String
-        Return ""
+        Return "." & GetATCSignoff()
     End Function
 
     Private Const DCT_Wpt As String = "DCT_Wpt"
@@ -540,8 +544,12 @@ Partial Public Class Controller
         SetUpNDBApproach(msg, cMsg, JustRunway, Vectors)
     End Sub
 
-    Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As Integer
-        Return ""
+    ''' <summary>A vector 20 degrees off the present heading for spacing; the new heading.</summary>
+    Private Function DoVectorForSpacingStepDown(ByRef msg As String, ByRef cMsg As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection) As Integer
+        gATC.NewAssignedHeading = RoundedHeading5Deg((CInt(gAcft.MagHeading) + 20) Mod 360)
+        DoTurnToNewHeading(msg, cMsg, Immediate, SpeakHeading, Silent, Direction)
+        If Not Silent Then msg &= gATCForSequencing
+        Return gATC.AssignedHeading
     End Function
 
     Private Sub DoVisualApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean, Spoken As Boolean)
@@ -583,12 +591,12 @@ Partial Public Class Controller
         ExportFlightPlan()
     End Sub
 
-    Private Function ExtractApproachType(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function ExtractApproachType(si As SpeechInteraction) As String
+        Return GetRequestedApproach(si)
     End Function
 
-    Private Function ExtractRunwayName(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function ExtractRunwayName(si As SpeechInteraction) As String
+        Return GetRequestedRunway(si)
     End Function
 
     Private Const FAWypoint As String = "FAWypoint"
@@ -679,8 +687,8 @@ Partial Public Class Controller
 
     Private Const Frequency As String = "Frequency"
 
-    Private Function FrequencyHandoffInstructions(p1 As Object) As String
-        Return ""
+    Private Function FrequencyHandoffInstructions(Brief As Boolean) As String
+        Return GetATCSignoff(Brief)
     End Function
 
     Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
@@ -710,8 +718,8 @@ Partial Public Class Controller
         Return ""
     End Function
 
-    Private Function GetATISCode(p1 As Object) As String
-        Return ""
+    Private Function GetATISCode(Key As String) As String
+        Return GetATCValue(Key)
     End Function
 
     ''' <summary>"descend at pilot's discretion, maintain ..." for the assigned altitude at the airport.</summary>
@@ -731,12 +739,14 @@ Partial Public Class Controller
         Return GetATCSignoff(Brief)
     End Function
 
-    Private Function GetContactInstructions(p1 As Object) As String
-        Return ""
+    ''' <summary>The end of a hand-off: the sign-off.</summary>
+    Private Function GetContactInstructions(Brief As Boolean) As String
+        Return "." & GetATCSignoff(Brief)
     End Function
 
-    Private Function GetControllerContactPhrase(p1 As Object) As String
-        Return ""
+    ''' <summary>Whom to contact instead: the controller the flight is assigned to.</summary>
+    Private Function GetControllerContactPhrase(Brief As Boolean) As String
+        Return HandoffToPreviouslyAssignedController(Brief)
     End Function
 
     Private Function GetControllerIFRFreq(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -746,8 +756,9 @@ Partial Public Class Controller
 
     Private Const GetDepartureRunways As String = "GetDepartureRunways"
 
-    Private Function GetICAOCodes(p1 As Object) As String
-        Return ""
+    ''' <summary>The runway the named item stands for (UpdateICAOCodes), or "".</summary>
+    Private Function GetICAOCodes(Key As String) As String
+        Return GetATCValue(Key)
     End Function
 
     Private Const GetIFRArrivalProcedures As String = "GetIFRArrivalProcedures"
@@ -758,8 +769,13 @@ Partial Public Class Controller
         Return ClearedToLand(WithWind, Apt, SetState)
     End Function
 
-    Private Function GetPatternEntryInstructions(p1 As Object, p2 As Object) As String
-        Return ""
+    ''' <summary>The traffic pattern to enter for the assigned runway.</summary>
+    Private Function GetPatternEntryInstructions(ByRef Rtn As String, ByRef SugRes As String) As String
+        If gATC.AssignedRunway Is Nothing Then Return ""
+        Dim s As String = " Enter " & gATC.AssignedRunway.CurrentPatternDirection & " for runway " & gATC.SpokenAssignedRunway & "."
+        Rtn &= s
+        SugRes = s.Trim
+        Return s
     End Function
 
     Private Const GetRandomRunwayDirection As String = "GetRandomRunwayDirection"
@@ -784,8 +800,8 @@ Partial Public Class Controller
         Return SpokenRunwayToRunwayName(si.GetSubjectValue("RUNWAY"), True)
     End Function
 
-    Private Function GetRunwayNumberFromSpeech(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function GetRunwayNumberFromSpeech(si As SpeechInteraction) As String
+        Return GetRequestedRunway(si)
     End Function
 
     Private Const GetScratchPad As String = "GetScratchPad"
@@ -881,8 +897,9 @@ Partial Public Class Controller
         gATCFlt.State.State = FlightState.ClearedForApproach
     End Sub
 
-    Private Function IntentionCommand(p1 As Object) As String
-        Return ""
+    ''' <summary>What the hand-off to ground is for.</summary>
+    Private Function IntentionCommand(Brief As Boolean) As String
+        Return If(Brief, "", "for taxi.")
     End Function
 
     Private Const Intentions As String = "Intentions"
@@ -991,8 +1008,9 @@ Partial Public Class Controller
 
     Private Const MESSAGE_VECTORS_TO_FINAL As String = "MESSAGE_VECTORS_TO_FINAL"
 
-    Private Function MakeCallout(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    ''' <summary>The destination's weather, called out to an arrival.</summary>
+    Private Function MakeCallout(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return GetWeatherPhrase(Brief, Apt, x)
     End Function
 
     Private Const NEVER_SATISFIED_PHASE_OF_FLIGHT As String = "NEVER_SATISFIED_PHASE_OF_FLIGHT"
@@ -1026,7 +1044,7 @@ Partial Public Class Controller
     Private Const NoAvailableControllersSpeech As String = "no other controller is available, remain this frequency."
 
     Private Function NoTowerAdvisory() As String
-        Return ""
+        Return " No tower in operation, announce your intentions on the common traffic frequency."
     End Function
 
     ''' <summary>The controller volume setting changed: the tuned controller speaks at the new volume.</summary>
@@ -1050,8 +1068,12 @@ Partial Public Class Controller
         Readback &= kRogerMsg
     End Sub
 
-    Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As String
-        Return ""
+    ''' <summary>The flight is off the heading it was given: the heading again, on every other check.</summary>
+    Private Function PrepareToDescend(ByRef Rtn As String, ByRef SugRes As String, Tracking As Boolean, Immediate As Boolean, Silent As Boolean, Direction As TurnDirection) As String
+        If Not Tracking OrElse gATC.AssignedHeading = 0 Then Return ""
+        gATC.NewAssignedHeading = gATC.AssignedHeading
+        DoTurnToNewHeading(Rtn, SugRes, Immediate, True, Silent, Direction)
+        Return Rtn
     End Function
 
     ''' <summary>Down to the approach's first altitude.</summary>
@@ -1611,8 +1633,13 @@ Partial Public Class Controller
         ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
+    ''' <summary>The arrival's descent clearance, spoken once.</summary>
     Private Function SpeakSTARClearance() As String
-        Return ""
+        If gATC.AssignedSTAR Is Nothing Then Return ""
+        _STARDescentSpoken = True
+        Dim s As String = GetReadbackCallsign() & ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        Speak(gATCFlt.CallSign, s, "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival")
+        Return s
     End Function
 
     Public Class SpeechInteractionItem
@@ -1708,7 +1735,7 @@ Partial Public Class Controller
     End Enum
 
     Private Function UntilPassingFinalApproachFixPhrase() As String
-        Return ""
+        Return " when passing the final approach fix."
     End Function
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1746,7 +1773,7 @@ Partial Public Class Controller
     Private Const VFRFromto As String = "VFRFromto"
 
     Private Function VFRShouldFlightFollow() As String
-        Return ""
+        Return " for flight following"
     End Function
 
     Private Function VFRStayOnTower(Optional Brief As Boolean = False) As String
@@ -1823,8 +1850,15 @@ Partial Public Class Controller
 
     Private Const cTrace As String = "ProcessSpeechRecognized at "
 
-    Private Function checkenrouteflightinstructions(p1 As Object, p2 As Object) As String
-        Return ""
+    ''' <summary>The first en-route altitude: a flight still on a vector resumes its own navigation.</summary>
+    Private Function checkenrouteflightinstructions(ByRef responseText As String, ByRef responseTextVoiceOut As String) As String
+        gATCFlt.State.LongHandledTriggers.Add("enrouteifrstseq")
+        If gATC.AssignedHeading = 0 OrElse gATCFlt.NextWaypoint Is Nothing Then Return ""
+        gATC.AssignedHeading = 0
+        Dim s As String = ", resume own navigation, direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        responseText &= s
+        responseTextVoiceOut &= s
+        Return s
     End Function
 
     Private cmdAirport As Airport
