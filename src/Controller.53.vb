@@ -1333,13 +1333,14 @@ Partial Public Class Controller
     End Sub
 
     ''' <summary>
-    ''' The first check-in on this frequency: the controller answers with its name and the altimeter. The
-    ''' destination's approach controller tells an arrival the approach to expect and the altitude to
-    ''' descend to, which the crew reads back (APP_CTL_CREW_CONFIRMATION).
+    ''' The first check-in on this frequency: the controller takes the flight and answers with its name and
+    ''' the altimeter. The destination's approach controller tells an arrival the approach to expect and
+    ''' the altitude to descend to, which the crew reads back (APP_CTL_CREW_CONFIRMATION).
     ''' </summary>
     Private Sub RespondInitialContact(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
         mReadbackValues(gsPhraseTypeWithYou) = ATC.Name
         gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        gATC.AssignedATCController = ATC
         Dim dest As Airport = If(gATCFlt.DestinationAirport, gATCFlightPlan?.DestinationAirport)
         msg &= " " & ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
         ocResponse = ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
