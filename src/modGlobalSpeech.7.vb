@@ -158,8 +158,6 @@ Partial Public Module modGlobalSpeech
 
     Public ReadOnly Property SpeechOutputDeviceNames As List(Of String)
         Get
-            ' DirectSound (dsound.dll) is Windows-only: elsewhere no device is listed.
-            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return New List(Of String)
             Return (From da In DirectSoundOut.Devices Select da.Description).ToList
         End Get
     End Property
@@ -169,8 +167,6 @@ Partial Public Module modGlobalSpeech
         ' -2 means "default / not found". SetSpeechOutputDevice accepts only values above -1, so
         ' an empty or unknown name changes nothing and returns False.
         If String.IsNullOrEmpty(DeviceName) Then Return -2 ' Default
-        ' DirectSound (dsound.dll) is Windows-only: elsewhere only the default device is there.
-        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return -2
 
         For i As Integer = 0 To DirectSoundOut.Devices.Count - 1
             If DirectSoundOut.Devices(i).Description = DeviceName Then Return i

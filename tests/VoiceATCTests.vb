@@ -8,7 +8,7 @@ Public Class VoiceATCTests
     ' Tower get their controllers' replies.
     <Fact>
     Public Sub ClearanceReadbackTaxiAndTakeoffAreAnswered()
-        RunWithin(60,
+        RunWithin(120,
             Sub()
                 Try
                     StartSessionAtSanFrancisco(withPlan:=True)
@@ -18,7 +18,16 @@ Public Class VoiceATCTests
                     AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
                                                                          If Not pilotTalking Then replies.Add(phrase)
                                                                      End Sub
+                    ' The pilot waits until the last reply has been heard to its end.
+                    Dim hearOut = Sub()
+                                      Dim heard = Now.AddSeconds(30)
+                                      While (TTS_Speaking OrElse gAudioInterruptCount > 0) AndAlso Now < heard
+                                          Application.DoEvents()
+                                          Threading.Thread.Sleep(20)
+                                      End While
+                                  End Sub
                     Dim say = Function(text As String) As String
+                                  hearOut()
                                   replies.Clear()
                                   SayItSpeak(text)
                                   gOnMainSecondTimerFired()
@@ -54,6 +63,7 @@ Public Class VoiceATCTests
                     ' is kept, and the flight goes en route on its activated plan.
                     AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                     Dim fly = Function(feet As Integer) As String
+                                  hearOut()
                                   FSUIPC.SimulatedSim.OnGround = False
                                   FSUIPC.SimulatedSim.AltitudeFeet = feet
                                   replies.Clear()

@@ -1,0 +1,152 @@
+Imports P2A2021
+Imports NAudio.Wave
+Imports NAudio.Wave.SampleProviders
+
+''' <summary>
+''' What the program plays reaches the sound device (its stand-in writes each playback as a WAV file
+''' into the folder P2A_SOUND_OUT names), to its end and at its pace, and what waits for the end of a
+''' playback runs.
+''' </summary>
+Public Class SoundTests
+    Implements IDisposable
+
+    ' The tones' and chatter files' rate tells them from the controllers' speech.
+    Private Const ToneRate As Integer = 16000
+    Private ReadOnly mOut As String = IO.Path.Combine(IO.Path.GetTempPath(), "P2ASound" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("P2A_SOUND_OUT", mOut)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("P2A_SOUND_OUT", Nothing)
+    End Sub
+
+    ' A voice's Test button in the settings window (the main window's Config) speaks its phrase in
+    ' that voice to the end, at the pace of the sound, and the end of the playback releases the
+    ' speech.
+    <Fact>
+    Public Sub VoiceTestButtonIsSpokenToTheEnd()
+        RunWithin(60,
+            Sub()
+                Using main As New frmP2AMain
+                    main.Show()
+                    Application.DoEvents()
+                    main.btnConfig.PerformClick()
+                    Dim frm = Application.OpenForms.OfType(Of frmConfig).Single
+                    frm.cbTowerVoice.SelectedIndex = 0
+                    Commit(frm.cbTowerVoice)
+                    ShowTabOf(frm.btnTstTower)
+                    Dim clock = Stopwatch.StartNew()
+
+                    frm.btnTstTower.PerformClick()
+
+                    Assert.True(TTS_Speaking)
+                    Assert.True(PumpUntil(Function() Not TTS_Speaking, 30))
+                    Dim spoken = Assert.Single(Played())
+                    Assert.True(spoken > TimeSpan.FromSeconds(0.5))
+                    Assert.True(clock.Elapsed >= spoken)
+                    frm.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' The COM swap tone's Test button in the settings window plays the tone file, all of it.
+    <Fact>
+    Public Sub ComSwapToneTestPlaysTheToneFile()
+        RunWithin(30,
+            Sub()
+                Using frm As New frmConfig
+                    frm.Show()
+                    Application.DoEvents()
+                    gRadioSwapToneFileName = WriteTone(IO.Path.Combine(mOut, "tone"), "beep.wav", 0.5)
+                    ShowTabOf(frm.btnTestComRadioSwapTone)
+
+                    frm.btnTestComRadioSwapTone.PerformClick()
+
+                    Assert.True(PumpUntil(Function() Played(ToneRate).Count = 1 AndAlso Played(ToneRate)(0) >= TimeSpan.FromSeconds(0.5), 10))
+                    Assert.Equal(0.5, Played(ToneRate)(0).TotalSeconds, 2)
+                End Using
+            End Sub)
+    End Sub
+
+    ' Chatter: the main window's PLAY button plays the chatter files of the tuned controller's
+    ' folder (by controller type: the folder under the sound folder, named as the program's string
+    ' look-ups name it), the next one when one has ended.
+    <Fact>
+    Public Sub PlayButtonPlaysTheControllersChatterFilesOneAfterAnother()
+        RunWithin(60,
+            Sub()
+                Using main As New frmP2AMain
+                    Try
+                        main.Show()
+                        Application.DoEvents()
+                        StartSessionAtSanFrancisco(withPlan:=False)
+                        gRadioStack.Com1Freq = 118.2F
+                        gSoundDirectory = IO.Path.Combine(mOut, "Sound")
+                        IO.Directory.CreateDirectory(gSoundDirectory & A.StringTable.Lookup(101102))
+                        Dim folder = gSoundDirectory & A.StringTable.Lookup(265835) & gATCListener.ATCController.ATC.TypeCode
+                        WriteTone(folder, "one.wav", 0.3)
+                        WriteTone(folder, "two.wav", 0.6)
+                        gChatterOption = "Selective"
+                        gMinChatterPause = 0
+                        gMaxChatterPause = 0
+                        gPlayChatter = False
+
+                        main.btnPlayChatter.PerformClick()
+
+                        Assert.True(PumpUntil(Function() Played(ToneRate).Take(2).Sum(Function(t) t.TotalSeconds) >= 0.89, 20))
+                        Assert.Equal({0.3, 0.6}, Played(ToneRate).Take(2).Select(Function(t) Math.Round(t.TotalSeconds, 1)).OrderBy(Function(t) t))
+                    Finally
+                        If gPlayChatter Then main.btnPlayChatter.PerformClick()
+                        gSoundDirectory = Nothing
+                        gChatterOption = Nothing
+                        EndSession()
+                    End Try
+                End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>How long each sound played so far sounds (all, or those of one sample rate), in the order played.</summary>
+    Private Function Played(Optional sampleRate As Integer = 0) As List(Of TimeSpan)
+        Dim sounds As New List(Of TimeSpan)
+        If Not IO.Directory.Exists(mOut) Then Return sounds
+        For Each f In IO.Directory.GetFiles(mOut, "*.wav").OrderBy(Function(n) n)
+            Using s As New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite), wav As New WaveFileReader(s)
+                If sampleRate = 0 OrElse wav.WaveFormat.SampleRate = sampleRate Then sounds.Add(wav.TotalTime)
+            End Using
+        Next
+        Return sounds
+    End Function
+
+    Private Shared Function WriteTone(folder As String, name As String, seconds As Double) As String
+        IO.Directory.CreateDirectory(folder)
+        Dim file = IO.Path.Combine(folder, name)
+        WaveFileWriter.CreateWaveFile16(file, New SignalGenerator(ToneRate, 1) With {.Frequency = 800, .Gain = 0.5}.Take(TimeSpan.FromSeconds(seconds)))
+        Return file
+    End Function
+
+    Private Shared Function PumpUntil(done As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim giveUp = Date.Now.AddSeconds(seconds)
+        While Not done() AndAlso Date.Now < giveUp
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return done()
+    End Function
+
+    ''' <summary>A choice committed in a list, as the user's click commits it.</summary>
+    Private Shared Sub Commit(list As ComboBox)
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Brings the settings tab holding the control to the front, as the user does to reach it.</summary>
+    Private Shared Sub ShowTabOf(c As Control)
+        Dim page As Control = c
+        While Not TypeOf page Is TabPage
+            page = page.Parent
+        End While
+        CType(page.Parent, TabControl).SelectedTab = CType(page, TabPage)
+        Application.DoEvents()
+    End Sub
+End Class
