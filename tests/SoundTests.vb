@@ -22,6 +22,33 @@ Public Class SoundTests
         Environment.SetEnvironmentVariable("P2A_SOUND_OUT", Nothing)
     End Sub
 
+    ' The settings window takes a change of the pilot voice's volume and rate, kept under the names
+    ' their string look-ups give, and closes with its close box.
+    <Fact>
+    Public Sub SettingsWindowKeepsThePilotsVolumeAndRateAndCloses()
+        RunWithin(30,
+            Sub()
+                gCallSign = New CallSign
+                gCallSign.Load()
+                Using frm As New frmConfig
+                    frm.Show()
+                    Application.DoEvents()
+                    Dim volume = If(frm.numPilotVol.Value < frm.numPilotVol.Maximum, frm.numPilotVol.Value + 1, frm.numPilotVol.Value - 1)
+                    Dim rate = If(frm.numSpeedPilot.Value < frm.numSpeedPilot.Maximum, frm.numSpeedPilot.Value + 1, frm.numSpeedPilot.Value - 1)
+                    frm.numPilotVol.Value = volume
+                    frm.numSpeedPilot.Value = rate
+
+                    frm.Close()
+
+                    Assert.True(frm.IsDisposed)
+                    Assert.Equal(CInt(volume), gPilotVolume)
+                    Assert.Equal(CStr(volume), gAppDataMgr.GetValue(A.StringTable.Lookup(109271), ""))
+                    Assert.Equal(CInt(rate), gSpeechRatePilot)
+                    Assert.Equal(CStr(rate), gAppDataMgr.GetValue(A.StringTable.Lookup(109211), ""))
+                End Using
+            End Sub)
+    End Sub
+
     ' A voice's Test button in the settings window (the main window's Config) speaks its phrase in
     ' that voice to the end, at the pace of the sound, and the end of the playback releases the
     ' speech.
