@@ -92,27 +92,48 @@ Partial Public Class Airport
     End Function
 
     ''' <summary>
-    ''' Runways ordered for use in a wind: most headwind first, then the longest. In calm wind
-    ''' simply the longest first.
+    ''' The runways in use in a wind: those within the aircraft's crosswind and tailwind limits
+    ''' (Runway.WindTooHigh), in the one direction most into the wind (the best runway and its
+    ''' parallels), most headwind first, then the longest. In calm wind simply the longest first.
+    ''' None when no runway is within the limits.
     ''' </summary>
     Private Shared Function OrderForWind(ByVal Rwys As IEnumerable(Of Runway), ByVal WindSpd As Integer, ByVal WindDir As Integer) As List(Of Runway)
         If Rwys Is Nothing Then Return New List(Of Runway)
-        Return Rwys.OrderByDescending(Function(r) Math.Round(HeadwindKts(r, WindSpd, WindDir))).
-                    ThenByDescending(Function(r) r.Length.GetValueOrDefault(0)).ToList
+        Dim ordered = Rwys.Where(Function(r) Not r.WindTooHigh).
+                           OrderByDescending(Function(r) Math.Round(HeadwindKts(r, WindSpd, WindDir))).
+                           ThenByDescending(Function(r) r.Length.GetValueOrDefault(0)).ToList
+        Return ordered.Where(Function(r) r.IsParallel(ordered(0))).ToList
     End Function
 
     ''' <summary>
-    ''' Landing runways for the wind (see OrderForWind).
+    ''' Landing runways for the wind (see OrderForWind), or the simulator's active one and its
+    ''' parallels.
     ''' </summary>
     Private Function FindLargestRunways(ByVal WindSpd As Integer, ByVal WindDir As Integer) As List(Of Runway)
+        Dim simRwy As Runway = GetSIMActiveRunway(False)
+        If simRwy IsNot Nothing Then Return LandingRunways.Where(Function(r) r.IsParallel(simRwy)).ToList
         Return OrderForWind(LandingRunways, WindSpd, WindDir)
     End Function
 
     ''' <summary>
-    ''' Takeoff runways for the wind (see OrderForWind).
+    ''' Takeoff runways for the wind (see OrderForWind), or the simulator's active one and its
+    ''' parallels.
     ''' </summary>
     Private Function GetNewActiveTakeOffRunways(ByVal WindSpd As Integer, ByVal WindDir As Integer) As List(Of Runway)
+        Dim simRwy As Runway = GetSIMActiveRunway(True)
+        If simRwy IsNot Nothing Then Return TakeoffRunways.Where(Function(r) r.IsParallel(simRwy)).ToList
         Return OrderForWind(TakeoffRunways, WindSpd, WindDir)
+    End Function
+
+    ''' <summary>
+    ''' The simulator's active takeoff (or landing) runway here when the program follows the
+    ''' simulator's runways (gMatchSIMRwy, as SetIFRDepartureRunway does), else Nothing.
+    ''' </summary>
+    Private Function GetSIMActiveRunway(ByVal Takeoff As Boolean) As Runway
+        If gSim Is Nothing OrElse Not gMatchSIMRwy OrElse gForcePilotRunwaySelect Then Return Nothing
+        Dim RwyName As String = gSim.GetSIMActiveRunwayName(ICAO_Code, Takeoff)
+        If String.IsNullOrEmpty(RwyName) Then Return Nothing
+        Return GetRunway(RwyName)
     End Function
 
     ''' <summary>

@@ -711,7 +711,8 @@ Public Class SIMWeather
     ''' the bare number, e.g. 27 with code 9 gives "27".
     ''' </summary>
     Private Shared Function GetRunwayName(runwayNumber As Integer, runwayDesignator As Integer) As String
-        Dim sRunway As String = runwayNumber.ToString
+        ' Two digits, as the airport's runways are named ("01R").
+        Dim sRunway As String = runwayNumber.ToString("00")
         If CDbl(sRunway) = 0 Then
             Return Nothing
         End If

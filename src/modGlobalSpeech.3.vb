@@ -12,9 +12,8 @@ Partial Public Module modGlobalSpeech
 #Region "ATIS Stuff"
 
     ''' <summary>
-    ''' Every runway branch appends "&lt;spoken name&gt; and ", so the result ends in a trailing "
-    ''' and ". Callers must trim it. A null airport, or one with no arrival or departure runways,
-    ''' gives "UNKNOWN".
+    ''' Every runway branch appends "&lt;spoken name&gt; and "; the last " and " is dropped on the
+    ''' way out. A null airport, or one with no arrival or departure runways, gives "UNKNOWN".
     ''' </summary>
     Public Function GetSpokenActiveRunways(Apt As Airport) As String
         '-- get  active runways for the airport
@@ -119,6 +118,7 @@ Partial Public Module modGlobalSpeech
         End If
 
 getout:
+        If sb.ToString.EndsWith(" and ") Then sb.Length -= " and ".Length
         Return sb.ToString
     End Function
 

@@ -82,6 +82,9 @@ Friend Module SessionSupport
         FSUIPC.SimulatedSim.Latitude = 37.6155
         FSUIPC.SimulatedSim.Longitude = -122.3892
         FSUIPC.SimulatedSim.Com1MHz = 118.2
+        ' the aircraft's wind limits the start-up loads (frmP2AMain.5, their defaults)
+        P2A2021.gAcftMaxCrosswind = 18
+        P2A2021.gAcftMaxTailwind = 10
         P2A2021.gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(P2A2021.gGrammarDirectory)
         P2A2021.gCallSign = New P2A2021.CallSign
