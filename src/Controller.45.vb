@@ -123,6 +123,20 @@ Partial Public Class Controller
                 End If
             End If
 
+            ' The squawk the clearance gave (AssignClearanceCode), and its altitude and departure
+            ' frequency when they are read back, must be read back as given (the words compared
+            ' without case, "feet" or niner); a wrong one is corrected.
+            Dim Words = Function(s As String) String.Join(" ", s.ToLower.Replace("feet", "").Replace("niner", "nine").Split({" "c, "-"c, ","c, "."c}, StringSplitOptions.RemoveEmptyEntries))
+            Dim DepFreq As String = GetATCValue("Frequency")
+            For Each Item In {(PhraseSubject.PhraseSubjectKeyATCSQK, "squawk ", gATCFlt.SpokenSquawkCode),
+                              (PhraseSubject.Altitude, "climb and maintain ", If(gATC.AssignedAltitude > 0, SpokenAssignedAltitude, "")),
+                              (SubjFrequency, "departure frequency ", If(DepFreq = "", "", GenerateFrequecyPhonetic(CSng(Val(DepFreq)))))}
+                Dim Spoken As String = interaction.GetSubjectValue(Item.Item1)
+                If Spoken IsNot Nothing AndAlso Item.Item3 <> "" AndAlso Words(Spoken) <> Words(Item.Item3) Then
+                    RequestedIFRFlightplanDetails(Item.Item1) = Item.Item2 & Item.Item3 & ". "
+                End If
+            Next
+
             If RequestedIFRFlightplanDetails.Count > 0 Then
                 Readback &= ", negative please "
                 ' The callback is emptied here, so it holds only the requested corrections.

@@ -49,10 +49,16 @@ Partial Public Module modGlobalSpeech
         Return If(v < 0, "minus ", "") & GenerateSmallNumberPhonetic(Math.Abs(v)).Trim
     End Function
 
-    ''' <summary>Tidies a transmission before it is merged: single spaces, no leading or trailing blanks.</summary>
+    ''' <summary>
+    ''' Tidies a transmission before it is merged behind the call sign (ProcessNextInSpeechQueue):
+    ''' single spaces, no leading or trailing blanks, and without the call sign it starts with,
+    ''' which the merged call already has.
+    ''' </summary>
     Public Sub NormalizeSpeech(ByRef Speech As String)
         If Speech Is Nothing Then Speech = "" : Return
         Speech = String.Join(" ", Speech.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
+        Dim cs As String = gATCListener?.ATCController?.ATC?.PreferredSpokenUserCallSign
+        If Not String.IsNullOrEmpty(cs) AndAlso Speech.StartsWith(cs) Then Speech = Speech.Substring(cs.Length)
     End Sub
 
     ''' <summary>Setting keys and folder of the speech-recognition tone options.</summary>

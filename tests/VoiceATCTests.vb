@@ -4,8 +4,9 @@ Public Class VoiceATCTests
 
     ' The typed (Say It) path at San Francisco with an IFR plan to San Jose filed: a request the
     ' controller cannot make out gets "say again"; the clearance request gets the clearance and the
-    ' plan is delivered; the read-back, the taxi request to Ground and the take-off request to
-    ' Tower get their controllers' replies.
+    ' plan is delivered; a read-back with another squawk is corrected with the assigned one; the
+    ' read-back, the taxi request to Ground and the take-off request to Tower get their
+    ' controllers' replies.
     <Fact>
     Public Sub ClearanceReadbackTaxiAndTakeoffAreAnswered()
         RunWithin(60,
@@ -36,6 +37,9 @@ Public Class VoiceATCTests
                     Assert.Contains("Squawk " & gATCFlt.SpokenSquawkCode, clearance)
                     Assert.Equal(FlightPlanStatus.Delivered, gATCFlightPlan.Status)
 
+                    Dim wrongSquawk = If(gATCFlt.SquawkCode = "1234", "four three two one", "one two three four")
+                    Assert.Contains("negative please squawk " & gATCFlt.SpokenSquawkCode, say("cleared as filed squawk " & wrongSquawk & " " & cs))
+                    Assert.Equal(FlightState.FlightPlanDelivered, gATCFlt.State.State)
                     Assert.Contains("Ground Control", say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs))
                     Assert.Equal(FlightState.FlightPlanReadbackCorrect, gATCFlt.State.State)
 
@@ -49,9 +53,10 @@ Public Class VoiceATCTests
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
 
-                    ' Airborne above the field the tower hands off to Departure; the check-ins with
-                    ' Departure and then with the center reach their handlers: the altitude reported
-                    ' is kept, and the flight goes en route on its activated plan.
+                    ' Airborne above the field the tower hands off to Departure (the call sign said
+                    ' once); the check-ins with Departure and then with the center reach their
+                    ' handlers: the altitude reported is kept, and the flight goes en route on its
+                    ' activated plan.
                     AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                     Dim fly = Function(feet As Integer) As String
                                   FSUIPC.SimulatedSim.OnGround = False
@@ -65,7 +70,7 @@ Public Class VoiceATCTests
                                   gOnMainSecondTimerFired()
                                   Return String.Join(" ", replies)
                               End Function
-                    Assert.Contains("contact NorCal Departure One Three Five Point One", fly(2500))
+                    Assert.StartsWith(cs & ", contact NorCal Departure One Three Five Point One", fly(2500))
                     gRadioStack.Com1Freq = 135.1F
                     Assert.DoesNotContain("initial contact", say("Departure " & cs & " with you climbing through two thousand five hundred for six thousand"))
                     Assert.Equal(2500, CInt(gATCFlt.LastReportedAltitude))
