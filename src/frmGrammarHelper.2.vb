@@ -30,7 +30,8 @@ Partial Public Class frmGrammarHelper
                 lbPersonalTrainingPhrases.Items.Add(line)
             Next
         End If
-        ControllerInteractionSubjects = gATCListener.ATCController.ControllerInteractionSubjects
+        ' Before Connect there is no session listener: the window's own gives the phrases.
+        ControllerInteractionSubjects = If(gATCListener, myATCListener).ATCController.ControllerInteractionSubjects
         ControllerDefs = ControllerInteractionSubjects : GrmrMgr = ghData
         ' Distinct lists each controller role once, even though many subjects share a role.
         lstControllerContexts = ControllerInteractionSubjects.Select(Function(user) user.ControllerContext).Distinct()
@@ -49,6 +50,7 @@ Partial Public Class frmGrammarHelper
 
         gExecutablePath = IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath)
         gGrammarDirectory = gExecutablePath & "\Grammar\"
+        IO.Directory.CreateDirectory(gGrammarDirectory)
         If gGPSFlightPlan IsNot Nothing Then
             If gGPSFlightPlan.DepartureAirport IsNot Nothing Then txtDepartICAO.Text = gGPSFlightPlan.DepartureAirport.ICAO_Code
             If gGPSFlightPlan.DestinationAirport IsNot Nothing Then txtArrivalICAO.Text = gGPSFlightPlan.DestinationAirport.ICAO_Code

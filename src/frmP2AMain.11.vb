@@ -1,6 +1,25 @@
 Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 
+    ' The placeholders GeneratePhrase fills start with different marks (****, {mhz}, [{RWY}], (DIS),
+    ' ++wpt), so the start they share is the empty one: every word of a phrase reaches the Select
+    ' Case, which acts only on its placeholders.
+    Private ReadOnly _PromptPhraseReplacementChar As String = ""
+
+    ' Placeholders of the form {name}, like {mhz} of the Say It phrases (Data/GrammarData.xml); their
+    ' texts are hidden, so each stands as its own name in braces.
+    Private Const PROMPT_UTC_TIME As String = "{PROMPT_UTC_TIME}"
+    Private Const PROMPT_UTC_TIME_IN As String = "{PROMPT_UTC_TIME_IN}"
+    Private Const PROMPT_CRUISE_ALT As String = "{PROMPT_CRUISE_ALT}"
+    Private Const PROMPT_FPLN_CRUISE_ALT As String = "{PROMPT_FPLN_CRUISE_ALT}"
+    Private Const PROMPT_NEXT_LOWER_ALT As String = "{PROMPT_NEXT_LOWER_ALT}"
+    Private Const PROMPT_ATC_ASSIGNED_ALT As String = "{PROMPT_ATC_ASSIGNED_ALT}"
+    ' A hidden text: a phrase holding it takes the runway's name alone.
+    Private Const APRT_NEAR_RWY_SEARCH_CLOSEST As String = "{APRT_NEAR_RWY_SEARCH_CLOSEST}"
+    ' The words said before a runway's name where a runway placeholder is filled ("runway two eight
+    ' left"): the phrases carry none of their own ([FROM ][{RWY}]).
+    Private Const APRT_RWY_PROMPT_PRECEEDING_PHRASE As String = "runway "
+
     '''<summary>
     ''' Replaces the placeholders in a prompt phrase with actual terms for prompting.
     ''' **18H => Current heading assigned to the aircraft.
@@ -332,4 +351,11 @@ Partial Public Class frmP2AMain
 
     End Function
 
+End Class
+
+' Holder of hidden constants (see src/A/StringTableAliases.vb): the simulator's names of two
+' aircraft variants, which GeneratePhrase blanks out of a phrase; each stands as its own name in braces.
+Friend NotInheritable Class aircraftModel
+    Friend Const GALE_MSFS_VARIANT_NAME As String = "{aircraftModel.GALE_MSFS_VARIANT_NAME}"
+    Friend Const KOD_MSFS_VARIANT_NAME As String = "{aircraftModel.KOD_MSFS_VARIANT_NAME}"
 End Class

@@ -93,7 +93,7 @@ Partial Public Class frmP2AMain
             'Get the phrase selected in the listbox
             If Me.bsPhrases.Current IsNot Nothing Then
                 Dim strOriginal As String =
-                        ClearControllerInputOutputText(bsPhrases.Current.Phrase)
+                        ClearControllerInputOutputText(GeneratePhrase(bsPhrases.Current.Phrase))
 
                 Dim str As String = ""
                 ' Contains is a case-sensitive substring test, so "my" inside a longer word also

@@ -256,6 +256,10 @@ Partial Public Class frmP2AMain
             AddHandler gSim.SpchAsstKeyPressed, AddressOf gSim_OnSpchAsst_Key_Pressed
             AddHandler gSim.HalfSecondTimerFired, AddressOf gSim_OnHalfSecondTimerFired
         End If
+        If gATCListener IsNot Nothing Then
+            AddHandler gATCListener.PilotInteractionStarted, AddressOf OnPilotInteractionStarted
+            AddHandler gATCListener.ATCControllerChanged, AddressOf OnATCControllerChanged
+        End If
         If gRadioStack IsNot Nothing Then
             RemoveHandler gRadioStack.PropertyChanged, AddressOf gRadioStack_PropertyChanged
             AddHandler gRadioStack.PropertyChanged, AddressOf gRadioStack_PropertyChanged
@@ -272,6 +276,19 @@ Partial Public Class frmP2AMain
     ''' </summary>
     Private Sub OnMainSimDisconnected()
         UIAction(btnConnect, Sub(c As Control) c.BackColor = Color.Black)
+    End Sub
+
+    ''' <summary>
+    ''' A call heard by ATC (the pilot's) or a controller's reply goes into the conversation, as
+    ''' the requests published to PublishRequestReceived do.
+    ''' </summary>
+    Private Sub OnPilotInteractionStarted(Phrase As String, SuggestedPhrase As String, PilotTalking As Boolean)
+        OnPublishRequestReceived(Phrase, If(PilotTalking, Color.Gold, Color.Lime))
+    End Sub
+
+    ''' <summary>Another controller is tuned: the Say It lists offer its phrases.</summary>
+    Private Sub OnATCControllerChanged(NewCtlr As ATCController)
+        UIAction(Of frmP2AMain)(Me, Sub(c As Control) SetupGrammarLists())
     End Sub
 
     Private Sub gSim_OnPTT(sender As Object, e As EventArgs)
@@ -336,12 +353,15 @@ Partial Public Class frmP2AMain
     End Sub
 
     ''' <summary>
-    ''' The text of a Say It phrase as the pilot says it: the call-sign mark (****, the call sign is
-    ''' appended after) and the brackets of optional words go; the words stay.
+    ''' The text of a Say It phrase as the pilot says it, once GeneratePhrase has filled it in: a
+    ''' call-sign mark (****) left unfilled goes (the call sign is then appended after) and the
+    ''' brackets of optional words go; the words stay. A phrase said before (the Recent list keeps it
+    ''' with the Say It header and its closing ", over") loses those, which saying it adds again.
     ''' </summary>
     Private Function ClearControllerInputOutputText(sPhrase As String) As String
         If sPhrase Is Nothing Then Return ""
-        Dim s As String = sPhrase.Replace("****", "").Replace("[", "").Replace("]", "")
+        Dim s As String = sPhrase.Replace(_PhraseBalloon_Command, "").Replace("****", "").Replace("[", "").Replace("]", "")
+        If s.EndsWith(", over") Then s = s.Substring(0, s.Length - ", over".Length)
         Return String.Join(" ", s.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
     End Function
 

@@ -87,6 +87,7 @@ Partial Public Class frmP2AMain
         Dim isOK As Boolean = SetSpeechOutputDevice(gSpeechOutputDeviceName)
 
         LoadAssignedVoiceNames()
+        gPilotVoiceChanged()
 
         gSim = New P2ASimulatorFSUIPC
 

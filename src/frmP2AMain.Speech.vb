@@ -4,14 +4,15 @@ Partial Public Class frmP2AMain
 
     ''' <summary>
     ''' Shows the phrase in the conversation and speaks it in the pilot voice; once spoken it goes to
-    ''' ATC as if heard (modTTSGlobal.SayItSpeak). A leading list number ("1) ") is only shown.
+    ''' ATC as if heard (modTTSGlobal.SayItSpeak, which keeps it among the recent phrases by the Say It
+    ''' header). A leading list number ("1) ") is only shown.
     ''' </summary>
     Public Sub SayIt(Phrase As String, TxtColor As Color)
         If String.IsNullOrEmpty(Phrase) Then Return
         Dim spoken As String = Phrase
         If spoken.Length > 3 AndAlso Char.IsDigit(spoken(0)) AndAlso spoken.Substring(1, 2) = ") " Then spoken = spoken.Substring(3)
         AddConversationText(Phrase & vbCrLf, TxtColor)
-        SayItSpeak(spoken)
+        SayItSpeak(_PhraseBalloon_Command & spoken)
     End Sub
 
     ''' <summary>A line the speech module publishes (ATC or pilot) goes into the conversation.</summary>
