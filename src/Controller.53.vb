@@ -9,16 +9,56 @@ Partial Public Class Controller
 
     Private Const ALTITUDE As String = "ALTITUDE"
 
-    Private Sub APP_CTL_CREW_CONFIRMATION(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step APP_CTL_CREW_CONFIRMATION at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The crew reads back the approach controller's instruction: a wrong altitude is corrected; a right
+    ''' one is confirmed with the approach clearance and the hand-off to the tower.
+    ''' </summary>
+    Private Sub APP_CTL_CREW_CONFIRMATION(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim rule As String = ""
+        ATCAltitudeSpokenReadbackCorrect(msg, si, True, rule)
+        If rule = "Error" Then
+            ocResponse = msg
+            Return
+        End If
+        TempReadbackCorrect = ""
+        RemoveNeedsReadback(PhraseSubject.Altitude)
+        RemoveSubjectConverted(PhraseSubject.Altitude)
+        msg &= " read-back correct,"
+        Instruct_Approach_Clearance(msg, si, ocResponse)
+        APP_CTL_INIT_FAREWELL(msg, si, ocResponse)
     End Sub
 
-    Private Sub APP_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step APP_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
+    ''' <summary>The approach controller hands the flight to the destination's tower and signs off.</summary>
+    Private Sub APP_CTL_INIT_FAREWELL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, If(gATCFlightPlan Is Nothing, Me.Airport, gATCFlightPlan.DestinationAirport))
+        If dest IsNot Nothing AndAlso gATC.AssignTowerController(dest) Then
+            msg &= " Contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & "."
+            ocResponse &= If(String.IsNullOrEmpty(ocResponse), "", ", ") & "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+            AddRequestToLog("ATCHandoff", CStr(gATC.AssignedFreq))
+        End If
+        msg &= GetATCSignoff()
     End Sub
 
-    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step ATCAltitudeSpokenReadbackCorrect at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The altitude read back against the one ATC gave ("InitialAltitude"): a wrong one is recorded as a
+    ''' read-back error with the altitude to read back (ValidationRule "Error"), a right one marks the
+    ''' read-back correct.
+    ''' </summary>
+    Private Sub ATCAltitudeSpokenReadbackCorrect(ByRef NewReadback As String, ATCMessageReceived As SpeechInteraction, Spoken As Boolean, ByRef ValidationRule As String)
+        If Not SpokenAirportTaxiNames.ContainsKey("InitialAltitude") Then Return
+        Dim InitialAltitude As PhraseSubject = ATCMessageReceived.GetSubject(PhraseSubject.Altitude)
+        If InitialAltitude Is Nothing OrElse String.IsNullOrEmpty(InitialAltitude.Value) Then Return
+        If IFR_ReadbackErrors.ContainsKey("InitialAltitude") Then DeleteReadbackError("InitialAltitude")
+        Dim InitialAltitude1 As Integer = CInt(Val(SpokenAirportTaxiNames("InitialAltitude")))
+        If Math.Abs(SpokenAltitudeToInteger(InitialAltitude.Value) - InitialAltitude1) > 100 Then
+            Dim ReadbackError As String = " Negative, maintain " & If(Spoken, GenerateAltitudePhonetic(InitialAltitude1, TransitionAltitude), CStr(InitialAltitude1)) & ". "
+            AddReadbackError("InitialAltitude", ReadbackError)
+            NewReadback &= ReadbackError
+            ValidationRule = "Error"
+        Else
+            DeleteSpokenValue("InitialAltitude")
+            TempReadbackCorrect = "InitialAltitude"
+        End If
     End Sub
 
     Private Const ATCClearedForDepartureWhenReadBack As String = "ATCClearedForDepartureWhenReadBack"
@@ -31,20 +71,37 @@ Partial Public Class Controller
         Public Const kVisualApproachrequested As String = "kVisualApproachrequested"
     End Class
 
-    Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCGroundControlClearsToMoveAcftTo at " & Now.ToLongTimeString)
+    ''' <summary>Ground clears the flight to move to the runway the request names: the taxi instructions to it.</summary>
+    Private Sub ATCGroundControlClearsToMoveAcftTo(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
-    Private Sub ATCIsNumberOneForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCIsNumberOneForTakeoff at " & Now.ToLongTimeString)
+    ''' <summary>Ready at the runway while the traffic about it holds short: the flight goes first, holding short until the runway is clear.</summary>
+    Private Sub ATCIsNumberOneForTakeoff(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= If(msg.TrimEnd.EndsWith(","), "", ", ") & "number one"
+        ATCIsNumberOneForDeparture(msg, si, ocResponse)
+        ocResponse = "number one, " & ocResponse
     End Sub
 
-    Private Sub ATCLinedUpAndWaitingForDeparture(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATCLinedUpAndWaitingForDeparture at " & Now.ToLongTimeString)
+    ''' <summary>Runway and final clear: the flight lines up and waits; the take-off clearance follows once it is in position.</summary>
+    Private Sub ATCLinedUpAndWaitingForDeparture(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If Not msg.TrimEnd.EndsWith(",") Then msg &= ", "
+        LineUpAndWait(msg, si, ocResponse, False)
     End Sub
 
-    Private Sub ATC_NOT_AVAIL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ATC_NOT_AVAIL at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A call that only names a facility: this controller asks to stand by when it is the one called, or
+    ''' says that the facility called is not available on its frequency.
+    ''' </summary>
+    Private Sub ATC_NOT_AVAIL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim called As String = si.GetSubjectValue(My.UIText.CALL_ATC_NAME_SPOKEN)
+        If String.IsNullOrEmpty(called) OrElse (ATC.Name & " " & ATC.TypeName).ToLower.Contains(called.Trim.ToLower) Then
+            msg &= " " & ATC.SpokenName & ", standby."
+            ocResponse = "Standby"
+        Else
+            msg &= " " & called.Trim & " is not available on this frequency, this is " & ATC.SpokenName & " on " & ATC.SpokenFrequency & "."
+            ocResponse = called.Trim & " not available"
+        End If
     End Sub
 
     Private Const ATIS As String = "ATIS"
@@ -55,9 +112,9 @@ Partial Public Class Controller
         Public Const NumberOneForDeparture As String = "NumberOneForDeparture"
     End Class
 
-    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
-    Private Sub AddReadbackError(Name As Object, Optional Value As Object = Nothing)
-        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
+    ''' <summary>Records a read-back error for the named item of a clearance (Controller.30).</summary>
+    Private Sub AddReadbackError(Name As String, Value As String)
+        IFR_ReadbackErrors(Name) = Value
     End Sub
 
     ''' <summary>Requests and handoffs of this flight, oldest first, as "time name=value".</summary>
@@ -69,17 +126,20 @@ Partial Public Class Controller
         Trace.WriteLine("ATC request log: " & entry)
     End Sub
 
-    Private Sub AddShortFlightRemark(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step AddShortFlightRemark at " & Now.ToLongTimeString)
+    ''' <summary>A flight still near its departure: the landing request stays with this controller.</summary>
+    Private Sub AddShortFlightRemark(ByRef pLandingMsg As String, ByRef pLandingReadback As String)
+        pLandingMsg &= " Short flight, remain this frequency."
+        pLandingReadback &= " Remain this frequency."
     End Sub
 
-    ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
-    Private Sub AddSpokenValue(Name As Object, Optional Value As Object = Nothing)
-        SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
+    ''' <summary>Keeps what ATC said for the named item of a clearance, to check its read-back against.</summary>
+    Private Sub AddSpokenValue(Name As String, Value As String)
+        SpokenAirportTaxiNames(Name) = Value
     End Sub
 
-    Private Sub AddTransmissionText(ByRef p1 As String, p2 As Object)
-        Trace.WriteLine("Controller step AddTransmissionText at " & Now.ToLongTimeString)
+    ''' <summary>The held part of the transmission, with what the caller adds, completes the reply.</summary>
+    Private Sub AddTransmissionText(ByRef Text As String, Extra As String)
+        Text &= " " & lastSimulatorShortString & If(String.IsNullOrEmpty(Extra), "", " " & Extra)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -87,48 +147,51 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function AircraftCallsign(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    ''' <summary>The pilot's call sign at the end of an instruction.</summary>
+    Private Function AircraftCallsign(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return ", " & GetReadbackCallsign(Brief)
     End Function
 
     Private Const AndSpace As String = " and "
 
     Private Const Approach As String = "Approach"
 
-    Private Sub ApproachRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ApproachRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for an approach.</summary>
+    Private Sub ApproachRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        Instruct_Request_Approach(Readback, sCall, Chime)
     End Sub
 
-    Private Sub Approach_LNAV(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Approach_LNAV at " & Now.ToLongTimeString)
+    Private Sub Approach_LNAV(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        Instruct_Request_Approach(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub Arrival_IFR(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_IFR at " & Now.ToLongTimeString)
+    ''' <summary>An arrival's new fix: the approach to expect.</summary>
+    Private Sub Arrival_IFR(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpArrivalStrings(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_ILS(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_ILS at " & Now.ToLongTimeString)
+    Private Sub Arrival_ILS(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_NDB(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_NDB at " & Now.ToLongTimeString)
+    Private Sub Arrival_NDB(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_VFROverheadPatternApproach(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VFROverheadPatternApproach at " & Now.ToLongTimeString)
+    Private Sub Arrival_VFROverheadPatternApproach(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVFRApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False)
     End Sub
 
-    Private Sub Arrival_VFRPattern(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VFRPattern at " & Now.ToLongTimeString)
+    Private Sub Arrival_VFRPattern(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVFRApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False)
     End Sub
 
-    Private Sub Arrival_VOR(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_VOR at " & Now.ToLongTimeString)
+    Private Sub Arrival_VOR(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        Arrival_IFR(SpeechStr, SubTitleStr)
     End Sub
 
-    Private Sub Arrival_Visual(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step Arrival_Visual at " & Now.ToLongTimeString)
+    Private Sub Arrival_Visual(ByRef SpeechStr As String, ByRef SubTitleStr As String)
+        SetUpVisualApproach(SpeechStr, SubTitleStr, gATC.AssignedRunway, False, False, True)
     End Sub
 
     Private Const AssignController As String = "contact "
@@ -147,22 +210,28 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub AssignSquawkCode(p1 As Object)
-        Trace.WriteLine("Controller step AssignSquawkCode at " & Now.ToLongTimeString)
+    ''' <summary>Gives the flight a discrete code.</summary>
+    Private Sub AssignSquawkCode(Force As Boolean)
+        AssignIFRSquawkCode(Force)
     End Sub
 
     Private Const AtFacilityIsNotAvailable As String = " , service at this facility is not available."
 
-    Private Function AuthorizeTakeoffStr(p1 As Object) As String
-        Return ""
+    ''' <summary>The runway the take-off will be from, after "when ready for take off".</summary>
+    Private Function AuthorizeTakeoffStr(Brief As Boolean) As String
+        If Brief OrElse gATC.AssignedRunway Is Nothing Then Return ""
+        Return "Runway " & gATC.SpokenAssignedRunway & "."
     End Function
 
     Private Const BlockFrequency As String = " on "
 
     Private Const BlockRunway As String = " runway "
 
-    Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CALLSIGNInstrumentLandingClearance4ATC at " & Now.ToLongTimeString)
+    ''' <summary>A landing request naming an instrument approach: the clearance for the plan's approach.</summary>
+    Private Sub CALLSIGNInstrumentLandingClearance4ATC(ByRef ATCSpeechOutput As String, rci As SpeechInteraction, ByRef TTSPhrase As String)
+        If gATC.AssignedApproach Is Nothing AndAlso gATCFlightPlan IsNot Nothing Then gATC.AssignedApproach = gATCFlightPlan.ActiveApproachPlan
+        If gATC.AssignedApproach IsNot Nothing Then gATC.AssignedRunway = gATC.AssignedApproach.Runway
+        Instruct_Approach_Clearance(ATCSpeechOutput, rci, TTSPhrase)
     End Sub
 
     Private Const CFAltHoldAtFixDueToTraffic As String = "CFAltHoldAtFixDueToTraffic"
@@ -175,32 +244,56 @@ Partial Public Class Controller
 
     Private Const CONTINUE_PER_THE_APPROACH As String = " continue per the approach "
 
-    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step CTAFHeadingSpokenReadbackCorrect at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The heading read back against the one ATC gave ("Heading"): a wrong one is recorded as a read-back
+    ''' error with the heading to fly, a right one marks the read-back correct.
+    ''' </summary>
+    Private Sub CTAFHeadingSpokenReadbackCorrect(ByRef NewReadback As String, ATCMessageReceived As SpeechInteraction, Spoken As Boolean)
+        Dim Heading As PhraseSubject = ATCMessageReceived.GetSubject(PhraseSubject.Heading)
+        If Heading Is Nothing OrElse String.IsNullOrEmpty(Heading.Value) Then Return
+        If IFR_ReadbackErrors.ContainsKey("Heading") Then DeleteReadbackError("Heading")
+        Dim Heading1 As Integer = CInt(Val(SpokenAirportTaxiNames("Heading")))
+        If Not HeadingMatches(SpokenHeadingToInteger(Heading.Value), Heading1, 0) Then
+            Dim ReadbackError As String = " Negative, fly heading " & If(Spoken, GenerateHeadingPhonetic(Heading1), CStr(Heading1)) & ". "
+            AddReadbackError("Heading", ReadbackError)
+            NewReadback &= ReadbackError
+        Else
+            DeleteSpokenValue("Heading")
+            TempReadbackCorrect = "Heading"
+        End If
     End Sub
 
-    Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_APPROACH_LANDING_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        CALLSIGNLandingClearanceRequest(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_CTOWER_CONTROL at " & Now.ToLongTimeString)
+    ''' <summary>The tower takes the call of a flight it now controls, as a check-in.</summary>
+    Private Sub CTOWER_CTL_CTOWER_CONTROL(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        RespondInitialContact(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_INIT_FAREWELL at " & Now.ToLongTimeString)
+    ''' <summary>The tower hands the landed flight to ground for taxi in and signs off.</summary>
+    Private Sub CTOWER_CTL_INIT_FAREWELL(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignGroundController(Me.Airport) Then
+            msg &= " Contact ground " & gATC.SpokenAssignedFreq & "."
+            ocResponse = "Contact ground " & gATC.SpokenAssignedFreq
+            AddRequestToLog("ATCHandoff", CStr(gATC.AssignedFreq))
+        End If
+        If gAcft.OnGround Then gATCFlt.State.State = FlightState.TaxiIn
+        msg &= GetATCSignoff()
     End Sub
 
-    Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_DEPARTURE at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_READY_FOR_DEPARTURE(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ATCClearedForDepartureWhenReady(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE at " & Now.ToLongTimeString)
+    Private Sub CTOWER_CTL_READY_FOR_IMMEDIATE_DEPARTURE(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ATCClearedForDepartureWhenReady(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step CTOWER_CTL_TAKE_A_BREAK at " & Now.ToLongTimeString)
+    ''' <summary>The pilot stands by: acknowledged.</summary>
+    Private Sub CTOWER_CTL_TAKE_A_BREAK(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        sMsgText &= kRogerMsg
     End Sub
 
     Private Const CallSignIn As String = "CallSignIn"
@@ -222,24 +315,32 @@ Partial Public Class Controller
         AddRequestToLog("ChangeFreq", ControllerName & " " & Freq)
     End Sub
 
-    Private Sub ChangedApproachTransitionInstruction(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ChangedApproachTransitionInstruction at " & Now.ToLongTimeString)
+    Private Sub ChangedApproachTransitionInstruction(ByRef sMsg As String, ByRef sAtcSemMsg As String)
+        rOnReachedDepartureManualTermination(sMsg, sAtcSemMsg)
     End Sub
 
+    ''' <summary>A flight that reports ready for departure is at its departure runway.</summary>
     Private Sub CheckAcftForATCClearedForDeparture()
-        Trace.WriteLine("Controller step CheckAcftForATCClearedForDeparture at " & Now.ToLongTimeString)
+        If {FlightState.Initialized, FlightState.FlightPlanFiled, FlightState.FlightPlanDelivered, FlightState.FlightPlanReadbackCorrect,
+            FlightState.TaxiOut, FlightState.TaxiUnmonitored}.Contains(gATCFlt.State.State) Then gATCFlt.State.State = FlightState.AtDepartureRunway
     End Sub
 
     Private Function CheckAltimeterEntry(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
         Return " altimeter " & gATCFlt.SpokenAltimeterSetting
     End Function
 
-    Private Sub CheckAssignedHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step CheckAssignedHeading at " & Now.ToLongTimeString)
+    Private Sub CheckAssignedHeading(ByRef AtcText As String, ByRef PilotText As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection)
+        DoTurnToNewHeading(AtcText, PilotText, Immediate, SpeakHeading, Silent, Direction)
     End Sub
 
-    Private Sub CheckDirectToAirport(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step CheckDirectToAirport at " & Now.ToLongTimeString)
+    ''' <summary>A flight going to its destination: direct to the airport, to advise with the field in sight.</summary>
+    Private Sub CheckDirectToAirport(ByRef ATCText As String, ByRef ATCRadioText As String)
+        gATCFlt.State.HandledTriggers.Add("DirectToAirport")
+        Dim apt As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If apt Is Nothing OrElse gAcft.GetDistanceToAirport(apt) < 10 Then Return
+        gATCFlt.State.LongHandledTriggers.Add(NOTIFY_DIRECT_TO_AIRPORT)
+        ATCText &= " proceed direct " & apt.SpokenName & ", advise if you have field in sight."
+        ATCRadioText = "Proceed direct " & apt.SpokenName
     End Sub
 
     ''' <summary>True when the trigger text was already handled for this flight; marks it handled.</summary>
@@ -251,14 +352,14 @@ Partial Public Class Controller
         Return False
     End Function
 
-    Private Function CheckInFlightLevel(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    Private Function CheckInFlightLevel(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return If(Brief, " Check in with your level.", " On the next frequency check in with your level.")
     End Function
 
     Private Const CheckResults As String = "CheckResults"
 
-    Private Function CheckServiceAvailability(p1 As Object) As String
-        Return ""
+    Private Function CheckServiceAvailability(Brief As Boolean) As String
+        Return If(Brief, "", AtFacilityIsNotAvailable)
     End Function
 
     ''' <summary>Asks for the assigned squawk when the transponder shows another code.</summary>
@@ -271,12 +372,19 @@ Partial Public Class Controller
         mSquawkAssigned = True
     End Sub
 
-    Private Sub CheckVFRFlightPlanVectors(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step CheckVFRFlightPlanVectors at " & Now.ToLongTimeString)
+    ''' <summary>Vectors along the VFR plan: the heading to its next fix and, when asked, its altitude.</summary>
+    Private Sub CheckVFRFlightPlanVectors(ByRef ATCText As String, ByRef ATCRadioText As String, WithAltitude As Boolean)
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.NewAssignedHeading = CInt(gAcft.GetBearingToFix(gATCFlt.NextWaypoint.Position))
+        DoTurnToNewHeading(ATCText, ATCRadioText)
+        If Not WithAltitude OrElse gATCFlt.NextWaypoint.TargetAltitude <= 0 Then Return
+        gATC.NewAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
+        CheckAssignedAltitude(ATCText, ATCRadioText, True)
     End Sub
 
-    Private Sub ClearForArrival(p1 As Object, p2 As Object, p3 As Object)
-        Trace.WriteLine("Controller step ClearForArrival at " & Now.ToLongTimeString)
+    ''' <summary>A VFR arrival at the airport: its VFR arrival operations and runway are set up.</summary>
+    Private Sub ClearForArrival(Apt As Airport, Remark As String, Position As GeoPoint)
+        SetUpVFRArrival(Apt, Remark, Position)
     End Sub
 
     Private Function ClearedLandingMsg(Optional WithWind As Boolean = True, Optional Apt As Airport = Nothing, Optional SetState As Boolean = False) As String
@@ -295,8 +403,8 @@ Partial Public Class Controller
 
     Private Const ClimbOut As String = "ClimbOut"
 
-    Private Sub ClimbOutReport(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step ClimbOutReport at " & Now.ToLongTimeString)
+    Private Sub ClimbOutReport(ByRef Readback As String, sCall As SpeechInteraction)
+        rOnReachedTowerRadius(Readback, "")
     End Sub
 
     Private Function ClosingPhrase(Optional Brief As Boolean = False) As String
@@ -314,12 +422,24 @@ Partial Public Class Controller
         Public Const RadarContact As String = "RadarContact"
     End Class
 
-    Private Sub ConfirmPosition(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ConfirmPosition at " & Now.ToLongTimeString)
+    ''' <summary>Flight following ends: radar service terminated, the VFR code.</summary>
+    Private Sub ConfirmPosition(ByRef NewSpeech As String, ByRef NewHotWord As String)
+        gATCFlt.SetVFRSquawkCode()
+        NewSpeech &= " Radar service terminated, squawk " & gATCFlt.SpokenSquawkCode & "."
+        NewHotWord = "Squawk " & gATCFlt.SpokenSquawkCode
     End Sub
 
-    Private Sub ContactFAF(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ContactFAF at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The pilot reports at the final approach fix: the tower clears the flight to land, the approach
+    ''' controller hands it to the tower.
+    ''' </summary>
+    Private Sub ContactFAF(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If ControllerIsTower() Then
+            msg &= ClearedToLand(True, Airport, True)
+            ocResponse = "Cleared to land runway " & gATC.SpokenAssignedRunway
+        Else
+            APP_CTL_INIT_FAREWELL(msg, si, ocResponse)
+        End If
     End Sub
 
     ''' <summary>Sends an aircraft still on the ground to the tower for its take-off clearance; "" once airborne.</summary>
@@ -327,6 +447,13 @@ Partial Public Class Controller
         Dim a As Airport = If(Apt, Me.Airport)
         If a Is Nothing OrElse Not gAcft.OnGround OrElse Not gATC.AssignTowerController(a) Then Return ""
         Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & " when ready for departure."
+    End Function
+
+    ''' <summary>The assigned approach and runway as spoken ("ILS approach runway Three Zero Left").</summary>
+    Private Function ApproachSpokenName() As String
+        Dim s As String = If(gATC.AssignedApproach Is Nothing, "", gATC.AssignedApproach.TypeName & " ") & "approach"
+        If gATC.AssignedRunway IsNot Nothing Then s &= " runway " & gATC.SpokenAssignedRunway
+        Return s
     End Function
 
     Private Function ControlTypeToString(Optional Brief As Boolean = False) As String
@@ -353,8 +480,9 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Function CreateClearedVFRFlightSayKey(p1 As Object, Optional p2 As Object = Nothing, Optional p3 As Object = Nothing) As String
-        Return ""
+    ''' <summary>The end of a VFR clearance: the flight stays VFR, departing the airport when one is given.</summary>
+    Private Function CreateClearedVFRFlightSayKey(Brief As Boolean, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
+        Return ", maintain VFR" & If(Apt Is Nothing, "", " departing " & Apt.SpokenName) & "."
     End Function
 
     Private Function CurrentAirportName(Optional Brief As Boolean = False) As String
@@ -369,17 +497,17 @@ Partial Public Class Controller
     End Function
 
     Private Function CurrentPrevious() As String
-        Return ""
+        Return "." & GetATCSignoff()
     End Function
 
     Private Const DCT_Wpt As String = "DCT_Wpt"
 
-    Private Sub DeleteReadbackError(Name As Object)
-        SpeechVariables.Remove(CStr(Name))
+    Private Sub DeleteReadbackError(Name As String)
+        IFR_ReadbackErrors.Remove(Name)
     End Sub
 
-    Private Sub DeleteSpokenValue(Name As Object)
-        SpeechVariables.Remove(CStr(Name))
+    Private Sub DeleteSpokenValue(Name As String)
+        SpokenAirportTaxiNames.Remove(Name)
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -395,32 +523,45 @@ Partial Public Class Controller
         Return True
     End Function
 
-    Private Sub DoCleared4StraightInApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoCleared4StraightInApproach at " & Now.ToLongTimeString)
+    ''' <summary>A straight-in approach to the runway: cleared.</summary>
+    Private Sub DoCleared4StraightInApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = If(Vectors, FlightState.ClearedForVectoredApproach, FlightState.ClearedForApproach)
+        msg &= " cleared straight in approach runway " & Rwy.SpokenName & "."
+        cMsg = "Cleared straight in approach runway " & Rwy.SpokenName
     End Sub
 
-    Private Sub DoHoldInstructions(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step DoHoldInstructions at " & Now.ToLongTimeString)
+    ''' <summary>Hold as published at the next fix, with a time to expect further clearance.</summary>
+    Private Sub DoHoldInstructions(ByRef msg As String, ByRef ocResponse As String)
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        msg &= ", hold at " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & " as published, maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) &
+               ", expect further clearance at " & Now.ToUniversalTime.AddMinutes(10).ToString("HHmm") & " zulu."
+        ocResponse = "Hold at " & gATCFlt.NextWaypoint.Identifier & " as published"
     End Sub
 
-    Private Sub DoNdbApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoNdbApproach at " & Now.ToLongTimeString)
+    Private Sub DoNdbApproach(ByRef msg As String, ByRef cMsg As String, JustRunway As Boolean, Vectors As Boolean)
+        SetUpNDBApproach(msg, cMsg, JustRunway, Vectors)
     End Sub
 
-    Private Function DoVectorForSpacingStepDown(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As Integer
-        Return ""
+    ''' <summary>A vector 20 degrees off the present heading for spacing; the new heading.</summary>
+    Private Function DoVectorForSpacingStepDown(ByRef msg As String, ByRef cMsg As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection) As Integer
+        gATC.NewAssignedHeading = RoundedHeading5Deg((CInt(gAcft.MagHeading) + 20) Mod 360)
+        DoTurnToNewHeading(msg, cMsg, Immediate, SpeakHeading, Silent, Direction)
+        If Not Silent Then msg &= gATCForSequencing
+        Return gATC.AssignedHeading
     End Function
 
-    Private Sub DoVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step DoVisualApproach at " & Now.ToLongTimeString)
+    Private Sub DoVisualApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean, Spoken As Boolean)
+        SetUpVisualApproach(msg, cMsg, Rwy, Vectors, StartApproachNow, Spoken)
     End Sub
 
-    Private Sub DoVorApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoVorApproach at " & Now.ToLongTimeString)
+    Private Sub DoVorApproach(ByRef msg As String, ByRef cMsg As String, JustRunway As Boolean, Vectors As Boolean)
+        SetUpVORApproach(msg, cMsg, JustRunway, Vectors)
     End Sub
 
-    Private Sub DoVorDmeApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step DoVorDmeApproach at " & Now.ToLongTimeString)
+    Private Sub DoVorDmeApproach(ByRef msg As String, ByRef cMsg As String, Rwy As Runway, Vectors As Boolean)
+        SetUpVORApproach(msg, cMsg, False, Vectors)
     End Sub
 
     Private Const DotSpace As String = ". "
@@ -434,26 +575,28 @@ Partial Public Class Controller
         Public Const ManItemTakeoffNorth As String = "ManItemTakeoffNorth"
     End Class
 
-    Private Sub EnteringApproach(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step EnteringApproach at " & Now.ToLongTimeString)
+    ''' <summary>An arrival entering its destination's approach airspace: the hand-off to approach.</summary>
+    Private Sub EnteringApproach(ByRef sMsg As String, ByRef sAtcSemMsg As String)
+        rOnReachedApproachRadius(sMsg, sAtcSemMsg)
     End Sub
 
     Private Const ExitCircuit As String = "ExitCircuit"
 
-    Private Sub ExitCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step ExitCircuitReport at " & Now.ToLongTimeString)
+    Private Sub ExitCircuitReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object)
+        LocalCircuitExit(Readback, sCall, "")
     End Sub
 
+    ''' <summary>The plan being flown goes to the simulator's flight-plan folder.</summary>
     Private Sub ExportFlightPlanInProgress()
-        Trace.WriteLine("Controller step ExportFlightPlanInProgress at " & Now.ToLongTimeString)
+        ExportFlightPlan()
     End Sub
 
-    Private Function ExtractApproachType(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function ExtractApproachType(si As SpeechInteraction) As String
+        Return GetRequestedApproach(si)
     End Function
 
-    Private Function ExtractRunwayName(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function ExtractRunwayName(si As SpeechInteraction) As String
+        Return GetRequestedRunway(si)
     End Function
 
     Private Const FAWypoint As String = "FAWypoint"
@@ -465,8 +608,9 @@ Partial Public Class Controller
 
     Private Const Final As String = "Final"
 
-    Private Sub FinalReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object)
-        Trace.WriteLine("Controller step FinalReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports final: the landing clearance.</summary>
+    Private Sub FinalReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object)
+        Readback &= ClearedToLand(True, Airport, True)
     End Sub
 
     ''' <summary>
@@ -499,24 +643,29 @@ Partial Public Class Controller
         If Not Silent Then AtcText &= "."
     End Sub
 
-    Private Sub FlightOnCenter(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnCenter at " & Now.ToLongTimeString)
+    Private Sub FlightOnCenter(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnGround(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnGround at " & Now.ToLongTimeString)
+    Private Sub FlightOnGround(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnPNI(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnPNI at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A call to this controller outside its own departure or ground work: the call kinds (ProcessVerbs)
+    ''' and then the subjects of the call (PopulateRadioReadback) get their replies.
+    ''' </summary>
+    Private Sub FlightOnPNI(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        ProcessVerbs(ReplyWILCO, R, CallSign)
+        PopulateRadioReadback(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnTWR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step FlightOnTWR at " & Now.ToLongTimeString)
+    Private Sub FlightOnTWR(ByRef ReplyWILCO As String, R As SpeechInteraction, ByRef CallSign As String)
+        FlightOnPNI(ReplyWILCO, R, CallSign)
     End Sub
 
-    Private Sub FlightOnUnicom(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step FlightOnUnicom at " & Now.ToLongTimeString)
+    Private Sub FlightOnUnicom(ByRef ReplyWILCO As String, R As SpeechInteraction)
+        FlightOnPNI(ReplyWILCO, R, "")
     End Sub
 
     Public Class FlightStateConditions
@@ -538,28 +687,30 @@ Partial Public Class Controller
 
     Private Const Frequency As String = "Frequency"
 
-    Private Function FrequencyHandoffInstructions(p1 As Object) As String
-        Return ""
+    Private Function FrequencyHandoffInstructions(Brief As Boolean) As String
+        Return GetATCSignoff(Brief)
     End Function
 
-    Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_LOADED_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_LOADED_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_PARKING_ON_FINAL at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_PARKING_ON_FINAL(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY at " & Now.ToLongTimeString)
+    ''' <summary>The controller answers a call made to it: its name and "go ahead".</summary>
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " " & ATC.SpokenName & ", go ahead."
+        ocResponse = "Go ahead"
     End Sub
 
-    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_SHUTDOWN_DELIVERY_CARGO at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_SHUTDOWN_DELIVERY_CARGO(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        GCTL_CTL_SHUTDOWN_DELIVERY(sMsgText, Ix, gETX)
     End Sub
 
-    Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step GCTL_CTL_TAXI_INSTRUCTIONS at " & Now.ToLongTimeString)
+    Private Sub GCTL_CTL_TAXI_INSTRUCTIONS(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
     Private Function GetATCValue(Name As String) As String
@@ -567,8 +718,8 @@ Partial Public Class Controller
         Return ""
     End Function
 
-    Private Function GetATISCode(p1 As Object) As String
-        Return ""
+    Private Function GetATISCode(Key As String) As String
+        Return GetATCValue(Key)
     End Function
 
     ''' <summary>"descend at pilot's discretion, maintain ..." for the assigned altitude at the airport.</summary>
@@ -588,12 +739,14 @@ Partial Public Class Controller
         Return GetATCSignoff(Brief)
     End Function
 
-    Private Function GetContactInstructions(p1 As Object) As String
-        Return ""
+    ''' <summary>The end of a hand-off: the sign-off.</summary>
+    Private Function GetContactInstructions(Brief As Boolean) As String
+        Return "." & GetATCSignoff(Brief)
     End Function
 
-    Private Function GetControllerContactPhrase(p1 As Object) As String
-        Return ""
+    ''' <summary>Whom to contact instead: the controller the flight is assigned to.</summary>
+    Private Function GetControllerContactPhrase(Brief As Boolean) As String
+        Return HandoffToPreviouslyAssignedController(Brief)
     End Function
 
     Private Function GetControllerIFRFreq(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -603,8 +756,9 @@ Partial Public Class Controller
 
     Private Const GetDepartureRunways As String = "GetDepartureRunways"
 
-    Private Function GetICAOCodes(p1 As Object) As String
-        Return ""
+    ''' <summary>The runway the named item stands for (UpdateICAOCodes), or "".</summary>
+    Private Function GetICAOCodes(Key As String) As String
+        Return GetATCValue(Key)
     End Function
 
     Private Const GetIFRArrivalProcedures As String = "GetIFRArrivalProcedures"
@@ -615,8 +769,13 @@ Partial Public Class Controller
         Return ClearedToLand(WithWind, Apt, SetState)
     End Function
 
-    Private Function GetPatternEntryInstructions(p1 As Object, p2 As Object) As String
-        Return ""
+    ''' <summary>The traffic pattern to enter for the assigned runway.</summary>
+    Private Function GetPatternEntryInstructions(ByRef Rtn As String, ByRef SugRes As String) As String
+        If gATC.AssignedRunway Is Nothing Then Return ""
+        Dim s As String = " Enter " & gATC.AssignedRunway.CurrentPatternDirection & " for runway " & gATC.SpokenAssignedRunway & "."
+        Rtn &= s
+        SugRes = s.Trim
+        Return s
     End Function
 
     Private Const GetRandomRunwayDirection As String = "GetRandomRunwayDirection"
@@ -641,14 +800,14 @@ Partial Public Class Controller
         Return SpokenRunwayToRunwayName(si.GetSubjectValue("RUNWAY"), True)
     End Function
 
-    Private Function GetRunwayNumberFromSpeech(p1 As SpeechInteraction) As String
-        Return ""
+    Private Function GetRunwayNumberFromSpeech(si As SpeechInteraction) As String
+        Return GetRequestedRunway(si)
     End Function
 
     Private Const GetScratchPad As String = "GetScratchPad"
 
     Private Function GetSpokenATCFreq() As String
-        Return ""
+        Return ATC.SpokenFrequency
     End Function
 
     Private Const GetTrafficPattern As String = "GetTrafficPattern"
@@ -666,20 +825,28 @@ Partial Public Class Controller
         Return " " & Apt.SpokenName & " weather, " & gATCFlt.SpokenWinds(Apt) & ", altimeter " & gATCFlt.SpokenAltimeterSetting & "."
     End Function
 
-    Private Sub GoAheadForDepartureFromRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        Trace.WriteLine("Controller step GoAheadForDepartureFromRunway at " & Now.ToLongTimeString)
+    ''' <summary>Nothing on the runway or its final: the take-off clearance.</summary>
+    Private Sub GoAheadForDepartureFromRunway(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String, ClearOfTraffic As Boolean)
+        AtpHandler(msg, si, ocResponse, ClearOfTraffic)
     End Sub
 
-    Private Sub HandleGetInformationRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step HandleGetInformationRequest at " & Now.ToLongTimeString)
+    ''' <summary>A question without a subject the controller knows: the current conditions.</summary>
+    Private Sub HandleGetInformationRequest(ByRef pMsg As String, si As SpeechInteraction, ByRef pQuickTip As String)
+        GetInformationResponse(pMsg, ATC, CONDITIONS, "", Nothing)
     End Sub
 
-    Private Sub HandleNoComController(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step HandleNoComController at " & Now.ToLongTimeString)
+    ''' <summary>A check-in while the flight is still another controller's: it is sent back there.</summary>
+    Private Sub HandleNoComController(ByRef strTmp As String, ByRef strATCHOT As String)
+        If gATC.AssignedATCController Is Nothing Then
+            strTmp &= " unable, no radar service on this frequency."
+            Return
+        End If
+        strTmp &= HandoffToPreviouslyAssignedController()
+        strATCHOT = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
     End Sub
 
-    Private Sub HandleTriggerTurnToHeading(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step HandleTriggerTurnToHeading at " & Now.ToLongTimeString)
+    Private Sub HandleTriggerTurnToHeading(ByRef AtcText As String, ByRef PilotText As String, Immediate As Boolean, SpeakHeading As Boolean, Silent As Boolean, Direction As TurnDirection)
+        DoTurnToNewHeading(AtcText, PilotText, Immediate, SpeakHeading, Silent, Direction)
     End Sub
 
     Public Class HandledTrigger
@@ -696,8 +863,9 @@ Partial Public Class Controller
         Return " contact " & gATC.SpokenAssignedATCController & " on " & gATC.SpokenAssignedFreq & "."
     End Function
 
-    Private Sub HoldPointTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step HoldPointTakeOffClearance at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports at the holding point: the tower's sequencing at the runway.</summary>
+    Private Sub HoldPointTakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ATCClearedForDepartureWhenReady(Readback, sCall, Chime)
     End Sub
 
     Private Const HoldingShort As String = "HoldingShort"
@@ -708,22 +876,30 @@ Partial Public Class Controller
 
     Private Const INPUTVAR_ASSIGNEDALTITUDE As String = "INPUTVAR_ASSIGNEDALTITUDE"
 
-    Private Sub IdentifyNextAircraftToDepart(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step IdentifyNextAircraftToDepart at " & Now.ToLongTimeString)
+    ''' <summary>Traffic is departing from the runway while the line-up position is free: the flight lines up behind it.</summary>
+    Private Sub IdentifyNextAircraftToDepart(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= ", behind the departing traffic, "
+        LineUpOnRunway(msg, si, ocResponse)
     End Sub
 
     Private Const Inbound As String = "Inbound"
 
-    Private Sub InboundPopup(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step InboundPopup at " & Now.ToLongTimeString)
+    ''' <summary>The pilot calls inbound to land.</summary>
+    Private Sub InboundPopup(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        CALLSIGNLandingClearanceRequest(Readback, sCall, Chime)
     End Sub
 
-    Private Sub Instruct_Approach_Clearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Instruct_Approach_Clearance at " & Now.ToLongTimeString)
+    ''' <summary>The approach clearance for the assigned approach and runway; the flight is cleared for the approach.</summary>
+    Private Sub Instruct_Approach_Clearance(ByRef transmit As String, si As SpeechInteraction, ByRef displayInstructionText As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        transmit &= gATCApprClearedTo & ApproachSpokenName() & "."
+        displayInstructionText = "CLEARED " & ApproachSpokenName().ToUpper
+        gATCFlt.State.State = FlightState.ClearedForApproach
     End Sub
 
-    Private Function IntentionCommand(p1 As Object) As String
-        Return ""
+    ''' <summary>What the hand-off to ground is for.</summary>
+    Private Function IntentionCommand(Brief As Boolean) As String
+        Return If(Brief, "", "for taxi.")
     End Function
 
     Private Const Intentions As String = "Intentions"
@@ -741,16 +917,27 @@ Partial Public Class Controller
 
     Private Const JoinCircuit As String = "JoinCircuit"
 
-    Private Sub JoinCircuitReport(ByRef p1 As String, p2 As SpeechInteraction, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step JoinCircuitReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot joins the circuit: in the pattern, to report on final.</summary>
+    Private Sub JoinCircuitReport(ByRef Readback As String, sCall As SpeechInteraction, Silent As Object, Chime As Object)
+        gATCFlt.State.State = FlightState.LandingPattern
+        Readback &= kRogerMsg & " Report final runway " & gATC.SpokenAssignedRunway & "."
     End Sub
 
     Private Const JoinWithSpaces As String = " "
 
     Private Const Land As String = "Land"
 
-    Private Sub LandingMsg(ByRef p1 As String, ByRef p2 As String, p3 As Object, Optional p4 As Object = Nothing, Optional p5 As Object = Nothing, Optional p6 As Object = Nothing)
-        Trace.WriteLine("Controller step LandingMsg at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's STAR in the landing request: a turn toward it when asked, direct to its first fix or descending via it.</summary>
+    Private Sub LandingMsg(ByRef pLandingMsg As String, ByRef pLandingReadback As String, DirectToSTAR As Boolean, Optional Turn As Boolean = False, Optional SpeakHeading As Boolean = True, Optional Direction As TurnDirection = TurnDirection.ShortestTurn)
+        If Turn Then DoTurnToNewHeading(pLandingMsg, pLandingReadback, False, SpeakHeading, False, Direction)
+        Dim star As STARPlan = gATC.AssignedSTAR
+        If star Is Nothing Then Return
+        If DirectToSTAR Then
+            pLandingMsg &= " proceed direct " & GeneratePhonetic(star.ActiveWaypoints.First.Identifier) & ","
+            pLandingReadback &= " proceed direct " & GeneratePhonetic(star.ActiveWaypoints.First.Identifier) & ","
+        End If
+        pLandingMsg &= " descend via the " & star.SpokenName & " arrival"
+        pLandingReadback &= " descend via the " & star.SpokenName & " arrival"
     End Sub
 
     ''' <summary>After touchdown: the landing roll state and the instruction to vacate the runway.</summary>
@@ -776,18 +963,29 @@ Partial Public Class Controller
         NoDelayLineUpAndWait(AtcText, si, DisplayText)
     End Sub
 
-    Private Sub LineUpTakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LineUpTakeOffClearance at " & Now.ToLongTimeString)
+    Private Sub LineUpTakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ATCClearedForDepartureWhenReady(Readback, sCall, Chime)
     End Sub
 
     Private Const LinedUp As String = "LinedUp"
 
-    Private Sub LinedUpOnRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LinedUpOnRunway at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports lined up: at the take-off point, cleared once runway and final are clear.</summary>
+    Private Sub LinedUpOnRunway(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        gATCFlt.State.State = FlightState.AtTakeoffPoint
+        If gATCFlt.State.IsRunwayClear(gATC.AssignedRunway, True) AndAlso gATCFlt.State.IsFinalClear(gATC.AssignedRunway, 1D) Then
+            Readback &= If(Readback.TrimEnd.EndsWith(","), "", ", ")
+            ClearedForTakeoff(Readback, sCall, Chime)
+        Else
+            Readback &= ", hold position."
+            Chime = "Hold position"
+        End If
     End Sub
 
-    Private Sub LocalCircuitExit(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step LocalCircuitExit at " & Now.ToLongTimeString)
+    ''' <summary>The pilot leaves the circuit: the frequency change is approved.</summary>
+    Private Sub LocalCircuitExit(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        gATCFlt.State.State = FlightState.DepartureVFR
+        Readback &= ", frequency change approved." & GetATCSignoff()
+        Chime = "Frequency change approved"
     End Sub
 
     Private Const LocalCircuitsExit As String = "LocalCircuitsExit"
@@ -810,8 +1008,9 @@ Partial Public Class Controller
 
     Private Const MESSAGE_VECTORS_TO_FINAL As String = "MESSAGE_VECTORS_TO_FINAL"
 
-    Private Function MakeCallout(p1 As Object, p2 As Object, p3 As Object) As String
-        Return ""
+    ''' <summary>The destination's weather, called out to an arrival.</summary>
+    Private Function MakeCallout(Brief As Boolean, Apt As Airport, x As Boolean) As String
+        Return GetWeatherPhrase(Brief, Apt, x)
     End Function
 
     Private Const NEVER_SATISFIED_PHASE_OF_FLIGHT As String = "NEVER_SATISFIED_PHASE_OF_FLIGHT"
@@ -835,8 +1034,9 @@ Partial Public Class Controller
         Return gATC.AssignedATCController.SpokenName
     End Function
 
-    Private Sub NoApproachAssignedInstruction(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step NoApproachAssignedInstruction at " & Now.ToLongTimeString)
+    Private Sub NoApproachAssignedInstruction(ByRef cAnswer As String, ByRef cTriggerStr As String)
+        cAnswer &= gNoFinalApproachFound
+        cTriggerStr = gNoFinalApproachFound.Trim
     End Sub
 
     Private Const NoAvailableControllersCPDLC As String = "NO CONTROLLER AVAILABLE, REMAIN THIS FREQUENCY"
@@ -844,7 +1044,7 @@ Partial Public Class Controller
     Private Const NoAvailableControllersSpeech As String = "no other controller is available, remain this frequency."
 
     Private Function NoTowerAdvisory() As String
-        Return ""
+        Return " No tower in operation, announce your intentions on the common traffic frequency."
     End Function
 
     ''' <summary>The controller volume setting changed: the tuned controller speaks at the new volume.</summary>
@@ -862,16 +1062,23 @@ Partial Public Class Controller
 
     Private Const Position As String = "Position"
 
-    Private Sub PositionReport(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step PositionReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports position: the reported altitude is noted and acknowledged.</summary>
+    Private Sub PositionReport(ByRef Readback As String, sCall As SpeechInteraction)
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        Readback &= kRogerMsg
     End Sub
 
-    Private Function PrepareToDescend(p1 As Object, p2 As Object, p3 As Object, p4 As Object, p5 As Object, p6 As Object) As String
-        Return ""
+    ''' <summary>The flight is off the heading it was given: the heading again, on every other check.</summary>
+    Private Function PrepareToDescend(ByRef Rtn As String, ByRef SugRes As String, Tracking As Boolean, Immediate As Boolean, Silent As Boolean, Direction As TurnDirection) As String
+        If Not Tracking OrElse gATC.AssignedHeading = 0 Then Return ""
+        gATC.NewAssignedHeading = gATC.AssignedHeading
+        DoTurnToNewHeading(Rtn, SugRes, Immediate, True, Silent, Direction)
+        Return Rtn
     End Function
 
-    Private Sub ProcessApproachTransitionDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step ProcessApproachTransitionDescent at " & Now.ToLongTimeString)
+    ''' <summary>Down to the approach's first altitude.</summary>
+    Private Sub ProcessApproachTransitionDescent(ByRef rs As String, ByRef rst As String, Spoken As Boolean)
+        rOnReachedVectoredApproachTODDistance(rs, rst)
     End Sub
 
     Private Function ProcessMETARCloudConditions(Optional Brief As Boolean = False, Optional Apt As Airport = Nothing, Optional x As Boolean = False) As String
@@ -879,20 +1086,31 @@ Partial Public Class Controller
         Return ", " & SpokenSkyCondition(Apt.CurrentWeather.SkyCondition)
     End Function
 
-    Private Sub ProcessSTARCrossingDescent(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step ProcessSTARCrossingDescent at " & Now.ToLongTimeString)
+    ''' <summary>Cross the arrival's next fix at its altitude.</summary>
+    Private Sub ProcessSTARCrossingDescent(ByRef rs As String, ByRef rst As String, Spoken As Boolean)
+        If gATCFlt.NextWaypoint Is Nothing OrElse gATCFlt.NextWaypoint.FirstAltitude <= 0 Then Return
+        gATC.AssignedAltitude = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        rs &= ", cross " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & " at " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        rst = "Cross " & gATCFlt.NextWaypoint.Identifier & " at " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub ProcessSTARDescentRequest(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ProcessSTARDescentRequest at " & Now.ToLongTimeString)
+    ''' <summary>A descent request on an arrival: descend via it.</summary>
+    Private Sub ProcessSTARDescentRequest(ByRef rs As String, ByRef rst As String)
+        If gATC.AssignedSTAR Is Nothing Then Return
+        gATCFlt.State.State = FlightState.STARDescent
+        rs &= ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        rst = "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival"
     End Sub
 
-    Private Sub ProcessTowerHandoff(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ProcessTowerHandoff at " & Now.ToLongTimeString)
+    ''' <summary>A flight-following flight still in the tower's airspace stays with the tower until clear of it.</summary>
+    Private Sub ProcessTowerHandoff(ByRef response As String, ByRef displayText As String)
+        response &= ", " & VFRStayOnTower(False)
+        displayText &= " REMAIN THIS FREQUENCY"
     End Sub
 
-    Private Sub PronunciationCorrect(p1 As Object, ByRef p2 As String)
-        Trace.WriteLine("Controller step PronunciationCorrect at " & Now.ToLongTimeString)
+    ''' <summary>The word is spoken in its plain form wherever the text has it in another case.</summary>
+    Private Sub PronunciationCorrect(Word As Object, ByRef Text As String)
+        Text = Text.Replace(" " & StrConv(CStr(Word), VbStrConv.ProperCase) & " ", " " & CStr(Word) & " ")
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -909,38 +1127,80 @@ Partial Public Class Controller
 
     Private Const REQFIX_AIRCRAFT As String = " reqfix aircraft "
 
-    Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step REQUESTCurrentConditionsAtArrivalAirport at " & Now.ToLongTimeString)
+    ''' <summary>The weather at the destination: its wind and altimeter.</summary>
+    Private Sub REQUESTCurrentConditionsAtArrivalAirport(ByRef ATCSpeechOutput As String, ByRef TTSPhrase As String)
+        Dim dest As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If dest Is Nothing Then Return
+        ATCSpeechOutput &= GetWeatherPhrase(False, dest, False)
+        TTSPhrase = dest.SpokenName & GetAltimeterPhrase(False, dest, False)
     End Sub
 
     Private Const REQUEST_ALTIMETER As String = "REQUEST_ALTIMETER"
 
     Private Const REQUEST_RWY_NUMBER As String = "REQUEST_RWY_NUMBER"
 
-    Private Sub RadarAtpHandler(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RadarAtpHandler at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' A take-off call to a radar controller: at a towered field the flight is sent to the tower, elsewhere
+    ''' it is released for departure.
+    ''' </summary>
+    Private Sub RadarAtpHandler(ByRef sRsp As String, si As SpeechInteraction, ByRef sReadOnBak As String)
+        If Airport IsNot Nothing AndAlso Airport.TowerControllers.Count > 0 AndAlso gATC.AssignTowerController(Airport) Then
+            sRsp &= " contact tower on " & gATC.SpokenAssignedFreq & "."
+            sReadOnBak = "Contact tower on " & gATC.SpokenAssignedFreq
+            Return
+        End If
+        gATCFlt.State.State = If(gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Type = FlightPlanType.IFR, FlightState.TakeoffIFR, FlightState.TakeoffVFR)
+        sRsp &= " released for departure runway " & gATC.SpokenAssignedRunway & ", report airborne."
+        sReadOnBak = "Released for departure runway " & gATC.SpokenAssignedRunway
     End Sub
 
     Private Const RadarContact As String = "RadarContact"
 
-    Private Sub ReadBackFlightAssignmentsVFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadBackFlightAssignmentsVFR at " & Now.ToLongTimeString)
+    Private Sub ReadBackFlightAssignmentsVFR(ByRef Readback As String, interaction As SpeechInteraction, ByRef Callback As String)
+        ReadBackVFRDeparture(Readback, interaction, Callback)
     End Sub
 
-    Private Sub ReadbackApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackApproach at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back an approach clearance: the altitude given is checked, else the read-back stands.</summary>
+    Private Sub ReadbackApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If SpokenAirportTaxiNames.ContainsKey("InitialAltitude") AndAlso ControllerIsApproach() Then
+            APP_CTL_CREW_CONFIRMATION(msg, si, ocResponse)
+        Else
+            ResetCallSign(msg, "")
+        End If
     End Sub
 
-    Private Sub ReadbackDirectTo(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackDirectTo at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a direct-to: the off-course checks wait while the flight turns.</summary>
+    Private Sub ReadbackDirectTo(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATC.AssignedHeading = 0
+        gATCFlt.State.StartDirectToWait(gDirectToPauseSeconds)
+        ResetCallSign(msg, "")
     End Sub
 
-    Private Sub ReadbackFrequency(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackFrequency at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The pilot reads back a hand-off: a wrong frequency gets the assigned one again, a right one the
+    ''' controller's sign-off.
+    ''' </summary>
+    Private Sub ReadbackFrequency(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignedATCController Is Nothing OrElse ReferenceEquals(gATC.AssignedATCController, ATC) Then
+            msg &= kRogerMsg
+            Return
+        End If
+        ' The digits said ("one two four point zero") against the assigned frequency's (124.000).
+        Dim said As String = CStr(SpokenSmallNumberToSingle(si.GetSubjectValue(gsPhraseTypeFrequency))).TrimEnd("0"c)
+        If said <> gATC.AssignedFreq.ToString("0.000", Globalization.CultureInfo.InvariantCulture).Replace(".", "").TrimEnd("0"c) Then
+            msg &= " Negative," & HandoffToPreviouslyAssignedController()
+            ocResponse = "Contact " & gATC.SpokenAssignedATCController & " " & gATC.SpokenAssignedFreq
+            AddNeedsReadBack(gsPhraseTypeFrequency, gATC.SpokenAssignedFreq)
+            Return
+        End If
+        RemoveNeedsReadback(gsPhraseTypeFrequency)
+        msg &= GetATCSignoff()
     End Sub
 
-    Private Sub ReadbackHeading(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackHeading at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a heading: checked against the assigned one.</summary>
+    Private Sub ReadbackHeading(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        RemoveNeedsReadback(PhraseSubject.Heading)
+        ProcessHeadingReadBack(msg, si)
     End Sub
 
     ''' <summary>The tone that marks a readback the controller expects.</summary>
@@ -948,18 +1208,24 @@ Partial Public Class Controller
         If gPlaySpeechTone Then PlaySpeechRecognizedTone()
     End Sub
 
-    Private Sub ReadbackSpeed(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackSpeed at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a speed: checked against the active restriction.</summary>
+    Private Sub ReadbackSpeed(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ProcessSpeedRestriction(msg, si, False)
     End Sub
 
-    Private Sub ReadbackSquawk(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReadbackSquawk at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back a squawk: checked against the assigned code.</summary>
+    Private Sub ReadbackSquawk(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ATCSquawkHandler(msg, si, False, ocResponse)
     End Sub
 
     Private Const ReadyForDeparture As String = "ReadyForDeparture"
 
+    ''' <summary>After a clearance the flight talks to the controller it is assigned to, once its radio is on that frequency.</summary>
     Private Sub RefreshControllerState()
-        Trace.WriteLine("Controller step RefreshControllerState at " & Now.ToLongTimeString)
+        If gATC.AssignedATCController Is Nothing OrElse ReferenceEquals(ATC, gATC.AssignedATCController) Then Return
+        If gRadioStack.ActiveComFrequency <> gATC.AssignedATCController.FreqFull Then Return
+        ATC = gATC.AssignedATCController
+        InitSpeechSynth()
     End Sub
 
     Private Sub RemoveATCValue(Name As String)
@@ -973,16 +1239,17 @@ Partial Public Class Controller
 
     Private Const ReportAtDescentPoint As String = "ReportAtDescentPoint"
 
-    Private Sub ReportEstablishedOnLocalizer(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ReportEstablishedOnLocalizer at " & Now.ToLongTimeString)
+    Private Sub ReportEstablishedOnLocalizer(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ContactFAF(msg, si, ocResponse)
     End Sub
 
-    Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step ReportInitialDescentAtSameAlertAltitude at " & Now.ToLongTimeString)
+    Private Sub ReportInitialDescentAtSameAlertAltitude(ByRef inResults As String, ByRef inPilotResults As String)
+        ReportAlert2AlertAltitude(inResults, inPilotResults)
     End Sub
 
-    Private Sub ReportOverhead(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String, p4 As Object)
-        Trace.WriteLine("Controller step ReportOverhead at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports overhead the field: to join the circuit.</summary>
+    Private Sub ReportOverhead(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String, Silent As Object)
+        JoinCircuitReport(Readback, sCall, Silent, Chime)
     End Sub
 
     Public Class Request
@@ -1001,85 +1268,156 @@ Partial Public Class Controller
         SpeechVariables("Request_" & CStr(Name)) = CStr(Question)
     End Sub
 
-    Private Sub ResetCallSign(ByRef p1 As String, p2 As Object)
-        Trace.WriteLine("Controller step ResetCallSign at " & Now.ToLongTimeString)
+    ''' <summary>Every read-back is complete: the reply is the call sign with the given words, and the call sign stands confirmed.</summary>
+    Private Sub ResetCallSign(ByRef Buffer As String, Text As String)
+        mCallSignMustBeConfirmed = False
+        Buffer = GetReadbackCallsign() & Text
     End Sub
 
-    Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ResetToTaxiingToClearTakeoffAfterLineUpAndWait at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' Traffic on final: the flight holds short and is taxiing again; the state machine calls it number
+    ''' one once it is back at the runway.
+    ''' </summary>
+    Private Sub ResetToTaxiingToClearTakeoffAfterLineUpAndWait(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.State.State = FlightState.TaxiOut
+        gATCFlt.State.LongHandledTriggers.Add(AcselsTriggers.NumberOneForDeparture)
+        ATCHoldShortOfRunway(gATC.AssignedRunway, msg, si, ocResponse)
+        msg &= ", traffic on final"
     End Sub
 
 
-    Private Sub RespondAltitude(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondAltitude at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for an altitude.</summary>
+    Private Sub RespondAltitude(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        DoSpokenCommandDescendSpokenAltitude(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondCancelIFR(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondCancelIFR at " & Now.ToLongTimeString)
+    ''' <summary>The pilot cancels IFR: the flight goes on VFR with the VFR code.</summary>
+    Private Sub RespondCancelIFR(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATCFlightPlan IsNot Nothing Then gATCFlightPlan.Type = FlightPlanType.VFR
+        gATCFlt.SetVFRSquawkCode()
+        gATCFlt.State.State = FlightState.EnRouteVFR
+        msg &= " IFR" & gsTextCancelReply & " Squawk " & gATCFlt.SpokenSquawkCode & "."
+        ocResponse = "Squawk " & gATCFlt.SpokenSquawkCode
     End Sub
 
-    Private Sub RespondCheckIn(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondCheckIn at " & Now.ToLongTimeString)
+    ''' <summary>A later check-in on the same frequency: the reported altitude is noted and acknowledged.</summary>
+    Private Sub RespondCheckIn(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        msg &= kRogerMsg
     End Sub
 
-    Private Sub RespondClearedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondClearedApproach at " & Now.ToLongTimeString)
+    Private Sub RespondClearedApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ReadbackApproach(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondClearedToLand(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondClearedToLand at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reads back the landing clearance: the flight is cleared to land and nothing more is said.</summary>
+    Private Sub RespondClearedToLand(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATCFlt.State.State <> FlightState.ClearedTouchAndGo Then gATCFlt.State.State = FlightState.ClearedToLand
+        ResetCallSign(msg, "")
     End Sub
 
-    Private Sub RespondFlightFollowing(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondFlightFollowing at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for flight following.</summary>
+    Private Sub RespondFlightFollowing(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ProcessVFRFlightFollowingRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondHold(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondHold at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to hold: the holding instructions.</summary>
+    Private Sub RespondHold(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        DoHoldInstructions(msg, ocResponse)
     End Sub
 
-    Private Sub RespondHoldShort(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondHoldShort at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports holding short: the flight holds short of the assigned runway.</summary>
+    Private Sub RespondHoldShort(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        If gATC.AssignedRunway Is Nothing Then Return
+        ATCHoldShortOfRunway(gATC.AssignedRunway, msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondInitialContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondInitialContact at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The first check-in on this frequency: the controller takes the flight and answers with its name and
+    ''' the altimeter. The destination's approach controller tells an arrival the approach to expect and
+    ''' the altitude to descend to, which the crew reads back (APP_CTL_CREW_CONFIRMATION).
+    ''' </summary>
+    Private Sub RespondInitialContact(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        mReadbackValues(gsPhraseTypeWithYou) = ATC.Name
+        gATCFlt.LastReportedAltitude = gAcft.IndicatedAltitudeMSL
+        gATC.AssignedATCController = ATC
+        Dim dest As Airport = If(gATCFlt.DestinationAirport, gATCFlightPlan?.DestinationAirport)
+        msg &= " " & ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
+        ocResponse = ATC.SpokenName & GetAltimeterPhrase(False, dest, False)
+        If Not ControllerIsApproach() OrElse dest Is Nothing OrElse ATC.Airport Is Nothing OrElse ATC.Airport.ICAO_Code <> dest.ICAO_Code Then
+            msg &= "."
+            Return
+        End If
+        If gATC.AssignedRunway Is Nothing OrElse gATC.AssignedRunway.Airport Is Nothing OrElse gATC.AssignedRunway.Airport.ICAO_Code <> dest.ICAO_Code Then
+            dest.SetUpForArrival(gATCFlightPlan, True, False)
+        End If
+        Dim alt As Integer = gATCFlt.FlightMinAltitude
+        If gATC.AssignedApproach IsNot Nothing AndAlso gATC.AssignedApproach.ActiveWaypoints.Count > 0 Then alt = Math.Max(alt, CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude))
+        alt = CInt(Math.Ceiling(alt / 1000.0) * 1000)
+        If gATC.AssignedAltitude > 0 AndAlso alt >= gATC.AssignedAltitude Then alt = gATC.AssignedAltitude
+        gATC.AssignedAltitude = alt
+        gATCFlt.State.State = FlightState.APPRDescent
+        msg &= "," & GetAllowDescentText(True, Nothing, False)
+        ocResponse &= ", descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
+            msg &= " Expect " & ApproachSpokenName() & "."
+        ocResponse &= ", expect " & ApproachSpokenName()
+        AddSubjectConverted(PhraseSubject.Altitude, CStr(alt))
+        AddNeedsReadBack(PhraseSubject.Altitude, gATC.SpokenAssignedAltitude(TransitionAltitude))
+        AddSpokenValue("InitialAltitude", CStr(alt))
     End Sub
 
-    Private Sub RespondLandingRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondLandingRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to land.</summary>
+    Private Sub RespondLandingRequest(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        CALLSIGNLandingClearanceRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondMissedApproach(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondMissedApproach at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports a missed approach: climb to the minimum altitude, runway heading.</summary>
+    Private Sub RespondMissedApproach(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATCFlt.State.State = FlightState.MissedApproach
+        gATCFlt.State.LongHandledTriggers.Add("AbortedApproach")
+        gATC.AssignedAltitude = gATCFlt.FlightMinAltitude
+        msg &= ", go around," & FlyRunwayHeading & "climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude) & "."
+        ocResponse = "Go around, fly runway heading, climb and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub RespondPushback(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondPushback at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to push back: approved.</summary>
+    Private Sub RespondPushback(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " push back approved."
+        ocResponse = "Push back approved"
     End Sub
 
-    Private Sub RespondRadarCheckYourRadarContact(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondRadarCheckYourRadarContact at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for radar contact: confirmed with the flight's position from the nearest airport.</summary>
+    Private Sub RespondRadarCheckYourRadarContact(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        Dim apt As Airport = gAcft.NearestAirport
+        msg &= " radar contact"
+        If apt IsNot Nothing Then msg &= ", " & CInt(gAcft.GetDistanceToAirport(apt)) & " miles " & gAcft.getCompassBearingFromPosition(apt.Position) & " of " & apt.SpokenName
+        msg &= "."
+        ocResponse = "Radar contact"
     End Sub
 
-    Private Sub RespondReadyForTakeoff(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondReadyForTakeoff at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports ready for take-off: the tower's sequencing at the runway.</summary>
+    Private Sub RespondReadyForTakeoff(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ATCClearedForDepartureWhenReady(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondReportingLanding(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondReportingLanding at " & Now.ToLongTimeString)
+    Private Sub RespondReportingLanding(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        CALLSIGNLandingClearanceRequest(msg, si, ocResponse)
     End Sub
 
-    Private Sub RespondStartEngines(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondStartEngines at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to start: approved, with the altimeter.</summary>
+    Private Sub RespondStartEngines(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        msg &= " start up approved" & GetAltimeterPhrase(False, Airport, False) & "."
+        ocResponse = "Start up approved"
     End Sub
 
-    Private Sub RespondWeatherRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step RespondWeatherRequest at " & Now.ToLongTimeString)
+    Private Sub RespondWeatherRequest(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        GetInformationResponse(msg, ATC, WEATHER_REQUEST, "", Nothing)
     End Sub
 
-    Private Sub ResumeOwnNorm(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step ResumeOwnNorm at " & Now.ToLongTimeString)
+    ''' <summary>The pilot resumes own navigation: the assigned heading ends.</summary>
+    Private Sub ResumeOwnNorm(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        gATC.AssignedHeading = 0
+        msg &= kRogerMsg
     End Sub
 
     Private Const RoMCPDLC As String = ""
@@ -1101,8 +1439,13 @@ Partial Public Class Controller
 
     Private Const STARTag As String = "STARTag"
 
-    Private Sub SayAgain(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SayAgain at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to repeat: the last transmission again.</summary>
+    Private Sub SayAgain(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        If gLastTransmissions.ContainsKey(gATCFlt.CallSign) Then
+            sMsgText = gLastTransmissions(gATCFlt.CallSign)
+        Else
+            sMsgText &= " Say again."
+        End If
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1125,16 +1468,32 @@ Partial Public Class Controller
         Return Wpt
     End Function
 
-    Private Sub SendTaxi(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SendTaxi at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to taxi: the taxi instructions.</summary>
+    Private Sub SendTaxi(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
-    Private Sub SendTaxiToRunway(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SendTaxiToRunway at " & Now.ToLongTimeString)
+    Private Sub SendTaxiToRunway(ByRef msg As String, si As SpeechInteraction, ByRef ocResponse As String)
+        ControllerIsCallingPilot(msg, si, ocResponse)
     End Sub
 
-    Private Sub SendToAtc(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step SendToAtc at " & Now.ToLongTimeString)
+    ''' <summary>
+    ''' The first words of the answer to a landing request: the destination's tower clears an IFR arrival
+    ''' to land on its runway; another controller names the runway to expect there.
+    ''' </summary>
+    Private Sub SendToAtc(ByRef ATCSpeechOutput As String, ByRef TTSPhrase As String)
+        Dim dest As Airport = If(gATCFlightPlan Is Nothing, Airport, gATCFlightPlan.DestinationAirport)
+        If dest Is Nothing OrElse gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type <> FlightPlanType.IFR Then Return
+        If gATC.AssignedRunway Is Nothing OrElse gATC.AssignedRunway.Airport Is Nothing OrElse gATC.AssignedRunway.Airport.ICAO_Code <> dest.ICAO_Code Then gATC.AssignedRunway = dest.GetArrivalRunway()
+        If gATC.AssignedRunway Is Nothing Then Return
+        If ControllerIsTower() AndAlso Airport IsNot Nothing AndAlso Airport.ICAO_Code = dest.ICAO_Code Then
+            ATCSpeechOutput &= ClearedToLand(True, dest, True)
+            TTSPhrase = "Cleared to land runway " & gATC.SpokenAssignedRunway
+            gATCFlt.State.LongHandledTriggers.Add(FlightTrigger.ClearedToLand.ToString)
+        Else
+            ATCSpeechOutput &= " expect runway " & gATC.SpokenAssignedRunway & " at " & dest.SpokenName & "."
+            TTSPhrase = "Expect runway " & gATC.SpokenAssignedRunway
+        End If
     End Sub
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1176,36 +1535,84 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub SetUpArrivalStrings(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step SetUpArrivalStrings at " & Now.ToLongTimeString)
+    ''' <summary>The arrival changed: the approach to expect.</summary>
+    Private Sub SetUpArrivalStrings(ByRef ReplyPhrase As String, ByRef Instructions As String)
+        ReplyPhrase &= ", expect the " & ApproachSpokenName() & "."
+        Instructions = "Expect the " & ApproachSpokenName()
     End Sub
 
-    Private Sub SetUpContactApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpContactApproach at " & Now.ToLongTimeString)
+    '''<summary>
+    ''' The runway's approach of the given kind (as SetUpILSApproach does for an ILS) becomes the flight's
+    ''' approach in its plan and, when asked, starts now: by vectors or along its fixes.
+    ''' </summary>
+    Private Sub SetUpRunwayApproach(ApprType As String, ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        If Rwy Is Nothing OrElse Rwy.Airport Is Nothing Then Return
+        Dim appr As ApproachPlan = Rwy.Airport.GetRecommendedApproachPlan(Rwy.Name, ApprType, gATCFlightPlan, gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.ActiveSTARPlan IsNot Nothing)
+        If appr Is Nothing OrElse gATCFlightPlan Is Nothing Then
+            tRtn &= "Unable to find an " & ApprType & " approach to runway " & Rwy.SpokenName & "."
+            SugRes = "ATC_Runways"
+            Return
+        End If
+        If appr.ActiveWaypoints Is Nothing OrElse appr.ActiveWaypoints.Count = 0 Then appr.Init()
+        gATC.AssignedApproach = appr
+        gATCFlightPlan.ActiveApproachPlan = appr
+        gATCFlightPlan.BuildFPRoute()
+        gATC.AssignedRunway = appr.Runway
+        If Not StartApproachNow Then Return
+        If Not Vectors Then
+            SetUpNonVectoredApproach(tRtn, SugRes)
+        ElseIf appr.SetUpVectoredApproach(gAcft.Position, If(gATCFlt.NextWaypoint Is Nothing, CInt(gAcft.MagHeading), gATCFlt.NextWaypoint.Track), gATCFlightPlan) Then
+            gApproachIsVectored = True
+            SetupVectorsApproach(tRtn, SugRes, False)
+            gATCFlt.State.State = FlightState.IFRVectoredArrival
+            gATCFlt.IsAwaitingVectorStart = False
+        End If
     End Sub
 
-    Private Sub SetUpGPSApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        Trace.WriteLine("Controller step SetUpGPSApproach at " & Now.ToLongTimeString)
+    ''' <summary>A contact approach to the runway: cleared at once.</summary>
+    Private Sub SetUpContactApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = FlightState.ClearedForApproach
+        tRtn &= " cleared contact approach runway " & Rwy.SpokenName & "."
+        SugRes = "Cleared contact approach runway " & Rwy.SpokenName
     End Sub
 
-    Private Sub SetUpRNAVApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object)
-        Trace.WriteLine("Controller step SetUpRNAVApproach at " & Now.ToLongTimeString)
+    Private Sub SetUpGPSApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        SetUpRunwayApproach("GPS", tRtn, SugRes, Rwy, Vectors, StartApproachNow)
     End Sub
 
-    Private Sub SetUpVFRApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpVFRApproach at " & Now.ToLongTimeString)
+    ''' <summary>The runway's RNAV approach becomes the flight's approach and, when asked, starts now.</summary>
+    Private Sub SetUpRNAVApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean)
+        SetUpRunwayApproach("RNAV", tRtn, SugRes, Rwy, Vectors, StartApproachNow)
     End Sub
 
-    Private Sub SetUpVORApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object)
-        Trace.WriteLine("Controller step SetUpVORApproach at " & Now.ToLongTimeString)
+    ''' <summary>A VFR arrival to the runway: the traffic pattern to enter.</summary>
+    Private Sub SetUpVFRApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATCFlt.State.State = If(Vectors, FlightState.VFRVectoredArrival, FlightState.VFRArrival)
+        tRtn &= " enter " & Rwy.CurrentPatternDirection & " for runway " & Rwy.SpokenName & "."
+        SugRes = "Enter " & Rwy.CurrentPatternDirection & " for runway " & Rwy.SpokenName
     End Sub
 
-    Private Sub SetUpVisualApproach(ByRef p1 As String, ByRef p2 As String, p3 As Object, p4 As Object, p5 As Object, p6 As Object)
-        Trace.WriteLine("Controller step SetUpVisualApproach at " & Now.ToLongTimeString)
+    Private Sub SetUpVORApproach(ByRef sResp As String, ByRef sDirectToResp As String, bJustRunway As Boolean, bVector As Boolean)
+        SetUpVOROrGPSApproach(sResp, sDirectToResp, bJustRunway, bVector)
     End Sub
 
-    Private Sub SetupIntermediateDirection(ByRef p1 As String, ByRef p2 As String, p3 As Object)
-        Trace.WriteLine("Controller step SetupIntermediateDirection at " & Now.ToLongTimeString)
+    ''' <summary>A visual approach to the runway: the flight reports the field in sight.</summary>
+    Private Sub SetUpVisualApproach(ByRef tRtn As String, ByRef SugRes As String, Rwy As Runway, Vectors As Boolean, StartApproachNow As Boolean, Spoken As Boolean)
+        If Rwy Is Nothing Then Return
+        gATC.AssignedRunway = Rwy
+        gATC.AssignedApproachType = ApproachType.VisualStraightIn
+        If StartApproachNow Then gATCFlt.State.State = FlightState.VectoredVisualApproach
+        tRtn &= " expect visual approach runway " & Rwy.SpokenName & ", report the field in sight."
+        SugRes = "Expect visual approach runway " & Rwy.SpokenName
+    End Sub
+
+    ''' <summary>The vectored approach just set up starts: the heading to its first fix.</summary>
+    Private Sub SetupIntermediateDirection(ByRef sResp As String, ByRef sDirectToResp As String, Brief As Boolean)
+        SetupVectorsApproach(sResp, sDirectToResp, Brief)
     End Sub
 
     Private Function SignOffPhrase(Optional Brief As Boolean = False) As String
@@ -1223,12 +1630,17 @@ Partial Public Class Controller
 
     Private Const Simtype As String = "Simtype"
 
-    Private Sub SimtypeRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step SimtypeRequest at " & Now.ToLongTimeString)
+    Private Sub SimtypeRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
+    ''' <summary>The arrival's descent clearance, spoken once.</summary>
     Private Function SpeakSTARClearance() As String
-        Return ""
+        If gATC.AssignedSTAR Is Nothing Then Return ""
+        _STARDescentSpoken = True
+        Dim s As String = GetReadbackCallsign() & ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        Speak(gATCFlt.CallSign, s, "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival")
+        Return s
     End Function
 
     Public Class SpeechInteractionItem
@@ -1249,8 +1661,10 @@ Partial Public Class Controller
 
     Private Const Standard_Phrase_SAY_VFR_SERVICE_NOT_AVAILABLE As String = " VFR services are not available."
 
-    Private Sub StartPushRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step StartPushRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to start and push back: both approved.</summary>
+    Private Sub StartPushRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        RespondStartEngines(Readback, sCall, Chime)
+        RespondPushback(Readback, sCall, Chime)
     End Sub
 
     Private Const StartUp As String = "StartUp"
@@ -1268,24 +1682,27 @@ Partial Public Class Controller
 
     Private Const TakeOff2 As String = "TakeOff2"
 
-    Private Sub TakeOffClearance(ByRef p1 As String, p2 As SpeechInteraction)
-        Trace.WriteLine("Controller step TakeOffClearance at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks for the take-off clearance.</summary>
+    Private Sub TakeOffClearance(ByRef Readback As String, sCall As SpeechInteraction)
+        AtpHandler(Readback, sCall, "")
     End Sub
 
-    Private Sub TakeOffReport(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step TakeOffReport at " & Now.ToLongTimeString)
+    ''' <summary>The pilot reports airborne: the tower releases the flight as it leaves its airspace.</summary>
+    Private Sub TakeOffReport(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        rOnReachedTowerRadius(Readback, Chime)
     End Sub
 
     Private Const Takeoff1 As String = "Takeoff1"
 
     Private Const Taxi As String = "Taxi"
 
-    Private Sub TaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step TaxiRequest at " & Now.ToLongTimeString)
+    ''' <summary>The pilot asks to taxi: the taxi instructions.</summary>
+    Private Sub TaxiRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
-    Private Sub Taxi_Instr_Rwy(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step Taxi_Instr_Rwy at " & Now.ToLongTimeString)
+    Private Sub Taxi_Instr_Rwy(ByRef sMsgText As String, Ix As SpeechInteraction, ByRef gETX As String)
+        ControllerIsCallingPilot(sMsgText, Ix, gETX)
     End Sub
 
     Private Const ToAirport As String = "ToAirport"
@@ -1319,7 +1736,7 @@ Partial Public Class Controller
     End Enum
 
     Private Function UntilPassingFinalApproachFixPhrase() As String
-        Return ""
+        Return " when passing the final approach fix."
     End Function
 
     ''' <summary>Keeps the current value of the named dialogue item in SpeechVariables.</summary>
@@ -1327,8 +1744,9 @@ Partial Public Class Controller
         SpeechVariables(CStr(Name)) = If(Value Is Nothing, "", CStr(Value))
     End Sub
 
-    Private Sub UpdateICAOCodes(ByRef p1 As String)
-        Trace.WriteLine("Controller step UpdateICAOCodes at " & Now.ToLongTimeString)
+    ''' <summary>The runway the named item now stands for.</summary>
+    Private Sub UpdateICAOCodes(Key As String)
+        If gATC.AssignedRunway IsNot Nothing Then UpdatePhrase(Key, gATC.AssignedRunway.SpokenName)
     End Sub
 
     ''' <summary>
@@ -1356,15 +1774,15 @@ Partial Public Class Controller
     Private Const VFRFromto As String = "VFRFromto"
 
     Private Function VFRShouldFlightFollow() As String
-        Return ""
+        Return " for flight following"
     End Function
 
     Private Function VFRStayOnTower(Optional Brief As Boolean = False) As String
         Return If(Brief, "", "remain this frequency until clear of the class delta airspace.")
     End Function
 
-    Private Sub VFRTaxiRequest(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step VFRTaxiRequest at " & Now.ToLongTimeString)
+    Private Sub VFRTaxiRequest(ByRef Readback As String, sCall As SpeechInteraction, ByRef Chime As String)
+        ControllerIsCallingPilot(Readback, sCall, Chime)
     End Sub
 
     Private Const VISIBILITY As String = "VISIBILITY"
@@ -1433,8 +1851,15 @@ Partial Public Class Controller
 
     Private Const cTrace As String = "ProcessSpeechRecognized at "
 
-    Private Function checkenrouteflightinstructions(p1 As Object, p2 As Object) As String
-        Return ""
+    ''' <summary>The first en-route altitude: a flight still on a vector resumes its own navigation.</summary>
+    Private Function checkenrouteflightinstructions(ByRef responseText As String, ByRef responseTextVoiceOut As String) As String
+        gATCFlt.State.LongHandledTriggers.Add("enrouteifrstseq")
+        If gATC.AssignedHeading = 0 OrElse gATCFlt.NextWaypoint Is Nothing Then Return ""
+        gATC.AssignedHeading = 0
+        Dim s As String = ", resume own navigation, direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        responseText &= s
+        responseTextVoiceOut &= s
+        Return s
     End Function
 
     Private cmdAirport As Airport
@@ -1521,7 +1946,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeChangeFrequency As String = "gsPhraseTypeChangeFrequency"
 
-    Private Const gsPhraseTypeCheckingIn As String = "gsPhraseTypeCheckingIn"
+    Private Const gsPhraseTypeCheckingIn As String = SubjCheckIn
 
     Private Const gsPhraseTypeClearanceType As String = "gsPhraseTypeClearanceType"
 
@@ -1539,7 +1964,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeFlightFollowing As String = "gsPhraseTypeFlightFollowing"
 
-    Private Const gsPhraseTypeFrequency As String = "gsPhraseTypeFrequency"
+    Private Const gsPhraseTypeFrequency As String = SubjFrequency
 
     Private Const gsPhraseTypeHeading As String = "gsPhraseTypeHeading"
 
@@ -1591,7 +2016,7 @@ Partial Public Class Controller
 
     Private Const gsPhraseTypeWeather As String = "gsPhraseTypeWeather"
 
-    Private Const gsPhraseTypeWithYou As String = "gsPhraseTypeWithYou"
+    Private Const gsPhraseTypeWithYou As String = SubjCheckIn
 
     Private Const gsRadarCheckIn As String = "gsRadarCheckIn"
 
@@ -1734,8 +2159,9 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnDirectToWaitOver(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnDirectToWaitOver at " & Now.ToLongTimeString)
+    ''' <summary>The pause after a direct-to is over: the off-course checks watch the flight again.</summary>
+    Private Sub rOnDirectToWaitOver(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.StopDirectToWait()
     End Sub
 
     Private Sub rOnFinalClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1767,16 +2193,24 @@ Partial Public Class Controller
         PrntStr = "Runway " & gATC.SpokenAssignedRunway & ", cleared to land"
     End Sub
 
-    Private Sub rOnReachedApproachDelayedDescent(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachDelayedDescent at " & Now.ToLongTimeString)
+    ''' <summary>The point of the delayed descent: down to the assigned altitude now.</summary>
+    Private Sub rOnReachedApproachDelayedDescent(ByRef CallSignStr As String, ByRef PrntStr As String)
+        CallSignStr &= "," & GetAllowDescentText(True, Nothing, False)
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub rOnReachedApproachIAF(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachIAF at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the approach's initial fix: direct to it, expecting the approach.</summary>
+    Private Sub rOnReachedApproachIAF(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim iaf As FPWpt = gATC.AssignedApproach.IAFWpt
+        CallSignStr &= ", proceed direct " & GeneratePhonetic(iaf.Identifier) & ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Proceed direct " & iaf.Identifier
     End Sub
 
-    Private Sub rOnReachedApproachInitialFix(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachInitialFix at " & Now.ToLongTimeString)
+    ''' <summary>At the approach's initial fix: the approach clearance, once.</summary>
+    Private Sub rOnReachedApproachInitialFix(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If {FlightState.ClearedForApproach, FlightState.ClearedForVectoredApproach}.Contains(gATCFlt.State.State) Then Return
+        CallSignStr &= ", cross " & GeneratePhonetic(gATC.AssignedApproach.InitialFixWpt.Identifier) & " at or above " & gATC.SpokenAssignedAltitude(TransitionAltitude) & ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
     End Sub
 
     Private Sub rOnReachedApproachRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1788,16 +2222,23 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedApproachStartWpt(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachStartWpt at " & Now.ToLongTimeString)
+    ''' <summary>The approach's start fix is near: the approach clearance.</summary>
+    Private Sub rOnReachedApproachStartWpt(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("ApproachStartWpt")
+        CallSignStr &= ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
     End Sub
 
-    Private Sub rOnReachedApproachTransitionZone(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedApproachTransitionZone at " & Now.ToLongTimeString)
+    Private Sub rOnReachedApproachTransitionZone(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedLastSTARWaypoint(Rtn, SugRes)
     End Sub
 
-    Private Sub rOnReachedArrivalManualTermination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedArrivalManualTermination at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's vector leg begins: the flight keeps its heading and expects vectors for the approach.</summary>
+    Private Sub rOnReachedArrivalManualTermination(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATC.AssignedHeading = CInt(gAcft.MagHeading)
+        CallSignStr &= ", fly heading " & GenerateHeadingPhonetic(gATC.AssignedHeading) & ", vectors for the " & ApproachSpokenName() & "."
+        PrntStr = "Fly heading " & gATC.AssignedHeading & ", vectors for the " & ApproachSpokenName()
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
     ''' <summary>
@@ -1821,8 +2262,14 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedDepartureManualTermination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedDepartureManualTermination at " & Now.ToLongTimeString)
+    ''' <summary>The departure's heading or vector leg ends: the flight proceeds direct to its next fix.</summary>
+    Private Sub rOnReachedDepartureManualTermination(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("DepartureMT")
+        If gATCFlt.NextWaypoint Is Nothing Then gATCFlt.SetNearestActiveWaypoint()
+        If gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", proceed direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        PrntStr = "Proceed direct " & gATCFlt.NextWaypoint.Identifier
     End Sub
 
     Private Sub rOnReachedDepartureRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1834,12 +2281,14 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedFinalApproachZoneRadius(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFinalApproachZoneRadius at " & Now.ToLongTimeString)
+    Private Sub rOnReachedFinalApproachZoneRadius(ByRef Rtn As String, ByRef SugRes As String)
+        If gATC.AssignedSTAR IsNot Nothing AndAlso Not gATCFlt.State.LongHandledTriggers.Contains("FirstSTARWaypoint") Then rOnReachedFirstSTARWaypoint(Rtn, SugRes)
     End Sub
 
-    Private Sub rOnReachedFinalGoAroundDistance(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFinalGoAroundDistance at " & Now.ToLongTimeString)
+    ''' <summary>Close in on final without a landing clearance: the flight goes around.</summary>
+    Private Sub rOnReachedFinalGoAroundDistance(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If {FlightState.ClearedToLand, FlightState.ClearedTouchAndGo}.Contains(gATCFlt.State.State) Then Return
+        RespondMissedApproach(CallSignStr, Nothing, PrntStr)
     End Sub
 
     Private Sub rOnReachedFinalTowerRadius(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1851,48 +2300,87 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedFirstApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the approach's first fix: the approach to expect and the descent to its altitude.</summary>
+    Private Sub rOnReachedFirstApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("FirstApproachWaypoint")
+        Dim alt As Integer = CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude)
+        CallSignStr &= ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Expect the " & ApproachSpokenName()
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        CallSignStr &= GetAllowDescentText(False, Nothing, False)
     End Sub
 
-    Private Sub rOnReachedFirstSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Nearing the arrival's first fix: the flight descends via the arrival.</summary>
+    Private Sub rOnReachedFirstSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("FirstSTARWaypoint")
+        gATCFlt.State.State = FlightState.STARArrival
+        CallSignStr &= ", descend via the " & gATC.AssignedSTAR.SpokenName & " arrival."
+        PrntStr = "Descend via the " & gATC.AssignedSTAR.SpokenName & " arrival"
     End Sub
 
-    Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFirstVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>On the vectored approach's first fix: a turn to the next leg of the approach.</summary>
+    Private Sub rOnReachedFirstVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("ReachedFirstVectoredApprWpt")
+        rOnReachedNextVectoredApproachWaypoint(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedFlightPlanSetupZone(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedFlightPlanSetupZone at " & Now.ToLongTimeString)
+    Private Sub rOnReachedFlightPlanSetupZone(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedArrivalSetup(Rtn, SugRes)
     End Sub
 
-    Private Sub rOnReachedLastApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>The approach's last fix: an arrival still with approach goes to the destination's tower.</summary>
+    Private Sub rOnReachedLastApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        rOnReachedFinalTowerRadius(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedLastSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>The arrival's last fix: the approach to expect, once.</summary>
+    Private Sub rOnReachedLastSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.State.LongHandledTriggers.Contains("LastSTARWaypoint") Then Return
+        gATCFlt.State.LongHandledTriggers.Add("LastSTARWaypoint")
+        CallSignStr &= ", expect the " & ApproachSpokenName() & "."
+        PrntStr = "Expect the " & ApproachSpokenName()
     End Sub
 
-    Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedLastVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>Vectored onto final: the altitude until established and the approach clearance.</summary>
+    Private Sub rOnReachedLastVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.HandledTriggers.Add("ReachedLastVectoredApprWpt")
+        CallSignStr &= "," & gATCUntil & gATC.SpokenAssignedAltitude(TransitionAltitude) & ","
+        Instruct_Approach_Clearance(CallSignStr, Nothing, PrntStr)
+        gATCFlt.State.State = FlightState.ClearedForVectoredApproach
     End Sub
 
-    Private Sub rOnReachedNextApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the approach passed: down to the next fix's altitude.</summary>
+    Private Sub rOnReachedNextApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.HandledTriggers.Add("ReachedNextApprWpt")
+        Dim alt As Integer = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        CallSignStr &= "," & GetAllowDescentText(True, Nothing, False)
+        PrntStr = "Descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)
     End Sub
 
-    Private Sub rOnReachedNextFltPlanWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextFltPlanWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the plan passed while on a vector: the flight resumes its own navigation to the next fix.</summary>
+    Private Sub rOnReachedNextFltPlanWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedHeading = 0 OrElse gATCFlt.NextWaypoint Is Nothing Then Return
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", resume own navigation, direct " & GeneratePhonetic(gATCFlt.NextWaypoint.Identifier) & "."
+        PrntStr = "Resume own navigation, direct " & gATCFlt.NextWaypoint.Identifier
     End Sub
 
-    Private Sub rOnReachedNextSTARWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextSTARWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the arrival passed: the assigned altitude follows the arrival's next restriction.</summary>
+    Private Sub rOnReachedNextSTARWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        Dim alt As Integer = CInt(gATCFlt.NextWaypoint.FirstAltitude)
+        If alt > 0 AndAlso alt < gATC.AssignedAltitude Then gATC.AssignedAltitude = alt
     End Sub
 
-    Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedNextVectoredApproachWaypoint at " & Now.ToLongTimeString)
+    ''' <summary>A fix of the vectored approach reached: a turn onto the track of the next leg.</summary>
+    Private Sub rOnReachedNextVectoredApproachWaypoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATCFlt.NextWaypoint Is Nothing OrElse gATCFlt.NextWaypoint.Track <= 0 Then Return
+        gATC.NewAssignedHeading = gATCFlt.NextWaypoint.Track
+        CallSignStr &= ","
+        DoTurnToNewHeading(CallSignStr, PrntStr)
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
     ''' <summary>The next step of the descent: down to the next altitude of the route, not below the minimum.</summary>
@@ -1921,20 +2409,34 @@ Partial Public Class Controller
         End If
     End Sub
 
-    Private Sub rOnReachedVectorStartPoint(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedVectorStartPoint at " & Now.ToLongTimeString)
+    ''' <summary>Vectors for the approach begin: the heading to the approach's first fix.</summary>
+    Private Sub rOnReachedVectorStartPoint(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATCFlt.State.LongHandledTriggers.Add("VectorStart")
+        If gATC.AssignedApproach Is Nothing OrElse gATC.AssignedApproach.ActiveWaypoints.Count = 0 Then Return
+        gATCFlt.State.State = FlightState.IFRVectoredArrival
+        SetupVectorsApproach(CallSignStr, PrntStr, False)
+        CallSignStr &= "."
+        AddNeedsReadBack(PhraseSubject.Heading, CStr(gATC.AssignedHeading))
     End Sub
 
-    Private Sub rOnReachedVectoredApproachTODDistance(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedVectoredApproachTODDistance at " & Now.ToLongTimeString)
+    ''' <summary>The descent point of a vectored approach: down to the approach's first altitude.</summary>
+    Private Sub rOnReachedVectoredApproachTODDistance(ByRef CallSignStr As String, ByRef PrntStr As String)
+        If gATC.AssignedApproach Is Nothing OrElse gATC.AssignedApproach.ActiveWaypoints.Count = 0 Then Return
+        Dim alt As Integer = CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude)
+        If alt <= 0 OrElse alt >= gATC.AssignedAltitude Then Return
+        gATC.AssignedAltitude = alt
+        rOnReachedApproachDelayedDescent(CallSignStr, PrntStr)
     End Sub
 
-    Private Sub rOnReachedZoneAwayFromDestination(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReachedZoneAwayFromDestination at " & Now.ToLongTimeString)
+    Private Sub rOnReachedZoneAwayFromDestination(ByRef Rtn As String, ByRef SugRes As String)
+        rOnReachedTODNextAltitude(Rtn, SugRes)
     End Sub
 
-    Private Sub rOnReturnedToCourse(ByRef p1 As String, ByRef p2 As String)
-        Trace.WriteLine("Controller step rOnReturnedToCourse at " & Now.ToLongTimeString)
+    ''' <summary>Back on course after a vector: the flight resumes its own navigation.</summary>
+    Private Sub rOnReturnedToCourse(ByRef CallSignStr As String, ByRef PrntStr As String)
+        gATC.AssignedHeading = 0
+        CallSignStr &= ", on course, resume own navigation."
+        PrntStr = "Resume own navigation"
     End Sub
 
     Private Sub rOnRunwayClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
@@ -1947,8 +2449,9 @@ Partial Public Class Controller
         UpdatePhrase(ControllerName & "Freq", Freq)
     End Sub
 
-    Private Sub rResolveSpeechInteraction(ByRef p1 As String, p2 As SpeechInteraction, ByRef p3 As String)
-        Trace.WriteLine("Controller step rResolveSpeechInteraction at " & Now.ToLongTimeString)
+    ''' <summary>A call the controller makes up for the pilot is answered as a spoken one.</summary>
+    Private Sub rResolveSpeechInteraction(ByRef Rtn As String, si As SpeechInteraction, ByRef SugRes As String)
+        ProcessSpeechRecognized(Rtn, si, SugRes)
     End Sub
 
     Private Function sGetSignOff(Optional Brief As Boolean = False) As String

@@ -4,11 +4,12 @@ Public Class VoiceATCTests
 
     ' The typed (Say It) path at San Francisco with an IFR plan to San Jose filed: a request the
     ' controller cannot make out gets "say again"; the clearance request gets the clearance and the
-    ' plan is delivered; the read-back, the taxi request to Ground and the take-off request to
-    ' Tower get their controllers' replies.
+    ' plan is delivered; a read-back with another squawk is corrected with the assigned one; the
+    ' read-back, the taxi request to Ground and the take-off request to Tower get their
+    ' controllers' replies.
     <Fact>
     Public Sub ClearanceReadbackTaxiAndTakeoffAreAnswered()
-        RunWithin(60,
+        RunWithin(120,
             Sub()
                 Try
                     StartSessionAtSanFrancisco(withPlan:=True)
@@ -18,7 +19,16 @@ Public Class VoiceATCTests
                     AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
                                                                          If Not pilotTalking Then replies.Add(phrase)
                                                                      End Sub
+                    ' The pilot waits until the last reply has been heard to its end.
+                    Dim hearOut = Sub()
+                                      Dim heard = Now.AddSeconds(30)
+                                      While (TTS_Speaking OrElse gAudioInterruptCount > 0) AndAlso Now < heard
+                                          Application.DoEvents()
+                                          Threading.Thread.Sleep(20)
+                                      End While
+                                  End Sub
                     Dim say = Function(text As String) As String
+                                  hearOut()
                                   replies.Clear()
                                   SayItSpeak(text)
                                   gOnMainSecondTimerFired()
@@ -36,6 +46,9 @@ Public Class VoiceATCTests
                     Assert.Contains("Squawk " & gATCFlt.SpokenSquawkCode, clearance)
                     Assert.Equal(FlightPlanStatus.Delivered, gATCFlightPlan.Status)
 
+                    Dim wrongSquawk = If(gATCFlt.SquawkCode = "1234", "four three two one", "one two three four")
+                    Assert.Contains("negative please squawk " & gATCFlt.SpokenSquawkCode, say("cleared as filed squawk " & wrongSquawk & " " & cs))
+                    Assert.Equal(FlightState.FlightPlanDelivered, gATCFlt.State.State)
                     Assert.Contains("Ground Control", say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs))
                     Assert.Equal(FlightState.FlightPlanReadbackCorrect, gATCFlt.State.State)
 
@@ -44,16 +57,26 @@ Public Class VoiceATCTests
                     Assert.Equal(ATCControllerType.Ground, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TaxiOut, gATCFlt.State.State)
 
+                    ' Ready at the runway's threshold with nothing on the runway or its final.
+                    FSUIPC.SimulatedSim.Latitude = gATC.AssignedRunway.Position.Latitude
+                    FSUIPC.SimulatedSim.Longitude = gATC.AssignedRunway.Position.Longitude
+                    Dim t1 = Now
+                    While (Now - t1).TotalSeconds < 1.5 ' the simulator link reads every half second
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(20)
+                    End While
                     gRadioStack.Com1Freq = 120.5F
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Tower " & cs & " ready for departure"))
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
 
-                    ' Airborne above the field the tower hands off to Departure; the check-ins with
-                    ' Departure and then with the center reach their handlers: the altitude reported
-                    ' is kept, and the flight goes en route on its activated plan.
+                    ' Airborne above the field the tower hands off to Departure (the call sign said
+                    ' once); the check-ins with Departure and then with the center reach their
+                    ' handlers: the altitude reported is kept, and the flight goes en route on its
+                    ' activated plan.
                     AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                     Dim fly = Function(feet As Integer) As String
+                                  hearOut()
                                   FSUIPC.SimulatedSim.OnGround = False
                                   FSUIPC.SimulatedSim.AltitudeFeet = feet
                                   replies.Clear()
@@ -65,7 +88,7 @@ Public Class VoiceATCTests
                                   gOnMainSecondTimerFired()
                                   Return String.Join(" ", replies)
                               End Function
-                    Assert.Contains("contact NorCal Departure One Three Five Point One", fly(2500))
+                    Assert.StartsWith(cs & ", contact NorCal Departure One Three Five Point One", fly(2500))
                     gRadioStack.Com1Freq = 135.1F
                     Assert.DoesNotContain("initial contact", say("Departure " & cs & " with you climbing through two thousand five hundred for six thousand"))
                     Assert.Equal(2500, CInt(gATCFlt.LastReportedAltitude))
