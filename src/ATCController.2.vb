@@ -23,6 +23,7 @@ Partial Public Class ATCController
     ''' <summary>
     ''' The stored ICAO code under the name the controller editor's ICAO Code box is bound to.
     ''' </summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
     Public Property ICAO_Code As String
         Get
             Return ICAO

@@ -1,7 +1,10 @@
+Imports System.ComponentModel.DataAnnotations.Schema
+
 ''' <summary>
 ''' A controller (frequency) of an airport, or of an airspace for centres. Type, Frequency and
 ''' Airport are stored; ControllerType, Freq and Apt read the same values. The voice and phrase
 ''' members hold the state the speech code keeps per controller while it talks.
+''' What is not stored is marked NotMapped, which the bulk inserts leave out.
 ''' </summary>
 Partial Public Class ATCController
     Public Sub New()
@@ -29,6 +32,7 @@ Partial Public Class ATCController
 #End Region
 
 #Region "Other names of the stored values"
+    <NotMapped>
     Public Property Freq As Single
         Get
             Return Frequency.GetValueOrDefault
@@ -51,6 +55,7 @@ Partial Public Class ATCController
         End Get
     End Property
 
+    <NotMapped>
     Public Property ControllerType As ATCControllerType
         Get
             Return Type.GetValueOrDefault
@@ -73,6 +78,7 @@ Partial Public Class ATCController
         End Get
     End Property
 
+    <NotMapped>
     Public Property AptICAO As String
         Get
             Return ICAO
@@ -103,6 +109,7 @@ Partial Public Class ATCController
         End Get
     End Property
 
+    <NotMapped>
     Public Property UserModifiedCtrlr As Boolean
         Get
             Return UserModified.GetValueOrDefault
@@ -383,6 +390,7 @@ Partial Public Class ATCController
 
     Private _IsDestinationController As Boolean?
     ''' <summary>Whether the controller belongs to the flight plan's destination, unless set.</summary>
+    <NotMapped>
     Public Property IsDestinationController As Boolean
         Get
             If _IsDestinationController.HasValue Then Return _IsDestinationController.Value
@@ -394,13 +402,18 @@ Partial Public Class ATCController
         End Set
     End Property
 
+    <NotMapped>
     Public Property CurrentVoiceName As String
+    <NotMapped>
     Public Property CurrentVoiceRate As Integer
+    <NotMapped>
     Public Property CurrentVoiceVolume As Integer = 100
+    <NotMapped>
     Public Property CurrentVoiceGender As System.Speech.Synthesis.VoiceGender = System.Speech.Synthesis.VoiceGender.NotSet
 
     Private _PreferredSpokenUserCallSign As String
     ''' <summary>The user's call sign as this controller says it; the flight's spoken call sign unless set.</summary>
+    <NotMapped>
     Public Property PreferredSpokenUserCallSign As String
         Get
             If Not String.IsNullOrEmpty(_PreferredSpokenUserCallSign) Then Return _PreferredSpokenUserCallSign
@@ -412,8 +425,11 @@ Partial Public Class ATCController
         End Set
     End Property
 
+    <NotMapped>
     Public Property PhraseWilco As String = "Wilco"
+    <NotMapped>
     Public Property Phrase_Expect As String = "Expect"
+    <NotMapped>
     Public Property Phrase_SequenceToLand As String = "Sequence to land"
 #End Region
 

@@ -244,10 +244,8 @@ Partial Public Class frmTaxiwayGateMnt
 
             m_simulatorImportFolder = SIM_XPLANE
             modP2ADataGlobal.gAppDataMgr.SetValue(IAppDataMgr.KeyValues.Sim_To_Import_From, m_simulatorImportFolder, True)
-            ' For X-Plane the all-airports import buttons are hidden. Every other simulator choice
-            ' shows them again.
-            btnImportGatesAllAirports.Visible = False
-            btnImportTaxiwaysFromAllAirports.Visible = False
+            btnImportGatesAllAirports.Visible = True
+            btnImportTaxiwaysFromAllAirports.Visible = True
         End If
     End Sub
 

@@ -23,14 +23,20 @@ Partial Public Class frmTaxiwayGateMnt
             Dim boundaryPointList As New List(Of BoundaryPoint)
             Dim airspaceControllerList As New List(Of AirspaceATCController)
             Dim highestControllerId As Integer = 0
-            Dim highestAirspaceId As Integer = 0
-            Dim highestBoundaryPointId As Integer = 0
+            ' New airspaces and boundary points continue from the highest stored Ids, as the
+            ' controllers do below: the bulk insert keeps the Ids it is given.
+            Dim highestAirspaceId As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.Airspaces.Select(Function(a) a.Id).OrderByDescending(Function(i) i).FirstOrDefault
+            Dim highestBoundaryPointId As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.BoundaryPoints.Select(Function(b) b.Id).OrderByDescending(Function(i) i).FirstOrDefault
             ' Controllers linked to any airspace are removed and committed first, so the
             ' highest-Id lookup below only sees the controllers that remain. New controller Ids
-            ' continue from there.
-            Dim deleteControllers = (From c In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Airspaces.Count > 0).ToList
-            c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.RemoveRange(deleteControllers)
-            Dim iRet As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges
+            ' continue from there. They are removed through a context of their own: the window's
+            ' holds the airport shown, whose controllers Airport.InitCtlrs replaced with the
+            ' program's, and can't save.
+            Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                Dim deleteControllers = (From c In db.ATCControllers Where c.Airspaces.Count > 0).ToList
+                db.ATCControllers.RemoveRange(deleteControllers)
+                Dim iRet As Integer = db.SaveChanges
+            End Using
             Dim userControllers = (From c In Me.c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
             Dim lastRecord = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
             If lastRecord IsNot Nothing Then
@@ -98,8 +104,10 @@ Partial Public Class frmTaxiwayGateMnt
                                         Lon = CSng(Geo.DegLonToDec(sLon))
                                     End If
                                     highestBoundaryPointId += 1
+                                    ' The polygon's points are joined by straight lines (the map draws a
+                                    ' boundary point by its BoundaryVia).
                                     Dim boundaryPoint As New BoundaryPoint() With {.Id = highestBoundaryPointId, .Position_Latitude = Lat,
-                                    .Position_Longitude = Lon, .AirspaceId = highestAirspaceId}
+                                    .Position_Longitude = Lon, .AirspaceId = highestAirspaceId, .BoundaryVia = BoundaryCodeType.RHM}
                                     boundaryPointList.Add(boundaryPoint)
                                     airspaceBoundaryPoints.Add(boundaryPoint)
                             End Select

@@ -96,6 +96,10 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Asks for the scenery folder to import from; Nothing when the user cancels.
     ''' </summary>
     Private Function SelectMaxFolder() As String
+        ' X-Plane scenery is a folder (its airports are in an apt.dat), opened at X-Plane's folder;
+        ' the other simulators' is a flight1.cfg and flight1.bgl pair in the folder chosen.
+        CurFileType = If(m_simulatorImportFolder = SIM_XPLANE, "FOLDER", Nothing)
+        If CurFileType = "FOLDER" AndAlso Not String.IsNullOrEmpty(txtXPlaneRootFolder.Text) Then dlgFolders.SelectedPath = txtXPlaneRootFolder.Text
         If dlgFolders.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(dlgFolders.SelectedPath) Then
             Return dlgFolders.SelectedPath
         End If

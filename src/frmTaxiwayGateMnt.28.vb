@@ -111,10 +111,10 @@ Partial Public Class frmTaxiwayGateMnt
 
                 For Each prop As PropertyDescriptor In props
 
-                    ' This is the first attribute of any kind. Because every item passes the
-                    ' TypeOf test, a property reporting any attribute at all is skipped.
+                    ' A property the entity classes keep only in memory (XmlIgnore, NotMapped) is
+                    ' skipped. Every property also reports its type's attributes (Serializable).
                     Dim Attrib2 = prop.Attributes.Cast(Of Object).
-Select(Function(a) CType(a, Attribute)).Where(Function(a) TypeOf a Is Attribute).
+Select(Function(a) CType(a, Attribute)).Where(Function(a) TypeOf a Is Xml.Serialization.XmlIgnoreAttribute OrElse TypeOf a Is DataAnnotations.Schema.NotMappedAttribute).
 Select(Function(a) CType(a, Attribute)).FirstOrDefault
 
 
@@ -133,13 +133,11 @@ Select(Function(a) CType(a, Attribute)).FirstOrDefault
 
                                 Dim ppp As Type
 
-                                ' A DataColumn cannot have a Nullable type, so an underlying type
-                                ' is needed. Every Nullable full name contains "Nullable", so
-                                ' nullable properties always get an Integer column. For example,
-                                ' Double? gives Integer.
+                                ' A DataColumn cannot have a Nullable type, so the underlying type
+                                ' is used; a nullable enum gets an Integer column.
                                 If IsNullableType(prop.PropertyType) Then
 
-                                    If prop.PropertyType.FullName.Contains("Nullable") = True Then
+                                    If Nullable.GetUnderlyingType(prop.PropertyType).IsEnum Then
                                         ppp = GetType(Integer)
                                     Else
                                         ppp = Nullable.GetUnderlyingType(prop.PropertyType)

@@ -318,8 +318,7 @@ Partial Public Class frmTaxiwayGateMnt
             btnOnTop.ForeColor = Color.White
         End If
 
-        ' Any value that is not a known simulator name falls back to X-Plane. In that case the
-        ' all-airport import buttons are hidden.
+        ' Any value that is not a known simulator name falls back to X-Plane.
         Select Case m_simulatorImportFolder
             Case SIM_P3D
                 rbImportFromP3D.Checked = True
@@ -335,12 +334,12 @@ Partial Public Class frmTaxiwayGateMnt
                 btnImportTaxiwaysFromAllAirports.Visible = True
             Case SIM_XPLANE
                 rbImportFromXPlane.Checked = True
-                btnImportGatesAllAirports.Visible = False
-                btnImportTaxiwaysFromAllAirports.Visible = False
+                btnImportGatesAllAirports.Visible = True
+                btnImportTaxiwaysFromAllAirports.Visible = True
             Case Else
                 rbImportFromXPlane.Checked = True
-                btnImportGatesAllAirports.Visible = False
-                btnImportTaxiwaysFromAllAirports.Visible = False
+                btnImportGatesAllAirports.Visible = True
+                btnImportTaxiwaysFromAllAirports.Visible = True
         End Select
 
         mbShowGateAirlines = gAppDataMgr.GetBooleanValue(P2AAPPREG.FILTER_GATE_BY_AIRLINE, False)

@@ -268,8 +268,11 @@ Partial Public Class frmTaxiwayGateMnt
             ' gAppPath is shared state and is overwritten even when the result is Nothing.
             gAppPath = GetP3DAppPath()
             If gAppPath IsNot Nothing Then
-                ' For X-Plane this is the only file check, because GetP3DAppPath skips it for that
-                ' simulator.
+                ' X-Plane's gates are read from the apt.dat in its folder.
+                If m_simulatorImportFolder = SIM_XPLANE Then
+                    StartXPImportWorkers()
+                    Exit Sub
+                End If
                 If Not File.Exists(gAppPath & My.Resources.strP3DMaterialsDefFile) Then
                     Dim msg1 As MsgBoxResult = MsgBox(My.Resources.msgP3DMaterialsFileNotFound, MsgBoxTopMost Or MsgBoxStyle.MsgBoxSetForeground, My.Resources.ttlFileNotFound)
                     Exit Sub

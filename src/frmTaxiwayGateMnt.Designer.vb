@@ -2356,7 +2356,7 @@ Partial Class frmTaxiwayGateMnt
         Me.GroupBox3.Margin = New System.Windows.Forms.Padding(2)
         Me.GroupBox3.Name = "GroupBox3"
         Me.GroupBox3.Padding = New System.Windows.Forms.Padding(2)
-        Me.GroupBox3.Size = New System.Drawing.Size(121, 174)
+        Me.GroupBox3.Size = New System.Drawing.Size(121, 236)
         Me.GroupBox3.TabIndex = 27
         Me.GroupBox3.TabStop = False
         Me.GroupBox3.Text = "Taxiways"
@@ -2371,7 +2371,6 @@ Partial Class frmTaxiwayGateMnt
         Me.btnImportNewMakeRwysAirports.TabIndex = 28
         Me.btnImportNewMakeRwysAirports.Text = "IMPORT NEW MAKERWYS AIRPORTS "
         Me.btnImportNewMakeRwysAirports.UseVisualStyleBackColor = True
-        Me.btnImportNewMakeRwysAirports.Visible = False
         '
         'lblTaxiwaysProcessed
         '

@@ -1,0 +1,251 @@
+Imports System.Data.SQLite
+Imports System.IO
+Imports P2A2021
+
+''' <summary>
+''' The imports of the taxiway window (X-Plane, MakeRwys, ARTCC centres), run through its buttons and
+''' dialogs as a user runs them, on small input files. The navigation database is put back as it
+''' was after each.
+''' </summary>
+Public Class TaxiwayImportTests
+
+    ' KSFO with three taxi nodes, two edges and two gates (a 1300 row and an older 15 row); KOAK with
+    ' two nodes, one edge and one gate.
+    Private Const AptDat As String = "I
+1100 Version
+
+1     13 1 0 KSFO San Francisco Intl
+1300 37.61620 -122.38600 270.0 gate jets|turboprops A1
+15 37.61650 -122.38550 270.0 Gate A2
+1201 37.61700 -122.38700 both 0 A_start
+1201 37.61650 -122.38800 both 1 A_mid
+1201 37.61600 -122.38900 both 2 A_end
+1202 0 1 twoway taxiway A
+1202 1 2 twoway runway 28L
+
+1     9 1 0 KOAK Metropolitan Oakland Intl
+1201 37.72000 -122.22000 both 0 B_1
+1201 37.72100 -122.22100 both 1 B_2
+1202 0 1 twoway taxiway_C B
+1300 37.72050 -122.22150 90.0 tie_down props Ramp 5
+99
+"
+
+    ' The X-Plane import of the current airport gives it the file's taxi points, paths and gates, in
+    ' the database and on the window's map; the other airports stay as they were.
+    <Fact>
+    Public Sub XPlaneImportGivesTheAirportItsTaxiNetworkAndGates()
+        Dim folder = XPlaneFolder()
+        WithWindow("KSFO", folder,
+            Sub(f)
+                f.tabsMain.SelectedTab = f.tabImportScenery
+                f.rbImportFromXPlane.Checked = True
+                f.txtXPlaneRootFolder.Text = folder
+                f.btnImportSingleAptTaxiways.PerformClick()
+                WaitFor(f, f.bkgwkrReadXPAptTaxiways, "X-Plane Import")
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim sfo = db.Airports.Single(Function(a) a.ICAO_Code = "KSFO")
+                    Assert.Equal({"A_end", "A_mid", "A_start"}, sfo.TaxiPoints.Select(Function(p) p.Name).OrderBy(Function(n) n))
+                    Assert.Equal({"28L:A_mid>A_end", "A:A_start>A_mid"}, sfo.TaxiPaths.Select(Function(p) p.Name & ":" & String.Join(">", p.TaxiPoints.Select(Function(t) t.Name))).OrderBy(Function(n) n))
+                    Assert.Equal(TaxiPathType.Runway, sfo.TaxiPaths.Single(Function(p) p.Name = "28L").Type)
+                    Assert.Equal({"A1:Gate_Medium", "A2:Ramp_GA"}, sfo.Gates.Select(Function(g) g.GateName & ":" & g.Type.ToString).OrderBy(Function(n) n))
+                    Assert.Equal(37.6162F, sfo.Gates.Single(Function(g) g.GateName = "A1").Position.Latitude.Value, 4)
+                    Assert.Empty(db.Airports.Single(Function(a) a.ICAO_Code = "KOAK").TaxiPoints)
+                End Using
+                Assert.Equal(3, f.CurAirport.TaxiPoints.Count)
+                Assert.Equal(2, f.bsGates.Count)
+                Assert.Equal(2, f.GMap1.Overlays.Single(Function(o) o.Id = "Taxiways").Routes.Count)
+            End Sub)
+    End Sub
+
+    ' The same folder imported for all airports does each airport of the database it holds. An
+    ' airport the user changed keeps its taxiways, and its gates unless "Overwrite Gates At
+    ' Modified Airports" is ticked.
+    <Fact>
+    Public Sub XPlaneImportOfAllAirportsLeavesAChangedAirportAsTheOptionsSay()
+        Dim folder = XPlaneFolder()
+        WithWindow("KSFO", folder,
+            Sub(f)
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    db.Airports.Single(Function(a) a.ICAO_Code = "KSFO").UserModified = True
+                    db.SaveChanges()
+                End Using
+                f.tabsMain.SelectedTab = f.tabImportScenery
+                f.rbImportFromXPlane.Checked = True
+                f.txtXPlaneRootFolder.Text = folder
+                f.chkOverwriteGatesAtModifiedAirports.Checked = True
+                Try
+                    f.btnImportTaxiwaysFromAllAirports.PerformClick()
+                    WaitFor(f, f.bkgwkrReadXPAllTaxiways, "X-Plane Import")
+                Finally
+                    f.chkOverwriteGatesAtModifiedAirports.Checked = False
+                End Try
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim oak = db.Airports.Single(Function(a) a.ICAO_Code = "KOAK")
+                    Assert.Equal({"B_1", "B_2"}, oak.TaxiPoints.Select(Function(p) p.Name).OrderBy(Function(n) n))
+                    Assert.Equal("B", oak.TaxiPaths.Single.Name)
+                    Assert.Equal("RAMP 5", oak.Gates.Single.GateName)
+                    Dim sfo = db.Airports.Single(Function(a) a.ICAO_Code = "KSFO")
+                    Assert.DoesNotContain(sfo.TaxiPoints, Function(p) p.Name = "A_start")
+                    Assert.Equal({"A1", "A2"}, sfo.Gates.Select(Function(g) g.GateName).OrderBy(Function(n) n))
+                End Using
+            End Sub)
+    End Sub
+
+    ' With "Import New Airports From MkRWS XML" ticked, the MakeRwys import adds the airport of
+    ' runways.xml that the database lacks, with its runways and its gate from the gates list; an
+    ' airport already there is left alone.
+    <Fact>
+    Public Sub MakeRwysImportAddsTheNewAirportWithItsRunways()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        File.WriteAllText(Path.Combine(folder, "runways.xml"),
+            "<data><ICAO id=""KHAF""><ICAOName>Half Moon Bay</ICAOName><Country>United States</Country>" &
+            "<Latitude>37.513428</Latitude><Longitude>-122.501144</Longitude><Altitude>66</Altitude>" &
+            "<Runway id=""12""><Len>5000</Len><Hdg>128.0</Hdg><Lat>37.517536</Lat><Lon>-122.507919</Lon></Runway>" &
+            "<Runway id=""30""><Len>5000</Len><Hdg>308.0</Hdg><Lat>37.509319</Lat><Lon>-122.494369</Lon></Runway></ICAO>" &
+            "<ICAO id=""KSFO""><ICAOName>Another name</ICAOName><Latitude>37.6</Latitude><Longitude>-122.3</Longitude></ICAO></data>")
+        File.WriteAllText(Path.Combine(folder, "g5.csv"), "KHAF,GA,1,37.514,-122.501,0,10,1" & vbLf)
+        WithWindow("KSFO", folder,
+            Sub(f)
+                f.tabsMain.SelectedTab = f.tabImportScenery
+                f.txtXPlaneRootFolder.Text = ""
+                f.chkImportMkRWNewAirports.Checked = True
+                Try
+                    f.btnImportNewMakeRwysAirports.PerformClick()
+                    WaitFor(f, f.bkgwkrReadMakeRwysXMLAirports, Nothing)
+                Finally
+                    f.chkImportMkRWNewAirports.Checked = False
+                End Try
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim haf = db.Airports.Single(Function(a) a.ICAO_Code = "KHAF")
+                    Assert.Equal("Half Moon Bay", haf.Name)
+                    Assert.Equal({"12:128", "30:308"}, haf.Runways.Select(Function(r) r.Name & ":" & r.Heading).OrderBy(Function(n) n))
+                    Assert.Equal("GA1", haf.Gates.Single.GateName)
+                    Assert.NotEqual("Another name", db.Airports.Single(Function(a) a.ICAO_Code = "KSFO").Name)
+                End Using
+            End Sub)
+    End Sub
+
+    ' An earth-centres XML with two centres replaces the centre controllers and their boundary
+    ' points (kept to single precision), and Show ARTCC Airspace draws the two airspaces.
+    <Fact>
+    Public Sub ArtccImportReplacesTheCentresAndShowsTheirAirspaces()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim centres = Path.Combine(folder, "test_earthcenters.xml")
+        File.WriteAllText(centres, "<EarthCenters><PolygonParent>" &
+            Centre("ZOA", "127.8", "Oakland Center", "37.9 -122.4", "38.8 -123.8", "38.8 -121.0", "37.0 -121.0", "37.0 -123.8") &
+            Centre("ZLA", "132.15", "Los Angeles Center", "35.5 -119.0", "37.0 -121.0", "37.0 -117.5", "34.0 -117.5", "34.0 -121.0") &
+            "</PolygonParent></EarthCenters>")
+        WithWindow("KSFO", centres,
+            Sub(f)
+                f.tabsFunctionSelect.SelectedTab = f.tabAirspace
+                f.btnImportARTCCs.PerformClick()
+                WaitFor(f, f.bkgwkrReadCenters, "Center Import")
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim ctlrs = db.ATCControllers.Where(Function(c) c.Airspaces.Count > 0).ToList
+                    Assert.Equal({"Los Angeles Center", "Oakland Center"}, ctlrs.Select(Function(c) c.Name).OrderBy(Function(n) n))
+                    Dim zoa = ctlrs.Single(Function(c) c.Name = "Oakland Center")
+                    Assert.Equal(127.8F, zoa.Frequency.Value, 2)
+                    Assert.Equal({38.8F, 38.8F, 37.0F, 37.0F}, zoa.Airspaces.Single.BoundaryPoints.Select(Function(b) b.Position_Latitude.Value))
+                End Using
+                f.btnShowARTCCAirspace.PerformClick()
+                Assert.Equal(2, f.GMap1.Overlays.Single(Function(o) o.Id = "AdditionalOverlay").Routes.Count)
+            End Sub)
+    End Sub
+
+    Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
+        Dim xy = Function(p As String) p.Split(" "c)
+        Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
+            "<ATCAirportName Frequency=""" & freq & """ Code=""" & name & """ Name=""" & title & """/>" &
+            String.Concat(points.Select(Function(p) "<BoundaryPoint Latitude=""" & xy(p)(0) & """ Longitude=""" & xy(p)(1) & """/>")) & "</Center>"
+    End Function
+
+    Private Shared Function XPlaneFolder() As String
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim earthNavData = Directory.CreateDirectory(Path.Combine(folder, "Custom Scenery", "Global Airports", "Earth nav data")).FullName
+        File.WriteAllText(Path.Combine(earthNavData, "apt.dat"), AptDat)
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' Runs body on the taxiway window opened at the airport, answering its message boxes (OK, Yes)
+    ''' and its dialogs with the given folder or file; the navigation database is put back after.
+    ''' </summary>
+    Private Shared Sub WithWindow(icao As String, folderOrFile As String, body As Action(Of frmTaxiwayGateMnt))
+        Dim navData = P2ASQLite.SQLiteFiles.DatabaseFileFor(FlightData.BaseDBFileName)
+        Dim kept = Path.GetTempFileName()
+        CopyDatabase(navData, kept)
+        SyncLock Answered
+            Answered.Clear()
+        End SyncLock
+        Try
+            RunWithin(90,
+                Sub()
+                    Assert.True(FlightData.Init())
+                    gTaxiMntAptCode = icao
+                    Using f As New frmTaxiwayGateMnt()
+                        f.Show()
+                        Application.DoEvents()
+                        f.dlgFolders.SelectedPath = folderOrFile
+                        Using t As New Timer With {.Interval = 200}
+                            AddHandler t.Tick, Sub() AnswerDialogs(folderOrFile)
+                            t.Start()
+                            body(f)
+                        End Using
+                    End Using
+                End Sub)
+        Finally
+            CopyDatabase(kept, navData)
+            File.Delete(kept)
+        End Try
+    End Sub
+
+    ''' <summary>The captions of the message boxes answered since the window opened.</summary>
+    Private Shared ReadOnly Answered As New List(Of String)
+
+    Private Shared Sub AnswerDialogs(fileName As String)
+        For Each dlg In Application.OpenForms.Cast(Of Form).ToList
+            Dim controls = AllControls(dlg).ToList
+            If dlg.GetType.Name.Contains("MessageBox") Then
+                SyncLock Answered
+                    If Not Answered.Contains(dlg.Text) Then Answered.Add(dlg.Text)
+                End SyncLock
+                Dim ok = controls.OfType(Of Button).First(Function(b) {"OK", "Yes"}.Contains(b.Text.Replace("&", "")))
+                dlg.BeginInvoke(New Action(Sub() ok.PerformClick()))
+            ElseIf dlg.Text = "Browse For Folder" Then
+                dlg.BeginInvoke(New Action(Sub() controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()))
+            ElseIf dlg.Text = "Open" Then
+                controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+                controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the import's worker has finished and a message box of that caption (any caption
+    ''' for Nothing) was answered.
+    ''' </summary>
+    Private Shared Sub WaitFor(f As Form, worker As ComponentModel.BackgroundWorker, caption As String)
+        Dim sw = Stopwatch.StartNew
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            SyncLock Answered
+                If Not worker.IsBusy AndAlso If(caption Is Nothing, Answered.Count > 0, Answered.Contains(caption)) Then Answered.Clear() : Return
+            End SyncLock
+        Loop While sw.Elapsed.TotalSeconds < 60
+        Throw New TimeoutException("the import did not finish; answered: " & String.Join(", ", Answered))
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
+    End Function
+
+    Private Shared Sub CopyDatabase(fromFile As String, toFile As String)
+        Using source As New SQLiteConnection("Data Source=" & fromFile), target As New SQLiteConnection("Data Source=" & toFile)
+            source.Open()
+            target.Open()
+            source.BackupDatabase(target, "main", "main", -1, Nothing, 0)
+        End Using
+    End Sub
+End Class
