@@ -42,7 +42,7 @@ Public Class TaxiwayImportTests
                 f.rbImportFromXPlane.Checked = True
                 f.txtXPlaneRootFolder.Text = folder
                 f.btnImportSingleAptTaxiways.PerformClick()
-                WaitFor(f, f.bkgwkrReadXPAptTaxiways, "X-Plane Import")
+                WaitFor(f.bkgwkrReadXPAptTaxiways, "X-Plane Import")
                 Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
                     Dim sfo = db.Airports.Single(Function(a) a.ICAO_Code = "KSFO")
                     Assert.Equal({"A_end", "A_mid", "A_start"}, sfo.TaxiPoints.Select(Function(p) p.Name).OrderBy(Function(n) n))
@@ -76,7 +76,7 @@ Public Class TaxiwayImportTests
                 f.chkOverwriteGatesAtModifiedAirports.Checked = True
                 Try
                     f.btnImportTaxiwaysFromAllAirports.PerformClick()
-                    WaitFor(f, f.bkgwkrReadXPAllTaxiways, "X-Plane Import")
+                    WaitFor(f.bkgwkrReadXPAllTaxiways, "X-Plane Import")
                 Finally
                     f.chkOverwriteGatesAtModifiedAirports.Checked = False
                 End Try
@@ -112,7 +112,7 @@ Public Class TaxiwayImportTests
                 f.chkImportMkRWNewAirports.Checked = True
                 Try
                     f.btnImportNewMakeRwysAirports.PerformClick()
-                    WaitFor(f, f.bkgwkrReadMakeRwysXMLAirports, Nothing)
+                    WaitFor(f.bkgwkrReadMakeRwysXMLAirports, Nothing)
                 Finally
                     f.chkImportMkRWNewAirports.Checked = False
                 End Try
@@ -140,7 +140,7 @@ Public Class TaxiwayImportTests
             Sub(f)
                 f.tabsFunctionSelect.SelectedTab = f.tabAirspace
                 f.btnImportARTCCs.PerformClick()
-                WaitFor(f, f.bkgwkrReadCenters, "Center Import")
+                WaitFor(f.bkgwkrReadCenters, "Center Import")
                 Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
                     Dim ctlrs = db.ATCControllers.Where(Function(c) c.Airspaces.Count > 0).ToList
                     Assert.Equal({"Los Angeles Center", "Oakland Center"}, ctlrs.Select(Function(c) c.Name).OrderBy(Function(n) n))
@@ -225,7 +225,7 @@ Public Class TaxiwayImportTests
     ''' Waits until the import's worker has finished and a message box of that caption (any caption
     ''' for Nothing) was answered.
     ''' </summary>
-    Private Shared Sub WaitFor(f As Form, worker As ComponentModel.BackgroundWorker, caption As String)
+    Private Shared Sub WaitFor(worker As ComponentModel.BackgroundWorker, caption As String)
         Dim sw = Stopwatch.StartNew
         Do
             Application.DoEvents()
