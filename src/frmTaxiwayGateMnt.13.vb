@@ -29,14 +29,10 @@ Partial Public Class frmTaxiwayGateMnt
             Dim highestBoundaryPointId As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.BoundaryPoints.Select(Function(b) b.Id).OrderByDescending(Function(i) i).FirstOrDefault
             ' Controllers linked to any airspace are removed and committed first, so the
             ' highest-Id lookup below only sees the controllers that remain. New controller Ids
-            ' continue from there. They are removed through a context of their own: the window's
-            ' holds the airport shown, whose controllers Airport.InitCtlrs replaced with the
-            ' program's, and can't save.
-            Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
-                Dim deleteControllers = (From c In db.ATCControllers Where c.Airspaces.Count > 0).ToList
-                db.ATCControllers.RemoveRange(deleteControllers)
-                Dim iRet As Integer = db.SaveChanges
-            End Using
+            ' continue from there.
+            Dim deleteControllers = (From c In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Airspaces.Count > 0).ToList
+            c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.RemoveRange(deleteControllers)
+            Dim iRet As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges
             Dim userControllers = (From c In Me.c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
             Dim lastRecord = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
             If lastRecord IsNot Nothing Then

@@ -9,8 +9,7 @@ Imports System.IO
 ''' into their taxi points, paths and gates. bkgwkrReadXPAptTaxiways reads the current airport,
 ''' bkgwkrReadXPAllTaxiways every airport of the database that the file holds, and
 ''' bkgwkrReadXPAllGates their gates only. They read into a context of their own, which the
-''' completion saves and the window then shows the airport from: the window's context holds the
-''' airport shown, whose controllers Airport.InitCtlrs replaced with the program's, and can't save.
+''' completion saves and the window then shows the airport from.
 ''' </summary>
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
