@@ -6,6 +6,7 @@ Public Class ControllerStepTests
     Private ReadOnly replies As New List(Of String)
 
     Private Function Say(text As String) As String
+        HearOut()
         replies.Clear()
         gLastSayItTime = Date.MinValue
         SayItSpeak(text)
@@ -45,8 +46,8 @@ Public Class ControllerStepTests
         End While
     End Sub
 
-    ' Ready for departure at the runway, off its threshold, while traffic holds short of it: number
-    ' one, holding short. Once the traffic is gone the same call lines the flight up, and the state
+    ' Ready for departure at the runway, off its threshold, while traffic is on it: number one,
+    ' holding short. Once the traffic is gone the same call lines the flight up, and the state
     ' machine's next pass clears it for take-off.
     <Fact>
     Public Sub ReadyAtTheRunwayIsNumberOneThenLinesUpAndIsClearedForTakeoff()
@@ -57,17 +58,17 @@ Public Class ControllerStepTests
                 Dim rwy = gATC.AssignedRunway
                 Dim hdg = CSng(rwy.Heading.Value + ksfo.MagVar.Value)
                 MoveTo(Geo.GetLatLonOfRadialDistanceNM(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 0.3F), hdg + 90, 0.05F))
-                Dim holding = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg - 90, 0.05F)
-                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 77, .Latitude = holding.Latitude, .Longitude = holding.Longitude, .OnGround = True, .AltitudeFeet = 13})
-                gAITrafficOnOrOverRunway.Add(New FSUIPC.AIPlaneInfo(77L))
+                Dim onRunway = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 0.5F)
+                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 77, .Latitude = onRunway.Latitude, .Longitude = onRunway.Longitude, .HeadingTrue = hdg, .OnGround = True, .AltitudeFeet = 13})
+                MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
                 gRadioStack.Com1Freq = 120.5F
                 Dim cs = getPhoneticCallSign(False)
 
                 Assert.Contains("number one, hold short of runway " & rwy.SpokenName, Say("Tower " & cs & " ready for departure"))
                 Assert.Equal(FlightState.NumberOneForDeparture, gATCFlt.State.State)
 
-                gAITrafficOnOrOverRunway.Clear()
                 FSUIPC.SimulatedSim.AITraffic.Clear()
+                MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
                 Assert.Contains("cleared to line up and wait " & rwy.SpokenName, Say("Tower " & cs & " ready for departure runway " & rwy.SpokenName))
                 Assert.Equal(FlightState.ClearedToLineUpAndWait, gATCFlt.State.State)
 

@@ -102,4 +102,13 @@ Friend Module SessionSupport
         P2A2021.gGPSFlightPlan = Nothing
         FSUIPC.SimulatedSim.Reset()
     End Sub
+
+    ' The pilot waits until what was last said (or a tone) has been heard to its end.
+    Friend Sub HearOut()
+        Dim heard = Now.AddSeconds(30)
+        While (P2A2021.TTS_Speaking OrElse P2A2021.gAudioInterruptCount > 0) AndAlso Now < heard
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
 End Module

@@ -19,16 +19,8 @@ Public Class VoiceATCTests
                     AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
                                                                          If Not pilotTalking Then replies.Add(phrase)
                                                                      End Sub
-                    ' The pilot waits until the last reply has been heard to its end.
-                    Dim hearOut = Sub()
-                                      Dim heard = Now.AddSeconds(30)
-                                      While (TTS_Speaking OrElse gAudioInterruptCount > 0) AndAlso Now < heard
-                                          Application.DoEvents()
-                                          Threading.Thread.Sleep(20)
-                                      End While
-                                  End Sub
                     Dim say = Function(text As String) As String
-                                  hearOut()
+                                  HearOut()
                                   replies.Clear()
                                   SayItSpeak(text)
                                   gOnMainSecondTimerFired()
@@ -76,7 +68,7 @@ Public Class VoiceATCTests
                     ' activated plan.
                     AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                     Dim fly = Function(feet As Integer) As String
-                                  hearOut()
+                                  HearOut()
                                   FSUIPC.SimulatedSim.OnGround = False
                                   FSUIPC.SimulatedSim.AltitudeFeet = feet
                                   replies.Clear()
