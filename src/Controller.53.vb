@@ -2165,7 +2165,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnFinalClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
-        If gATC.AssignedRunway Is Nothing Then Return
+        If gATC.AssignedRunway Is Nothing OrElse Not gATCFlt.State.IsRunwayClear(gATC.AssignedRunway, True) Then Return
         CallSignStr &= ", "
         ClearedForTakeoff(CallSignStr, Nothing, PrntStr)
     End Sub
@@ -2178,6 +2178,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnLineUpPositionClear(ByRef CallSignStr As String, ByRef PrntStr As String)
+        CallSignStr &= ", "
         ClearedToLineUpAndWait(CallSignStr, Nothing, PrntStr)
     End Sub
 
@@ -2440,7 +2441,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub rOnRunwayClearForTakeoff(ByRef CallSignStr As String, ByRef PrntStr As String)
-        If gATC.AssignedRunway Is Nothing Then Return
+        If gATC.AssignedRunway Is Nothing OrElse Not gATCFlt.State.IsFinalClear(gATC.AssignedRunway, 1D) Then Return
         CallSignStr &= ", "
         ClearedForTakeoff(CallSignStr, Nothing, PrntStr)
     End Sub

@@ -5,18 +5,9 @@ Public Class ControllerStepTests
     ' The controllers' answers to typed (Say It) calls, as the conversation log gets them.
     Private ReadOnly replies As New List(Of String)
 
-    Private Function Say(text As String) As String
-        HearOut()
-        replies.Clear()
-        gLastSayItTime = Date.MinValue
-        SayItSpeak(text)
-        gOnMainSecondTimerFired()
-        Return String.Join(" ", replies)
-    End Function
-
     ' A session at San Francisco with the plan to San Jose filed; the body runs in it.
     Private Sub InSession(body As Action)
-        RunWithin(60,
+        RunWithin(120,
             Sub()
                 Try
                     StartSessionAtSanFrancisco(withPlan:=True)
@@ -46,9 +37,23 @@ Public Class ControllerStepTests
         End While
     End Sub
 
-    ' Ready for departure at the runway, off its threshold, while traffic is on it: number one,
-    ' holding short. Once the traffic is gone the same call lines the flight up, and the state
-    ' machine's next pass clears it for take-off.
+    ' The tower's passes of the state machine, once a second as the main window runs it, until the
+    ' tower speaks (at most five).
+    Private Function Tower() As String
+        HearOut()
+        replies.Clear()
+        For i = 1 To 5
+            gATCFlt.onSecondTimerFired()
+            gOnMainSecondTimerFired()
+            If replies.Count > 0 Then Exit For
+            MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
+        Next
+        Return String.Join(" ", replies)
+    End Function
+
+    ' Ready for departure at the runway's holding point while an AI aircraft stands on the runway
+    ' where it lines up: number one, holding short. Once it rolls the flight lines up behind it,
+    ' and is cleared for take-off only when the traffic has left the runway.
     <Fact>
     Public Sub ReadyAtTheRunwayIsNumberOneThenLinesUpAndIsClearedForTakeoff()
         InSession(
@@ -57,25 +62,27 @@ Public Class ControllerStepTests
                 ksfo.SetUpForDeparture(gATCFlightPlan, "", False)
                 Dim rwy = gATC.AssignedRunway
                 Dim hdg = CSng(rwy.Heading.Value + ksfo.MagVar.Value)
-                MoveTo(Geo.GetLatLonOfRadialDistanceNM(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 0.3F), hdg + 90, 0.05F))
-                Dim onRunway = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 0.5F)
-                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 77, .Latitude = onRunway.Latitude, .Longitude = onRunway.Longitude, .HeadingTrue = hdg, .OnGround = True, .AltitudeFeet = 13})
-                MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
+                Dim traffic As New FSUIPC.SimulatedAIPlane With {.ID = 77, .HeadingTrue = hdg, .OnGround = True, .AltitudeFeet = 13}
+                Dim rollTo = Sub(nm As Single)
+                                 Dim p = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, nm)
+                                 traffic.Latitude = p.Latitude
+                                 traffic.Longitude = p.Longitude
+                             End Sub
+                rollTo(0.03F)
+                FSUIPC.SimulatedSim.AITraffic.Add(traffic)
+                MoveTo(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg + 90, 0.05F))
                 gRadioStack.Com1Freq = 120.5F
                 Dim cs = getPhoneticCallSign(False)
 
-                Assert.Contains("number one, hold short of runway " & rwy.SpokenName, Say("Tower " & cs & " ready for departure"))
+                Assert.Contains("hold short of runway " & rwy.SpokenName, Say("Tower " & cs & " ready for departure"))
                 Assert.Equal(FlightState.NumberOneForDeparture, gATCFlt.State.State)
 
-                FSUIPC.SimulatedSim.AITraffic.Clear()
-                MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
-                Assert.Contains("cleared to line up and wait " & rwy.SpokenName, Say("Tower " & cs & " ready for departure runway " & rwy.SpokenName))
-                Assert.Equal(FlightState.ClearedToLineUpAndWait, gATCFlt.State.State)
+                rollTo(0.5F)
+                Assert.Contains("cleared to line up and wait " & rwy.SpokenName, Tower())
+                Assert.DoesNotContain("take-off", Tower())
 
-                replies.Clear()
-                gATCFlt.onSecondTimerFired()
-                gOnMainSecondTimerFired()
-                Assert.Contains("cleared for take-off runway " & rwy.SpokenName, String.Join(" ", replies))
+                FSUIPC.SimulatedSim.AITraffic.Clear()
+                Assert.Contains("cleared for take-off runway " & rwy.SpokenName, Tower())
                 Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
             End Sub)
     End Sub

@@ -52,14 +52,8 @@ Public Class FlightPlanPanelTests
                     Assert.Same(plan, gATCFlightPlan)
                     Assert.Equal(FlightPlanStatus.Filed, gATCFlightPlan.Status)
 
-                    Dim replies As New List(Of String)
-                    AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
-                                                                         If Not pilotTalking Then replies.Add(phrase)
-                                                                     End Sub
                     gRadioStack.Com1Freq = 118.2F
-                    SayItSpeak("Clearance Delivery " & getPhoneticCallSign(False) & " request IFR clearance")
-                    gOnMainSecondTimerFired()
-                    Assert.Contains("Cleared to", String.Join(" ", replies))
+                    Assert.Contains("Cleared to", Say("Clearance Delivery " & getPhoneticCallSign(False) & " request IFR clearance"))
                     Assert.Equal(FlightPlanStatus.Delivered, gATCFlightPlan.Status)
                 Finally
                     gATCFlightPlan = Nothing

@@ -30,6 +30,9 @@ Public Class PasteExportMapTests
         RunWithin(30,
             Sub()
                 Assert.True(FlightData.Init())
+                ' An arrival runway an earlier flight left at San Francisco would take the departure
+                ' runway into its own direction (Airport.ActiveDepartureRunway): none is left.
+                FlightData.GetAirport("KSFO").ActiveArrivalRunway = Nothing
                 Dim plan As New FltPlan
                 Assert.True(plan.ImportFromSimBrief(String.Join(vbLf, "KSFO/28L", "SSTIK4", "SAU", "KSJC/30R")))
                 Assert.Equal("28L", plan.ActiveSIDPlan.RunwayTransitionSID.TransitionName)

@@ -85,11 +85,17 @@ Friend Module SessionSupport
         ' the aircraft's wind limits the start-up loads (frmP2AMain.5, their defaults)
         P2A2021.gAcftMaxCrosswind = 18
         P2A2021.gAcftMaxTailwind = 10
+        ' the pilot's voice the start-up sets up (frmP2AMain.5): Say It phrases are played in it
+        P2A2021.gPilotVoiceChanged()
         P2A2021.gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(P2A2021.gGrammarDirectory)
         P2A2021.gCallSign = New P2A2021.CallSign
         P2A2021.gCallSign.Load()
         P2A2021.gGPSFlightPlan = If(withPlan, FlightPlanTests.BayPlan(), Nothing)
+        ' a new flight, as at the program's start (its state, handled triggers and traffic samples);
+        ' the last one no longer runs on the main window's ticks where its Connect left it there
+        RemoveHandler P2A2021.gMainSecondTimerFired, AddressOf P2A2021.gATCFlt.onSecondTimerFired
+        P2A2021.gATCFlt = New P2A2021.ATCFlt
         P2A2021.gSim = New P2A2021.P2ASimulatorFSUIPC
         P2A2021.gSim.Init()
         Assert.True(P2A2021.StartSimSession())
@@ -103,12 +109,41 @@ Friend Module SessionSupport
         FSUIPC.SimulatedSim.Reset()
     End Sub
 
-    ' The pilot waits until what was last said (or a tone) has been heard to its end.
+    ' The pilot waits until what was last said (or a tone) has been heard to its end, and what the
+    ' end of the sound sets off has run.
     Friend Sub HearOut()
         Dim heard = Now.AddSeconds(30)
-        While (P2A2021.TTS_Speaking OrElse P2A2021.gAudioInterruptCount > 0) AndAlso Now < heard
+        Do
             Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+            Threading.Thread.Sleep(50)
+            Application.DoEvents()
+        Loop While (P2A2021.TTS_Speaking OrElse P2A2021.gAudioInterruptCount > 0 OrElse Not P2A2021.SynthWaveOutIdle) AndAlso Now < heard
     End Sub
+
+    ' The pilot says the phrase with Say It, as a user does once the last call has been heard out:
+    ' the pilot's voice plays it and, at its end, passes it to the controller, who answers at once
+    ' or on the main window's one-second ticks. Gives the controllers' answers as the conversation
+    ' gets them.
+    Friend Function Say(text As String) As String
+        HearOut()
+        Dim replies As New List(Of String)
+        Dim heard As P2A2021.ATCListener.PilotInteractionStartedEventHandler = Sub(phrase, suggested, pilotTalking)
+                                                                                If Not pilotTalking Then replies.Add(phrase)
+                                                                            End Sub
+        AddHandler P2A2021.gATCListener.PilotInteractionStarted, heard
+        Try
+            P2A2021.gLastSayItTime = Date.MinValue
+            P2A2021.SayItSpeak(text)
+            Dim giveUp = Now.AddSeconds(20)
+            Do
+                HearOut()
+                P2A2021.gOnMainSecondTimerFired()
+                If (replies.Count > 0 AndAlso P2A2021.gSpeechExchangeQueue.Count = 0) OrElse Now > giveUp Then Exit Do
+                Threading.Thread.Sleep(1000)
+            Loop
+        Finally
+            RemoveHandler P2A2021.gATCListener.PilotInteractionStarted, heard
+        End Try
+        Return String.Join(" ", replies)
+    End Function
 End Module

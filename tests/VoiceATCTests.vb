@@ -19,13 +19,6 @@ Public Class VoiceATCTests
                     AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
                                                                          If Not pilotTalking Then replies.Add(phrase)
                                                                      End Sub
-                    Dim say = Function(text As String) As String
-                                  HearOut()
-                                  replies.Clear()
-                                  SayItSpeak(text)
-                                  gOnMainSecondTimerFired()
-                                  Return String.Join(" ", replies)
-                              End Function
                     Dim cs = getPhoneticCallSign(False)
 
                     Assert.Contains("Say again", say(cs & " request purple monkey dishwasher"))
