@@ -99,7 +99,7 @@ Partial Public Module modGlobalSpeech
         If Rwy Is Nothing Then Return New List(Of simAIAcft)
 
         Return (From a In gTrafficGround
-                Where a.OnRunway(Rwy)
+                Where a.NearRunway(Rwy)
                 Select a).ToList.OrderBy(Function(a) a.RunwayDistance).ToList
 
     End Function

@@ -87,6 +87,36 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' Ready at the runway's holding point: with another aircraft holding short there the flight is
+    ' number two; with one on a 5 NM final (three minutes' separation set) it holds short for it,
+    ' and the state machine gives no take-off clearance while the traffic is on final.
+    <Fact>
+    Public Sub ReadyBehindTrafficHoldingShortOrOnFinalIsHeldShort()
+        Dim separation = AITrafficFinalSeparationSeconds
+        InSession(
+            Sub()
+                AITrafficFinalSeparationSeconds = 180
+                Dim ksfo = FlightData.GetAirport("KSFO")
+                ksfo.SetUpForDeparture(gATCFlightPlan, "", False)
+                Dim rwy = gATC.AssignedRunway
+                Dim hdg = CSng(rwy.Heading.Value + ksfo.MagVar.Value)
+                Dim holding = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg - 90, 0.05F)
+                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 77, .Latitude = holding.Latitude, .Longitude = holding.Longitude, .OnGround = True, .AltitudeFeet = 13})
+                MoveTo(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg + 90, 0.05F))
+                gRadioStack.Com1Freq = 120.5F
+                Dim cs = getPhoneticCallSign(False)
+                Assert.Contains("number 2 for departure", Say("Tower " & cs & " ready for departure"))
+
+                Dim final = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg + 180, 5.0F)
+                FSUIPC.SimulatedSim.AITraffic.Clear()
+                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 78, .Latitude = final.Latitude, .Longitude = final.Longitude, .AltitudeFeet = 1600, .HeadingTrue = hdg, .GroundSpeedKnots = 140})
+                MoveTo(New GeoPoint(CSng(FSUIPC.SimulatedSim.Latitude), CSng(FSUIPC.SimulatedSim.Longitude)))
+                Assert.Contains("hold short of runway " & rwy.SpokenName & ", traffic on final", Say("Tower " & cs & " ready for departure"))
+                Assert.DoesNotContain("take-off", Tower() & Tower() & Tower())
+            End Sub)
+        AITrafficFinalSeparationSeconds = separation
+    End Sub
+
     ' The destination's approach controller answers the check-in with the descent and the approach
     ' to expect; a wrong altitude read back is corrected, the right one confirmed with the approach
     ' clearance and the hand-off to the tower, whose read-back gets the farewell; the tower then clears

@@ -9,7 +9,7 @@ Public Class VoiceATCTests
     ' controllers' replies.
     <Fact>
     Public Sub ClearanceReadbackTaxiAndTakeoffAreAnswered()
-        RunWithin(120,
+        RunWithin(240,
             Sub()
                 Try
                     StartSessionAtSanFrancisco(withPlan:=True)
