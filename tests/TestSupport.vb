@@ -102,6 +102,8 @@ Friend Module SessionSupport
     End Sub
 
     Friend Sub EndSession()
+        ' what is still being said is heard to its end (its end would stop the next sound played)
+        HearOut()
         If P2A2021.gATCListener IsNot Nothing Then P2A2021.gATCListener.Disconnect()
         If P2A2021.gSim IsNot Nothing Then P2A2021.gSim.ShutDown()
         P2A2021.gSim = Nothing
