@@ -21,10 +21,10 @@ Public Class VoiceATCTests
                                                                      End Sub
                     Dim cs = getPhoneticCallSign(False)
 
-                    Assert.Contains("Say again", say(cs & " request purple monkey dishwasher"))
+                    Assert.Contains("Say again", Say(cs & " request purple monkey dishwasher"))
 
                     gRadioStack.Com1Freq = 118.2F
-                    Dim clearance = say("Clearance Delivery " & cs & " request IFR clearance")
+                    Dim clearance = Say("Clearance Delivery " & cs & " request IFR clearance")
                     Assert.Contains("Cleared to", clearance)
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, clearance)
                     Assert.Contains("Contact Departure", clearance)
@@ -32,13 +32,13 @@ Public Class VoiceATCTests
                     Assert.Equal(FlightPlanStatus.Delivered, gATCFlightPlan.Status)
 
                     Dim wrongSquawk = If(gATCFlt.SquawkCode = "1234", "four three two one", "one two three four")
-                    Assert.Contains("negative please squawk " & gATCFlt.SpokenSquawkCode, say("cleared as filed squawk " & wrongSquawk & " " & cs))
+                    Assert.Contains("negative please squawk " & gATCFlt.SpokenSquawkCode, Say("cleared as filed squawk " & wrongSquawk & " " & cs))
                     Assert.Equal(FlightState.FlightPlanDelivered, gATCFlt.State.State)
-                    Assert.Contains("Ground Control", say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs))
+                    Assert.Contains("Ground Control", Say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs))
                     Assert.Equal(FlightState.FlightPlanReadbackCorrect, gATCFlt.State.State)
 
                     gRadioStack.Com1Freq = 121.8F
-                    Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Ground " & cs & " ready to taxi"))
+                    Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, Say("Ground " & cs & " ready to taxi"))
                     Assert.Equal(ATCControllerType.Ground, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TaxiOut, gATCFlt.State.State)
 
@@ -51,7 +51,7 @@ Public Class VoiceATCTests
                         Threading.Thread.Sleep(20)
                     End While
                     gRadioStack.Com1Freq = 120.5F
-                    Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, say("Tower " & cs & " ready for departure"))
+                    Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, Say("Tower " & cs & " ready for departure"))
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
                     Assert.Equal(FlightState.TakeoffIFR, gATCFlt.State.State)
 
@@ -75,11 +75,11 @@ Public Class VoiceATCTests
                               End Function
                     Assert.StartsWith(cs & ", contact NorCal Departure One Three Five Point One", fly(2500))
                     gRadioStack.Com1Freq = 135.1F
-                    Assert.DoesNotContain("initial contact", say("Departure " & cs & " with you climbing through two thousand five hundred for six thousand"))
+                    Assert.DoesNotContain("initial contact", Say("Departure " & cs & " with you climbing through two thousand five hundred for six thousand"))
                     Assert.Equal(2500, CInt(gATCFlt.LastReportedAltitude))
                     fly(6000)
                     gRadioStack.Com1Freq = 127.8F
-                    Assert.DoesNotContain("Unable", say("Center " & cs & " with you at six thousand"))
+                    Assert.DoesNotContain("Unable", Say("Center " & cs & " with you at six thousand"))
                     Assert.Equal(6000, CInt(gATCFlt.LastReportedAltitude))
                     Assert.Equal(FlightState.EnRouteIFR, gATCFlt.State.State)
                     Assert.Equal(FlightPlanStatus.Activated, gATCFlightPlan.Status)
