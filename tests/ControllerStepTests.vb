@@ -30,11 +30,7 @@ Public Class ControllerStepTests
         FSUIPC.SimulatedSim.AltitudeFeet = feet
         FSUIPC.SimulatedSim.Latitude = pos.Latitude
         FSUIPC.SimulatedSim.Longitude = pos.Longitude
-        Dim t0 = Now
-        While (Now - t0).TotalSeconds < 1.5 ' the simulator link reads every half second
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        LetTheSimulatorLinkRun()
     End Sub
 
     ' The tower's passes of the state machine, once a second as the main window runs it, until the

@@ -111,6 +111,16 @@ Friend Module SessionSupport
         FSUIPC.SimulatedSim.Reset()
     End Sub
 
+    ' Lets the simulator link read the simulated aircraft and its traffic (it reads every half
+    ' second, the traffic every second).
+    Friend Sub LetTheSimulatorLinkRun()
+        Dim t0 = Now
+        While (Now - t0).TotalSeconds < 1.5
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
     ' The pilot waits until what was last said (or a tone) has been heard to its end, and what the
     ' end of the sound sets off has run.
     Friend Sub HearOut()

@@ -2,15 +2,6 @@ Imports P2A2021
 
 Public Class TrafficTests
 
-    ' Lets the simulator link read the AI traffic (it does every second).
-    Private Shared Sub LetTheSimulatorLinkRun()
-        Dim t0 = Now
-        While (Now - t0).TotalSeconds < 1.5
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-    End Sub
-
     Private Shared Function Runway28R() As Runway
         Return FlightData.GetAirport("KSFO").GetRunway("28R")
     End Function

@@ -45,11 +45,7 @@ Public Class VoiceATCTests
                     ' Ready at the runway's threshold with nothing on the runway or its final.
                     FSUIPC.SimulatedSim.Latitude = gATC.AssignedRunway.Position.Latitude
                     FSUIPC.SimulatedSim.Longitude = gATC.AssignedRunway.Position.Longitude
-                    Dim t1 = Now
-                    While (Now - t1).TotalSeconds < 1.5 ' the simulator link reads every half second
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(20)
-                    End While
+                    LetTheSimulatorLinkRun()
                     gRadioStack.Com1Freq = 120.5F
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, Say("Tower " & cs & " ready for departure"))
                     Assert.Equal(ATCControllerType.Tower, gATCListener.ATCController.ATC.Type)
@@ -65,11 +61,7 @@ Public Class VoiceATCTests
                                   FSUIPC.SimulatedSim.OnGround = False
                                   FSUIPC.SimulatedSim.AltitudeFeet = feet
                                   replies.Clear()
-                                  Dim t0 = Now
-                                  While (Now - t0).TotalSeconds < 1.5 ' the simulator link reads every half second
-                                      Application.DoEvents()
-                                      Threading.Thread.Sleep(20)
-                                  End While
+                                  LetTheSimulatorLinkRun()
                                   gOnMainSecondTimerFired()
                                   Return String.Join(" ", replies)
                               End Function
