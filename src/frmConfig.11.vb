@@ -347,7 +347,7 @@ Partial Public Class frmConfig
 
         ' Takes the first voice whose Name matches; any later duplicates stay.
         voice = (From v As ATCVoice In gATCVoices.Voices
-                Where v.Name = cbRandomVoiceNames.SelectedItem).FirstOrDefault
+                Where v.Name = cbRandomVoiceNames.SelectedItem.Name).FirstOrDefault
 
         If voice IsNot Nothing Then
             ret = gATCVoices.Voices.Remove(voice)
@@ -366,7 +366,7 @@ Partial Public Class frmConfig
             str = cbRandomVoiceNames.SelectedItem.Name
             ' Volume is the voice's own level scaled by gVolume; for example, 75 with a gVolume of
             ' 0.8 gives 60.
-            SpeakPhrase("Hello, my name is " & str & ".", cbRandomVoiceNames.SelectedItem.VoiceRate, cbRandomVoiceNames.SelectedItem.VoiceVolume * gVolume, str, True, Nothing)
+            SpeakPhrase("Hello, my name is " & str & ".", cbRandomVoiceNames.SelectedItem.VoiceRate, cbRandomVoiceNames.SelectedItem.VoiceVolume * gVolume, cbRandomVoiceNames.SelectedItem.VoiceName, True, Nothing)
         End If
 
     End Sub

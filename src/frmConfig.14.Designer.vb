@@ -5576,6 +5576,8 @@ Partial Class frmConfig
         Me.cbRandomVoiceNames.Name = "cbRandomVoiceNames"
         Me.cbRandomVoiceNames.TabIndex = 470
         Me.cbRandomVoiceNames.Size = New System.Drawing.Size(220, 20)
+        Me.cbRandomVoiceNames.DataSource = Me.bsATCRandomVoices
+        Me.cbRandomVoiceNames.DisplayMember = "Name"
         '
         'Label102
         '

@@ -29,4 +29,39 @@ Public Class SettingsWindowTests
                 End Using
             End Sub)
     End Sub
+
+    ' A random voice added in the settings window (Add, its dialog's OK) is listed, its Test button
+    ' speaks it and Delete takes it off the list.
+    <Fact>
+    Public Sub RandomVoiceIsListedTestedAndDeleted()
+        RunWithin(60,
+            Sub()
+                Using frm As New frmConfig
+                    frm.Show()
+                    frm.TabControl1.SelectedTab = frm.tabBtns
+                    Application.DoEvents()
+                    Dim fill As New Timer With {.Interval = 300}
+                    AddHandler fill.Tick,
+                        Sub()
+                            fill.Stop()
+                            Dim dlg = Application.OpenForms.OfType(Of frmRandomVoiceEdit).Single
+                            dlg.txtName.Text = "Bob"
+                            dlg.cbVoiceName.SelectedIndex = 0
+                            dlg.numVolume.Value = 80
+                            dlg.btnOK.PerformClick()
+                        End Sub
+                    fill.Start()
+                    frm.btnAddRandomVoice.PerformClick()
+
+                    Assert.Equal(gATCVoices.Voices.Count, frm.cbRandomVoiceNames.Items.Count)
+                    frm.cbRandomVoiceNames.SelectedIndex = frm.cbRandomVoiceNames.FindStringExact("Bob")
+                    frm.btnTestRandomVoice.PerformClick()
+                    Assert.True(TTS_Speaking)
+                    HearOut()
+                    frm.btnDeleteRandomVoice.PerformClick()
+                    Assert.Equal(-1, frm.cbRandomVoiceNames.FindStringExact("Bob"))
+                    Assert.DoesNotContain(gATCVoices.Voices, Function(v) v.Name = "Bob")
+                End Using
+            End Sub)
+    End Sub
 End Class
