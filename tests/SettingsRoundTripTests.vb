@@ -70,6 +70,43 @@ Public Class SettingsRoundTripTests
             End Sub)
     End Sub
 
+    ' "New conversation file each start" and the go-around distance set in the settings window are
+    ' what the start-up reads when the program starts again on the same settings file.
+    <Fact>
+    Public Sub ConversationFileAndGoAroundDistanceComeBack()
+        RunWithin(60,
+            Sub()
+                Dim kept = (From a In gAppDataMgr.AppSettings Select New AppSetting With {.Name = a.Name, .Value = a.Value}).ToList
+                Dim goAround = gGoAroundDistance
+                Try
+                    Using cfg As New frmConfig
+                        cfg.Show()
+                        Application.DoEvents()
+                        cfg.chkConversationFileNewOnStartup.Checked = True
+                        cfg.numGoAroundDistance.Value = 3000
+                        Raise(cfg.numGoAroundDistance, "OnValidated", EventArgs.Empty)
+                    End Using
+                    gConversationFileNewOnStartup = False
+                    gGoAroundDistance = 0
+
+                    gAppDataMgr = New AppDataMgr("AppData")
+                    Using main As New frmP2AMain
+                        main.Show()
+                        Application.DoEvents()
+                        Assert.True(gConversationFileNewOnStartup)
+                        Assert.Equal(3000.0, gGoAroundDistance)
+                    End Using
+                Finally
+                    gAppDataMgr.AppSettings = kept
+                    gAppDataMgr.SaveAppSettings()
+                    gConversationFileNewOnStartup = False
+                    gGoAroundDistance = goAround
+                    If gSim IsNot Nothing Then gSim.ShutDown()
+                    gSim = Nothing
+                End Try
+            End Sub)
+    End Sub
+
     ' A hotkey set for Say It fires on its first press as mono delivers it (the "was down" bit of
     ' lParam set), once while the key is held, and again on the next press.
     <Fact>

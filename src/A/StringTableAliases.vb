@@ -201,8 +201,9 @@ Friend NotInheritable Class ApplicationData
 End Class
 
 Friend NotInheritable Class P2ASettingNames
-    Friend Const CONVER_FILE_NEW_EACH_FLT As String = "{P2ASettingNames.CONVER_FILE_NEW_EACH_FLT}"
-    Friend Const DEFAULT_GO_AROUND_DISTANCE As String = "{P2ASettingNames.DEFAULT_GO_AROUND_DISTANCE}"
+    ' These two are the plain names the start-up reads them under (frmP2AMain.5.vb).
+    Friend Const CONVER_FILE_NEW_EACH_FLT As String = NameOf(gConversationFileNewOnStartup)
+    Friend Const DEFAULT_GO_AROUND_DISTANCE As String = NameOf(gGoAroundDistance)
     Friend Const VECTOR_DISTANCE As String = "{P2ASettingNames.VECTOR_DISTANCE}"
     Friend Const VECTOR_EXT_FINAL_DIST As String = "{P2ASettingNames.VECTOR_EXT_FINAL_DIST}"
 End Class
