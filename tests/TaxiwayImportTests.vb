@@ -126,6 +126,36 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' "Import and Update All" for P3D, with "Import New Airports From MkRWS XML" ticked, empties the
+    ' airports and puts back those of the folder's runways.xml, with their runways.
+    <Fact>
+    Public Sub P3DImportOfAllAirportsReloadsTheMakeRwysAirports()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        File.WriteAllText(Path.Combine(folder, "flight1.cfg"), "[General]")
+        File.WriteAllText(Path.Combine(folder, "flight1.bgl"), "")
+        File.WriteAllText(Path.Combine(folder, "runways.xml"),
+            "<data><ICAO id=""KHAF""><ICAOName>Half Moon Bay</ICAOName><Latitude>37.513428</Latitude><Longitude>-122.501144</Longitude>" &
+            "<Runway id=""12""><Len>5000</Len><Hdg>128.0</Hdg><Lat>37.517536</Lat><Lon>-122.507919</Lon></Runway></ICAO>" &
+            "<ICAO id=""KSFO""><ICAOName>San Francisco</ICAOName><Latitude>37.6</Latitude><Longitude>-122.3</Longitude></ICAO></data>")
+        File.WriteAllText(Path.Combine(folder, "g5.csv"), "KHAF,GA,1,37.514,-122.501,0,10,1" & vbLf)
+        WithWindow("KSFO", folder,
+            Sub(f)
+                f.tabsMain.SelectedTab = f.tabImportScenery
+                f.rbImportFromP3D.Checked = True
+                f.chkImportMkRWNewAirports.Checked = True
+                Try
+                    f.btnImportTaxiwaysFromAllAirports.PerformClick()
+                    WaitFor(f.bkgwkrReadAllTaxiways, "Taxiway Import")
+                Finally
+                    f.chkImportMkRWNewAirports.Checked = False
+                End Try
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Assert.Equal({"KHAF", "KSFO"}, db.Airports.Select(Function(a) a.ICAO_Code).OrderBy(Function(n) n))
+                    Assert.Equal("12", db.Airports.Single(Function(a) a.ICAO_Code = "KHAF").Runways.Single.Name)
+                End Using
+            End Sub)
+    End Sub
+
     ' An earth-centres XML with two centres replaces the centre controllers and their boundary
     ' points (kept to single precision), and Show ARTCC Airspace draws the two airspaces.
     <Fact>
