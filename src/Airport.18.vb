@@ -93,6 +93,10 @@ Partial Public Class Airport
                                 .Where(Function(e) e.ICAO_Code = ICAO_Code).Select(Function(w) w).FirstOrDefault
 
             If basedb_entity IsNot Nothing Then
+                ' The base context keeps the gates it read before: those since saved away from the
+                ' airport (the taxiway window saves through its own context) are read again, which
+                ' takes them off its Gates, the list GateList gives.
+                CType(FlightData.DB_Base, Infrastructure.IObjectContextAdapter).ObjectContext.Refresh(Core.Objects.RefreshMode.StoreWins, basedb_entity.Gates.ToList)
                 basedb_entity.baseDBContext = True
                 myDBContext = basedb_entity
                 TaxiPaths = basedb_entity.TaxiPaths

@@ -22,7 +22,6 @@ Partial Public Class frmTaxiwayGateMnt
     ''' <remarks></remarks>
     Private mListOfParkingAreas As List(Of ParkingAreaType)
     Private sCurGateType As String
-    Private mbComboGatesInitialized As Boolean
 
     Private Sub txtGateAirlineSearchTerm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtGateAirlineSearchTerm.KeyDown
         Dim lstAirlines, lstFound As List(Of Airline)
@@ -90,11 +89,11 @@ Partial Public Class frmTaxiwayGateMnt
     End Function
 
     ''' <summary>
-    ''' Does nothing until mbComboGatesInitialized is set; the same flag is what btnShowHideGates
-    ''' toggles on.
+    ''' Does nothing while the gates are hidden; ShowGates and HideGates set the flag that
+    ''' btnShowHideGates toggles on.
     ''' </summary>
     Private Sub UpdateGateDisplay()
-        If mbComboGatesInitialized Then
+        If _GatesDisplayed Then
             ' The parking-area list is rebuilt only when the gate-type selection changes;
             ' otherwise the previous list is reused.
             If comboGateTypes.SelectedItem <> sCurGateType Then
@@ -210,7 +209,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub btnShowHideGates_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnShowHideGates.Click
-        If mbComboGatesInitialized Then
+        If _GatesDisplayed Then
             HideGates()
         Else
             ShowGates()

@@ -67,9 +67,12 @@ Partial Public Class frmTaxiwayGateMnt
             Exit Sub
         End If
         _GatesDisplayed = True
+        ' Cleared first, as for the taxiways, so repeated Show calls draw each gate once; the gates
+        ' drawn are the displayed ones that the gate filters replace.
+        GMapClearOverlay(GMap1, GateOverlay)
 
-        Dim lstGates = CurAirport.GateList
-        For Each g In lstGates
+        mDisplayedGateList = CurAirport.GateList
+        For Each g In mDisplayedGateList
             Dim mkrM = AddGateMarker(g, GMarkerGoogleType.purple_dot)
         Next
         MakeAllPoints()

@@ -54,6 +54,42 @@ Public Class TaxiwayEditTests
             End Sub)
     End Sub
 
+    ' Show/Hide Gates draws each gate of the airport once, then hides them. Gate B20, deleted from
+    ' its right-click menu and saved, is gone from the program's airport once the window closes.
+    <Fact>
+    Public Sub ShowHideGatesTogglesAndADeletedGateStaysGone()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Assert.Contains("B20", FlightData.GetAirport("KSFO").GateList.Select(Function(g) g.GateName))
+                Try
+                    Using f = OpenTyped("KSFO")
+                        Dim gates = f.GMap1.Overlays.Single(Function(o) o.Id = "Parking").Markers
+                        Dim names = Function() String.Join(",", gates.Select(Function(m) m.ToolTipText).OrderBy(Function(n) n))
+                        f.btnShowHideGates.PerformClick()
+                        Assert.Equal("A1,B20,G91", names())
+                        f.btnShowHideGates.PerformClick()
+                        Assert.Equal("", names())
+                        f.btnShowHideGates.PerformClick()
+                        Dim b20 = gates.Single(Function(m) m.ToolTipText = "B20")
+                        Dim x = b20.LocalPosition.X + b20.Offset.X + b20.Size.Width \ 2, y = b20.LocalPosition.Y + b20.Offset.Y + b20.Size.Height \ 2
+                        GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.GMap1, {New MouseEventArgs(MouseButtons.None, 0, x, y, 0)})
+                        f.tsmiDeleteGate.PerformClick()
+                        f.btnSaveTaxiway.PerformClick()
+                        Assert.Equal("A1,G91", names())
+                        f.Close()
+                    End Using
+                    Assert.Equal({"A1", "G91"}, FlightData.GetAirport("KSFO").GateList.Select(Function(g) g.GateName))
+                Finally
+                    Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                        db.Gates.Single(Function(g) g.Name = "B20,AAL").Airport_Id = 1
+                        db.Airports.Single(Function(a) a.ICAO_Code = "KSFO").UserModified = False
+                        db.SaveChanges()
+                    End Using
+                End Try
+            End Sub)
+    End Sub
+
     ' An airport whose database holds no controllers (Oakland's unlinked here) is saved: the
     ' program's controllers of the same code belong to another context and stay out of it.
     <Fact>
