@@ -107,12 +107,13 @@ Public Class Gate
     Private _AssignedAirlines As List(Of Airline)
     Public ReadOnly Property AssignedAirlines As List(Of Airline)
         Get
-            ' Built lazily from the global Airlines list, matching on ICAO code. An empty cached
+            ' Built lazily from the global Airlines list, matching on ICAO code, in the gate's own
+            ' order of codes (StoreAirlineCodes then writes Name back unchanged). An empty cached
             ' list is rebuilt on every read.
             If _AssignedAirlines Is Nothing OrElse _AssignedAirlines.Count = 0 Then
                 Dim airlinecodes As List(Of String) = Me.AirlineCodes
                 If airlinecodes.Count > 0 Then
-                    _AssignedAirlines = (From al In Airlines Where airlinecodes.Contains(al.ICAO_Code) Select al).ToList
+                    _AssignedAirlines = (From al In Airlines Where airlinecodes.Contains(al.ICAO_Code) Order By airlinecodes.IndexOf(al.ICAO_Code) Select al).ToList
                 Else
                     _AssignedAirlines = New List(Of Airline)
                 End If
