@@ -72,7 +72,8 @@ Partial Public Class ucMap
         ' update.
         UIAction(GMap1, Sub(c) c.SuspendLayout())
 
-        ' Every aircraft on the ground (parked, taxiing or crossing) gets a marker.
+        ' Every aircraft on the ground (parked, taxiing or crossing) gets a marker, on the overlay
+        ' RemoveAIGroundMarkers takes it off again when the aircraft leaves.
         For Each CurSimAcft As simAIAcft In gNewGroundTraffic.Where(Function(Acft) Acft.Type <> AITrafficType.Airborne)
             Dim mk As New GMapMarkerX(CurSimAcft.Position.GMapPoint, LghtBlue, 14, CurSimAcft.HeadingTrue)
             CurSimAcft.Marker = mk
@@ -80,7 +81,7 @@ Partial Public Class ucMap
 
             AddHandler CurSimAcft.AITrafficPositionChanged, AddressOf UpdateAITrafficMarkerPosition
             AddHandler CurSimAcft.AITrafficAirborneChanged, AddressOf UpdateMarkerWithBestBmp
-            GMapAddMarkerToOverlay(GMap1, AISurfaceTrafficOverlay, mk)
+            GMapAddMarkerToOverlay(GMap1, gOverlayAiGndAcft, mk)
 
         Next
 
