@@ -271,7 +271,9 @@ Partial Public Class frmAptInfo
                 bsAirport.DataSource = apt
                 bsAirport.ResetBindings(False)
                 ' Mono's BindingSource drops the designer's DataMember when DataSource is set after it
-                ' (bsRunway then lists the airport itself): the runways are bound again from the new airport.
+                ' (bsRunway then lists the airport itself): the runways are bound again from the new airport,
+                ' from the first runway (mono keeps the old position, past the end of the one-item list in between).
+                bsRunway.Position = 0
                 bsRunway.DataMember = ""
                 bsRunway.DataMember = "Runways"
 

@@ -18,4 +18,25 @@ Public Class AirportInfoTests
                 End Using
             End Sub)
     End Sub
+
+    ' After Next on San Francisco's runways, another airport typed with Enter shows its own
+    ' runways from the first.
+    <Fact>
+    Public Sub TypedAirportAfterNextShowsItsRunways()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New frmAptInfo
+                    f.Show()
+                    f.Airport = FlightData.GetAirport("KSFO", True, True)
+                    f.TabControl1.SelectedTab = f.tabRunways
+                    f.btnRunwayNext.PerformClick()
+                    f.txtIdentifier.Text = "KOAK"
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.txtIdentifier, {New KeyEventArgs(Keys.Enter)})
+                    Assert.Equal("KOAK", f.Airport.Identifier)
+                    Assert.Equal(6, f.bsRunway.Count)
+                    Assert.Equal(0, f.bsRunway.Position)
+                End Using
+            End Sub)
+    End Sub
 End Class
