@@ -92,6 +92,8 @@ Partial Public Class ucFltPln
 
         If FltPlan IsNot Nothing Then
             gLoadNewFltPln = True
+            ' mono's grid moves to the route's old row while it rebinds, past the end of a shorter plan.
+            bsRoute.Position = 0
             bsFltPln.DataSource = FltPlan
             ' mono's BindingSource drops the route member the designer names before its source; it is
             ' named again once a plan is there (on Windows it is kept, and this changes nothing).
