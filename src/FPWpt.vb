@@ -115,7 +115,8 @@ Public Class FPWpt
         If Vor.Position IsNot Nothing Then Position = New GeoPoint(Vor.Position)
         Type = FPWaypointType.VOR
         Tag = Vor
-        Fix = Vor
+        Fix = FlightData.GetNearestNavFix(Vor.Identifier, Position)
+        If Fix IsNot Nothing Then NavFix_Id = Fix.Id
         If Vor.MagVar.HasValue Then MagVar = Vor.MagVar.Value
         CountryCode = Vor.CountryCode
     End Sub
@@ -128,7 +129,8 @@ Public Class FPWpt
         If Ndb.Position IsNot Nothing Then Position = New GeoPoint(Ndb.Position)
         Type = FPWaypointType.NDB
         Tag = Ndb
-        Fix = Ndb
+        Fix = FlightData.GetNearestNavFix(Ndb.Identifier, Position)
+        If Fix IsNot Nothing Then NavFix_Id = Fix.Id
         If Ndb.MagVar.HasValue Then MagVar = Ndb.MagVar.Value
         CountryCode = Ndb.CountryCode
     End Sub
@@ -277,6 +279,10 @@ Public Class FPWpt
     ''' The procedure or airway the waypoint belongs to (SIDPlan, STARPlan, ApproachPlan, Airway ...).
     ''' </summary>
     <XmlIgnore> Public Property Owner As Object
+    ''' <summary>
+    ''' The nav fix the airway look-ups take (for a VOR or NDB, the station's fix); an airport or
+    ''' runway waypoint holds its airport or runway.
+    ''' </summary>
     <XmlIgnore> Public Property Fix As Object
     <XmlIgnore> Public Property PreviousWaypoint As FPWpt
     <XmlIgnore> Public Property SubsequentWaypoint As FPWpt

@@ -223,7 +223,9 @@ Partial Public Class ucFltPln
                     Exit Sub
                 Else
                     aFPL.AddAirway(FixNavFix, _frmAirwaySelect.SelectedToWaypoint, _frmAirwaySelect.SelectedAirway)
-                    gOnGPSFlightPlanChanged(bsFltPln.Current)
+                    ' AddAirway takes the from-fix out of the route and adds the airway's fixes to the
+                    ' plan's own waypoints: the route is built again from them.
+                    PlanChanged(aFPL)
                 End If
 
             Case DEL_
