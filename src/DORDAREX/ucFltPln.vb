@@ -306,6 +306,8 @@ Partial Public Class ucFltPln
 
         If i > -1 Then
             UIAction(dgvFltPln, Sub(C As Control) CType(C, DataGridView).ClearSelection())
+            ' mono's grid moves to the new position at once: it takes a rebuilt route's rows first.
+            bsRoute.ResetBindings(False)
             ' Moving to 0 first guarantees that the move to i raises PositionChanged even if i was
             ' already current. The handler ignores position 0.
             bsRoute.Position = 0    'reset (redundant?)
