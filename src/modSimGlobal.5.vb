@@ -184,16 +184,20 @@ Partial Public Module modSimGlobal
                                   Select wpt).FirstOrDefault
         If DirectWpt Is Nothing Then
             If DirectToWpt.Type = FPWaypointType.Airport Then
-                ' An airport target gets a fresh plan. On the ground it departs from the nearest
-                ' airport; airborne it starts at the current position.
-                TempFPL = New FltPlan With {.Name = $"DIRECT {DirectToWpt.Identifier}", .Type = CurFPL.Type}
+                ' An airport target gets a fresh plan at the plan's ground speed and the direct-to
+                ' altitude, departing from the nearest airport (a route is built only between two
+                ' airports); airborne it goes on from the current position. Its route is built
+                ' here, as Validate below does not build it.
+                TempFPL = New FltPlan With {.Name = $"DIRECT {DirectToWpt.Identifier}", .Type = CurFPL.Type, .PlanGrndSpeed = CurFPL.PlanGrndSpeed, .CruiseAltitude = FL}
                 DirectWpt = DirectToWpt
                 If gAcft.OnGround Then
                     TempFPL.DepartureAirport = gAcft.NearestLandAirport
                 Else
+                    TempFPL.DepartureAirport = gAcft.NearestLandAirport
                     TempFPL.ActiveRouteWpts.Add(DirectToPos)
                 End If
                 TempFPL.DestinationAirport = FlightData.GetAirport(DirectToWpt.Identifier, True, True)
+                TempFPL.BuildFPRoute(False)
             Else
                 Dim rng As Double = gAcft.Position.HSphereRangeBetween(DirectToWpt.Position)
 
