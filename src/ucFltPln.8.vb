@@ -67,6 +67,7 @@ Partial Public Class ucFltPln
         fp.Load(dlgOpen.FileName)
         gGPSFlightPlan = fp
         LoadFlightPlan(fp)
+        InitFlightPlan(fp)
         gOnGPSFlightPlanChanged(fp)
     End Sub
 
@@ -89,6 +90,7 @@ Partial Public Class ucFltPln
         End Select
         gGPSFlightPlan = fp
         LoadFlightPlan(fp)
+        InitFlightPlan(fp)
         PlanChanged(fp)
     End Sub
 
