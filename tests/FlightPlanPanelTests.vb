@@ -20,17 +20,45 @@ Public Class FlightPlanPanelTests
         Return panel
     End Function
 
-    ''' <summary>Once a window of the kind is shown (a modal dialog), the action runs on it.</summary>
-    Private Shared Sub WhenShown(Of T As Form)(act As Action(Of T))
+    ''' <summary>Once a window of the kind is shown (a modal dialog) and ready, the action runs on it.</summary>
+    Private Shared Sub WhenShown(Of T As Form)(act As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
-                                 Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                 Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (ready Is Nothing OrElse ready(x)))
                                  If f Is Nothing Then Return
                                  tmr.Stop()
                                  act(f)
                              End Sub
         tmr.Start()
     End Sub
+
+    ''' <summary>The control's event as a user's click or key raises it (OnClick, OnKeyDown ...).</summary>
+    Private Shared Sub Raise(c As Control, onEvent As String, e As EventArgs)
+        c.GetType.GetMethod(onEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {e.GetType}, Nothing).Invoke(c, {e})
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action answering, as a user does, its open-file dialog with the file and its message
+    ''' boxes (a short plan's top-of-descent notice) with OK.
+    ''' </summary>
+    Private Shared Sub Answering(file As String, act As Action)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.Cast(Of Form).Where(Function(d) d.Visible AndAlso (d.Text = "Open" OrElse d.GetType.Name.Contains("MessageBox"))).ToList
+                                       Dim all = AllControls(dlg).ToList
+                                       If dlg.Text = "Open" Then all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                       Dim ok = all.OfType(Of Button).First(Function(b) {"OK", "Open"}.Contains(b.Text.Replace("&", "")))
+                                       dlg.BeginInvoke(New Action(AddressOf ok.PerformClick))
+                                   Next
+                               End Sub
+            t.Start()
+            act()
+        End Using
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
+    End Function
 
     ' File on the plan panel validates the plan and files it with ATC, so that Clearance Delivery
     ' (118.2) gives the clearance for it.
@@ -108,6 +136,109 @@ Public Class FlightPlanPanelTests
                 Assert.Equal({"KSFO", "SJC", "OSI", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
                 Assert.Equal("SJC", CType(panel.bsRoute.Current, FPWpt).Identifier)
                 gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
+    ' A saved plan loaded while a late row of a longer plan is selected (past the loaded plan's
+    ' last row) shows its own rows, which can be selected.
+    <Fact>
+    Public Sub PlanLoadsOverALateRowOfALongerOne()
+        RunWithin(60,
+            Sub()
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".xml")
+                FlightPlanTests.BayPlan().Save(file)
+                Try
+                    Dim plan = FlightPlanTests.BayPlan()
+                    plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+                    plan.AddWaypoint("SJC", New GeoPoint(37.37F, -121.95F))
+                    Dim panel = ShowPanel(plan)
+                    panel.dgvFltPln.CurrentCell = panel.dgvFltPln.Rows(plan.Route.Count - 1).Cells(1)
+                    Answering(file, AddressOf panel.btnFPLLoad.PerformClick)
+                    Assert.Equal({"KSFO", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
+                    panel.dgvFltPln.CurrentCell = panel.dgvFltPln.Rows(2).Cells(1)
+                    Assert.Equal("KSJC", CType(panel.bsRoute.Current, FPWpt).Identifier)
+                Finally
+                    IO.File.Delete(file)
+                    gGPSFlightPlan = Nothing
+                End Try
+            End Sub)
+    End Sub
+
+    ' RoutAdd on the plan's VOR SAU offers its airway V27 to the fixes along it (not SAU itself);
+    ' Load with OSI adds V27's fixes after SAU.
+    <Fact>
+    Public Sub AirwayIsAddedFromAVor()
+        RunWithin(60,
+            Sub()
+                Dim plan = DirectPlan()
+                plan.AddWaypoint(FlightData.GetNearestVOR("SAU", plan.DepartureAirport.Position))
+                Dim panel = ShowPanel(plan)
+                panel.bsRoute.Position = 1
+                Dim offered As New List(Of String)
+                WhenShown(Of frmAirwaySelect)(Sub(f)
+                                                  Dim list = f.ucAirwaySelect1.listToWaypoints
+                                                  offered.AddRange(list.Items.Cast(Of Object).Select(AddressOf list.GetItemText))
+                                                  list.SelectedIndex = list.FindStringExact("OSI")
+                                                  f.ucAirwaySelect1.btnLoad.PerformClick()
+                                              End Sub, Function(f) f.ucAirwaySelect1.Label1.Text <> "Select Airway")
+                Answering(Nothing, AddressOf panel.btnWptAdd.PerformClick)
+                Assert.DoesNotContain("SAU", offered)
+                Assert.Equal({"KSFO", "SAU", "SFO", "OSI", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+                gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
+    ' Appr on a plan from San Jose via MENLO: ILS 28L with its MENLO transition joins the route
+    ' with its fixes DUMBA and AXMUL and the runway threshold.
+    <Fact>
+    Public Sub IlsApproachJoinsWithItsFixes()
+        RunWithin(60,
+            Sub()
+                Dim plan = DirectPlan()
+                plan.DepartureAirport = FlightData.GetAirport("KSJC")
+                plan.DestinationAirport = FlightData.GetAirport("KSFO")
+                plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+                Dim panel = ShowPanel(plan)
+                WhenShown(Of frmAPPRs)(Sub(f)
+                                           f.cbRunways.SelectedItem = "28L"
+                                           Raise(f.cbRunways, "OnSelectionChangeCommitted", EventArgs.Empty)
+                                           f.cbTransitions.SelectedItem = "MENLO"
+                                           f.btnLoad.PerformClick()
+                                       End Sub)
+                Answering(Nothing, AddressOf panel.btnAPPRAdd.PerformClick)
+                Assert.Equal({"KSJC", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, plan.Route.Select(Function(w) w.Identifier))
+                gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
+    ' Direct to an airport (KOAK) from San Francisco, on the ground and then airborne, gives a new
+    ' plan whose route runs to it, shown in the pane.
+    <Fact>
+    Public Sub DirectToAnAirportGivesARouteToIt()
+        RunWithin(90,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim panel = ShowPanel(New FltPlan)
+                    For Each airborne In {False, True}
+                        FSUIPC.SimulatedSim.OnGround = Not airborne
+                        FSUIPC.SimulatedSim.AltitudeFeet = If(airborne, 3000, 13)
+                        LetTheSimulatorLinkRun()
+                        WhenShown(Of frmDirectTo)(Sub(f)
+                                                      Raise(f.lblAPT, "OnClick", EventArgs.Empty)
+                                                      f.txtIdentifier.Text = "KOAK"
+                                                      Raise(f.txtIdentifier, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                                                      Raise(f.btnLoad, "OnClick", EventArgs.Empty)
+                                                  End Sub)
+                        Using dlg As New frmDirectTo With {.DirectFPL = New FltPlan}
+                            dlg.ShowDialog()
+                        End Using
+                        Assert.Equal({"KSFO", "KOAK"}, {gGPSFlightPlan.Route.First.Identifier, gGPSFlightPlan.Route.Last.Identifier})
+                        Assert.Equal(gGPSFlightPlan.Route.Count, panel.dgvFltPln.RowCount)
+                    Next
+                Finally
+                    EndSession()
+                End Try
             End Sub)
     End Sub
 
