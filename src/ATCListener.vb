@@ -993,17 +993,16 @@ Public Class ATCListener
         PilotConfirmSpeechRecognitionWasCorrect(e.Result)
     End Sub
     ''' <summary>
-    ''' mTransmitting stays set until RadioStack_PropertyChanged sees the active COM frequency
-    ''' change. Until then Listen ignores push-to-talk. If no controller is assigned, the first
-    ''' frequency in the last sentence is parsed. Among controllers on that frequency within 75 of
-    ''' the aircraft, the one with the smallest Position value is picked.
+    ''' mTransmitting is set only when there is a controller to tune, and then stays set until
+    ''' RadioStack_PropertyChanged sees the active COM frequency change. Until then Listen ignores
+    ''' push-to-talk. If no controller is assigned, the first frequency in the last sentence is
+    ''' parsed. Among controllers on that frequency within 75 of the aircraft, the one with the
+    ''' smallest Position value is picked.
     ''' </summary>
     Private Sub SetFrequencyAssignedByATC()
 
         'This Proc is to address the situation where the ATC frequency
         'is modified and not read back correctly, or read back incorrectly.
-
-        mTransmitting = True
 
         Try
 
@@ -1020,6 +1019,7 @@ Public Class ATCListener
                     End If
                 End If
             End If
+            mTransmitting = gATC.AssignedATCController IsNot Nothing
 
             'Tune the controller to where the pilot read back
             If gRadioStack.StandbyComController Is Nothing OrElse gATC.AssignedFreq <> gRadioStack.StandbyComController.Freq Then

@@ -83,6 +83,28 @@ Public Class VoiceATCTests
             End Sub)
     End Sub
 
+    ' A radio check answered on the tuned frequency (no controller has the flight yet) leaves
+    ' push-to-talk working: the next press starts the recogniser.
+    <Fact>
+    Public Sub PushToTalkListensAfterARadioCheck()
+        RunWithin(60,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim cs = getPhoneticCallSign(False)
+                    Assert.Contains("loud and clear", Say("Clearance Delivery " & cs & " radio check"))
+                    HearOut()
+
+                    gATCListener.Listen(Nothing, EventArgs.Empty)
+
+                    Assert.True(gATCListener.Listening)
+                    gATCListener.StopListening(Nothing, EventArgs.Empty)
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ' The airport's ATIS broadcast names the airport with its information letter and reads the
     ' simulator's weather.
     <Fact>
