@@ -86,6 +86,9 @@ Partial Public Module modGlobalSpeech
     End Sub
 
     Public Sub OnATISSpeakComplete(sender As Object, e As StoppedEventArgs)
+        ' The stop of a player already replaced (a retune to another ATIS started a new broadcast
+        ' before it arrived) is not the end of the broadcast now playing.
+        If sender IsNot mSpeechWaveOut Then Exit Sub
         TTS_Speaking = False
         ' The text is rebuilt before each repeat, so a new letter or weather is heard on the next
         ' pass.

@@ -48,7 +48,7 @@ Module modTTSGlobal
     Public gSpeechRateATIS As Integer
 
     'Local Module variables------------------------
-    Private mSpeechWaveOut As NAudio.Wave.WaveOutEvent
+    Friend mSpeechWaveOut As NAudio.Wave.WaveOutEvent
     Private speechSynthesizerPilot As System.Speech.Synthesis.SpeechSynthesizer
     Private speechSynthesizerPhrase As System.Speech.Synthesis.SpeechSynthesizer
     ''' <summary>

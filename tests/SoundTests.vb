@@ -134,6 +134,33 @@ Public Class SoundTests
             End Sub)
     End Sub
 
+    ' COM1 retuned from San Francisco's ATIS straight to Oakland's: Oakland's broadcast is played
+    ' to its end before it is said again, not restarted over and over.
+    <Fact>
+    Public Sub AtisRetunedToAnotherAtisIsPlayedToItsEnd()
+        RunWithin(90,
+            Sub()
+                Dim providesAtis = gP2AProvidesATIS
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    gP2AProvidesATIS = True ' the setting's default, as the start-up loads it
+                    gRadioStack.Com1Freq = 118.85F
+                    Assert.True(PumpUntil(Function() Played().Count > 0, 10))
+                    Dim before = Played().Count
+                    Dim spoken = Function() Played().Skip(before).Where(Function(t) t > TimeSpan.FromSeconds(0.5)).ToList
+
+                    gRadioStack.Com1Freq = 133.775F
+
+                    Assert.True(PumpUntil(Function() spoken().Count >= 2, 60))
+                    Assert.True(spoken()(0) > TimeSpan.FromSeconds(10))
+                Finally
+                    If gRadioStack IsNot Nothing Then gRadioStack.Com1Freq = 118.2F
+                    gP2AProvidesATIS = providesAtis
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ''' <summary>How long each sound played so far sounds (all, or those of one sample rate), in the order played.</summary>
     Private Function Played(Optional sampleRate As Integer = 0) As List(Of TimeSpan)
         Dim sounds As New List(Of TimeSpan)
