@@ -114,7 +114,7 @@ Partial Public Class frmP2AMain
     Private Sub LateBindControls()
 
         ' Binding sources are set only for objects that exist; aircraft binding also requires a
-        ' simulator.
+        ' simulator. The STAR and approach labels follow the ATC object's change events.
         If gSim IsNot Nothing Then
             If gAcft IsNot Nothing Then
                 bsAcft.DataSource = gAcft
@@ -128,6 +128,11 @@ Partial Public Class frmP2AMain
         If gSimStatus IsNot Nothing Then
             bsSimStatus.DataSource = gSimStatus
 
+        End If
+        If gATC IsNot Nothing Then
+            bsATCFlt.DataSource = gATC
+            AddHandler gATC.AssignedSTARChanged, Sub(name) UIAction(lblAssgnSTAR, Sub(c As Control) c.Text = name)
+            AddHandler gATC.AssignedAPPRChanged, Sub(name) UIAction(lblAssgnAPPR, Sub(c As Control) c.Text = name)
         End If
     End Sub
 

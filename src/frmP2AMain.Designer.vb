@@ -904,6 +904,10 @@ Partial Class frmP2AMain
     Me.btnNav2Channel.TextImageRelation = System.Windows.Forms.TextImageRelation.TextAboveImage
     Me.btnNav2Channel.UseVisualStyleBackColor = True
     '
+    'bsATCFlt
+    '
+    Me.bsATCFlt.DataSource = GetType(P2A2021.ATC)
+    '
     'lblAssignedFreqTitle
     '
     Me.lblAssignedFreqTitle.AutoSize = True
@@ -919,6 +923,7 @@ Partial Class frmP2AMain
     'lblAssignedFreq
     '
     Me.lblAssignedFreq.AutoSize = True
+    Me.lblAssignedFreq.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsATCFlt, "AssignedFreq", True))
     Me.lblAssignedFreq.Dock = System.Windows.Forms.DockStyle.Fill
     Me.lblAssignedFreq.ForeColor = System.Drawing.Color.White
     Me.lblAssignedFreq.Location = New System.Drawing.Point(128, 92)
