@@ -106,7 +106,8 @@ Partial Public Class frmP2AMain
 
     ''' <summary>
     ''' The GPS screen follows the main one-second timer (the timer only ticks with a simulator that
-    ''' is not paused).
+    ''' is not paused): it shows the waypoint the GPS's own tracking has sequenced on passage
+    ''' (gGPS.onSecondTimerFired), with no nearest-waypoint search.
     ''' </summary>
     Private Sub InitTimer()
         RemoveHandler gMainSecondTimerFired, AddressOf OnMainSecondTimerFired
@@ -114,7 +115,7 @@ Partial Public Class frmP2AMain
     End Sub
 
     Private Sub OnMainSecondTimerFired()
-        UpdateGPSPanels(gGPSFlightPlan)
+        UIBindingSourceAction(bsGPS, AddressOf UpdateBindingSource)
     End Sub
 
     ''' <summary>

@@ -49,4 +49,54 @@ Public Class MainWindowConnectTests
                 End Using
             End Sub)
     End Sub
+
+    ' Cleared for take-off on San Francisco's 28R with the plan to San Jose: on the climb-out 1 NM
+    ' off the runway the GPS's next waypoint (the main window's one-second timer) is still OSI, and
+    ' it moves on to San Jose only as OSI is passed.
+    <Fact>
+    Public Sub NextWaypointMovesOnOnlyAsTheFixIsPassed()
+        RunWithin(120,
+            Sub()
+                Assert.True(FlightData.Init())
+                FSUIPC.SimulatedSim.Reset()
+                Dim rwy = FlightData.GetAirport("KSFO").GetRunway("28R")
+                Dim hdg = CSng(rwy.Heading.Value + FlightData.GetAirport("KSFO").MagVar.Value)
+                Dim fly = Sub(pos As GeoPoint, feet As Integer, course As Single)
+                              FSUIPC.SimulatedSim.OnGround = feet < 100
+                              FSUIPC.SimulatedSim.AltitudeFeet = feet
+                              FSUIPC.SimulatedSim.HeadingTrue = course
+                              FSUIPC.SimulatedSim.IASKnots = 120
+                              FSUIPC.SimulatedSim.Latitude = pos.Latitude
+                              FSUIPC.SimulatedSim.Longitude = pos.Longitude
+                              LetTheSimulatorLinkRun()
+                              LetTheSimulatorLinkRun()
+                          End Sub
+                FSUIPC.SimulatedSim.Latitude = rwy.Position.Latitude
+                FSUIPC.SimulatedSim.Longitude = rwy.Position.Longitude
+                FSUIPC.SimulatedSim.GroundElevationFeet = 13
+                Using main As New frmP2AMain
+                    Try
+                        main.Show()
+                        Application.DoEvents()
+                        gGPSFlightPlan = FlightPlanTests.BayPlan()
+                        main.btnConnect.PerformClick()
+                        gATCFlt.State.State = FlightState.TakeoffIFR
+                        fly(rwy.Position, 13, hdg)
+                        Dim osi = gGPSFlightPlan.Route(1).Position
+                        Dim outbound = Geo.GetLatLonOfRadialDistanceNM(rwy.Position, hdg, 1)
+                        fly(outbound, 300, hdg)
+                        Assert.Equal("OSI", main.btnWPT.BotText)
+
+                        Dim course = Geo.GetTrueCourseDegrees(outbound, osi)
+                        fly(Geo.GetLatLonOfRadialDistanceNM(outbound, course, 6), 3500, course)
+                        Assert.Equal("OSI", main.btnWPT.BotText)
+                        fly(osi, 6000, course)
+                        Assert.Equal("KSJC", main.btnWPT.BotText)
+                        main.btnConnect.PerformClick()
+                    Finally
+                        EndSession()
+                    End Try
+                End Using
+            End Sub)
+    End Sub
 End Class
