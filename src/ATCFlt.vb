@@ -96,14 +96,21 @@ Public Class ATCFlt
     End Sub
 
     ''' <summary>
-    ''' Once a second (gMainSecondTimerFired): picks an active waypoint when none is set and runs the
-    ''' triggers of the current state.
+    ''' Once a second (gMainSecondTimerFired): picks an active waypoint when none is set, or moves it
+    ''' on as the GPS's tracking (whose tick runs first) sequences on passage, and runs the triggers
+    ''' of the current state.
     ''' </summary>
     Public Sub onSecondTimerFired()
         If gSim Is Nothing OrElse gAcft Is Nothing Then Return
         Try
             If NextWaypoint Is Nothing AndAlso gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.Route IsNot Nothing AndAlso gATCFlightPlan.Route.Count > 1 Then
                 SetNearestActiveWaypoint()
+            ElseIf gATCFlightPlan IsNot Nothing AndAlso gGPS.NextWaypoint IsNot Nothing Then
+                ' Once the GPS has passed this fix, its waypoint is a later one of the ATC route (the
+                ' same fix, by Equals); in the approach states the GPS shows this one, which stays.
+                Dim idx As Integer = gATCFlightPlan.Route.IndexOf(NextWaypoint)
+                Dim gpsIdx As Integer = gATCFlightPlan.Route.IndexOf(gGPS.NextWaypoint)
+                If idx >= 0 AndAlso gpsIdx > idx Then SetNextWaypoint(gATCFlightPlan.Route(gpsIdx))
             End If
             State.CheckActiveTriggers()
         Catch ex As Exception

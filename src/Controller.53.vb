@@ -1355,7 +1355,10 @@ Partial Public Class Controller
         If gATC.AssignedApproach IsNot Nothing AndAlso gATC.AssignedApproach.ActiveWaypoints.Count > 0 Then alt = Math.Max(alt, CInt(gATC.AssignedApproach.ActiveWaypoints.First.FirstAltitude))
         alt = CInt(Math.Ceiling(alt / 1000.0) * 1000)
         If gATC.AssignedAltitude > 0 AndAlso alt >= gATC.AssignedAltitude Then alt = gATC.AssignedAltitude
+        ' Both, as an assignment is made: a new altitude left from an earlier climb would be given
+        ' again by the off-altitude check once cleared for the approach.
         gATC.AssignedAltitude = alt
+        gATC.NewAssignedAltitude = alt
         gATCFlt.State.State = FlightState.APPRDescent
         msg &= "," & GetAllowDescentText(True, Nothing, False)
         ocResponse &= ", descend and maintain " & gATC.SpokenAssignedAltitude(TransitionAltitude)

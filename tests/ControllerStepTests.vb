@@ -148,6 +148,53 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' Cleared for the plan, told by Departure to climb to the cruise altitude and flown past OSI on
+    ' the main window's one-second ticks: the controllers' next waypoint moves on to San Jose with
+    ' the GPS's. Cleared for the approach while still level and handed to the tower, the flight
+    ' hears no "climb" (to the altitude Departure gave).
+    <Fact>
+    Public Sub ControllersWaypointMovesOnPastTheFixAndNoClimbOnTheApproach()
+        InSession(
+            Sub()
+                AddHandler gMainSecondTimerFired, AddressOf gGPS.onSecondTimerFired
+                AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
+                Try
+                    Dim cs = getPhoneticCallSign(False)
+                    ' the altitude tolerance and level-off rate the start-up loads (frmP2AMain.7, defaults)
+                    gAltVar = 150
+                    gAltChgRate = 400
+                    gRadioStack.Com1Freq = 118.2F
+                    Say("Clearance Delivery " & cs & " request IFR clearance")
+                    Say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs)
+                    gATCFlt.State.State = FlightState.TakeoffIFR
+                    gOnMainSecondTimerFired()
+                    Dim osi = gATCFlightPlan.Route(1).Position
+                    Dim course = Geo.GetTrueCourseDegrees(osi, gATCFlightPlan.Route(2).Position)
+                    FSUIPC.SimulatedSim.HeadingTrue = course
+                    gATCFlt.State.State = FlightState.DepartureIFR
+                    MoveTo(Geo.GetLatLonOfRadialDistanceNM(osi, course + 180, 3), 4000)
+                    gRadioStack.Com1Freq = 135.1F
+                    Say("Departure " & cs & " with you at four thousand")
+                    gATCFlt.State.State = FlightState.EnRouteIFR
+                    For Each nm In {1.0F, 0.0F}
+                        MoveTo(Geo.GetLatLonOfRadialDistanceNM(osi, course + 180, nm), 6000)
+                        gOnMainSecondTimerFired()
+                    Next
+                    Assert.Equal("KSJC", gATCFlt.NextWaypoint.Identifier)
+
+                    MoveTo(New GeoPoint(37.37F, -121.97F), 4000)
+                    gRadioStack.Com1Freq = 120.1F
+                    Say("Approach " & cs & " with you at four thousand")
+                    Dim cleared = Say("descend and maintain " & gATC.SpokenAssignedAltitude(18000) & " " & cs)
+                    Assert.Equal(FlightState.ClearedForApproach, gATCFlt.State.State)
+                    Assert.DoesNotContain("limb", cleared & Say("contact tower one two four point zero " & cs) & Tower())
+                Finally
+                    RemoveHandler gMainSecondTimerFired, AddressOf gGPS.onSecondTimerFired
+                    RemoveHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
+                End Try
+            End Sub)
+    End Sub
+
     ' A call that only names a facility: the ground controller answers for itself with "standby" and
     ' says an approach controller is not on its frequency.
     <Fact>
