@@ -67,7 +67,9 @@ Partial Public Class Airspace
         Get
             If _Polygon Is Nothing Then
                 Dim Lst As New List(Of PointF)
-                For Each BndryPt As BoundaryPoint In Me.BoundaryPoints
+                ' The points in the order they were stored (by Id): the database gives a loaded
+                ' collection in no set order, and a ring out of order crosses itself.
+                For Each BndryPt As BoundaryPoint In Me.BoundaryPoints.OrderBy(Function(b) b.Id)
                     Dim PntLL As New PointF(BndryPt.Position_Latitude, BndryPt.Position_Longitude)
                     Lst.Add(PntLL)
                 Next
