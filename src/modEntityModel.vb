@@ -50,7 +50,8 @@ Partial Public Class Airspace
         Get
             If _GMap_Polygon Is Nothing Then
                 Dim Lst As New List(Of GMap.NET.PointLatLng)
-                For Each BndryPt As BoundaryPoint In Me.BoundaryPoints
+                ' In the order they were stored, as Polygon below.
+                For Each BndryPt As BoundaryPoint In Me.BoundaryPoints.OrderBy(Function(b) b.Id)
                     Dim PntLL As New GMap.NET.PointLatLng(BndryPt.Position_Latitude, BndryPt.Position_Longitude)
                     Lst.Add(PntLL)
                 Next
