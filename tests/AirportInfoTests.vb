@@ -32,7 +32,7 @@ Public Class AirportInfoTests
                     f.TabControl1.SelectedTab = f.tabRunways
                     f.btnRunwayNext.PerformClick()
                     f.txtIdentifier.Text = "KOAK"
-                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.txtIdentifier, {New KeyEventArgs(Keys.Enter)})
+                    Raise(f.txtIdentifier, "OnKeyDown", New KeyEventArgs(Keys.Enter))
                     Assert.Equal("KOAK", f.Airport.Identifier)
                     Assert.Equal(6, f.bsRunway.Count)
                     Assert.Equal(0, f.bsRunway.Position)

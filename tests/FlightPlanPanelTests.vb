@@ -32,11 +32,6 @@ Public Class FlightPlanPanelTests
         tmr.Start()
     End Sub
 
-    ''' <summary>The control's event as a user's click or key raises it (OnClick, OnKeyDown ...).</summary>
-    Private Shared Sub Raise(c As Control, onEvent As String, e As EventArgs)
-        c.GetType.GetMethod(onEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {e.GetType}, Nothing).Invoke(c, {e})
-    End Sub
-
     ''' <summary>
     ''' Runs the action answering, as a user does, its open-file dialog with the file and its message
     ''' boxes (a short plan's top-of-descent notice) with OK.
@@ -55,10 +50,6 @@ Public Class FlightPlanPanelTests
             act()
         End Using
     End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
-    End Function
 
     ' File on the plan panel validates the plan and files it with ATC, so that Clearance Delivery
     ' (118.2) gives the clearance for it.
@@ -124,7 +115,7 @@ Public Class FlightPlanPanelTests
                                                 WhenShown(Of dlgAlphaPad)(Sub(pad)
                                                                               pad.Value = "SJC"
                                                                               ' Its Enter key (a drawn button, clicked as a user clicks it).
-                                                                              GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pad.btnAlphaPadEnter, {EventArgs.Empty})
+                                                                              Raise(pad.btnAlphaPadEnter, "OnClick", EventArgs.Empty)
                                                                           End Sub)
                                                 f.btnInsertAfter.PerformClick()
                                             End Sub)

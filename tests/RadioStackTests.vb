@@ -9,10 +9,6 @@ Public Class RadioStackTests
         Raise(c, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
     End Sub
 
-    Private Shared Sub Raise(c As Control, name As String, e As EventArgs)
-        GetType(Control).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {e})
-    End Sub
-
     ' Opens the number pad through a display's click and types the keys on it ("-" is the +/- key).
     Private Shared Sub EnterOnPad(display As Control, keys As String)
         Dim t As New Timer With {.Interval = 200}

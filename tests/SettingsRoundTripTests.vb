@@ -3,10 +3,6 @@ Imports P2A2021
 
 Public Class SettingsRoundTripTests
 
-    Private Shared Sub Raise(target As Object, onEvent As String, e As EventArgs)
-        target.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {e})
-    End Sub
-
     ' Settings changed in the running program (settings window, hotkey dialog, On Top, the window's
     ' size, place and splitters, saved when it closes) come back when the program starts again on
     ' the same settings file.

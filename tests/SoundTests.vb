@@ -191,7 +191,7 @@ Public Class SoundTests
 
     ''' <summary>A choice committed in a list, as the user's click commits it.</summary>
     Private Shared Sub Commit(list As ComboBox)
-        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {EventArgs.Empty})
+        Raise(list, "OnSelectionChangeCommitted", EventArgs.Empty)
     End Sub
 
     ''' <summary>Brings the settings tab holding the control to the front, as the user does to reach it.</summary>

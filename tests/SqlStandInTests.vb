@@ -122,8 +122,4 @@ Public Class SqlStandInTests
             End Sub
         t.Start()
     End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
-    End Function
 End Class

@@ -9,7 +9,7 @@ Public Class TaxiwayEditTests
         f.Show()
         Application.DoEvents()
         f.txtICAO.Text = icao
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.txtICAO, {New KeyEventArgs(Keys.Enter)})
+        Raise(f.txtICAO, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Application.DoEvents()
         Return f
     End Function
@@ -73,7 +73,7 @@ Public Class TaxiwayEditTests
                         f.btnShowHideGates.PerformClick()
                         Dim b20 = gates.Single(Function(m) m.ToolTipText = "B20")
                         Dim x = b20.LocalPosition.X + b20.Offset.X + b20.Size.Width \ 2, y = b20.LocalPosition.Y + b20.Offset.Y + b20.Size.Height \ 2
-                        GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.GMap1, {New MouseEventArgs(MouseButtons.None, 0, x, y, 0)})
+                        Raise(f.GMap1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
                         f.tsmiDeleteGate.PerformClick()
                         f.btnSaveTaxiway.PerformClick()
                         Assert.Equal("A1,G91", names())

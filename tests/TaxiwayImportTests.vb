@@ -267,10 +267,6 @@ Public Class TaxiwayImportTests
         Throw New TimeoutException("the import did not finish; answered: " & String.Join(", ", Answered))
     End Sub
 
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
-    End Function
-
     Private Shared Sub CopyDatabase(fromFile As String, toFile As String)
         Using source As New SQLiteConnection("Data Source=" & fromFile), target As New SQLiteConnection("Data Source=" & toFile)
             source.Open()

@@ -51,6 +51,15 @@ Friend Module TestSupport
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
+    ''' <summary>Raises the control's event as a user's click, key or mouse does (OnClick, OnKeyDown ...).</summary>
+    Friend Sub Raise(target As Object, onEvent As String, e As EventArgs)
+        target.GetType.GetMethod(onEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {e.GetType}, Nothing).Invoke(target, {e})
+    End Sub
+
+    Friend Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
+    End Function
+
     ' The program has one main window for its whole life, so its windows never leave the global
     ' events they join; the disposed windows of earlier tests are taken off them before the next.
     Private ReadOnly GlobalEvents As Reflection.FieldInfo() =
