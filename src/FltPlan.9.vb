@@ -75,6 +75,8 @@ Partial Public Class FltPlan
                         For i = Me.ActiveRouteWpts.Count - 1 To 1 Step -1
                             If Me.ActiveRouteWpts(i - 1).Equals(Me.ActiveRouteWpts(i)) Then
                                 Me.ActiveRouteWpts.RemoveAt(i)
+                                ' The last one removed leaves none at i to link.
+                                If i = Me.ActiveRouteWpts.Count Then Continue For
 
                                 If i < Me.ActiveRouteWpts.Count - 1 Then
                                     Me.ActiveRouteWpts(i + 1).PreviousWaypoint = Me.ActiveRouteWpts(i)

@@ -66,11 +66,14 @@ Partial Public Class ucFltPln
             End If
         Else
             'Set radiobox choice based on plan type
+            ' The box shows the plan's type; it does not run the conversion of a user's tick.
+            _InitFlightPlan = True
             If cPlan.Type = FlightPlanType.IFR Then
                 rbFltPlnIFR.Checked = True
             Else
                 rbFltPlnVFR.Checked = True
             End If
+            _InitFlightPlan = False
         End If
         ' Assigning DataSource raises DataSourceChanged, so bsFltPln_DataSourceChanged has already
         ' resumed bsRoute and set gGPSFlightPlan before InitBindings runs.

@@ -252,7 +252,7 @@ Partial Public Class ucFltPln
     End Sub
 #End Region 'Settings-Tab Based Events
     Private Sub rbFltPln_VFR_Checked(sender As Object, e As EventArgs) Handles rbFltPlnVFR.CheckedChanged
-        If bsFltPln.Current IsNot Nothing Then
+        If bsFltPln.Current IsNot Nothing AndAlso Not _InitFlightPlan Then
             If rbFltPlnVFR.Checked Then
                 Dim lFPlan As FltPlan = bsFltPln.Current
                 ' SID, STAR and approach are cleared before the type change, whether or not

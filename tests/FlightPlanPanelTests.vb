@@ -179,6 +179,31 @@ Public Class FlightPlanPanelTests
             End Sub)
     End Sub
 
+    ' RoutAdd on SAU of the plan Oakland - SAU - OSI - San Jose: V27 to OSI, the plan's next fix,
+    ' puts SFO between them, in the plan and its grid at once.
+    <Fact>
+    Public Sub AirwayToThePlansNextFixJoinsIt()
+        RunWithin(60,
+            Sub()
+                Dim plan = DirectPlan()
+                plan.DepartureAirport = FlightData.GetAirport("KOAK")
+                plan.AddWaypoint(FlightData.GetNearestVOR("SAU", plan.DepartureAirport.Position))
+                plan.AddWaypoint(FlightData.GetNearestVOR("OSI", plan.DepartureAirport.Position))
+                Dim panel = ShowPanel(plan)
+                panel.bsRoute.Position = 1
+                WhenShown(Of frmAirwaySelect)(Sub(f)
+                                                  Dim list = f.ucAirwaySelect1.listToWaypoints
+                                                  list.SelectedIndex = list.FindStringExact("OSI")
+                                                  f.ucAirwaySelect1.btnLoad.PerformClick()
+                                              End Sub, Function(f) f.ucAirwaySelect1.Label1.Text <> "Select Airway")
+                Answering(Nothing, AddressOf panel.btnWptAdd.PerformClick)
+                Dim expected = {"KOAK", "SAU", "SFO", "OSI", "KSJC"}
+                Assert.Equal(expected, plan.Route.Select(Function(w) w.Identifier))
+                Assert.Equal(expected, panel.dgvFltPln.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, FPWpt).Identifier))
+                gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
     ' Appr on a plan from San Jose via MENLO: ILS 28L with its MENLO transition joins the route
     ' with its fixes DUMBA and AXMUL and the runway threshold.
     <Fact>
@@ -199,6 +224,53 @@ Public Class FlightPlanPanelTests
                 Answering(Nothing, AddressOf panel.btnAPPRAdd.PerformClick)
                 Assert.Equal({"KSJC", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, plan.Route.Select(Function(w) w.Identifier))
                 gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
+    ' Import XML of an X-Plane plan (.fms) into a fresh pane, IFR ticked, keeps the plan as the file
+    ' gives it: its fixes and its type (en route), with no pattern approach, and a cruise of 7000
+    ' typed on it stays 7000; a VFR simulator plan (.pln) shows VFR.
+    <Fact>
+    Public Sub FmsImportKeepsItsTypeAndCruise()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim fms = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+                IO.File.WriteAllLines(fms, {"I", "1100 Version", "CYCLE 2012", "ADEP KOAK", "ADES KSJC", "NUMENR 4",
+                    "1 KOAK ADEP 9.000000 37.721278 -122.220722",
+                    "3 SAU DRCT 0.000000 37.855306 -122.522833",
+                    "3 OSI DRCT 0.000000 37.392511 -122.281306",
+                    "1 KSJC ADES 62.000000 37.362600 -121.929100"})
+                Dim pln = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".pln")
+                IO.File.WriteAllText(pln, "<?xml version=""1.0"" encoding=""UTF-8""?><SimBase.Document Type=""AceXML"" version=""1,0""><FlightPlan.FlightPlan>" &
+                    "<FPType>VFR</FPType><CruisingAlt>4500</CruisingAlt><DepartureID>KSFO</DepartureID><DestinationID>KSJC</DestinationID>" &
+                    "</FlightPlan.FlightPlan></SimBase.Document>")
+                gAutoLoadRecommendedProcedures = True ' the start-up's default
+                Dim cruise = gFPCruiseAlt
+                Try
+                    Dim panel = ShowPanel(New FltPlan)
+                    Answering(fms, AddressOf panel.btnFPLImport.PerformClick)
+                    WhenShown(Of dlgNumPad)(Sub(pad)
+                                                pad.Value = "7000"
+                                                Raise(pad.btnEnter, "OnClick", EventArgs.Empty)
+                                            End Sub)
+                    Answering(Nothing, Sub() Raise(panel.dispCruiseAlt, "OnClick", EventArgs.Empty))
+                    Assert.Equal({"KOAK", "SAU", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
+                    Assert.Equal(FlightPlanType.Enroute, gGPSFlightPlan.Type)
+                    Assert.Equal(7000, gGPSFlightPlan.CruiseAltitude)
+                    Assert.Null(gGPSFlightPlan.ActiveApproachPlan)
+
+                    Dim another = ShowPanel(New FltPlan)
+                    Answering(pln, AddressOf another.btnFPLImport.PerformClick)
+                    Assert.Equal(FlightPlanType.VFR, gGPSFlightPlan.Type)
+                    Assert.True(another.rbFltPlnVFR.Checked)
+                Finally
+                    IO.File.Delete(fms)
+                    IO.File.Delete(pln)
+                    gGPSFlightPlan = Nothing
+                    gAutoLoadRecommendedProcedures = False
+                    gFPCruiseAlt = cruise
+                End Try
             End Sub)
     End Sub
 
