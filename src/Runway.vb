@@ -213,7 +213,8 @@ Partial Public Class Runway
 #End Region
 
 #Region "Geometry"
-    Private ReadOnly Property MagVar As Single
+    ''' <summary>The airport's magnetic variation, as the airport window's runway tab shows it.</summary>
+    Public ReadOnly Property RunwayVariation As Single
         Get
             If Airport Is Nothing Then Return 0
             Return Airport.MagVar.GetValueOrDefault
@@ -222,7 +223,7 @@ Partial Public Class Runway
 
     Private ReadOnly Property TrueHeading As Single
         Get
-            Return CSng((Heading.GetValueOrDefault + MagVar + 360) Mod 360)
+            Return CSng((Heading.GetValueOrDefault + RunwayVariation + 360) Mod 360)
         End Get
     End Property
 

@@ -160,7 +160,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Me.BulkInsert(Of BoundaryPoint)(cs, "BoundaryPoints", boundaryPointList)
                     Me.BulkInsert(Of AirspaceATCController)(cs, "AirspaceATCController", airspaceControllerList)
                     worker.ReportProgress(100)
-                    bkgwkrReadAllTaxiways_RunWorkerCompleted(Nothing, Nothing)
+                    bkgwkrReadAllTaxiways_RunWorkerCompleted()
                 Catch ex As Exception
                     Trace.WriteLine("frmAirspaceMaintenance.bkgwkrReadAirspaces_DoWork: " & ex.ToString)
                 End Try

@@ -191,6 +191,11 @@ Partial Public Class frmTaxiwayGateMnt
         MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.OkOnly Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
     End Sub
 
+    ''' <summary>The import's work is done (called from DoWork); the message comes once, from the worker's completion above.</summary>
+    Private Sub bkgwkrReadAllTaxiways_RunWorkerCompleted()
+        gTaxiMntImportInProgress = False
+    End Sub
+
 
     Private Sub cf4ba54c18bd9a5a60db0b91d29165f89(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
         gTaxiMntImportInProgress = False

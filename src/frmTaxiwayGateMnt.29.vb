@@ -285,7 +285,7 @@ Partial Public Class frmTaxiwayGateMnt
             loadAirportsInDatabase(worker)
         End If
 
-        bkgwkrReadAllTaxiways_RunWorkerCompleted(Nothing, Nothing)
+        bkgwkrReadAllTaxiways_RunWorkerCompleted()
         SetCursor(Cursors.Default, Me)
     End Sub
 

@@ -117,8 +117,10 @@ Partial Public Class frmTaxiwayGateMnt
             If CurAirport IsNot Nothing Then
                 CurAirport.baseDBContext = True
 
-                ' Gates are bound before the airport, so mono does not hand bsGates the airport itself.
+                ' Gates are bound before the airport, so mono does not hand bsGates the airport itself;
+                ' runways are detached, as mono reads the airport list's Current at -1 after ResetAirportData.
                 bsGates.DataMember = "" : bsGates.DataSource = CurAirport.Gates.ToList
+                bsRunways.DataMember = ""
                 bsAirports.DataSource = CurAirport
 
                 bsAirports.ResetBindings(False)

@@ -540,7 +540,7 @@ Partial Class frmTaxiwayGateMnt
         '
         'txtTaxiPathWeightLimit
         '
-        Me.txtTaxiPathWeightLimit.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsTaxiPaths, "WeightLimit_KG", True))
+        Me.txtTaxiPathWeightLimit.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsTaxiPaths, "WeightLimit", True))
         Me.txtTaxiPathWeightLimit.Location = New System.Drawing.Point(14, 156)
         Me.txtTaxiPathWeightLimit.Name = "txtTaxiPathWeightLimit"
         Me.txtTaxiPathWeightLimit.Size = New System.Drawing.Size(104, 20)
@@ -566,7 +566,7 @@ Partial Class frmTaxiwayGateMnt
         '
         'cbSurfaceType
         '
-        Me.cbSurfaceType.DataBindings.Add(New System.Windows.Forms.Binding("SelectedItem", Me.bsTaxiPaths, "Surface", True))
+        Me.cbSurfaceType.DataBindings.Add(New System.Windows.Forms.Binding("SelectedItem", Me.bsTaxiPaths, "SurfaceType", True) With {.DataSourceNullValue = Nothing})
         Me.cbSurfaceType.DisplayMember = "Surface"
         Me.cbSurfaceType.FormattingEnabled = True
         Me.cbSurfaceType.Location = New System.Drawing.Point(14, 108)

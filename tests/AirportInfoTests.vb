@@ -39,4 +39,20 @@ Public Class AirportInfoTests
                 End Using
             End Sub)
     End Sub
+
+    ' The Runways tab shows the runway's magnetic variation: San Francisco's, 13.
+    <Fact>
+    Public Sub RunwaysTabShowsTheMagneticVariation()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New frmAptInfo
+                    f.Show()
+                    f.Airport = FlightData.GetAirport("KSFO", True, True)
+                    f.TabControl1.SelectedTab = f.tabRunways
+                    Application.DoEvents()
+                    Assert.Equal("13", f.Label2.Text)
+                End Using
+            End Sub)
+    End Sub
 End Class

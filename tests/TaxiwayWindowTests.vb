@@ -26,4 +26,61 @@ Public Class TaxiwayWindowTests
                 End Using
             End Sub)
     End Sub
+
+    ' A taxi path drawn on San Francisco's map shows its weight limit, and the window then closes,
+    ' asking first whether to save the change (answered No).
+    <Fact>
+    Public Sub WindowClosesAfterATaxiPathIsDrawn()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gTaxiMntAptCode = "KSFO"
+                Dim f As New frmTaxiwayGateMnt()
+                f.Show()
+                Application.DoEvents()
+                f.tabsMain.SelectedTab = f.tabMap
+                Raise(f.GMap1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 300, 300, 0))
+                f.AddTaxiPath_SelectFirstPoint.PerformClick()
+                Raise(f.GMap1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 420, 300, 0))
+                f.AddTaxiPath_SelectSecondPoint.PerformClick()
+                Assert.Equal("500000", f.txtTaxiPathWeightLimit.Text)
+                Dim asked As String = Nothing
+                Using t As New Timer With {.Interval = 200}
+                    AddHandler t.Tick, Sub()
+                                           Dim box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(b) b.GetType.Name.Contains("MessageBox"))
+                                           If box Is Nothing OrElse asked IsNot Nothing Then Return
+                                           asked = box.Text
+                                           box.BeginInvoke(New Action(Sub() AllControls(box).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "No").PerformClick()))
+                                       End Sub
+                    t.Start()
+                    f.Close()
+                End Using
+                Assert.Equal(P2A2021.My.Resources.MsgBoxCaptionUserInput, asked)
+                Assert.True(f.IsDisposed)
+            End Sub)
+    End Sub
+
+    ' An unknown code typed after Oakland, then San Francisco: the window shows San Francisco's
+    ' runways, controllers and gates.
+    <Fact>
+    Public Sub KnownAirportAfterAnUnknownCodeShowsItsOwnData()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gTaxiMntAptCode = "" : gInfoObject = Nothing
+                Using f As New frmTaxiwayGateMnt()
+                    f.Show()
+                    Application.DoEvents()
+                    For Each icao In {"KOAK", "KZZZ", "KSFO"}
+                        f.txtICAO.Text = icao
+                        Raise(f.txtICAO, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                        Application.DoEvents()
+                    Next
+                    Assert.Equal("KSFO", f.CurAirport.ICAO_Code)
+                    Assert.Equal(8, f.bsRunways.Count)
+                    Assert.Equal({"KSFO"}, f.bsAptCtlrs.List.Cast(Of ATCController).Select(Function(c) c.ICAO).Distinct())
+                    Assert.Equal(3, f.bsGates.Count)
+                End Using
+            End Sub)
+    End Sub
 End Class
