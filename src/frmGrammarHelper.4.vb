@@ -36,10 +36,10 @@ Partial Public Class frmGrammarHelper
 
             If Not GrammarDoc Is Nothing Then
 
-                ' Rule ids must be unique within the document, so the stored FlightNumber rule is
+                ' Rule ids must be unique within the document, so the stored Callsign rule is
                 ' removed before one is built from the current aircraft.
-                If GrammarDoc.Rules.Contains("FlightNumber") Then
-                    Dim result As Boolean = GrammarDoc.Rules.Remove("FlightNumber")
+                If GrammarDoc.Rules.Contains("Callsign") Then
+                    Dim result As Boolean = GrammarDoc.Rules.Remove("Callsign")
                 End If
 
                 Dim oneofcallsigns As SrgsOneOf
@@ -71,7 +71,7 @@ Partial Public Class frmGrammarHelper
                 End If
 
 
-                Dim FltNoRule As New SrgsRule("FlightNumber", oneofcallsigns)
+                Dim FltNoRule As New SrgsRule("Callsign", oneofcallsigns)
                 With FltNoRule
                     .Scope = SrgsRuleScope.Public
                 End With

@@ -10,26 +10,6 @@ Imports System.Text
 
 Partial Public Class frmGrammarMgr
 
-    ' from frmGrammarMgr.3.vb
-    Private Sub CbPhraseNames_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPhraseNames.SelectedIndexChanged
-        ' read generic and appl specific grmr data for this phrase name, to get all the pilot phrases from appl db file based on the name
-        Dim d = GrmrMgr.GetGrmrPhrases(cbPhraseTypes.SelectedItem, cbPhraseNames.SelectedItem)
-        ' If GetGrmrPhrases returns an empty list, Current is Nothing and both the decoded text
-        ' and grid selection are left as they were.
-        bsPhrases.DataSource = d
-
-        ' and lets see if we can decode it using our current syntax analysis algorythm
-        If bsPhrases.Current IsNot Nothing Then
-            Dim GrmrItem As GrammarData = bsPhrases.Current
-            If bsPhrases.Current IsNot Nothing Then
-                txtDecodedPhrase.Text = DecodePhrase(bsPhrases.Current.Phrase)
-            End If
-            ' select the item in the datagrid that matches the currnt item in pilotphrasesbs
-            Call SelectGridRowByGrammarId(d)
-
-        End If
-    End Sub
-
     ' from frmGrammarMgr.4.vb
     ''' <summary>
     ''' Replaces the Military_Types rule with the three aircraft-type alternatives.
@@ -166,14 +146,6 @@ Partial Public Class frmGrammarMgr
             Dim Resp = MsgBox(ee.ToString, CType(262144, MsgBoxStyle), Nothing)
         End Try
 
-    End Sub
-
-    ' from frmGrammarMgr.5.vb
-    Private Sub bsPhrases_PositionChanged(sender As Object, e As EventArgs) Handles bsPhrases.PositionChanged
-        If bsPhrases.Current IsNot Nothing Then
-            txtDecodedPhrase.Text = CreateDisplayGrammar(bsPhrases.Current.PhraseText)
-
-        End If
     End Sub
 
     ' from frmGrammarMgr.4.vb

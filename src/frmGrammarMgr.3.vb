@@ -76,6 +76,25 @@ Partial Public Class frmGrammarMgr
         cbPhraseNames.DataSource = n
     End Sub
 
+    Private Sub CbPhraseNames_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPhraseNames.SelectedIndexChanged
+        ' read generic and appl specific grmr data for this phrase name, to get all the pilot phrases from appl db file based on the name
+        Dim d = GrmrMgr.GetGrmrPhrases(cbPhraseTypes.SelectedItem, cbPhraseNames.SelectedItem)
+        ' If GetGrmrPhrases returns an empty list, Current is Nothing and both the decoded text
+        ' and grid selection are left as they were.
+        bsPhrases.DataSource = d
+
+        ' and lets see if we can decode it using our current syntax analysis algorythm
+        If bsPhrases.Current IsNot Nothing Then
+            Dim GrmrItem As GrammarData = bsPhrases.Current
+            If bsPhrases.Current IsNot Nothing Then
+                txtDecodedPhrase.Text = DecodePhrase(bsPhrases.Current.Phrase)
+            End If
+            ' select the item in the datagrid that matches the currnt item in pilotphrasesbs
+            Call SelectGridRowByGrammarId(d)
+
+        End If
+    End Sub
+
 #Enable Warning BC42105
 #Enable Warning BC42105
 

@@ -153,6 +153,14 @@ Partial Public Class frmGrammarMgr
         End If
     End Sub
 
+    Private Sub bsPhrases_PositionChanged(sender As Object, e As EventArgs) Handles bsPhrases.PositionChanged
+        ' Mono raises PositionChanged at position -1 while a new list is set, where Current throws.
+        If bsPhrases.Position > -1 AndAlso bsPhrases.Current IsNot Nothing Then
+            txtDecodedPhrase.Text = DecodePhrase(bsPhrases.Current.Phrase)
+
+        End If
+    End Sub
+
 
     Private Function GetAirportPhrase() As String
 

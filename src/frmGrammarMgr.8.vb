@@ -227,6 +227,15 @@ Partial Public Class frmGrammarMgr
         Return getPhoneticCallSign()
     End Function
 
+    ''' <summary>
+    ''' A stored phrase as the sentence Say It Test emulates: in brackets, with its call-sign mark
+    ''' (****) said as the user's call sign.
+    ''' </summary>
+    Private Function DecodePhrase(Phrase As String) As String
+        If String.IsNullOrEmpty(Phrase) Then Return ""
+        Return "[" & Phrase.Replace("****", GetSpeechDisplayName()).Trim & "]"
+    End Function
+
 #End Region
 
 #Region "Call sign variants"

@@ -18,4 +18,45 @@ Public Class GrammarDatabaseTests
             Assert.Equal("ifr", result.Semantics("ifr_clearance").Value)
         End Using
     End Sub
+
+    ' DB Maint's grammar manager lists the phrases stored for the chosen controller, type and name,
+    ' the chosen one decoded as the sentence said (the user's call sign for ****); a phrase added
+    ' and saved is listed when the manager is opened again.
+    <Fact>
+    Public Sub GrammarManagerListsTheStoredPhrasesAndOneAddedOnReopening()
+        RunWithin(60,
+            Sub()
+                Using main As New frmP2AMain
+                    main.Show()
+                    Application.DoEvents()
+                    Dim openSayAgain = Function()
+                                           main.btnDBMnt.PerformClick()
+                                           Dim f = Application.OpenForms.OfType(Of frmGrammarMgr).Last
+                                           f.cbControllerNames.SelectedItem = ATCControllerType.ClearanceDelivery
+                                           f.cbPhraseTypes.SelectedItem = SpeechInteractionType.Request
+                                           f.cbPhraseNames.SelectedItem = "say_again"
+                                           Return f
+                                       End Function
+                    Dim listed = Function(f As frmGrammarMgr) f.lbPhrases.Items.Cast(Of GrammarData).Select(Function(g) g.Phrase).ToList
+                    Dim mgr = openSayAgain()
+                    Assert.Equal({"**** say again"}, listed(mgr))
+                    Assert.Equal("[" & getPhoneticCallSign() & " say again]", mgr.txtDecodedPhrase.Text)
+
+                    mgr.btnAddPhrase.PerformClick()
+                    mgr.txtSelectedPhrase.Text = "**** say again please"
+                    Raise(mgr.txtSelectedPhrase, "OnValidating", New ComponentModel.CancelEventArgs)
+                    mgr.btnSaveAddedPhrase.PerformClick()
+                    mgr.Close()
+                    mgr = openSayAgain()
+                    Try
+                        Assert.Equal({"**** say again", "**** say again please"}, listed(mgr))
+                    Finally
+                        mgr.lbPhrases.SelectedIndex = mgr.lbPhrases.Items.Count - 1
+                        If listed(mgr).Count > 1 Then mgr.btnDeletePhrase.PerformClick()
+                        mgr.btnSaveAddedPhrase.PerformClick()
+                        mgr.Close()
+                    End Try
+                End Using
+            End Sub)
+    End Sub
 End Class

@@ -143,4 +143,41 @@ Public Class SayItTests
                 End Using
             End Sub)
     End Sub
+
+    ' Say It Help's practice (Listen ... Stop) shows a pilot phrase said with the user's call sign as
+    ' recognised, and rejects nonsense. The words reach its recogniser as typed text, through the
+    ' speech stand-in, while it is not listening (as the stand-in takes them).
+    <Fact>
+    Public Sub SayItHelpPracticeRecognisesAPhraseWithTheUsersCallSign()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using main As New frmP2AMain
+                    main.Show()
+                    Application.DoEvents()
+                    main.btnSayItHelp.PerformClick()
+                    Dim helper = Application.OpenForms.OfType(Of frmGrammarHelper).Single
+                    Try
+                        Dim practise = Function(words As String)
+                                           helper.btnListen.PerformClick()
+                                           helper.btnListen.PerformClick()
+                                           Application.DoEvents()
+                                           Dim engine = CType(GetType(frmGrammarHelper).GetField("_RecoEng", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(helper), System.Speech.Recognition.SpeechRecognitionEngine)
+                                           engine.EmulateRecognize(words)
+                                           helper.btnListen.PerformClick()
+                                           helper.btnListen.PerformClick()
+                                           Application.DoEvents()
+                                           Return helper.txtPracticeSpeech.Text
+                                       End Function
+                        Dim cs = getPhoneticCallSign(False)
+                        Assert.StartsWith("Text Recognized as : [" & cs & " request IFR clearance]", practise(cs & " request IFR clearance"))
+                        Assert.Equal("Speech rejected - please re-state request", practise("purple monkey dishwasher"))
+                    Finally
+                        helper.Close()
+                        If gSim IsNot Nothing Then gSim.ShutDown()
+                        gSim = Nothing
+                    End Try
+                End Using
+            End Sub)
+    End Sub
 End Class

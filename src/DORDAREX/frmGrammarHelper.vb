@@ -14,7 +14,7 @@ Partial Public Class frmGrammarHelper
     Private mRecognizedAudio As RecognizedAudio
     Private recognizeRejected As Boolean
 
-    Private userInputs As List(Of SpeechInteraction)
+    Private userInputs As List(Of SpeechInteraction) = New List(Of SpeechInteraction)
     Private RouteConfirmationGrammar As Grammar
     Private loaded As Boolean
     Private mContinuousListening As Boolean
