@@ -189,8 +189,8 @@ Partial Public Class Controller
     Private Function CheckRadarContact(ByRef NotUnderstood As String, ByRef Sugg As String) As Boolean
         Trace.WriteLine("Checking Radar Contact. " & Now.ToLongTimeString)
         SetFlightSquawkCode(False)
-        ' The RadarContact flag is added below when a non-VFR squawk is issued, so contact is
-        ' declared only after a squawk was given.
+        ' The RadarContact flag is added when the clearance gives the squawk (AssignClearanceCode)
+        ' or below when a non-VFR squawk is issued, so contact is declared only after a squawk was given.
         If gATCFlt.State.ConditionFlags.Contains(ConditionType.RadarContact) Then        ''aircraft has first requested radar contact
             If gAcft.SquawkCode = gATCFlt.SquawkCode OrElse Not gATCAssignsSquawkCodes Then
                 If RadarContact Then

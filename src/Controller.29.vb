@@ -396,6 +396,8 @@ Partial Public Class Controller
                 End If
             End If
             telerx &= " Squawk " & gATCFlt.SpokenSquawkCode & "."
+            ' The squawk given, the first radar controller's check-in declares radar contact (CheckRadarContact).
+            If Not gATCFlt.State.ConditionFlags.Contains(ConditionType.RadarContact) Then gATCFlt.State.ConditionFlags.Add(ConditionType.RadarContact)
             telemsg &= " Squawk " & gATCFlt.SpokenSquawkCode & "."
 
             SetSpeechVariable("Squawk", gATCFlt.SquawkCode)

@@ -113,9 +113,11 @@ Partial Public Class Controller
             ' DepartureIFR, so not an arrival's approach controller); others as any call.
             If ATC.IsCenter Then
                 ProcessCommunicationATCFacilityChange(phrase, SI, irid)
+                CheckRadarContact(phrase, irid)
             ElseIf {ATCControllerType.Departure, ATCControllerType.App_Dep, ATCControllerType.Twr_Dep, ATCControllerType.RadarDirector, ATCControllerType.RadarControl, ATCControllerType.Approach}.Contains(ATC.Type.Value) AndAlso
                    Airport?.ICAO_Code = gATCFlightPlan?.DepartureAirport?.ICAO_Code Then
                 ProcessCommunicationATCAirportFacilityChange(phrase, SI, irid)
+                CheckRadarContact(phrase, irid)
             Else
                 ProcessSpeechRecognized(phrase, SI, irid)
             End If

@@ -1154,7 +1154,12 @@ Partial Public Class Controller
         sReadOnBak = "Released for departure runway " & gATC.SpokenAssignedRunway
     End Sub
 
-    Private Const RadarContact As String = "RadarContact"
+    ''' <summary>The controller works the flight by radar: a center, departure, approach or radar controller.</summary>
+    Private ReadOnly Property RadarContact As Boolean
+        Get
+            Return ATC IsNot Nothing AndAlso (ATC.IsCenter OrElse ATC.IsDeparture OrElse ATC.IsApproach OrElse ATC.IsRadarDirector)
+        End Get
+    End Property
 
     Private Sub ReadBackFlightAssignmentsVFR(ByRef Readback As String, interaction As SpeechInteraction, ByRef Callback As String)
         ReadBackVFRDeparture(Readback, interaction, Callback)

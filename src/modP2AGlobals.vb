@@ -590,15 +590,15 @@ Module modP2AGlobals
             input *= -1
         End If
 
-        Dim MillionsRemainder As Integer = RoundToNearest(input, 1000000)
+        Dim MillionsRemainder As Integer = Math.Truncate(input / 1000000) * 1000000
         If MillionsRemainder > 0 Then sb.Append(GenerateSmallNumberPhonetic(MillionsRemainder / 1000000) & " Million ")
-        Dim HundredThousandsRemainder As Integer = RoundToNearest(input - MillionsRemainder, 100000)
+        Dim HundredThousandsRemainder As Integer = Math.Truncate((input - MillionsRemainder) / 100000) * 100000
         If HundredThousandsRemainder > 0 Then sb.Append(" " & GenerateSmallNumberPhonetic(HundredThousandsRemainder / 100000) & " Hundred ")
-        Dim ThousandsRemainder As Integer = RoundToNearest(input - MillionsRemainder - HundredThousandsRemainder, 1000)
+        Dim ThousandsRemainder As Integer = Math.Truncate((input - MillionsRemainder - HundredThousandsRemainder) / 1000) * 1000
         If ThousandsRemainder > 0 Then sb.Append(" " & GenerateSmallNumberPhonetic(ThousandsRemainder / 1000) & " Thousand ")
-        Dim HundredsRemainder As Integer = RoundToNearest(input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder, 100)
+        Dim HundredsRemainder As Integer = Math.Truncate((input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder) / 100) * 100
         If HundredsRemainder > 0 Then sb.Append(IIf(sb.Length > 0, " ", "") & GenerateSmallNumberPhonetic(HundredsRemainder / 100) & " Hundred ")
-        Dim TensRemainder As Integer = RoundToNearest(input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder - HundredsRemainder, 10)
+        Dim TensRemainder As Integer = Math.Truncate((input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder - HundredsRemainder) / 10) * 10
         If TensRemainder <> 0 Then sb.Append(GenerateMediumNumberPhonetic(TensRemainder))
 
         Select Case TensRemainder Mod 10

@@ -148,6 +148,51 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' En route with Oakland Center, a descent asked for is given to 1600 ft and said as assigned; San
+    ' Jose's approach keeps it at the check-in, accepts its read-back and clears the approach.
+    <Fact>
+    Public Sub DescentIsSaidAsAssignedAndItsReadBackAccepted()
+        InSession(
+            Sub()
+                MoveTo(New GeoPoint(37.45F, -122.1F), 6000)
+                gATCFlt.State.State = FlightState.EnRouteIFR
+                gRadioStack.Com1Freq = 127.8F
+                Dim cs = getPhoneticCallSign(False)
+
+                Assert.Matches("descend to flight level One Thousand +Six Hundred feet", Say("Center " & cs & " request descent"))
+                Assert.Equal(1600, gATC.AssignedAltitude)
+
+                MoveTo(New GeoPoint(37.37F, -121.97F), 4000)
+                gRadioStack.Com1Freq = 120.1F
+                Assert.Matches("descend and maintain One Thousand +Six Hundred feet", Say("Approach " & cs & " with you at four thousand"))
+                Assert.Contains("read-back correct, cleared approach", Say("descend and maintain one thousand six hundred " & cs))
+                Assert.Equal(FlightState.ClearedForApproach, gATCFlt.State.State)
+            End Sub)
+    End Sub
+
+    ' Cleared with a squawk that the transponder is set to, handed to Departure after take-off: the
+    ' check-in is answered with radar contact.
+    <Fact>
+    Public Sub DepartureAnswersTheCheckInWithRadarContact()
+        InSession(
+            Sub()
+                Dim cs = getPhoneticCallSign(False)
+                gATCAssignsSquawkCodes = True ' the start-up's default
+                gRadioStack.Com1Freq = 118.2F
+                Say("Clearance Delivery " & cs & " request IFR clearance")
+                Say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs)
+                FSUIPC.SimulatedSim.Squawk = CInt(gATCFlt.SquawkCode)
+                gATCFlt.State.State = FlightState.TakeoffIFR
+                gRadioStack.Com1Freq = 120.5F
+                MoveTo(New GeoPoint(37.55F, -122.3F), 2000)
+                Assert.Contains("contact NorCal Departure", Tower())
+                gRadioStack.Com1Freq = 135.1F
+
+                Assert.Contains("radar contact", Say("Departure " & cs & " with you at two thousand"))
+                Assert.True(gAcft.RadarContact)
+            End Sub)
+    End Sub
+
     ' Cleared for the plan, told by Departure to climb to the cruise altitude and flown past OSI on
     ' the main window's one-second ticks: the controllers' next waypoint moves on to San Jose with
     ' the GPS's. Cleared for the approach while still level and handed to the tower, the flight
