@@ -4,10 +4,10 @@ Partial Public Class Airport
     ''' Both tables are keyed by TaxiPoint.Id and hold the node each point was reached from and the
     ''' path used.
     ''' </summary>
-    Private m_NodeTo As Dictionary(Of Integer, TaxiPoint)
-    Private m_PathTo As Dictionary(Of Integer, TaxiPath)
-    Private m_Visited As List(Of TaxiPoint)
-    Private m_Unvisited As List(Of TaxiPoint)
+    Private m_NodeTo As New Dictionary(Of Integer, TaxiPoint)
+    Private m_PathTo As New Dictionary(Of Integer, TaxiPath)
+    Private m_Visited As New List(Of TaxiPoint)
+    Private m_Unvisited As New List(Of TaxiPoint)
     Private m_AllNodes As List(Of TaxiPoint)
     Private IsInbound As Boolean
 
@@ -71,6 +71,7 @@ Partial Public Class Airport
         m_NodeTo.Clear()
         m_Unvisited.Clear()
         m_Visited.Clear()
+        m_AllNodes = TaxiPoints.ToList
 
         ' Stays empty when EndPoint was never reached.
         Dim mRoute As New List(Of TaxiPath)
@@ -171,14 +172,8 @@ Partial Public Class Airport
 
         ' *foreach* neighbor v of node u *do*
 
-        Dim neighbors As List(Of TaxiPath)
-        ' Inbound routing follows paths whose first point is u; otherwise it follows paths whose
-        ' second point is u.
-        If IsInbound Then
-            neighbors = (From t In u.TaxiPaths Where t.TaxiPoints(0).Matches(u)).ToList
-        Else
-            neighbors = (From t In u.TaxiPaths Where t.TaxiPoints(1).Matches(u)).ToList
-        End If
+        ' Every path of u, either way: a path's points are stored with no order (TaxiPathTaxiPoint).
+        Dim neighbors As List(Of TaxiPath) = u.TaxiPaths.ToList
 
         For Each path In neighbors
             ' Only two-point paths count as edges; any other path scores infinity and is never

@@ -672,7 +672,7 @@ Partial Public Class Controller
                         If destinations.Count = 0 OrElse strTaxiRoute.Trim.Length < 3 Then
                             FullReadback = " unable route to " & toLocationAtName & ", advise if you need help finding your way there"
                         Else
-                            FullReadback = " Taxi to " & toLocationAtName & strTaxiRoute
+                            FullReadback = " Taxi to " & toLocationAtName & " " & strTaxiRoute
                             AddRequestToLog("TaxiRoute", strTaxiRoute)
                         End If
                     End If

@@ -83,6 +83,39 @@ Public Class VoiceATCTests
             End Sub)
     End Sub
 
+    ' At gate A1 at San Francisco with the plan to San Jose filed, in a west wind (the 28s active),
+    ' the taxi request to Ground is answered with the route to runway 28R by its taxiways.
+    <Fact>
+    Public Sub GroundGivesTheTaxiRouteToTheRunwayByItsTaxiways()
+        RunWithin(120,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    FSUIPC.SimulatedSim.Latitude = 37.6142
+                    FSUIPC.SimulatedSim.Longitude = -122.3925
+                    FSUIPC.SimulatedSim.WindDirection = 290
+                    FSUIPC.SimulatedSim.WindSpeedKnots = 12
+                    Dim ksfo = FlightData.GetAirport("KSFO")
+                    Do
+                        gForceWxUpdate = True
+                        LetTheSimulatorLinkRun()
+                    Loop Until ksfo.CurrentWindSpeed = 12
+                    ksfo.SetActiveRunways(True)
+                    gATCFlightPlan = gGPSFlightPlan
+                    gATCFlightPlan.FileFltPlan()
+
+                    gRadioStack.Com1Freq = 121.8F
+                    Dim taxi = Say("Ground " & getPhoneticCallSign(False) & " ready to taxi")
+                    Assert.Equal("28R", gATC.AssignedRunway.Name)
+                    Assert.Matches("Taxi to Runway Two Eight Right taxi via taxiway +Alpha Bravo +hold short runway Two Eight Right", taxi)
+                Finally
+                    gATCFlightPlan = Nothing
+                    EndSession()
+                    FlightData.GetAirport("KSFO").SetActiveRunways(True)
+                End Try
+            End Sub)
+    End Sub
+
     ' A radio check answered on the tuned frequency (no controller has the flight yet) leaves
     ' push-to-talk working: the next press starts the recogniser.
     <Fact>

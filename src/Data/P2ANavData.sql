@@ -465,7 +465,41 @@ INSERT INTO APPRTransitions (Id, Name, TransitionFixICAO, RunwayName, FINALAppro
 INSERT INTO TERP_Leg (Id, Type, Identifier, Latitude, Longitude, AltitudeConstraint, FirstAltitude, SecondAltitude, SpeedConstraint, FirstSpeed, SecondSpeed, OverFlyWaypoint, MissedApprFix, MagCourse, NavFix_Id, APPRTransition_Id) VALUES (19, 0, 'MENLO', 37.4639, -122.1533, 2, 4000, NULL, NULL, NULL, NULL, 0, 0, NULL, 14, 1);
 INSERT INTO TERP_Leg (Id, Type, Identifier, Latitude, Longitude, AltitudeConstraint, FirstAltitude, SecondAltitude, SpeedConstraint, FirstSpeed, SecondSpeed, OverFlyWaypoint, MissedApprFix, MagCourse, NavFix_Id, APPRTransition_Id) VALUES (20, 0, 'DUMBA', 37.534627, -122.167391, 2, 4000, NULL, NULL, NULL, NULL, 0, 0, NULL, 16, 1);
 
--- Gates at KSFO (Name: "gate,airline codes"; Type = ParkingAreaType 10 Gate_Heavy, 9 Gate_Medium)
+-- Gates at KSFO and KSJC (Name: "gate,airline codes"; Type = ParkingAreaType 10 Gate_Heavy, 9 Gate_Medium)
 INSERT INTO Gates (Id, Name, Type, Airport_Id, Position_Latitude, Position_Longitude) VALUES (1, 'A1,UAL|DAL', 10, 1, 37.6142, -122.3925);
 INSERT INTO Gates (Id, Name, Type, Airport_Id, Position_Latitude, Position_Longitude) VALUES (2, 'B20,AAL', 9, 1, 37.612, -122.389);
 INSERT INTO Gates (Id, Name, Type, Airport_Id, Position_Latitude, Position_Longitude) VALUES (3, 'G91,UAL', 10, 1, 37.6165, -122.3935);
+INSERT INTO Gates (Id, Name, Type, Airport_Id, Position_Latitude, Position_Longitude) VALUES (4, '15,SWA|UAL|AAL', 9, 3, 37.368014, -121.924587);
+
+-- Taxi network (Type = TaxiPointType 1 Normal, 2 Hold_Short, 5 Parking; path Type = TaxiPathType 1 Taxi, 3 Parking; Width feet):
+-- KSFO gate A1 by taxiway A south of the 01L/01R thresholds to the 28L holding point, and on by B to the 28R one;
+-- KSJC exits of 30L and 30R by D across 30R to taxiway A and gate 15
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (1, 5, 'A1', 10, 0, 1, 37.6142, -122.3925);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (2, 1, 'A', NULL, 0, 1, 37.6125, -122.3915);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (3, 1, 'A', NULL, 0, 1, 37.605, -122.385);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (4, 1, 'A', NULL, 0, 1, 37.604, -122.378);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (5, 1, 'A', NULL, 0, 1, 37.61064, -122.357756);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (6, 2, 'A', NULL, 0, 1, 37.611165, -122.358753);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (7, 1, 'B', NULL, 0, 1, 37.611378, -122.356965);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (8, 2, 'B', NULL, 0, 1, 37.612816, -122.357521);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (9, 1, 'D', NULL, 0, 3, 37.360955, -121.927967);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (10, 1, 'D', NULL, 0, 3, 37.363533, -121.924488);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (11, 1, 'A', NULL, 0, 3, 37.364669, -121.922955);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (12, 1, 'A', NULL, 0, 3, 37.367105, -121.925813);
+INSERT INTO TaxiPoints (Id, Type, Name, ParkType, UserModified, Airport_Id, Position_Latitude, Position_Longitude) VALUES (13, 5, '15', 9, 0, 3, 37.368014, -121.924587);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (1, 3, 4, 75.0, NULL, 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (2, 1, 4, 75.0, 'A', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (3, 1, 4, 75.0, 'A', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (4, 1, 4, 75.0, 'A', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (5, 1, 4, 75.0, 'A', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (6, 1, 4, 75.0, 'B', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (7, 1, 4, 75.0, 'B', 0, 1);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (8, 1, 0, 75.0, 'D', 0, 3);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (9, 1, 0, 75.0, 'D', 0, 3);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (10, 1, 0, 75.0, 'A', 0, 3);
+INSERT INTO TaxiPaths (Id, Type, SurfaceType, Width, Name, UserModified, Airport_Id) VALUES (11, 3, 0, 75.0, NULL, 0, 3);
+INSERT INTO TaxiPathTaxiPoint (TaxiPaths_Id, TaxiPoints_Id) VALUES (1, 1), (1, 2), (2, 2), (2, 3), (3, 3), (3, 4), (4, 4), (4, 5), (5, 5), (5, 6), (6, 5), (6, 7), (7, 7), (7, 8), (8, 9), (8, 10), (9, 10), (9, 11), (10, 11), (10, 12), (11, 12), (11, 13);
+-- Taxiways are scenery data: only the base database keeps them (an airport of the current cycle takes the base one's, Airport.Init)
+DELETE FROM TaxiPathTaxiPoint WHERE (SELECT file FROM pragma_database_list WHERE name = 'main') NOT LIKE '%Lib_Base.sqlite';
+DELETE FROM TaxiPaths WHERE (SELECT file FROM pragma_database_list WHERE name = 'main') NOT LIKE '%Lib_Base.sqlite';
+DELETE FROM TaxiPoints WHERE (SELECT file FROM pragma_database_list WHERE name = 'main') NOT LIKE '%Lib_Base.sqlite';
