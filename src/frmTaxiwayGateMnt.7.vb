@@ -352,9 +352,15 @@ Partial Public Class frmTaxiwayGateMnt
             tp.TaxiPaths.Add(mcurrentTaxiPath)
         Else
             ' create a new taxiPoint
-            Dim tp As New TaxiPoint With {.Airport = CurAirport, .Position = New GeoPoint() With {.GMapPoint = GMap1PosPrev}, .Reverse = False, .Type = TaxiPointType.Normal}
-            ' This point is built directly and then added, unlike the AddNew call in the first
-            ' step.
+            Dim tp As TaxiPoint = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Create()
+            With tp
+                .Airport = CurAirport
+                .Position = New GeoPoint() With {.GMapPoint = GMap1PosPrev}
+                .Reverse = False
+                .Type = TaxiPointType.Normal
+            End With
+            ' This point is created by the context, as the listed ones are, and then added, unlike the
+            ' AddNew call in the first step.
             Dim newrow = bsTaxiPoints.Add(tp)
             CurAirport.TaxiPoints.Add(tp)
             ' Add the taxipoint to the new path

@@ -28,7 +28,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' </summary>
     Private Function AddNewTaxiPoint(ByVal curPath As TaxiPath, ByVal gPos As GeoPoint, ByVal _TaxiPointType As TaxiPointType) As TaxiPoint
         ' Creating a new point in the middle of selected path
-        Dim newPoint As New TaxiPoint
+        Dim newPoint As TaxiPoint = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Create()
         newPoint.Airport = CurAirport
         newPoint.Position = gPos
         newPoint.Reverse = False

@@ -599,6 +599,8 @@ Partial Class frmTaxiwayGateMnt
         '
         Me.txtTaxiPathName.CharacterCasing = System.Windows.Forms.CharacterCasing.Upper
         Me.txtTaxiPathName.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.bsTaxiPaths, "Name", True))
+        ' An empty box leaves an unnamed path unnamed (Nothing), as the taxi router reads it, instead of marking it changed.
+        AddHandler Me.txtTaxiPathName.DataBindings("Text").Parse, Sub(s, ev) If "".Equals(ev.Value) Then ev.Value = Nothing
         Me.txtTaxiPathName.Location = New System.Drawing.Point(14, 32)
         Me.txtTaxiPathName.Name = "txtTaxiPathName"
         Me.txtTaxiPathName.Size = New System.Drawing.Size(104, 20)
