@@ -40,9 +40,11 @@ Public Class FlightPlanPanelTests
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each dlg In Application.OpenForms.Cast(Of Form).Where(Function(d) d.Visible AndAlso (d.Text = "Open" OrElse d.GetType.Name.Contains("MessageBox"))).ToList
-                                       Dim all = AllControls(dlg).ToList
-                                       If dlg.Text = "Open" Then all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                       Dim ok = all.OfType(Of Button).First(Function(b) {"OK", "Open"}.Contains(b.Text.Replace("&", "")))
+                                       If dlg.Text = "Open" Then
+                                           dlg.BeginInvoke(New Action(Sub() ChooseFile(dlg, file)))
+                                           Continue For
+                                       End If
+                                       Dim ok = AllControls(dlg).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK")
                                        dlg.BeginInvoke(New Action(AddressOf ok.PerformClick))
                                    Next
                                End Sub

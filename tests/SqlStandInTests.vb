@@ -116,9 +116,7 @@ Public Class SqlStandInTests
                 Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(d) d.Text = "Open")
                 If dlg Is Nothing Then Return
                 t.Dispose()
-                Dim controls = AllControls(dlg).ToList
-                controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
-                controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                ChooseFile(dlg, fileName)
             End Sub
         t.Start()
     End Sub

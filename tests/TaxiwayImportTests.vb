@@ -245,8 +245,7 @@ Public Class TaxiwayImportTests
             ElseIf dlg.Text = "Browse For Folder" Then
                 dlg.BeginInvoke(New Action(Sub() controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()))
             ElseIf dlg.Text = "Open" Then
-                controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
-                controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                ChooseFile(dlg, fileName)
             End If
         Next
     End Sub

@@ -60,6 +60,18 @@ Friend Module TestSupport
         Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
     End Function
 
+    ''' <summary>
+    ''' Chooses the file in an open-file dialog as a user does: its folder, then its name (the dialog
+    ''' refuses a file while the folder it shows, at first the desktop, does not exist).
+    ''' </summary>
+    Friend Sub ChooseFile(dlg As Form, fileName As String)
+        Dim controls = AllControls(dlg).ToList
+        For Each typed In {IO.Path.GetDirectoryName(fileName), fileName}
+            controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = typed
+            controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+        Next
+    End Sub
+
     ' The program has one main window for its whole life, so its windows never leave the global
     ' events they join; the disposed windows of earlier tests are taken off them before the next.
     Private ReadOnly GlobalEvents As Reflection.FieldInfo() =
