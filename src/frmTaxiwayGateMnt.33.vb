@@ -147,7 +147,7 @@ Partial Public Class frmTaxiwayGateMnt
             For Each f In rows.Where(Function(r) r(0) = "1202" AndAlso r.Length > 2)
                 Dim fromPoint As TaxiPoint = Nothing, toPoint As TaxiPoint = Nothing
                 If Not nodes.TryGetValue(f(1), fromPoint) OrElse Not nodes.TryGetValue(f(2), toPoint) Then Continue For
-                Dim path As New TaxiPath With {.Airport = apt, .Name = String.Join(" ", f.Skip(5)),
+                Dim path As New TaxiPath With {.Airport = apt, .Name = If(f.Length > 5, String.Join(" ", f.Skip(5)), Nothing),
                     .Type = If(f.Length > 4 AndAlso f(4) = "runway", TaxiPathType.Runway, TaxiPathType.Taxi)}
                 path.TaxiPoints.Add(fromPoint)
                 path.TaxiPoints.Add(toPoint)

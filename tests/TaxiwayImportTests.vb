@@ -9,19 +9,26 @@ Imports P2A2021
 ''' </summary>
 Public Class TaxiwayImportTests
 
-    ' KSFO with three taxi nodes, two edges and two gates (a 1300 row and an older 15 row); KOAK with
-    ' two nodes, one edge and one gate.
+    ' KSFO with six taxi nodes, five edges (the first an unnamed lead-in from the stand, as scenery
+    ' draws them) and two gates (a 1300 row and an older 15 row); KOAK with two nodes, one edge and
+    ' one gate.
     Private Const AptDat As String = "I
 1100 Version
 
 1     13 1 0 KSFO San Francisco Intl
 1300 37.61620 -122.38600 270.0 gate jets|turboprops A1
 15 37.61650 -122.38550 270.0 Gate A2
-1201 37.61700 -122.38700 both 0 A_start
-1201 37.61650 -122.38800 both 1 A_mid
-1201 37.61600 -122.38900 both 2 A_end
-1202 0 1 twoway taxiway A
-1202 1 2 twoway runway 28L
+1201 37.61550 -122.38920 both 0 stand
+1201 37.61600 -122.38500 both 1 A_start
+1201 37.61600 -122.37000 both 2 A_end
+1201 37.61500 -122.35800 both 3 B_end
+1201 37.613484 -122.357091 both 4 thr28R
+1201 37.628250 -122.393696 both 5 end28R
+1202 0 1 twoway taxiway
+1202 1 2 twoway taxiway A
+1202 2 3 twoway taxiway B
+1202 3 4 twoway taxiway B
+1202 4 5 twoway runway 28R
 
 1     9 1 0 KOAK Metropolitan Oakland Intl
 1201 37.72000 -122.22000 both 0 B_1
@@ -32,7 +39,8 @@ Public Class TaxiwayImportTests
 "
 
     ' The X-Plane import of the current airport gives it the file's taxi points, paths and gates, in
-    ' the database and on the window's map; the other airports stay as they were.
+    ' the database and on the window's map; the other airports stay as they were. An unnamed edge
+    ' stays unnamed, so the route from the stand to the runway starts at its taxiway.
     <Fact>
     Public Sub XPlaneImportGivesTheAirportItsTaxiNetworkAndGates()
         Dim folder = XPlaneFolder()
@@ -45,16 +53,20 @@ Public Class TaxiwayImportTests
                 WaitFor(f.bkgwkrReadXPAptTaxiways, "X-Plane Import")
                 Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
                     Dim sfo = db.Airports.Single(Function(a) a.ICAO_Code = "KSFO")
-                    Assert.Equal({"A_end", "A_mid", "A_start"}, sfo.TaxiPoints.Select(Function(p) p.Name).OrderBy(Function(n) n))
-                    Assert.Equal({"28L:A_mid>A_end", "A:A_start>A_mid"}, sfo.TaxiPaths.Select(Function(p) p.Name & ":" & String.Join(">", p.TaxiPoints.Select(Function(t) t.Name))).OrderBy(Function(n) n))
-                    Assert.Equal(TaxiPathType.Runway, sfo.TaxiPaths.Single(Function(p) p.Name = "28L").Type)
+                    Assert.Equal({"A_end", "A_start", "B_end", "end28R", "stand", "thr28R"}, sfo.TaxiPoints.Select(Function(p) p.Name).OrderBy(Function(n) n, StringComparer.Ordinal))
+                    Assert.Equal({"(no name):stand>A_start", "28R:thr28R>end28R", "A:A_start>A_end", "B:A_end>B_end", "B:B_end>thr28R"}, sfo.TaxiPaths.Select(Function(p) If(p.Name, "(no name)") & ":" & String.Join(">", p.TaxiPoints.Select(Function(t) t.Name))).OrderBy(Function(n) n, StringComparer.Ordinal))
+                    Assert.Equal(TaxiPathType.Runway, sfo.TaxiPaths.Single(Function(p) p.Name = "28R").Type)
                     Assert.Equal({"A1:Gate_Medium", "A2:Ramp_GA"}, sfo.Gates.Select(Function(g) g.GateName & ":" & g.Type.ToString).OrderBy(Function(n) n))
                     Assert.Equal(37.6162F, sfo.Gates.Single(Function(g) g.GateName = "A1").Position.Latitude.Value, 4)
                     Assert.Empty(db.Airports.Single(Function(a) a.ICAO_Code = "KOAK").TaxiPoints)
                 End Using
-                Assert.Equal(3, f.CurAirport.TaxiPoints.Count)
+                Assert.Equal(6, f.CurAirport.TaxiPoints.Count)
                 Assert.Equal(2, f.bsGates.Count)
-                Assert.Equal(2, f.GMap1.Overlays.Single(Function(o) o.Id = "Taxiways").Routes.Count)
+                Assert.Equal(5, f.GMap1.Overlays.Single(Function(o) o.Id = "Taxiways").Routes.Count)
+                ' Ground's route from the stand to 28R, found as Ground finds it, starts at the lead-in's
+                ' taxiway Alpha.
+                Dim route = f.CurAirport.FindRoute(f.CurAirport.Runways.Single(Function(r) r.Name = "28R"), New GeoPoint(37.6155F, -122.3892F), False)
+                Assert.Equal({"A", "B"}, route.Where(Function(p) p.Name IsNot Nothing).Select(Function(p) p.Name).Distinct)
             End Sub)
     End Sub
 
