@@ -75,9 +75,7 @@ Public Class SettingsRoundTripTests
                 Dim kept = (From a In gAppDataMgr.AppSettings Select New AppSetting With {.Name = a.Name, .Value = a.Value}).ToList
                 Dim goAround = gGoAroundDistance
                 Try
-                    Using cfg As New frmConfig
-                        cfg.Show()
-                        Application.DoEvents()
+                    Using main As New frmP2AMain, cfg = OpenSettingsWindow(main)
                         cfg.chkConversationFileNewOnStartup.Checked = True
                         cfg.numGoAroundDistance.Value = 3000
                         Raise(cfg.numGoAroundDistance, "OnValidated", EventArgs.Empty)

@@ -13,10 +13,8 @@ Public Class SettingsWindowTests
                 Dim faults As New List(Of Exception)
                 Dim onFault As Threading.ThreadExceptionEventHandler = Sub(s, e) faults.Add(e.Exception)
                 AddHandler Application.ThreadException, onFault
-                Using frm As New frmConfig
+                Using main As New frmP2AMain, frm = OpenSettingsWindow(main)
                     Assert.Equal(9, frm.TabControl1.TabPages.Count)
-                    frm.Show()
-                    Application.DoEvents()
                     RemoveHandler Application.ThreadException, onFault
                     Assert.Empty(faults)
                     Dim was = gStayCenteredOnZoom
@@ -36,8 +34,7 @@ Public Class SettingsWindowTests
     Public Sub RandomVoiceIsListedTestedAndDeleted()
         RunWithin(60,
             Sub()
-                Using frm As New frmConfig
-                    frm.Show()
+                Using main As New frmP2AMain, frm = OpenSettingsWindow(main)
                     frm.TabControl1.SelectedTab = frm.tabBtns
                     Application.DoEvents()
                     Dim fill As New Timer With {.Interval = 300}

@@ -30,9 +30,7 @@ Public Class SoundTests
             Sub()
                 gCallSign = New CallSign
                 gCallSign.Load()
-                Using frm As New frmConfig
-                    frm.Show()
-                    Application.DoEvents()
+                Using main As New frmP2AMain, frm = OpenSettingsWindow(main)
                     Dim volume = If(frm.numPilotVol.Value < frm.numPilotVol.Maximum, frm.numPilotVol.Value + 1, frm.numPilotVol.Value - 1)
                     Dim rate = If(frm.numSpeedPilot.Value < frm.numSpeedPilot.Maximum, frm.numSpeedPilot.Value + 1, frm.numSpeedPilot.Value - 1)
                     frm.numPilotVol.Value = volume
@@ -56,11 +54,7 @@ Public Class SoundTests
     Public Sub VoiceTestButtonIsSpokenToTheEnd()
         RunWithin(60,
             Sub()
-                Using main As New frmP2AMain
-                    main.Show()
-                    Application.DoEvents()
-                    main.btnConfig.PerformClick()
-                    Dim frm = Application.OpenForms.OfType(Of frmConfig).Single
+                Using main As New frmP2AMain, frm = OpenSettingsWindow(main)
                     frm.cbTowerVoice.SelectedIndex = 0
                     Commit(frm.cbTowerVoice)
                     ShowTabOf(frm.btnTstTower)
@@ -83,9 +77,7 @@ Public Class SoundTests
     Public Sub ComSwapToneTestPlaysTheToneFile()
         RunWithin(30,
             Sub()
-                Using frm As New frmConfig
-                    frm.Show()
-                    Application.DoEvents()
+                Using main As New frmP2AMain, frm = OpenSettingsWindow(main)
                     gRadioSwapToneFileName = WriteTone(IO.Path.Combine(mOut, "tone"), "beep.wav", 0.5)
                     ShowTabOf(frm.btnTestComRadioSwapTone)
 

@@ -61,6 +61,17 @@ Friend Module TestSupport
     End Function
 
     ''' <summary>
+    ''' The settings window as the main window's Config button opens it, after the main window's
+    ''' start-up has loaded the settings it shows (opened before that, it shows and saves zeros).
+    ''' </summary>
+    Friend Function OpenSettingsWindow(main As P2A2021.frmP2AMain) As P2A2021.frmConfig
+        main.Show()
+        Application.DoEvents()
+        main.btnConfig.PerformClick()
+        Return Application.OpenForms.OfType(Of P2A2021.frmConfig).Single
+    End Function
+
+    ''' <summary>
     ''' Chooses the file in an open-file dialog as a user does: its folder, then its name (the dialog
     ''' refuses a file while the folder it shows, at first the desktop, does not exist).
     ''' </summary>
