@@ -15,12 +15,8 @@ Public Class SettingsRoundTripTests
                 Dim units = gUnitsOfMeasure
                 Try
                     Using main As New frmP2AMain
-                        main.Show()
-                        Application.DoEvents()
-                        gEliminateProgramClosingWarning = True
-                        main.btnConfig.PerformClick()
-                        Application.DoEvents()
-                        Using cfg = Application.OpenForms.OfType(Of frmConfig).Single
+                        Using cfg = OpenSettingsWindow(main)
+                            gEliminateProgramClosingWarning = True
                             cfg.chkStayCenteredWhenZooming.Checked = Not stay
                             cfg.cbUnitsOfMeasure.SelectedIndex = 1
                             Raise(cfg.cbUnitsOfMeasure, "OnSelectionChangeCommitted", EventArgs.Empty)
