@@ -39,7 +39,7 @@ Public Class ATC
         AssignedApproach = Nothing
         AssignedSTAR = Nothing
         AssignedSID = Nothing
-        AssignedAltitude = 0
+        m_AssignedAltitude = 0
         NewAssignedAltitude = 0
         AssignedATCController = Nothing
         ' Clearing through the properties raises the runway and controller change events. The
