@@ -16,11 +16,12 @@ Public Class ATCListener
     Dim mAtcFormHandle As IntPtr
 
     Sub New()
-
+        ATCController = New Controller(mAtcFormHandle)
     End Sub
 
     Sub New(FrmHandle As IntPtr)
         mAtcFormHandle = FrmHandle
+        ATCController = New Controller(mAtcFormHandle)
     End Sub
 
     Private WithEvents RecoEng As SpeechRecognitionEngine
@@ -41,7 +42,7 @@ Public Class ATCListener
                                         "oscar", "papa", "quebeck", "romeo", "sierra", "tango", "uniform", "victor",
                                         "whiskey", "x-ray", "yankee", "zulu"}.ToList
 
-    Public ATCController As New Controller(mAtcFormHandle)
+    Public ATCController As Controller
 
     Dim HandleRecoTextCount As Integer = 0
 
@@ -310,11 +311,11 @@ Public Class ATCListener
                 ' deleted. FileMode.Create overwrites any leftover file. The stream must be closed
                 ' before the Grammar reads the file, and the file must still exist when
                 ' LoadGrammar runs.
-                Dim x As New FileStream(gGrammarDirectory & "ATCGrammar.gram", FileMode.Create)
+                Using x As New FileStream(gGrammarDirectory & "ATCGrammar.gram", FileMode.Create)
 
-                SrgsGrammarCompiler.Compile(GramDoc, x)
+                    SrgsGrammarCompiler.Compile(GramDoc, x)
 
-                x.Close()
+                End Using
 
                 Dim gram As New Grammar(gGrammarDirectory & "ATCGrammar.gram")
 
@@ -997,7 +998,7 @@ Public Class ATCListener
     ''' RadioStack_PropertyChanged sees the active COM frequency change. Until then Listen ignores
     ''' push-to-talk. If no controller is assigned, the first frequency in the last sentence is
     ''' parsed. Among controllers on that frequency within 75 of the aircraft, the one with the
-    ''' smallest Position value is picked.
+    ''' smallest Position value is picked. An exception while tuning clears mTransmitting.
     ''' </summary>
     Private Sub SetFrequencyAssignedByATC()
 
@@ -1087,7 +1088,9 @@ Public Class ATCListener
             End If
 
         Catch ex As Exception
-
+            Trace.WriteLine("Exception in SetFrequencyAssignedByATC: ")
+            Trace.WriteLine(ex.ToString)
+            mTransmitting = False
         End Try
 
     End Sub
