@@ -38,12 +38,12 @@ Public Class ATCVoices
 
         If System.IO.File.Exists(FullPath) Then
             Try
-                Dim fs As System.IO.FileStream = New System.IO.FileStream(FullPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                Using fs As System.IO.FileStream = New System.IO.FileStream(FullPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
 
-                Dim deserializer As XmlSerializer = New XmlSerializer(GetType(List(Of ATCVoice)))
-                Voices = deserializer.Deserialize(fs)
+                    Dim deserializer As XmlSerializer = New XmlSerializer(GetType(List(Of ATCVoice)))
+                    Voices = deserializer.Deserialize(fs)
 
-                fs.Close()
+                End Using
             Catch ex As Exception
                 ' A corrupt or unreadable file leaves Voices unchanged, and no defaults are
                 ' created or saved.
