@@ -186,20 +186,21 @@ Partial Public Class Airport
                             TargetTrack = Me.ActiveArrivalRunway.Heading
                             TargetPos = Me.ActiveArrivalRunway.Position
                         Else
-                            ' Returning here ends the search without the route-track,
-                            ' approach-distance and recommended-name fallbacks.
-                            Return Nothing
+                            ' Without a runway the course step below is skipped and the
+                            ' route-track, approach-distance and recommended-name fallbacks run.
+                            TargetPos = Nothing
                         End If
                     End If
-                    Dim foundDelta As Integer = Integer.MaxValue
+                    Dim foundDelta As Single = Single.MaxValue
                     Dim foundIdx As Integer = -1
-                    For i As Integer = 0 To selSTARs.Count - 1
+                    For i As Integer = 0 To If(TargetPos Is Nothing, -1, selSTARs.Count - 1)
+                        If selSTARs(i).ActiveSTARRoute Is Nothing OrElse selSTARs(i).ActiveSTARRoute.Count = 0 Then Continue For
                         Dim fsw As FPWpt = selSTARs(i).ActiveSTARRoute.First
                         Dim lsw As FPWpt = selSTARs(i).ActiveSTARRoute.Last
                         ' When the route ends at the airport itself or at an unnamed point,
                         ' the second-last waypoint gives the course. That needs at least two
                         ' route points.
-                        If String.IsNullOrEmpty(lsw.Identifier) OrElse lsw.Identifier = Me.ICAO_Code Then
+                        If (String.IsNullOrEmpty(lsw.Identifier) OrElse lsw.Identifier = Me.ICAO_Code) AndAlso selSTARs(i).ActiveSTARRoute.Count > 1 Then
                             lsw = selSTARs(i).ActiveSTARRoute(selSTARs(i).ActiveSTARRoute.Count - 2)
                         End If
 
@@ -208,10 +209,10 @@ Partial Public Class Airport
                         If fsw(lsw.Position) < fsw(TargetPos) Then
                             Dim crs = Geo.GetMagneticCourseDegrees(lsw.Position, TargetPos, Me.MagVar.Value)
                             Dim delta As Single = Geo.TurnToBearingDegrees(CSng(crs), CSng(TargetTrack))
-                            ' foundDelta keeps the truncated angle. Example: 12.7 is stored as
-                            ' 12, so a later STAR at 12.3 does not replace it.
+                            ' foundDelta keeps the exact angle. Example: 12.7 is stored as
+                            ' 12.7, so a later STAR at 12.3 replaces it.
                             If Math.Abs(delta) < foundDelta Then
-                                foundDelta = CInt(Math.Abs(delta))
+                                foundDelta = Math.Abs(delta)
                                 foundIdx = i
                             End If
                         End If
@@ -254,7 +255,7 @@ Partial Public Class Airport
                 Dim rwy As Runway = Me.GetRunway(RWYName)
                 Dim flyby As Single = Single.MaxValue
                 For Each s As STAR In selSTARs
-                    If s.TERP_Legs.Last.Position IsNot Nothing Then
+                    If s.TERP_Legs IsNot Nothing AndAlso s.TERP_Legs.Count > 0 AndAlso s.TERP_Legs.Last.Position IsNot Nothing Then
                         Dim currFlyby As Single = s.TERP_Legs.Last.Position(rwy.Position)
                         If currFlyby < flyby Then
                             flyby = currFlyby
