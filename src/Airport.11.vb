@@ -67,10 +67,10 @@ Partial Public Class Airport
         While iLoop < 10
 
             Dim lst = Rwys.Where(Function(a) Not a.IsClosed).Select(Of Runway)(Function(a) a).ToList
-            ' With two or more open runways the shortest by Length is returned. With none open the
+            ' With two or more open runways the longest by Length is returned. With none open the
             ' result is Nothing.
             If lst.Count > 1 Then
-                Return lst.OrderBy(Function(a) a.Length).Select(Of Runway)(Function(a) a).FirstOrDefault
+                Return lst.OrderBy(Function(a) a.Length).Select(Of Runway)(Function(a) a).LastOrDefault
 
             ElseIf lst.Count = 1 Then
                 Return lst(0)
@@ -95,7 +95,7 @@ Partial Public Class Airport
 
         ' A loaded SID plan overwrites the pilot's selected departure runway with the SID's
         ' runway, even when no force flag is set.
-        If gGPSFlightPlan.ActiveSIDPlan IsNot Nothing Then
+        If gGPSFlightPlan IsNot Nothing AndAlso gGPSFlightPlan.ActiveSIDPlan IsNot Nothing Then
             UserSelectedDepRwy = GetRunway(gGPSFlightPlan.ActiveSIDPlan.RunwayName)
         End If
 
@@ -299,27 +299,32 @@ Partial Public Class Airport
             Dim Head As Runway
 
             Head = vRunways.ElementAtOrDefault(0) 'init fix
-            Dim dif As Integer = Math.Abs(Head.Heading.Value - AptWindDir)
+            Dim dif As Single = Math.Abs(Head.Heading.Value - AptWindDir)
 
             For Each Rwy In vRunways
                 Dim dif2 As Single = Rwy.Heading - AptWindDir
+                If dif2 > 180 Then
+                    dif2 -= 360
+                ElseIf dif2 < -180 Then
+                    dif2 += 360
+                End If
 
-                ' The heading difference is not wrapped around 360. Heading 350 with wind from 10
-                ' gives 340, so that runway is left out.
+                ' The heading difference is wrapped around 360. Heading 350 with wind from 10
+                ' gives -20, so that runway is kept.
                 If Math.Abs(dif2) < 90 Then 'is in the possible runway, the rnw heading is less than 90°
                     rwys.Add(Rwy)
 
                     If Math.Abs(dif2) < dif Then 'and the best seams it's this one
                         dif = Math.Abs(dif2)
+                        Head = Rwy
                     End If
 
                 End If
 
             Next
             If rwys.Count > 1 Then
-                ' Among the runways that pass, the highest heading wins, not the one closest to
-                ' the wind.
-                Me.ActiveILSApproachRunway = rwys.OrderBy(Function(a) a.Heading).LastOrDefault()
+                ' Among the runways that pass, the one closest to the wind wins.
+                Me.ActiveILSApproachRunway = Head
 
             ElseIf rwys.Count = 1 Then
                 Me.ActiveILSApproachRunway = rwys.Item(0)
