@@ -36,7 +36,7 @@ Partial Public Class Airport
         If mLandingRunways.Count > 0 AndAlso mTakeoffRunways.Count > 0 Then
             ' Runways whose headings differ by more than 10 degrees count as not parallel. Only
             ' then is one runway tried for both uses.
-            If Math.Abs(Geo.GetTurnToCourseDegrees(CInt(mLandingRunways.First.Heading.Value), CInt(mTakeoffRunways.First.Heading.Value))) > 10 Then 'Runways are not parallel, let's see if one of them can be used for both
+            If Math.Abs(Geo.GetTurnToCourseDegrees(CInt(mLandingRunways.First.Heading.GetValueOrDefault(mLandingRunways.First.RunwayNumber * 10)), CInt(mTakeoffRunways.First.Heading.GetValueOrDefault(mTakeoffRunways.First.RunwayNumber * 10)))) > 10 Then 'Runways are not parallel, let's see if one of them can be used for both
                 Dim Departing As Boolean
                 If Not modP2ADataGlobal.gATCFlightPlan Is Nothing AndAlso Not String.IsNullOrEmpty(modP2ADataGlobal.gATCFlightPlan.DepartureAirportICAOCode) Then
                     Departing = ICAO_Code = modP2ADataGlobal.gATCFlightPlan.DepartureAirportICAOCode
@@ -51,14 +51,13 @@ Partial Public Class Airport
                 ' less-than, so a value equal to a limit is rejected.
                 If Departing Then 'We are departing, so we should use the takeoff runway
                     If mTakeoffRunways.First.CrosswindFactor < modP2ADataGlobal.gAcftMaxCrosswind AndAlso mTakeoffRunways.First.TailwindFactor < modP2ADataGlobal.gAcftMaxTailwind Then
-                        ' Both fields now refer to the same list, so a later Clear or AddRange on
-                        ' either one changes both.
-                        mLandingRunways = mTakeoffRunways
+                        ' Both fields now hold the same runways, each in its own list.
+                        mLandingRunways = New List(Of Runway)(mTakeoffRunways)
                         Exit Sub
                     End If
                 End If
                 If mLandingRunways.First.CrosswindFactor < modP2ADataGlobal.gAcftMaxCrosswind AndAlso mLandingRunways.First.TailwindFactor < modP2ADataGlobal.gAcftMaxTailwind Then 'We can fly with the current runway
-                    mTakeoffRunways = mLandingRunways
+                    mTakeoffRunways = New List(Of Runway)(mLandingRunways)
                     Exit Sub
                 End If
             End If
