@@ -101,9 +101,9 @@ Partial Public Class Airport
 
                     If tmp.Count > 1 Then
 
-                        ' Any runway that is not the reciprocal of thisRw sets the tailwind flag,
-                        ' e.g. 090 pairs only with 270.
-                        If tmp.Any(Function(r) r.Heading <> (thisRw.Heading + 180) Mod 360) Then
+                        ' Any runway whose heading is neither that of thisRw nor its reciprocal sets
+                        ' the tailwind flag, e.g. 090 pairs only with 090 and 270.
+                        If tmp.Any(Function(r) r.Heading <> thisRw.Heading AndAlso r.Heading <> (thisRw.Heading + 180) Mod 360) Then
                             gAcftMaxTailwindExceeded = True
                         End If
                         ' A width shortfall is reported through the crosswind flag.
@@ -122,7 +122,7 @@ Partial Public Class Airport
                 Dim rw = compliantRunways.First
                 Dim temp = GetParallelTakeoffRunways(rw)
 
-                If temp.Any(Function(r) r.Heading <> (rw.Heading + 180) Mod 360) Then
+                If temp.Any(Function(r) r.Heading <> rw.Heading AndAlso r.Heading <> (rw.Heading + 180) Mod 360) Then
                     gAcftMaxTailwindExceeded = True
                 End If
                 If temp.Any(Function(r) r.RunwayWidth < rwyRequiredWidth) Then
