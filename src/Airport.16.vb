@@ -37,10 +37,10 @@ Partial Public Class Airport
 			Dim rnd As New Random()
 			Dim gChoice As Gate = Nothing
 			'First try find an airline gate which is available and THEN try to find the closest airline gate that could be used to tow to
-			Dim gList = Me.AirlineGates(AirlineCode)
-			' When the airline has any assigned gates, one of them is picked at random, without
+			Dim gList = Me.AirlineGates(AirlineCode).Where(Function(g) g.Available).ToList
+			' When the airline has any available assigned gates, one of them is picked at random, without
 			' ordering by distance. The nearest-gate search below runs only when the airline has
-			' none.
+			' none available.
 			If gList IsNot Nothing Then
 				If gList.Count > 0 Then
 					Dim gIdx As Integer = rnd.Next(0, gList.Count)
@@ -83,7 +83,7 @@ Partial Public Class Airport
 		Get
 			Dim gList = Me.GatesOfType(GateType)
 			Dim g = Me.AvailableAirlineGates(AirlineCode).
-				Where(Function(gc) gc.AirlineAssigned = AirlineCode).
+				Where(Function(gc) gc.AirlineAssigned = AirlineCode AndAlso gList.Contains(gc)).
 				Select(Function(gc) gc).ToList
 			Return g
 		End Get
@@ -97,7 +97,7 @@ Partial Public Class Airport
 		Get
 			Dim gList = Me.GatesOfType(GateType)
 			Dim g = Me.AirlineGates(AirlineCode).
-				Where(Function(gc) gc.AirlineAssigned = AirlineCode).
+				Where(Function(gc) gc.AirlineAssigned = AirlineCode AndAlso gList.Contains(gc)).
 				Select(Function(gc) gc).ToList
 			Return g
 
