@@ -126,9 +126,9 @@ Partial Public Class Airport
         _Controllers = (From c As ATCController In FlightData.ATCControllers Where c.AirportIdent = Identifier Select c).ToList
         For Each group As IGrouping(Of Single?, ATCController) In (From g In _Controllers.GroupBy(Function(a As ATCController) a.Frequency) Where g.Count > 0 Select g).ToList
           AddCtlr = ReconcileDuplicateCtlrFreqs(group.ToList)
-          ' Entries with the merged controller's name are dropped first, so each frequency group
+          ' Entries of the frequency group are dropped first, so each frequency group
           ' ends as a single entry.
-          _Controllers.RemoveAll(Function(x As ATCController) x.Name = AddCtlr.Name)
+          _Controllers.RemoveAll(Function(x As ATCController) group.Contains(x))
           _Controllers.Add(AddCtlr)
         Next
       End If
