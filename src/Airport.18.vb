@@ -110,7 +110,7 @@ Partial Public Class Airport
                 End If
 
                 Dim optrwy = (From w In basedb_entity.Runways
-                  Where w.FullName Is Nothing).Select(Function(e) e).ToList
+                  Where w.FullName IsNot Nothing).Select(Function(e) e).ToList
                 For Each oldrwy In optrwy
                     With oldrwy
                         Dim currentrwy = (From c In Runways
