@@ -207,11 +207,11 @@ Partial Public Class Airport
                     Next
                 End If
             Catch ex As Exception
-                Threading.Tasks.Task.Delay(1500)
+                Threading.Thread.Sleep(1500)
                 ' Resetting Initializing while _InitComplete stays False lets a later call try
                 ' again.
                 Initializing = False
-                Exit Sub
+                Throw
             End Try
             _BaseApt = apt
         End If
@@ -279,7 +279,7 @@ Partial Public Class Airport
     End Function
 
     Public Sub SaveBase()
-        ' The save is started but not awaited, so this returns before it finishes.
-        Dim t = FlightData.DB_Base.SaveChangesAsync
+        ' The save completes before this returns; a failure is raised to the caller.
+        FlightData.DB_Base.SaveChanges()
     End Sub
 End Class
