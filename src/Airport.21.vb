@@ -47,7 +47,10 @@ Partial Public Class Airport
         End If
         ' OK, no path found. Try including runway usage
         If path Is Nothing OrElse path.Count = 0 OrElse path.Last().Name Is Nothing Then
-            path = FindRoute(Rwy.TakeoffPosition, CurAcftPosition, True)
+            Dim runwayRoute = FindRoute(Rwy.TakeoffPosition, CurAcftPosition, True)
+            If (runwayRoute IsNot Nothing AndAlso runwayRoute.Count > 0) OrElse path Is Nothing OrElse path.Count = 0 Then
+                path = runwayRoute
+            End If
         End If
         ' OK, no path at all found. Just return direct path to next opposite runway
         If (path Is Nothing) Then
