@@ -59,9 +59,9 @@ Partial Public Class Airport
                     ApproachTypeName = A.ATCInstructionsText.GPSnameA
                 Case ApproachType.LDA
                     ApproachTypeName = A.ATCInstructionsText.LDAnameA
-                Case ApproachType.LocalizerOnly, ApproachType.Localizer_Backcourse
+                Case ApproachType.LocalizerOnly, ApproachType.SDF
                     ApproachTypeName = A.ATCInstructionsText.LOCnameA
-                Case ApproachType.SDF
+                Case ApproachType.Localizer_Backcourse
                     ApproachTypeName = A.ATCInstructionsText.LOC_BCnameA
                 Case ApproachType.VOR, ApproachType.VOR_DME
                     ApproachTypeName = A.ATCInstructionsText.VORnameA
