@@ -144,8 +144,9 @@ Partial Public Class Airport
         UpdateFltPlan AndAlso gATCAssignsSTARs Then
 
             ' A STAR starting at the approach's first fix is dropped and the plan's STAR cleared.
-            ' First throws if either has no active waypoints.
-            If MyStar.ActiveWaypoints.First.Identifier = MyApproach.ActiveWaypoints.First.Identifier Then
+            ' The comparison is skipped if either has no active waypoints.
+            If MyStar.ActiveWaypoints.Any AndAlso MyApproach.ActiveWaypoints.Any AndAlso
+            MyStar.ActiveWaypoints.First.Identifier = MyApproach.ActiveWaypoints.First.Identifier Then
                 MyStar = Nothing
             End If
             FP.ActiveSTARPlan = MyStar
@@ -267,7 +268,7 @@ Partial Public Class Airport
             End If
         End If
 
-        If UpdateFPL Then
+        If UpdateFPL AndAlso FP IsNot Nothing Then
             FP.SetActiveSIDPlan(Me.RecommendedSIDPlan)
         End If
     End Sub
