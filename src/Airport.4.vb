@@ -184,7 +184,7 @@ Partial Public Class Airport
         End If
         If LASTWPT Is Nothing Then
             'we should have and end SID waypoint or a destination airport waypoint in the flight plan waypoint list
-            If FP.DepartureAirport IsNot Nothing Then
+            If FP.DestinationAirport IsNot Nothing Then
                 ' This changes the caller's flight plan: an empty route gets a waypoint for
                 ' the destination airport.
                 If FP.Route.Count = 0 Then
