@@ -80,9 +80,10 @@ Partial Public Class Airport
                                               ByVal OldAppr As ApproachPlan,
                                               ByVal LastRteWpt As FPWpt) As ApproachPlan
 
-        ' Matched on approach type alone; the first such approach in list order wins.
+        ' Matched on approach type among the enabled approaches; the first in list order wins.
         Dim pFirstGuess = (From fa In Rwy.FINALApproaches
-                           Where fa.ApprType = OldAppr.ApproachType
+                           Where fa.ApprType = OldAppr.ApproachType And
+                                 fa.Disabled = False
                            Select fa).FirstOrDefault
 
         If pFirstGuess Is Nothing Then
