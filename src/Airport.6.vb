@@ -65,7 +65,7 @@ Partial Public Class Airport
                 ' ApprType value is taken.
                 If ListOfRecommendedApproach.Count > 0 Then
                     'Found in selected RWY
-                    Return ListOfRecommendedApproach.OrderBy(Function(appr) appr.ApprType).First
+                    AssignedApproach = ListOfRecommendedApproach.OrderBy(Function(appr) appr.ApprType).First
                 Else
                     'Sorting finding a transition asociated to last waypoint in Flight Plan
                     If LastRouteWpt IsNot Nothing Then
