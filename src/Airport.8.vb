@@ -39,11 +39,11 @@ Partial Public Class Airport
         If RWSIDTrans.Count > 0 Then
             SIDStrs = RWSIDTrans.Where(Function(s) FP.STARName = s.Name).Select(Function(s) s).FirstOrDefault
             If SIDStrs Is Nothing Then
-                SIDStrs = SIDs.Where(Function(s) FP.STARRunway = s.TransitionWaypoint.Identifier).Select(Function(s) s).OrderBy(Function(s) FPWpt.Position(s.ActiveApproachTransition.Position)).FirstOrDefault
+                SIDStrs = SIDs.Where(Function(s) s.TransitionWaypoint IsNot Nothing AndAlso FP.STARRunway = s.TransitionWaypoint.Identifier).Select(Function(s) s).OrderBy(Function(s) FPWpt.Position(s.ActiveApproachTransition.Position)).FirstOrDefault
             End If
 
             If SIDStrs Is Nothing Then
-                SIDStrs = RWSIDTrans.OrderBy(Function(s) Position(s.ActiveApproachTransition.Position)).Select(Function(s) s).Where(Function(s) Not s.ActiveApproachTransition Is Nothing).FirstOrDefault
+                SIDStrs = RWSIDTrans.Where(Function(s) Not s.ActiveApproachTransition Is Nothing).OrderBy(Function(s) Position(s.ActiveApproachTransition.Position)).Select(Function(s) s).FirstOrDefault
             End If
         End If
 
@@ -61,7 +61,7 @@ Partial Public Class Airport
             Dim BackUpRunwaySIDS As List(Of SID) = RW.SIDs
             ' SIDs named as the flight plan's loaded SID route come first; otherwise the first
             ' SID of the runway is tried.
-            Dim SIDTrans As SID = BackUpRunwaySIDS.Where(Function(s) FP.ActiveSIDRouteLoaded = s.Name).Select(Function(s) s).OrderBy(Function(s) FPWpt.Position(s.ActiveApproachTransition.Position)).FirstOrDefault
+            Dim SIDTrans As SID = BackUpRunwaySIDS.Where(Function(s) FP.ActiveSIDRouteLoaded = s.Name AndAlso s.ActiveApproachTransition IsNot Nothing).Select(Function(s) s).OrderBy(Function(s) FPWpt.Position(s.ActiveApproachTransition.Position)).FirstOrDefault
             If SIDTrans Is Nothing Then
                 SIDTrans = BackUpRunwaySIDS.FirstOrDefault
             End If
@@ -127,9 +127,9 @@ Partial Public Class Airport
             Return CreateSTARPlan(RwyName, STARName, "")
         End If
 
-        ' The transition is checked against every STAR of the airport; if none lists it, the
+        ' The transition is checked against every STAR of the requested name; if none lists it, the
         ' plan is built without a transition.
-        Dim RWStartStrs As STAR = STARs.Where(Function(s) EnrouteTransName = s.TransitionWaypoint.Identifier).Select(Function(s) s).FirstOrDefault
+        Dim RWStartStrs As STAR = MatchingSTARs.Where(Function(s) s.TransitionWaypoint IsNot Nothing AndAlso EnrouteTransName = s.TransitionWaypoint.Identifier).Select(Function(s) s).FirstOrDefault
         If RWStartStrs Is Nothing Then
             Return CreateSTARPlan(RwyName, STARName, "")
         Else
@@ -169,7 +169,7 @@ Partial Public Class Airport
 
         If EnrouteSTARStrings.Contains(EnrouteTransName) Then
 
-            Dim BackUpStarsRoute As STAR = StarsObjects.Where(Function(s) s.TransitionWaypoint.Identifier = EnrouteTransName).Select(Function(s) s).FirstOrDefault
+            Dim BackUpStarsRoute As STAR = StarsObjects.Where(Function(s) s.TransitionWaypoint IsNot Nothing AndAlso s.TransitionWaypoint.Identifier = EnrouteTransName).Select(Function(s) s).FirstOrDefault
             If BackUpStarsRoute Is Nothing Then
                 BackUpStarsRoute = StarsObjects.Where(Function(s) s.Name = STARName).Select(Function(s) s).FirstOrDefault
             End If
