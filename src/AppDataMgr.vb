@@ -18,11 +18,11 @@ Public Class AppDataMgr
         ' file.
         If File.Exists(sFilename) Then
             Try
-                Dim sr As New StreamReader(sFilename)
-                Dim ser As New XmlSerializer(AppSettings.GetType())
+                Using sr As New StreamReader(sFilename)
+                    Dim ser As New XmlSerializer(AppSettings.GetType())
 
-                AppSettings = DirectCast(ser.Deserialize(sr), List(Of AppSetting))
-                sr.Close()
+                    AppSettings = DirectCast(ser.Deserialize(sr), List(Of AppSetting))
+                End Using
 
             Catch ex As Exception
                 AppSettings = New List(Of AppSetting)
