@@ -156,6 +156,7 @@ Public Class ApproachPlan
       End If
 
       Me.Init()
+      If Me.ActiveWaypoints Is Nothing OrElse Me.ActiveWaypoints.Count = 0 Then Return 0
       Return Me.ActiveWaypoints.First.TargetAltitude
     End Get
   End Property
@@ -203,7 +204,7 @@ Public Class ApproachPlan
       If fpIAF IsNot Nothing Then
         ' Walks back over zero-length legs until the identifier changes, so the inbound course
         ' comes from a real leg.
-        Do While fpIAF.TrackDistance = 0 AndAlso fpIAF.PreviousWaypoint IsNot Nothing AndAlso fpIAF.PreviousWaypoint.Identifier <> fpIAF.Identifier
+        Do While fpIAF.TrackDistance = 0 AndAlso fpIAF.PreviousWaypoint IsNot Nothing AndAlso fpIAF.PreviousWaypoint.Identifier = fpIAF.Identifier
           fpIAF = fpIAF.PreviousWaypoint
         Loop
 
@@ -335,7 +336,7 @@ Public Class ApproachPlan
     Get
       ' Arc segments are excluded.
       Return (From fpW In Me.ActiveWaypoints Where fpW.Type <> FPWaypointType.ArcSegment AndAlso
-              {AltitudeConstraint.AtAltitude1, AltitudeConstraint.AboveAltitude1, AltitudeConstraint.ATC_AtAltitude}.Contains(fpW.AltitudeConstraint) Select fpW).ToList
+              {AltitudeConstraint.AtAltitude1, AltitudeConstraint.AboveAltitude1, AltitudeConstraint.ATC_AtAltitude, AltitudeConstraint.ATC_AboveAltitude}.Contains(fpW.AltitudeConstraint) Select fpW).ToList
     End Get
   End Property
 
@@ -570,7 +571,7 @@ Public Class ApproachPlan
         Dim IAFWay As FPWpt = Me.ActiveWaypoints.First
         If IAFWay.Identifier.ToLower = "iaf" Then IAFWay = Me.ActiveWaypoints.Item(1)
 
-        Dim AssignedToSTARWpt As FPWpt = (From fpW In fltPlan.Route Order By IAFWay.Position(fpW.Position) Select fpW).FirstOrDefault
+        Dim AssignedToSTARWpt As FPWpt = (From fpW In pFP.Route Order By IAFWay.Position(fpW.Position) Select fpW).FirstOrDefault
 
         ' INTERCEPT1 is always inserted ahead of INTERCEPT, so the "INTERCEPT" prefix match
         ' returns INTERCEPT1 whenever both exist.
@@ -584,7 +585,7 @@ Public Class ApproachPlan
         ' the intercept altitude.
         Dim MoreThan135 As Boolean = (Math.Abs(Geo.TurnToBearingDegrees(StartTrack, Me.ActiveWaypoints.Last.Track)) > 135)
         If MoreThan135 Then
-          If fltPlan.VectorStartWpt.Position(Me.ActiveWaypoints.Last.Position) > IAFWay.Position(Me.ActiveWaypoints.Last.Position) Then
+          If pFP.VectorStartWpt.Position(Me.ActiveWaypoints.Last.Position) > IAFWay.Position(Me.ActiveWaypoints.Last.Position) Then
             If FinalStarWayt IsNot Nothing AndAlso FinalStarWayt IsNot AssignedToSTARWpt Then
               FinalStarWayt.Track = FinalStarWayt.Position.BearingToMag(AssignedToSTARWpt.Position, pApt.MagVar)
             End If
@@ -594,20 +595,20 @@ Public Class ApproachPlan
           End If
         End If
 
-        If pFP.VectorStartWpt IsNot Nothing AndAlso fltPlan.VectorStartWpt.OwnerType = FPWptOwnerType.STAR AndAlso FinalStarWayt IsNot Nothing Then
-          Dim delta As Integer = Math.Abs(Geo.GetMagneticCourseDegrees(fltPlan.ActiveSTARPlan.ActiveWaypoints.Last.Position, fixWayt.Position, pApt.MagVar))
+        If pFP.VectorStartWpt IsNot Nothing AndAlso pFP.VectorStartWpt.OwnerType = FPWptOwnerType.STAR AndAlso FinalStarWayt IsNot Nothing Then
+          Dim delta As Integer = Math.Abs(Geo.GetMagneticCourseDegrees(pFP.ActiveSTARPlan.ActiveWaypoints.Last.Position, fixWayt.Position, pApt.MagVar))
           ' INTERCEPT1 is not needed when the course from the STAR end to the IAF is already
           ' within 30 degrees of the IAF track.
           If Math.Abs(Geo.GetTurnToCourseDegrees(fixWayt.Track, delta)) < 30 AndAlso FinalStarWayt IsNot Nothing Then ActiveWaypoints.Remove(FinalStarWayt)
           If Math.Abs(Geo.GetDistanceOffCourseNM(ActiveWaypoints.Item(ActiveWaypoints.Count - 2).Position, ActiveWaypoints.Item(ActiveWaypoints.Count - 1).Position, FinalStarWayt.Position)) > gVectorLegDistance * 1.1 Then
             finalAIFWayt.TrackDistance = finalAIFWayt.Position(FinalStarWayt.Position)
-            If fltPlan.ActiveSTARPlan IsNot Nothing Then
+            If pFP.ActiveSTARPlan IsNot Nothing Then
               ' It is also removed when the STAR end reverses the final course by more than 150
               ' degrees, lies within 1.5 vector legs of the final's last point, and the intercept
               ' leg is shorter than 0.8 of a vector leg. With a 5 NM leg that means within 7.5 NM
               ' and under 4 NM.
-              If Math.Abs(Geo.GetTurnToCourseDegrees(fltPlan.ActiveSTARPlan.ActiveWaypoints.Last.Track, FinalApproachRoute.Last.Track)) > 150 Then
-                If fltPlan.ActiveSTARPlan.ActiveWaypoints.Last.Position(FinalApproachRoute.Last.Position) < gVectorLegDistance * 1.5 Then
+              If Math.Abs(Geo.GetTurnToCourseDegrees(pFP.ActiveSTARPlan.ActiveWaypoints.Last.Track, FinalApproachRoute.Last.Track)) > 150 Then
+                If pFP.ActiveSTARPlan.ActiveWaypoints.Last.Position(FinalApproachRoute.Last.Position) < gVectorLegDistance * 1.5 Then
                   If finalAIFWayt.TrackDistance > 0 AndAlso
                        finalAIFWayt.TrackDistance < gVectorLegDistance * 0.8 AndAlso FinalStarWayt IsNot Nothing Then ActiveWaypoints.Remove(FinalStarWayt)
                 End If
@@ -685,7 +686,7 @@ Public Class ApproachPlan
         End If
 
         Dim DesTime As Single = StartPos(ActiveWaypoints.First.Position) / KTS * 60
-        Dim VDistance As Single = gGPSFlightPlan.DescentRate
+        Dim VDistance As Single = VS
         Dim nStartWayt As FPWpt = New FPWpt With {.Position = StartPos, .TargetAltitude = RoundToNearest(MinVectorStartAltitude, 1000, True), .Identifier = "MYSTART", .Via = "VectoredApproach"}
 
         ActiveWaypoints.Insert(0, nStartWayt)
@@ -885,8 +886,8 @@ Public Class ApproachPlan
           Me.FinalApproachRoute(i).Track = Geo.GetMagneticCourseDegrees(Me.FinalApproachRoute(i - 1).Position, Me.FinalApproachRoute(i).Position, Me.Airport.MagVar)
           Me.FinalApproachRoute(i).TrackDistance = Me.FinalApproachRoute(i - 1).Position(Me.FinalApproachRoute(i).Position)
         Next
-        mcrs = ApproachEndCourse(Me.FinalApproachRoute)
       End If
+      mcrs = ApproachEndCourse(Me.FinalApproachRoute)
     End If
 
     If StartPos Is Nothing Then
@@ -992,7 +993,7 @@ Public Class ApproachPlan
     If Me.ActiveWaypoints IsNot Nothing Then
       Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier = "TOD")
       Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier = "VECTOR1")
-      Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier.StartsWith("vector"))
+      Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier.ToLower.StartsWith("vector"))
       Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier = "IAF")
       Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier = "INTERCEPT1")
       Me.ActiveWaypoints.RemoveAll(Function(z) z.Identifier = "MYSTART")
@@ -1165,6 +1166,7 @@ Public Class ApproachPlan
             intcpt2.FirstAltitude = intcpt2.TargetAltitude
             intcpt2.MagVar = Me.Airport.MagVar
             intcpt2.Position = Geo.GetLatLonOfRadialDistanceNM(iPt2.Position, nBrg4, CType(Math.Min(gVectorLegDistance, Math.Abs(oDst) / 2), Single))
+            intcpt2.Track = Geo.GetMagneticCourseDegrees(StartPos, intcpt2.Position, Me.Airport.MagVar)
             intcpt2.TargetAltitude = Math.Max(iPt2.TargetAltitude, Geo.GetMaxElevationAlongPath(StartPos, intcpt2.Track, StartPos(intcpt2.Position), 0.5) + gIFRPatternAGL)
             intcpt2.TargetAltitude = Math.Truncate(intcpt2.TargetAltitude / 1000) * 1000 + 1000
             intcpt2.FirstAltitude = intcpt2.TargetAltitude
