@@ -42,6 +42,10 @@ Public Class BtnRoundCorner
     Private _DrawBorder As Boolean
     Private _basecolor As Color
     Private path As GraphicsPath
+    Private _regionSize As Size
+    Private _regionRadius As Integer
+    Private _scaledFont As Font
+    Private _scaledTopFont As Font
     Private _ComponentFontSize As Object
     Private _ComponentTopFontSize As Object
     Private _ComponentHeight As Object
@@ -140,9 +144,9 @@ Public Class BtnRoundCorner
     End Sub
 
     Private Sub BtnRoundCorner_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        ' If RepeatEnabled is switched off while the button is held, this does not stop the timer.
-        ' The tick then checks RepeatEnabled and raises no clicks.
-        If RepeatEnabled Then
+        ' The timer is stopped on release even if RepeatEnabled was switched off while the button
+        ' was held.
+        If RepeatEnabled OrElse _mousedownbutton Then
             _mclick_e = Nothing
             _repeattimer.Enabled = False
             _mousedownbutton = False
@@ -255,6 +259,7 @@ Public Class BtnRoundCorner
         End Get
         Set(ByVal Value As System.Drawing.Image)
             _Image = Value
+            Invalidate()
         End Set
     End Property
 
@@ -291,6 +296,7 @@ Public Class BtnRoundCorner
         End Get
         Set(ByVal Value As System.Drawing.Color)
             _BackColor = Value
+            _basecolor = Value
             Invalidate()
         End Set
     End Property
@@ -319,7 +325,7 @@ Public Class BtnRoundCorner
 
     <Description("Defines the radius of the controls RoundedCorners."), _
      Category("Appearance"), _
-     DefaultValue(8)> _
+     DefaultValue(1)> _
     Public Property CornerRadius As Integer
         Get
             Return _CornerRadius
@@ -364,7 +370,7 @@ Public Class BtnRoundCorner
     Protected Overloads Overrides Sub OnPaint(ByVal e As PaintEventArgs)
 
         ' This must run first. It builds the path that the background fill below uses, and it
-        ' resets the control's Region to the rounded shape on every paint.
+        ' resets the control's Region to the rounded shape after the size or corner radius changes.
         CreateRegion(e)
 
         'Create new drawing area, based on the ClientRectangle of the
@@ -413,6 +419,7 @@ Public Class BtnRoundCorner
 
         'Paint New Region
         e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
+        If Me.path IsNot Nothing AndAlso _regionSize = Me.Size AndAlso _regionRadius = CornerRadius Then Exit Sub
 
         Dim path As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath()
 
@@ -430,10 +437,15 @@ Public Class BtnRoundCorner
         path.AddLine(0, Me.Height - CornerRadius, 0, CornerRadius)
         path.CloseFigure()
 
+        If Me.path IsNot Nothing Then Me.path.Dispose()
         Me.path = path
         ' The Region clips both painting and mouse hit-testing, so clicks on the cut-off corners
         ' do not reach the control.
+        Dim oldRegion As Region = Me.Region
+        _regionSize = Me.Size
+        _regionRadius = CornerRadius
         Me.Region = New Region(path)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
 
     End Sub
 
@@ -505,7 +517,7 @@ Public Class BtnRoundCorner
 
         ' TopLeft and any unlisted value leave the point at the rectangle's top-left corner. The
         ' Double offsets are rounded to whole pixels when passed to Offset.
-        Select Case Me.ImageAlign
+        Select Case Me.TextAlign
             '----------------------------------------------------------------
             Case ContentAlignment.TopCenter
                 newPoint.Offset((newRect.Width / 2) - (stringSize.Width / 2), 0)
@@ -557,7 +569,7 @@ Public Class BtnRoundCorner
         Dim newPoint As Point = newRect.Location
         Dim stringSize As SizeF = graphic.MeasureString(_TopText, TopFont)
 
-        Select Case Me.ImageAlign
+        Select Case Me.TopAlign
             '----------------------------------------------------------------
             Case ContentAlignment.TopCenter
                 ' The caption is nudged 1 pixel away from the top or left edge where it would
@@ -677,10 +689,16 @@ Public Class BtnRoundCorner
                 ' A zero height or width gives a ratio of 0. This skips it, since a Font cannot
                 ' have a size of zero.
                 If newMinimum > 0 Then
-                    Me.Font = New Font(Me.Font.FontFamily.Name, Math.Min(_ComponentFontSize * newMinimum, 6))
+                    Dim oldFont As Font = _scaledFont
+                    _scaledFont = New Font(Me.Font.FontFamily.Name, Math.Max(_ComponentFontSize * newMinimum, 6))
+                    Me.Font = _scaledFont
+                    If oldFont IsNot Nothing Then oldFont.Dispose()
 
                     If Not TopFont Is Nothing Then
-                        TopFont = New Font(TopFont.FontFamily.Name, Math.Min(_ComponentTopFontSize * newMinimum, 6))
+                        Dim oldTopFont As Font = _scaledTopFont
+                        _scaledTopFont = New Font(TopFont.FontFamily.Name, Math.Max(_ComponentTopFontSize * newMinimum, 6))
+                        TopFont = _scaledTopFont
+                        If oldTopFont IsNot Nothing Then oldTopFont.Dispose()
                     End If
 
 
