@@ -110,7 +110,7 @@ Partial Public Class Controller
                 ddfd = gATCFlightPlan.ActiveApproachPlan.ActiveWaypoints(0)
 
                 '   This is the second waypoint if the approach plan contains the Missed Approach waypoint or Final Approach waypoint also
-                If ddfd.Identifier = gPreDefVectorFAF OrElse ddfd.Identifier = gPreDefVectorMAP Then ddfd = gATCFlightPlan.ActiveSTARPlan.ActiveWaypoints(1)
+                If ddfd.Identifier = gPreDefVectorFAF OrElse ddfd.Identifier = gPreDefVectorMAP Then ddfd = gATCFlightPlan.ActiveApproachPlan.ActiveWaypoints(1)
 
             Else
                 ddfd = gATCFlightPlan.ActiveApproachPlan.ActiveWaypoints.First
