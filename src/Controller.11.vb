@@ -87,7 +87,7 @@ Partial Public Class Controller
 
                             ' An existing "Try contacting ..." suggestion is kept and extended.
                             ' Any other suggestion is replaced.
-                            If String.IsNullOrEmpty(SugRes) OrElse Not SugRes.StartsWith("Try contacting ") Then SugRes = "Try contacting "
+                            If String.IsNullOrEmpty(SugRes) OrElse Not SugRes.StartsWith("Try contacting ") Then SugRes = "Try contacting " Else SugRes = SugRes & ", "
                             SugRes = SugRes & gATC.AssignedATCController.TypeName &
                                   " on " & gATC.SpokenAssignedFreq
 
@@ -170,6 +170,8 @@ Partial Public Class Controller
                             ' not replaced.
                             If String.IsNullOrEmpty(SugRes) Then
                                 SugRes = "Try contacting "
+                            Else
+                                SugRes = SugRes & ", "
                             End If
                             SugRes = SugRes & gATC.AssignedATCController.TypeName & " on " & gATC.SpokenAssignedFreq
 
@@ -242,7 +244,7 @@ Partial Public Class Controller
 
         ' Runs only when no SID restriction still limits the climb. Otherwise nothing changes and
         ' "110" stays in HandledTriggers.
-        If gIgnoreSIDAltitudeRestrictions OrElse gATCFlightPlan.ActiveSIDPlan Is Nothing _
+        If gATCFlightPlan Is Nothing OrElse gIgnoreSIDAltitudeRestrictions OrElse gATCFlightPlan.ActiveSIDPlan Is Nothing _
             OrElse gATCFlightPlan.ActiveSIDPlan.GetNextAtOrBelowAltConstrainedWpt(gATCFlt.NextWaypoint.PreviousWaypoint) Is Nothing _
             OrElse gATCFlightPlan.PastLastClimbAltRestriction Then
 
