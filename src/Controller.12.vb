@@ -71,7 +71,7 @@ Partial Public Class Controller
         End If
 
         If gNextAssignedAltitude < gATC.AssignedAltitude + 1000 Then
-            If gATCFlt.State.State = FlightState.IFRDescent Then
+            If gATCFlt.State.State = FlightState.IFRDescent AndAlso gATCFlt.NextWaypoint IsNot Nothing Then
                 If gATCFlt.NextWaypoint.TargetAltitude < gNextAssignedAltitude Then
                     gNextAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
                 End If
