@@ -118,9 +118,9 @@ Partial Public Class Controller
                                                           gATC.AssignedApproach.FinalApproachRoute(1).Position,
                                                           gATCFlightPlan.ApprStartWpt.Position) > 0 Then
                                 'ApprWpt is Left of Appr Leg
-                                aHdg = aHdg - 30
+                                aHdg = (aHdg + 330) Mod 360
                             Else
-                                aHdg = aHdg + 30
+                                aHdg = (aHdg + 30) Mod 360
                             End If
                         End If
 
@@ -233,7 +233,7 @@ Partial Public Class Controller
                                                       gATCFlightPlan.ApprStartWpt.Position) > 0 Then
                             ' Mod 360 keeps the upper end in range, e.g. 350 + 30 = 380 becomes
                             ' 20.
-                            aStarHdg = (aStarHdg - 30) Mod 360
+                            aStarHdg = (aStarHdg + 330) Mod 360
                         Else
                             aStarHdg = (aStarHdg + 30) Mod 360
                         End If
@@ -350,6 +350,7 @@ Partial Public Class Controller
 
         If gATC.AssignedApproach Is Nothing Then
             NoApproachAssignedInstruction(cAnswer, cTriggerStr)
+            Exit Sub
         End If
 
         Dim ApprRunway As Runway = gATC.AssignedApproach.Runway
