@@ -57,7 +57,7 @@ Partial Public Class Controller
                     ' test wins.
                     For Indx As Integer = gATC.AssignedSTAR.ActiveWaypoints.Count - 1 To 1 Step -1
                         'This IF bit if 2 waypoints close together.
-                        If gATC.AssignedSTAR.ActiveWaypoints(Indx).ManualTermination = False OrElse gATC.AssignedSTAR.ActiveWaypoints(Indx - 2).IsOverflyWaypoint = False Then
+                        If gATC.AssignedSTAR.ActiveWaypoints(Indx).ManualTermination = False OrElse Indx < 2 OrElse gATC.AssignedSTAR.ActiveWaypoints(Indx - 2).IsOverflyWaypoint = False Then
                             ' Takes the first leg, counting back, whose track intersects the
                             ' inbound radial drawn from the initial fix.
                             If Geo.GetIntersectionOfRadialsDeg(gATC.AssignedApproach.InitialFixWpt.Position, InboundTrack, gATC.AssignedSTAR.ActiveWaypoints(Indx - 1).Position, gATC.AssignedSTAR.ActiveWaypoints(Indx).Track) IsNot Nothing Then
@@ -68,7 +68,7 @@ Partial Public Class Controller
                     Next
                 End If
                 ' Runs only when neither FindIndex nor the intersection search picked a waypoint.
-                If ce39181122db5cda0dfd481d32a5da58c = -1 Then
+                If ce39181122db5cda0dfd481d32a5da58c <= 0 Then
                     'Go from last waypoint and look for a point less than 70 degrees from approach track
                     For Indx As Integer = gATC.AssignedSTAR.ActiveWaypoints.Count - 1 To 0 Step -1
                         If Math.Abs(gATC.AssignedApproach(gATC.AssignedSTAR.ActiveWaypoints(Indx).Position)) < 70 Then
