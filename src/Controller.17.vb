@@ -119,6 +119,9 @@ Partial Public Class Controller
                     gATCFlt.State.State = FlightState.ClearedToLand
                 End If
 
+            ElseIf gAITrafficOnRunway.Count = 0 Then
+                ' Already cleared with the runway clear, so nothing more is said.
+
             ElseIf gATC.AssignedApproachType = ApproachType.VisualStraightIn OrElse gATC.AssignedApproachType = ApproachType.VFROverheadPattern OrElse gATCFlt.State.State = FlightState.VectoredVisualApproach Then
 
                 Dim PatternAlt = CSng(Round(CInt(gATC.AssignedRunway.PatternAltitudeFt) / 100, 0) * 100)
@@ -136,20 +139,25 @@ Partial Public Class Controller
                 ' paths share one key.
                 gATCFlt.State.LongHandledTriggers.Add(NameOf(AircraftInPatternAltitudeFinalTurn))
 
-                SpeechText &= SayInSequence & "go around" & BlockRunway & gATC.AssignedApproach.TypeName & BlockRunway & gATC.AssignedApproach.Runway.SpokenName
-                SpeechTextCPDLC = "Go around" & BlockRunway & gATC.AssignedApproach.TypeName & BlockRunway & gATC.AssignedApproach.Runway.SpokenName
+                If gATC.AssignedApproach IsNot Nothing Then
+                    SpeechText &= SayInSequence & "go around" & BlockRunway & gATC.AssignedApproach.TypeName & BlockRunway & gATC.AssignedApproach.Runway.SpokenName
+                    SpeechTextCPDLC = "Go around" & BlockRunway & gATC.AssignedApproach.TypeName & BlockRunway & gATC.AssignedApproach.Runway.SpokenName
 
-                If gATC.AssignApproachController(Airport) Then
-                    SpeechText &= SayInSequence & AssignController & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq & PercentageSayAgain
-                    SpeechTextCPDLC &= RoMCPDLC & AssignControllerCPDLC & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq
+                    If gATC.AssignApproachController(Airport) Then
+                        SpeechText &= SayInSequence & AssignController & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq & PercentageSayAgain
+                        SpeechTextCPDLC &= RoMCPDLC & AssignControllerCPDLC & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq
 
-                ElseIf gATC.AssignController(ATCControllerType.Center, Airport) Then
-                    SpeechText &= SayInSequence & AssignController & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq & PercentageSayAgain
-                    SpeechTextCPDLC &= gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq
+                    ElseIf gATC.AssignController(ATCControllerType.Center, Airport) Then
+                        SpeechText &= SayInSequence & AssignController & gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq & PercentageSayAgain
+                        SpeechTextCPDLC &= gATC.AssignedATCController.TypeName & BlockFrequency & gATC.SpokenAssignedFreq
 
+                    Else
+                        SpeechText &= SayInSequence & NoAvailableControllersSpeech
+                        SpeechTextCPDLC &= NoAvailableControllersCPDLC
+                    End If
                 Else
-                    SpeechText &= SayInSequence & NoAvailableControllersSpeech
-                    SpeechTextCPDLC &= NoAvailableControllersCPDLC
+                    SpeechText &= SayInSequence & FlyRunwayHeading & "until further instructions"
+                    SpeechTextCPDLC = FlyRunwayHeadingCPDLC & "until further instructions"
                 End If
             End If
         End If
