@@ -253,7 +253,7 @@ Partial Public Class Controller
                     Dim isAssigned As Boolean = gATC.AssignTowerController(aTx)
 
                     '*** Watch for situation where multile aircraft are on same frequency
-                    If ControllerIsTower() Then
+                    If Not ControllerIsTower() Then
                         saytext &= My.Resources.StatementCallTowerOn & gATC.SpokenAssignedFreq & My.Resources.StatementMonitor & CurrentAirportName(False)
                         writetext &= My.Resources.SentenceTransferFrequencyTo & gATC.SpokenAssignedFreq & "."
                         TransferPilotTo(ControllerCallsign, gATC.AssignedFreq)
