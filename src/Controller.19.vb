@@ -191,7 +191,7 @@ Partial Public Class Controller
                                     End If
                                 End If
                         End Select
-                    Else
+                    ElseIf gATCFlt.NextWaypoint IsNot Nothing Then
                         With gATCFlt.NextWaypoint
                             If .IsAirwayWpt Then
                                 Select Case .AltitudeConstraint
@@ -216,21 +216,23 @@ Partial Public Class Controller
                     Dim enrouteMinAltitude = minAltitude
 
                     Dim enrouteMaxAltitude = 0
-                    Select Case gATCFlt.NextWaypoint.AltitudeConstraint
-                        Case AltitudeConstraint.AtAltitude1, AltitudeConstraint.BelowAltitude1,
-                             AltitudeConstraint.ATC_AtAltitude, AltitudeConstraint.ATC_BelowAltitude,
-                             AltitudeConstraint.UserSet_AtAlt, AltitudeConstraint.UserSet_BelowAlt
-                            enrouteMaxAltitude = CalculateBearingBasedAltitude(gATCFlt.NextWaypoint.FirstAltitude,
-                                                                               bearing, gATCFlightPlan.Type = FlightPlanType.VFR,
-                                                                               False)
-                        Case AltitudeConstraint.BetweenAlt1AndAlt2, AltitudeConstraint.ATC_BetweenAlt1AndAlt2,
-                             AltitudeConstraint.UserSet_BetweenAlt1AndAlt2
-                            If gATCFlt.NextWaypoint.SecondAltitude.HasValue Then
-                                enrouteMaxAltitude = CalculateBearingBasedAltitude(gATCFlt.NextWaypoint.SecondAltitude, bearing,
-                                                                                   gATCFlightPlan.Type = FlightPlanType.VFR,
+                    If gATCFlt.NextWaypoint IsNot Nothing Then
+                        Select Case gATCFlt.NextWaypoint.AltitudeConstraint
+                            Case AltitudeConstraint.AtAltitude1, AltitudeConstraint.BelowAltitude1,
+                                 AltitudeConstraint.ATC_AtAltitude, AltitudeConstraint.ATC_BelowAltitude,
+                                 AltitudeConstraint.UserSet_AtAlt, AltitudeConstraint.UserSet_BelowAlt
+                                enrouteMaxAltitude = CalculateBearingBasedAltitude(gATCFlt.NextWaypoint.FirstAltitude,
+                                                                                   bearing, gATCFlightPlan.Type = FlightPlanType.VFR,
                                                                                    False)
-                            End If
-                    End Select
+                            Case AltitudeConstraint.BetweenAlt1AndAlt2, AltitudeConstraint.ATC_BetweenAlt1AndAlt2,
+                                 AltitudeConstraint.UserSet_BetweenAlt1AndAlt2
+                                If gATCFlt.NextWaypoint.SecondAltitude.HasValue Then
+                                    enrouteMaxAltitude = CalculateBearingBasedAltitude(gATCFlt.NextWaypoint.SecondAltitude, bearing,
+                                                                                       gATCFlightPlan.Type = FlightPlanType.VFR,
+                                                                                       False)
+                                End If
+                        End Select
+                    End If
 
                     ' Below the floor, IFR flights are held at the floor and cruise is raised to
                     ' it. Other flights get their requested value at their discretion.
@@ -242,7 +244,7 @@ Partial Public Class Controller
 
                             gATCFlightPlan.CruiseAltitude = enrouteMinAltitude
                             ' The next waypoint's target follows the new cruise altitude.
-                            gATCFlt.NextWaypoint.TargetAltitude = gATCFlightPlan.CruiseAltitude
+                            If gATCFlt.NextWaypoint IsNot Nothing Then gATCFlt.NextWaypoint.TargetAltitude = gATCFlightPlan.CruiseAltitude
 
                             responseText &= "[indistract] unable at present because of conflicting traffic. Maintain flight level "
 
