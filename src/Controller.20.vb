@@ -332,7 +332,7 @@ Partial Public Class Controller
                 If gATCFlt.CurrentAltimeter > 0 Then
                     ' The reported setting is stored so the altimeter read-back check can compare
                     ' against it.
-                    AddSubjectConverted(PhraseSubject.Altimeter, gATCFlt.CurrentAltimeter.ToString)
+                    AddSubjectConverted(PhraseSubject.Altimeter, gATCFlt.CurrentAltimeter.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
                     If gUnitsOfMeasure = UnitsOfMeasure.eEnglish Then
                         spokenAlt = My.Resources.msgAtcAltimeter & gATCFlt.SpokenAltimeterSetting
