@@ -106,7 +106,7 @@ Partial Public Class Controller
                                 SugRes &= vbCrLf & s
                             End If
                         End If
-                        SugRes = SugRes.Replace(vbCr, vbCrLf).Replace(vbLf & vbLf, vbCrLf)
+                        If SugRes IsNot Nothing Then SugRes = SugRes.Replace(vbCr, vbCrLf).Replace(vbLf & vbLf, vbCrLf)
                         If gATC.AssignedAltitude < TransFLAlt Then
                             ' When leaving a flight level for an altitude below TransFLAlt, the
                             ' CheckInFlightLevel phrase is added to both outputs, unless the text
@@ -311,7 +311,7 @@ Partial Public Class Controller
                 End If
                 ' If no controller could be assigned, the controller type name and the airport are
                 ' spoken instead.
-                Rtn = Rtn & "" & [Enum].GetName(CtrlType.GetType, CtrlType) & "" & Arpt.SpokenName
+                Rtn = Rtn & "" & [Enum].GetName(CtrlType.GetType, CtrlType) & "" & If(Arpt Is Nothing, "", Arpt.SpokenName)
                 Exit Sub
             End If
         End If
