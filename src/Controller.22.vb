@@ -77,7 +77,7 @@ Partial Public Class Controller
                         ' The correction becomes the pending readback, and the stored frequency is
                         ' re-saved so the next readback is compared against it again.
                         Me.AddAuthFrequency(PhraseSubject.PhraseSubjectKeyLocalRep, trString)
-                        Me.AddUnauthFrequency(PhraseSubject.PhraseSubjectKeyLocalRep, lastFreq.ToString)
+                        Me.AddUnauthFrequency(PhraseSubject.PhraseSubjectKeyLocalRep, lastFreq.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
                         pTransmissionText = pTransmissionText & trString
                         gInfoFreq = True
