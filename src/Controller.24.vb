@@ -308,9 +308,9 @@ Partial Public Class Controller
                 End If
 
                 CheckAssignedAltitude(strTmp, strATCHOT, False, False, False)
-
-                mAltitudeCheckInProgress = False
             End If
+
+            mAltitudeCheckInProgress = False
 
             ' The state becomes DepartureIFR even when the altitude check was skipped. Traffic
             ' alerts follow the global setting.
