@@ -74,9 +74,9 @@ Partial Public Class Controller
                         rad = radSubject.Value
                     End If
 
-                    ' AndAlso binds tighter than OrElse, so this reads as (no VOR and no NDB) or
-                    ' no radial. An empty radial ends the request even when a VOR code was spoken.
-                    If String.IsNullOrEmpty(vorCode) AndAlso String.IsNullOrEmpty(ndbCode) OrElse String.IsNullOrEmpty(rad) Then
+                    ' Without a VOR code, both an NDB code and a radial are needed. A VOR code
+                    ' alone is enough, since the VOR path uses no radial.
+                    If String.IsNullOrEmpty(vorCode) AndAlso (String.IsNullOrEmpty(ndbCode) OrElse String.IsNullOrEmpty(rad)) Then
                         Rtn = Rtn & " I do not know where you are."
                         Exit Sub
                     End If
@@ -94,10 +94,10 @@ Partial Public Class Controller
                             ' other value leaves flist empty and ends in the "no idea" reply.
                             Select Case rad
                                 Case "Approach Radial"
-                                    Dim v As VOR
+                                    Dim v As NDB
                                     ' When an identifier repeats, the navaid nearest the aircraft
                                     ' is used.
-                                    v = (From nf In FlightData.VORs Where nf.Identifier = ndbCode Select nf Order By nf.DistanceFromAircraft).FirstOrDefault
+                                    v = (From nf In FlightData.NDBs Where nf.Identifier = ndbCode Select nf Order By nf.DistanceFromAircraft).FirstOrDefault
                                     If v IsNot Nothing Then
                                         flist = FlightData.NavFixes.Where(Function(n) n.Identifier = v.Identifier).Select(Function(n) n).ToList
                                         rstr = v.SpokenName & " Approach Radial"
@@ -160,9 +160,9 @@ Partial Public Class Controller
 
 
             Case "What Freq"
-                ' ATC.Type is read without a null check, so this branch needs a controller. For
-                ' types outside this list nothing is appended at all.
-                If {ATCControllerType.Center, ATCControllerType.RadarControl, ATCControllerType.RadarDirector, ATCControllerType.Approach, ATCControllerType.Twr_FSS, ATCControllerType.Tower, ATCControllerType.Info_Twr, ATCControllerType.Twr_Apr, ATCControllerType.Twr_Uni, ATCControllerType.App_Dep}.Contains(ATC.Type) Then
+                ' Without a controller, or for types outside this list, nothing is appended at
+                ' all.
+                If ATC IsNot Nothing AndAlso {ATCControllerType.Center, ATCControllerType.RadarControl, ATCControllerType.RadarDirector, ATCControllerType.Approach, ATCControllerType.Twr_FSS, ATCControllerType.Tower, ATCControllerType.Info_Twr, ATCControllerType.Twr_Apr, ATCControllerType.Twr_Uni, ATCControllerType.App_Dep}.Contains(ATC.Type) Then
                     If gATC.AssignedApproach IsNot Nothing Then
                         Rtn = Rtn & " you are cleared for the " & gATC.AssignedApproach.SpokenName & " at " & gATC.AssignedApproach.Airport.SpokenName
                     Else
@@ -211,9 +211,10 @@ Partial Public Class Controller
                 ' stores Altimeter; any other value stores QNH.
                 If a IsNot Nothing Then
                     If a.CurrentWeather Is Nothing Then
-                        ' This replaces a, so the reply names the airport that supplied the
-                        ' weather rather than the one asked about.
-                        a = FlightData.GetNearestAirportWithWeather(gAcft.Position, 100)
+                        ' When one is found, this replaces a, so the reply names the airport that
+                        ' supplied the weather rather than the one asked about.
+                        Dim wa As Airport = FlightData.GetNearestAirportWithWeather(gAcft.Position, 100)
+                        If wa IsNot Nothing Then a = wa
                     End If
                     wx = a.CurrentWeather
                     If wx IsNot Nothing AndAlso wx.Altimeter > 0 Then
@@ -253,18 +254,24 @@ Partial Public Class Controller
                                 End If
                                 UpdatePhrase("Altimeter", gATCFlt.LastReportedAltimeter.ToString)
                                 ' The airport is looked up again by the report's ICAO code to get
-                                ' both the spoken altimeter and its spoken name.
-                                Rtn = Rtn & FlightData.GetAirport(wx.ICAO, False, True).SpokenAltimeter & " at " & FlightData.GetAirport(wx.ICAO, False, True).SpokenName
+                                ' both the spoken altimeter and its spoken name. A station that is
+                                ' no known airport gives the altimeter alone.
+                                Dim af As Airport = FlightData.GetAirport(wx.ICAO, False, True)
+                                If af IsNot Nothing Then
+                                    Rtn = Rtn & af.SpokenAltimeter & " at " & af.SpokenName
+                                Else
+                                    Rtn = Rtn & " Set Altimeter " & GenerateAltimeterPhonetic(gATCFlt.LastReportedAltimeter)
+                                End If
                             Else
                                 Rtn = Rtn & " I don't have a current altimeter setting."
                             End If
                         End If
                     End If
                 ElseIf Not String.IsNullOrEmpty(Location) Then
-
+                    Rtn = Rtn & " I did not understand you. Repeat Please for Location " & GeneratePhonetic(Location)
                 Else
                     ' This is reached only when no airport resolved and no location was spoken.
-                    ' With a location but no airport, the branch above appends nothing.
+                    ' With a location but no airport, the branch above asks for the location again.
                     Rtn = Rtn & CurrentAltimeterSetting(True, Nothing, False)
                     UpdatePhrase("Altimeter", gATCFlt.CurrentAltimeter.ToString)
                 End If
@@ -349,10 +356,9 @@ Partial Public Class Controller
                     ' falls through to the not-found reply even if later entries exist.
                     If a.TowerControllers.Count > 0 Then
                         If a.TowerControllers(0) IsNot Nothing Then
-                            ' The tower frequency is given only when the current controller is not
-                            ' a tower type. ATC.Type is read here, so this path requires a
-                            ' non-null ATC.
-                            If Not {ATCControllerType.Tower, ATCControllerType.Info_Twr, ATCControllerType.Twr_FSS, ATCControllerType.Twr_Uni, ATCControllerType.Clr_Gnd_Twr, ATCControllerType.Clr_Twr, ATCControllerType.Gnd_Twr}.Contains(ATC.Type) Then
+                            ' The tower frequency is given only when there is no current
+                            ' controller or it is not a tower type.
+                            If ATC Is Nothing OrElse Not {ATCControllerType.Tower, ATCControllerType.Info_Twr, ATCControllerType.Twr_FSS, ATCControllerType.Twr_Uni, ATCControllerType.Clr_Gnd_Twr, ATCControllerType.Clr_Twr, ATCControllerType.Gnd_Twr}.Contains(ATC.Type) Then
                                 Dim freq = a.TowerControllers(0).Freq
                                 UpdatePhrase("Freq", freq)
                                 gInfoFreq = True
@@ -363,6 +369,7 @@ Partial Public Class Controller
                     End If
 
                     If ControllerIsTower() Then
+                        Rtn = Rtn & " You are already on tower frequency."
                     Else
                         Rtn = Rtn & " Unknown Frequency. Sorry can not help you at this location."
                     End If
@@ -518,7 +525,7 @@ Partial Public Class Controller
                             ' A combined clearance, ground and tower controller gets the combined
                             ' message instead of a ground frequency. Either way the branch ends at
                             ' Exit Sub.
-                            If ATC.Type <> ATCControllerType.Clr_Gnd_Twr Then
+                            If ATC Is Nothing OrElse ATC.Type <> ATCControllerType.Clr_Gnd_Twr Then
                                 Dim freq = a.GroundControllers(0).Freq
                                 UpdatePhrase("Freq", freq)
                                 gInfoFreq = True
