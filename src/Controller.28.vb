@@ -63,13 +63,14 @@ Partial Public Class Controller
             ' "Not available" in FullString means no report, the same as a missing METAR. The
             ' search radius of 25 is measured from the requested airport's position.
             If m Is Nothing OrElse m.FullString = "Not available" Then
-                sb.Append("nearest equipped airport, " & AirportObj.SpokenName & ", reports ")
+                sb.Append("nearest equipped airport, ")
                 AirportObj = FlightData.GetNearestAirportWithWeather(RequestedAirport.Position, 25)
                 If AirportObj Is Nothing Then
                     ' With no reporting airport nearby, the reply stops after the lead-in phrase
                     ' and names no runway.
                     Return sb.ToString
                 Else
+                    sb.Append(AirportObj.SpokenName & ", reports ")
                     m = AirportObj.CurrentWeather
                 End If
             End If
@@ -96,7 +97,9 @@ Partial Public Class Controller
                         Dim m2 As METAR = FlightData.GetNearestWeatherWithAltimeter(AirportObj.Position, 100)
                         If Not m2 Is Nothing Then
                             Dim af As Airport = FlightData.GetAirport(m2.ICAO, False, True)
-                            sb.Append(", " & af.SpokenAltimeter & " at " & af.SpokenName & ", ")
+                            If Not af Is Nothing Then
+                                sb.Append(", " & af.SpokenAltimeter & " at " & af.SpokenName & ", ")
+                            End If
                         Else
                             'No Altimeter info available.
                         End If
