@@ -271,10 +271,9 @@ Partial Public Class Controller
                         If HandledCalls.Contains(gsCommandTaxiToRunway) OrElse Not gAcft.OnGround Then Continue For
                         If aSI.Subjects.Any(Function(aSbj) aSbj.Name = gsPhraseTypeRunway) Then
                             Dim sRunway As String = aSI.GetSubjectValue(gsPhraseTypeRunway)
-                            ' A named runway that is empty or equal to the departure runway skips
-                            ' the taxi. Only no runway, or a different runway, goes on to taxi
-                            ' instructions.
-                            If String.IsNullOrEmpty(sRunway) OrElse sRunway.Trim = gATC.DepartureRunway.Name Then Continue For
+                            ' A named runway that is empty skips the taxi. No runway, or any
+                            ' named runway, goes on to taxi instructions.
+                            If String.IsNullOrEmpty(sRunway) Then Continue For
                         End If
                         ClearReadbacks()
                         HandledCalls.Add(gsCommandTaxiToRunway)
