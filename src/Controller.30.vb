@@ -292,12 +292,12 @@ Partial Public Class Controller
 
                                 DeleteSpokenValue("FinalApproach")
 
-                                ' Unlike the cleared approach check above, this comparison is
-                                ' case-sensitive.
-                                If FinalApproach1.Replace("expect ", "") <> FinalApproach.Value.Replace("expect ", "") Then
+                                ' Like the cleared approach check above, this comparison is
+                                ' case-insensitive.
+                                If FinalApproach1.ToLower.Replace("expect ", "") <> FinalApproach.Value.ToLower.Replace("expect ", "") Then
 
                                     'Add errors to IFR_READBACKERROR
-                                    Dim ReadbackError As String = "You were expecting an Approach of " & ClearedApproach1 & ". "
+                                    Dim ReadbackError As String = "You were expecting an Approach of " & FinalApproach1 & ". "
 
                                     AddReadbackError("FinalApproach", ReadbackError)
 
