@@ -67,7 +67,7 @@ Partial Public Class Controller
             End If
 
             Dim rwyPhrase As PhraseSubject = spk.GetSubject(SRVariable.Item(64573)) '"active_runway")
-            If rwyPhrase Is Nothing Then
+            If rwyPhrase Is Nothing OrElse String.IsNullOrEmpty(rwyPhrase.Value) Then
                 simRet &= SRVariable.Item(239778) '  "Verify active runway. "
                 Return
             End If
@@ -144,7 +144,8 @@ Partial Public Class Controller
             ' 0 to 359. For example, course 010 turning left gives 340, and course 350 turning
             ' right gives 020. The shifted value is what gets recorded for readback and checked
             ' later.
-            If Math.Abs(CInt((AssignedTakeoffHeading - AssignedTakeoffRunway.Heading).Value)) > 5 Then
+            Dim headingDelta As Integer = Math.Abs(CInt((AssignedTakeoffHeading - AssignedTakeoffRunway.Heading).Value)) Mod 360
+            If Math.Min(headingDelta, 360 - headingDelta) > 5 Then
                 If turnDirection = SRVariable.Item(10353) Then '"left"
                     AssignedTakeoffHeading = (AssignedTakeoffHeading + 330) Mod 360
                 Else
@@ -208,6 +209,11 @@ Partial Public Class Controller
 
         Dim newController As ATCController = Nothing
 
+        If gATCFlightPlan Is Nothing Then
+            simRet &= SRVariable.Item(235370) '  "We do not have a record of your flight. "
+            Return
+        End If
+
         ' Controllers are tried in order: tower, departure, approach, the current Information/FIS
         ' controller, then center. AssignedATCController is read after each successful call.
         If True = gATC.AssignTowerController(gATCFlightPlan.DepartureAirport) Then
@@ -251,6 +257,7 @@ Partial Public Class Controller
         ' items are compared, the list stays empty, and the readback completes.
         If AssignedTakeoffRunway IsNot Nothing Then
             If Not gEasyClearanceReadback Then
+                Dim headingDelta As Integer = Math.Abs(CInt((AssignedTakeoffHeading - AssignedTakeoffRunway.Heading).Value)) Mod 360
                 Dim rwyPhrase As PhraseSubject = spk.GetSubject(SRVariable.Item(64573)) ' "active_runway")
                 If rwyPhrase IsNot Nothing AndAlso Not String.IsNullOrEmpty(rwyPhrase.Value) Then
                     ' The spoken runway is normalized and compared with the upper-case runway
@@ -271,7 +278,7 @@ Partial Public Class Controller
                 If headingPhrase IsNot Nothing AndAlso Not String.IsNullOrEmpty(headingPhrase.Value) Then
                     If SpokenHeadingToInteger(headingPhrase.Value) <> AssignedTakeoffHeading Then
                         'Verification of and corrections to the heading
-                        If Math.Abs(CInt((AssignedTakeoffHeading - AssignedTakeoffRunway.Heading).Value)) > 5 Then
+                        If Math.Min(headingDelta, 360 - headingDelta) > 5 Then
                             Dim turnDirection As String = GetTurnDirection(CInt(AssignedTakeoffRunway.Heading.Value), AssignedTakeoffHeading)
                             ' Each key is added at most once per call because the branches are
                             ' exclusive, so Dictionary.Add does not meet a duplicate.
@@ -287,7 +294,7 @@ Partial Public Class Controller
                     ContainsKey(SRVariable.Item(66915)) Then 'heading
                     ' A heading still outstanding from the last round is requested again when the
                     ' pilot omitted it.
-                    If Math.Abs(CInt((AssignedTakeoffHeading - AssignedTakeoffRunway.Heading).Value)) > 5 Then
+                    If Math.Min(headingDelta, 360 - headingDelta) > 5 Then
                         Dim turnDirection As String = GetTurnDirection(CInt(AssignedTakeoffRunway.Heading.Value), AssignedTakeoffHeading)
                         readBackItems.Add(SRVariable.Item(66915), SRVariable.Item(239979) & turnDirection & SRVariable.Item(240020) & GenerateHeadingPhonetic(AssignedTakeoffHeading))
                     Else
