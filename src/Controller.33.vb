@@ -80,9 +80,9 @@ Partial Public Class Controller
 
         If avS Is Nothing Then avS = Interaction.GetSubject(SST_OriginatingAirport)
 
-        ' Without an existing plan or a spoken airport there is no destination to build from. A
-        ' VFR GPS plan only changes which question is asked.
-        If (gATCFlightPlan Is Nothing) AndAlso (avS Is Nothing OrElse String.IsNullOrEmpty(avS.Value)) Then
+        ' Without an existing plan's destination or a spoken airport there is no destination to
+        ' build from. A VFR GPS plan only changes which question is asked.
+        If (gATCFlightPlan Is Nothing OrElse gATCFlightPlan.DestinationAirport Is Nothing) AndAlso (avS Is Nothing OrElse String.IsNullOrEmpty(avS.Value)) Then
 
             If gGPSFlightPlan IsNot Nothing AndAlso gGPSFlightPlan.Type = FlightPlanType.VFR Then
                 CurrentControllersSaying &= My.Resources.Could_you_repeat_your_current_airport_ICAO_code
