@@ -127,6 +127,10 @@ Partial Public Class Controller
 
         destCode = SpokenICAOCodeToLetters(ds.Value)
         Dim depAp As Airport = FlightData.GetAirport(destCode, True, True)
+        If depAp Is Nothing Then
+            NewSpeech = NewSpeech & " No airport named " & ds.Value & " was found."
+            Return
+        End If
         Dim arrivalCode As String = SpokenICAOCodeToLetters(ts.Value)
 
         ' "Departure point set to" is used only for an IFR plan whose departure and destination
@@ -311,7 +315,7 @@ Partial Public Class Controller
         Else
             NewSpeech = NewSpeech & " Current position to reported as passing over " + GeneratePhonetic(nearNavFix.Identifier) + ", no routing created."
             If NewHotWord.Length > 0 Then
-                NewHotWord = ", no routing created."
+                NewHotWord = NewHotWord & ", no routing created."
             Else
                 NewHotWord = ", no routing created."
             End If
