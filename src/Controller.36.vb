@@ -181,7 +181,7 @@ Partial Public Class Controller
                         If atcGateName.Value.StartsWith("Gate") AndAlso atcGateName.Value.Contains(" to ") Then
 
                             apronName = atcGateName.Value.Substring(0, atcGateName.Value.IndexOf(" to "))
-                            Dim selectedAptName = SpokenGateToGateName(atcGateName.Value.Substring(atcGateName.Value.IndexOf(" to ") + 1))
+                            Dim selectedAptName = SpokenGateToGateName(atcGateName.Value.Substring(atcGateName.Value.IndexOf(" to ") + " to ".Length))
                             If Not String.IsNullOrEmpty(selectedAptName) Then
                                 selectedGate = Airport.FindGate(selectedAptName)
                             End If
@@ -204,7 +204,7 @@ Partial Public Class Controller
                         If atcGateName.Value.StartsWith("Apron Parking") AndAlso atcGateName.Value.Contains(" to ") Then
 
                             apronName = atcGateName.Value.Substring(0, atcGateName.Value.IndexOf(" to "))
-                            Dim selectedAptName = SpokenGateToGateName(atcGateName.Value.Substring(atcGateName.Value.IndexOf(" to ") + 1))
+                            Dim selectedAptName = SpokenGateToGateName(atcGateName.Value.Substring(atcGateName.Value.IndexOf(" to ") + " to ".Length))
                             If Not String.IsNullOrEmpty(selectedAptName) Then
                                 gSelectedGate = Airport.FindGate(selectedAptName)
                             End If
@@ -277,8 +277,8 @@ Partial Public Class Controller
                         Dim nearestGate = Airport.GateList.Where(Function(gt) ({ParkingAreaType.Ramp_GA, ParkingAreaType.Ramp_GA_Small, ParkingAreaType.Ramp_GA_Medium, ParkingAreaType.Ramp_GA_Large}.Contains(gt.Type.Value))).Select(Function(gt) gt)
 
                         If nearestGate IsNot Nothing AndAlso nearestGate.Count > 0 Then
-                            Dim r As New Random(nearestGate.Count)
-                            curGate = nearestGate(r.Next(nearestGate.Count - 1))
+                            Dim r As New Random()
+                            curGate = nearestGate(r.Next(nearestGate.Count))
                             gOnSelectedGateChanged(curGate)
                         End If
 
@@ -625,7 +625,7 @@ Partial Public Class Controller
                     ' Only the runway part of the route is kept for SpokenRoute, cut at the first
                     ' " to" below.
                     If strTaxiRouteRW.Contains("onto Runway") Then
-                        strTaxiRouteRW = strTaxiRoute.Remove(0, strTaxiRoute.IndexOf("onto Runway") + 8)
+                        strTaxiRouteRW = strTaxiRoute.Remove(0, strTaxiRoute.IndexOf("onto Runway") + "onto Runway".Length).TrimStart
 
                     End If
                     If strTaxiRouteRW.Contains(" to") Then
