@@ -37,7 +37,7 @@ Partial Public Class Controller
 
         End If
 
-        If rgate.GateName.ToLower.Contains("room") Or rgate.GateName.ToLower.Contains("rm") Then
+        If (rgate.GateName.ToLower.Contains("room") Or rgate.GateName.ToLower.Contains("rm")) AndAlso Not rgate.GateName.ToLower.Contains("terminal") Then
 
             ' For example, "Room 12" becomes " 12" before the phonetic conversion.
             Dim s As String = rgate.GateName.ToLower.Replace("room", "").Replace("rm", "")
@@ -326,9 +326,9 @@ SPOKEN_WORDS_AT_GATE:
 
                         End If
 
-                        ' This throws KeyNotFoundException unless gOC_Phrases holds
-                        ' "aircraft-callsign", even when only "interest-point" is expected.
-                        Dim sap As String = Me.gOC_Phrases.Item("aircraft-callsign")
+                        ' sap stays empty unless gOC_Phrases holds "aircraft-callsign".
+                        Dim sap As String = ""
+                        Me.gOC_Phrases.TryGetValue("aircraft-callsign", sap)
 
                         If sap = "eight" Then
 
@@ -350,8 +350,8 @@ SPOKEN_WORDS_AT_GATE:
                             If Not CompareSpokenWordLists(sints & " " & srwy, sk) Then
 
                                 ' The spoken runway is prefixed only when gOCK_Phrases has no
-                                ' callsign entry.
-                                If Not Me.gOCK_Phrases.ContainsKey("aircraft-callsign") Then
+                                ' callsign entry and gOC_Phrases has one.
+                                If Not Me.gOCK_Phrases.ContainsKey("aircraft-callsign") AndAlso Me.gOC_Phrases.ContainsKey("aircraft-callsign") Then
 
                                     Dim awd = Me.gOC_Phrases.Item("aircraft-callsign")
 
