@@ -24,6 +24,7 @@ Partial Public Class Controller
                     Case Taxi ' Taxi request
                         VFRTaxiRequest(Readback, sCall, Chime)
                     Case TakeOff ' Request for takeoff
+                        TakeOffClearance(Readback, sCall)
                     Case StartUp ' StartPushRequest
                         StartPushRequest(Readback, sCall, Chime)
                     Case ""
