@@ -103,6 +103,10 @@ Partial Public Class Controller
         If Not String.IsNullOrEmpty(intention) Then
             LandingIntention = intention
         End If
+        If gATC.AssignedRunway Is Nothing Then
+            saIn = saIn & " I do not know which runway I am landing on"
+            Return
+        End If
         Dim distanceSubj As PhraseSubject
         distanceSubj = si.GetSubject("DISTANCE")
         If distanceSubj IsNot Nothing Then
@@ -235,12 +239,12 @@ Partial Public Class Controller
                     If String.IsNullOrEmpty(instr2Send) Then
                         instr2Send = "Roger"
                     End If
-                    ' The sequence number equals the count of AI traffic on final: two aircraft
-                    ' give "number 2".
+                    ' The sequence number is one more than the count of AI traffic on final: two
+                    ' aircraft give "number 3".
                     Dim trafficCount As Integer = gAITrafficOnFinal.Count
                     If trafficCount > 0 Then
-                        saIn = saIn & " number " & CStr(trafficCount) & " on final for the " & gATC.AssignedApproach.SpokenName & " runway " & gATC.SpokenAssignedRunway
-                        instr2Send = instr2Send & " number " & CStr(trafficCount) & " on final for the " & gATC.AssignedApproach.SpokenName & " runway " & gATC.SpokenAssignedRunway
+                        saIn = saIn & " number " & CStr(trafficCount + 1) & " on final for the " & gATC.AssignedApproach.SpokenName & " runway " & gATC.SpokenAssignedRunway
+                        instr2Send = instr2Send & " number " & CStr(trafficCount + 1) & " on final for the " & gATC.AssignedApproach.SpokenName & " runway " & gATC.SpokenAssignedRunway
                     Else
                         ' The controller reply omits "to", which the readback includes.
                         saIn = saIn & " no traffic, cleared " & gATC.AssignedApproach.ApproachTypeName & " runway " & gATC.SpokenAssignedRunway
