@@ -320,8 +320,9 @@ Partial Public Class Controller
                 ' empty.
                 If String.IsNullOrEmpty(LandingIntention) Then LandingIntention = "l-u"
 
-                If gATCFlightPlan.DestinationAirport.ICAO_Code.StartsWith("") OrElse
-                        gATCFlightPlan.DestinationAirport.ICAO_Code.StartsWith("") Then
+                If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport IsNot Nothing AndAlso
+                        (gATCFlightPlan.DestinationAirport.ICAO_Code.StartsWith("") OrElse
+                        gATCFlightPlan.DestinationAirport.ICAO_Code.StartsWith("")) Then
                     TranscriptText = TranscriptText & ""
                 Else
                     TranscriptText = TranscriptText & ""
