@@ -610,7 +610,7 @@ Partial Public Class Controller
 
                         End If
 
-                        If gATC.AssignedAltitude = gATCFlightPlan.CruiseAltitude Then
+                        If gATC.AssignedSTAR IsNot Nothing AndAlso gATC.AssignedAltitude = gATCFlightPlan.CruiseAltitude Then
                             ' This descends from cruise to the lower of the STAR's last target and
                             ' the top-of-descent target; 8,000 and 10,000 give 8,000.
                             gATC.NewAssignedAltitude = Math.Min(gATC.AssignedSTAR.ActiveWaypoints.Last().TargetAltitude, gATCFlightPlan.TODTargetAltitude)
@@ -698,7 +698,9 @@ Partial Public Class Controller
                         gATC.AssignedAltitude = 0
                         ' The starting value is the higher of the next waypoint's target and its
                         ' minimum safe altitude; the final-route check below may override it.
-                        gATC.NewAssignedAltitude = Math.Max(nextWpt.TargetAltitude, nextWpt.MinSafeAltitude)
+                        If nextWpt IsNot Nothing Then
+                            gATC.NewAssignedAltitude = Math.Max(nextWpt.TargetAltitude, nextWpt.MinSafeAltitude)
+                        End If
 
                         If gATC.AssignedApproach IsNot Nothing AndAlso gATC.AssignedApproach.FinalApproachRoute.Count > 0 AndAlso gATC.AssignedApproach.FinalApproachRoute.First() IsNot Nothing AndAlso gATC.AssignedApproach.FinalApproachRoute.First().TargetAltitude > 0 Then
 
