@@ -219,7 +219,7 @@ Partial Public Class Controller
                     End If
                 Else
 
-                    If bVector Then
+                    If Not bVector Then
 
 
                         SetUpNonVectoredApproach(sResp, sDirectToResp)
@@ -394,7 +394,7 @@ Partial Public Class Controller
                     End If
                 Else
 
-                    If bVector Then
+                    If Not bVector Then
 
 
                         SetUpNonVectoredApproach(sResp, sDirectToResp)
