@@ -140,7 +140,7 @@ Partial Public Class Controller
                         pQuickTip &= " FLY heading "
                     End If
                     pQuickTip &= GenerateHeadingPhonetic(RoundedHeading5Deg(gATC.AssignedHeading)) & ", "
-                    Return 0
+                    Return -1
                 End If
 
             Else
