@@ -262,7 +262,7 @@ Partial Public Class Controller
                 'here if either no holdpoints ahead or the next holdpoint is the one we want to cross
                 If ControllerIsGround = False Then
                     If gATC.AssignGroundController(ATC.Apt) Then
-                        CallSignStr &= "contact Ground at " & gATC.SpokenAssignedFreq & "when ready to move"
+                        CallSignStr &= "contact Ground at " & gATC.SpokenAssignedFreq & " when ready to move"
                         PrntStr = "contact Ground at " & gATC.SpokenAssignedFreq & "."
                     End If
                 End If
