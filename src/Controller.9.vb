@@ -106,7 +106,8 @@ Partial Public Class Controller
            gATCFlt.State(FlightTrigger.ReachedNextClimbAltitude) > 0 Then
             rOnReachedNextClimbAltitude(Rtn, SugRes)
             climbHandled = True
-        ElseIf gATCFlt.State(FlightTrigger.ReachedArrivalSetup) < 30 Then
+        ElseIf gATCFlt.State(FlightTrigger.ReachedArrivalSetup) > 0 AndAlso
+               gATCFlt.State(FlightTrigger.ReachedArrivalSetup) < 30 Then
             rOnReachedArrivalSetup(Rtn, SugRes)
             Exit Sub
         End If
@@ -233,13 +234,13 @@ Partial Public Class Controller
                             Rtn &= sGetFlightFollowingPhrase()
                         End If
 
-                        Rtn &= " Contact " & gATC.AssignedATCController.SpokenName.Trim() & " on " & gATC.SpokenAssignedFreq & sGetSignOff(False)
+                        Rtn &= " Contact " & gATC.AssignedATCController.SpokenName.Trim() & " on " & gATC.SpokenAssignedFreq & ", " & sGetSignOff(False)
 
                         If String.IsNullOrEmpty(SugRes) Then
                             SugRes = "Roger"
                         End If
 
-                        SugRes &= gATC.AssignedATCController.TypeName & " on " & gATC.SpokenAssignedFreq
+                        SugRes &= ", " & gATC.AssignedATCController.TypeName & " on " & gATC.SpokenAssignedFreq
                         SetFreqParameter("ATCFreq", CStr(gATC.AssignedFreq))
                     End If
 
@@ -304,12 +305,14 @@ Partial Public Class Controller
                     SugRes = "So, steer a heading to intercept your on course " & GenerateHeadingPhonetic(gATC.AssignedHeading) & "."
 
                     gATCFlt.State.IsOffEnrouteCourse = True
+                    mLastWaypoint = gATCFlt.NextWaypoint
 
                     Exit Sub
                 End If
             Else
                 ' PrepareToDescend gets the tracking flag, which flips on every call, so
                 ' successive calls pass alternating values.
+                mLastWaypoint = gATCFlt.NextWaypoint
                 Dim rValue = PrepareToDescend(Rtn, SugRes, mOnOffAssignedHeadingTracking, False, False, TurnDirection.ShortestTurn)
                 ' Taking the prompt off the handled list lets it fire again on a later check.
                 gATCFlt.State.HandledTriggers.Remove(FlightTrigger.OffCoursePromptToDescend)
