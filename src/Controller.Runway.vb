@@ -207,6 +207,7 @@ Partial Public Class Controller
 		' (false = straight in, true = overhead or alt code), then use pRunway and change the Tower to match
 		If pRunway IsNot Nothing AndAlso gForcePilotRunwaySelect Then
 			gATC.AssignedRunway = pRunway
+			mAirport = pRunway.Airport
 		Else
 
 			If Airport.AirportOperationsType <> FlightPlanType.VFR Then
