@@ -153,7 +153,7 @@ Partial Public Class Controller
                                     End If
                                 End If
 
-                                If Not SI.InteractionTypes.Contains(SpeechInteractionType.Information) AndAlso SI.InteractionTypes.Any(Function(x) x = SpeechInteractionType.Information) Then
+                                If Not SI.InteractionTypes.Contains(SpeechInteractionType.Information) AndAlso SI.InteractionTypes.Any(Function(x) x <> SpeechInteractionType.Information) Then
                                     If String.IsNullOrEmpty(SI.CallSign) OrElse Not gATCFlt.CallSignIsValid(SI.CallSign.ToUpper) Then
                                         If SI.GetSubject("service") IsNot Nothing Then
                                             Exit Sub
