@@ -56,8 +56,8 @@ Partial Public Class Controller
                                     AdviseAtcFreq("PATC", gATC.AssignedFreq)
                                 ElseIf Me.ATC.Type <> ATCControllerType.Center Then
                                     If gATC.AssignCenterController(theArrivalAirport) Then
-                                        pLandingMsg &= "approach control on " & gATC.AssignedATCController.SpokenName.Trim & " frequency " & gATC.SpokenAssignedFreq & "." & Router(False)
-                                        pLandingReadback = "Approach control on " & gATC.AssignedATCController.TypeName & " frequency " & gATC.SpokenAssignedFreq
+                                        pLandingMsg &= "center on " & gATC.AssignedATCController.SpokenName.Trim & " frequency " & gATC.SpokenAssignedFreq & "." & Router(False)
+                                        pLandingReadback = "Center on " & gATC.AssignedATCController.TypeName & " frequency " & gATC.SpokenAssignedFreq
                                         AdviseAtcFreq("PATC", gATC.AssignedFreq)
                                     End If
                                 End If
@@ -97,8 +97,10 @@ Partial Public Class Controller
                         Dim theNextWaypoint As FPWpt = gATCFlt.NextWaypoint
                         If theNextWaypoint Is Nothing Then
                             gATCFlt.SetNearestActiveWaypoint()
+                            theNextWaypoint = gATCFlt.NextWaypoint
                             If theNextWaypoint Is Nothing Then
                                 Trace.WriteLine("Controller.MakeLandingRequest cannot find next waypoint")
+                                gATCFlt.State.HandledTriggers.Remove(HandledTrigger.LandingRequestTimer)
                                 Exit Sub
                             End If
                         End If
@@ -307,7 +309,7 @@ Partial Public Class Controller
                             ' fix is also the approach's first fix.
                             If gATCFlt.State.State = FlightState.STARDescent OrElse
                                     theNextSTARWpt Is Nothing OrElse
-                                    theNextSTARWpt.Identifier = gATC.AssignedApproach.ActiveWaypoints.First.Identifier Then
+                                    (gATC.AssignedApproach IsNot Nothing AndAlso theNextSTARWpt.Identifier = gATC.AssignedApproach.ActiveWaypoints.First.Identifier) Then
                             Else
                                 Dim theNSWptIdx As Integer = gATCFlightPlan.Route.IndexOf(theNextSTARWpt)
                                 Dim theNWptIdx As Integer = gATCFlightPlan.Route.IndexOf(theNextWaypoint)
@@ -333,8 +335,8 @@ Partial Public Class Controller
                                         ' turn; a 120 degree turn waits at least 60 seconds.
                                         gATCFlt.State.StartDirectToWait(CInt(Math.Max(gDirectToPauseSeconds, Math.Abs(theWptHdg / 2))))
                                         LandingMsg(pLandingMsg, pLandingReadback, False, True, True, theDir)
-                                        pLandingMsg &= ", expect to rejoin " & gATC.AssignedSTAR.ActiveWaypoints.First.Name & ", request landing clearance."
-                                        pLandingReadback &= ", expect to rejoin " & gATC.AssignedSTAR.ActiveWaypoints.First.Name & ", request landing clearance."
+                                        pLandingMsg &= ", expect to rejoin " & gATC.AssignedSTAR.ActiveWaypoints.First.Name
+                                        pLandingReadback &= ", expect to rejoin " & gATC.AssignedSTAR.ActiveWaypoints.First.Name
                                     End If
                                 End If
                             End If
@@ -385,6 +387,7 @@ Partial Public Class Controller
             gATCFlt.State.HandledTriggers.Remove(HandledTrigger.LandingRequestTimer)
         Catch ex As Exception
             Trace.WriteLine("Controller.MakeLandingRequest error: " & ex.ToString)
+            If gATCFlt IsNot Nothing Then gATCFlt.State.HandledTriggers.Remove(HandledTrigger.LandingRequestTimer)
         End Try
     End Sub
 End Class
