@@ -203,7 +203,7 @@ Partial Public Class Controller
 
                                     'We can't descend to the terp waypoint altitude... there's still obstacles there...
                                     Dim mnoApt = Geo.GetMinSafeAltitude(gAcft.Position, gATCFlt.NextWaypoint.Position, gMinApproachAGL)
-                                    gATC.NewAssignedAltitude = Min(gATCFlt.NextWaypoint.TargetAltitude, mnoApt)
+                                    gATC.NewAssignedAltitude = Max(gATCFlt.NextWaypoint.TargetAltitude, mnoApt)
 
                                     'need to make sure we don't issue a lower altitude then what we are currently assigned.
                                     If gATC.AssignedAltitude < gATC.NewAssignedAltitude Then
@@ -295,8 +295,8 @@ Partial Public Class Controller
 
                             Dim dx As Integer = gAcft.SizeOfTurn(gAcft.getBearingToAirport(gATCFlt.DestinationAirport))
                             ' A negative turn is turned into a value above 180. For example, -40
-                            ' becomes 220.
-                            If dx < 0 Then dx = 180 + Abs(dx)
+                            ' becomes 320.
+                            If dx < 0 Then dx = 360 - Abs(dx)
 
                             ' Distance is rounded to whole miles with halves to even, so 2.5 miles
                             ' is spoken as 2.
@@ -315,8 +315,8 @@ Partial Public Class Controller
 
     End Sub
     Private Function GenerateHeadingPhonetic(ByVal hdg As Single) As String
-        ' Rounds to the nearest 30 degree step and speaks it as that step with a trailing zero.
-        ' For example, 95 gives 3 and -30 gives -1, which becomes 11. Math.Round rounds halves to
+        ' Rounds to the nearest 30 degree step and speaks that step as a heading. For example, 95
+        ' gives 3 (090) and -30 gives -1, which becomes 11 (330). Math.Round rounds halves to
         ' even, so 45 gives 2 but 75 also gives 2.
         Dim iHr As Integer = Round(hdg / 30, 0)
 
@@ -327,6 +327,6 @@ Partial Public Class Controller
             iHr = iHr + 12
         End If
 
-        Return GenerateMediumNumberPhonetic(iHr) & "0 degrees"
+        Return modP2AGlobals.GenerateHeadingPhonetic(iHr * 30) & " degrees"
     End Function
 End Class
