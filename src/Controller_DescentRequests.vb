@@ -118,9 +118,9 @@ Partial Public Class Controller
                                         Dim indexOfTOD As Integer = gATCFlightPlan.Route.IndexOf(gATCFlightPlan.TODWaypoint)
                                         If indexOfTOD < 0 AndAlso indexOfTODWpt > -1 AndAlso indexOfTODWpt < gATCFlightPlan.Route.Count - 1 Then
                                             gATCFlightPlan.TODDescendToWpt = gATCFlightPlan.Route(indexOfTODWpt + 1)
-                                        ElseIf indexOfTODWpt > 0 AndAlso indexOfTODWpt > indexOfTOD Then
+                                        ElseIf indexOfTODWpt > 0 AndAlso indexOfTODWpt > indexOfTOD AndAlso indexOfTODWpt < gATCFlightPlan.Route.Count - 1 Then
                                             gATCFlightPlan.TODDescendToWpt = gATCFlightPlan.Route(indexOfTODWpt + 1)
-                                        ElseIf indexOfTOD > indexOfTODWpt Then
+                                        ElseIf indexOfTOD > indexOfTODWpt AndAlso indexOfTOD < gATCFlightPlan.Route.Count - 1 Then
                                             gATCFlightPlan.TODDescendToWpt = gATCFlightPlan.Route(indexOfTOD + 1)
                                         End If
                                     End If
@@ -212,7 +212,11 @@ Partial Public Class Controller
                                         gATCFlt.State.State = FlightState.TODDescent
                                     End If
                                 Else
-                                    gNextAssignedAltitude = Max(gTargetAltitude, gATCFlt.NextWaypoint.MinSafeAltitude)
+                                    If gATCFlt.NextWaypoint IsNot Nothing Then
+                                        gNextAssignedAltitude = Max(gTargetAltitude, gATCFlt.NextWaypoint.MinSafeAltitude)
+                                    Else
+                                        gNextAssignedAltitude = gTargetAltitude
+                                    End If
                                 End If
                             End If
 
@@ -229,9 +233,11 @@ Partial Public Class Controller
                                 End If
                             End If
                         End If
-                        ' The phase becomes TODDescent here whatever was set above, including
-                        ' IFRDescent and the vectored states.
-                        gATCFlt.State.State = FlightState.TODDescent
+                        ' The phase becomes TODDescent here unless it is already IFRDescent or
+                        ' one of the vectored states.
+                        If Not {FlightState.IFRVectoredArrival, FlightState.VectoredVisualApproach, FlightState.IFRDescent}.Contains(gATCFlt.State.State) Then
+                            gATCFlt.State.State = FlightState.TODDescent
+                        End If
                     Else
                         If gATC.AssignedSTAR IsNot Nothing AndAlso gATC.AssignedSTAR.ActiveWaypoints.Count > 0 Then
                             If gATCFlt.State.State = FlightState.EnRouteIFR Then
