@@ -42,7 +42,7 @@ Partial Public Class Airport
 
         ' An empty approach code becomes the runway's preferred approach type.
         If String.IsNullOrEmpty(cd) Then
-            SetPreferredApprType(FCArrivalRwy.Name)
+            SetPreferredApprType(If(FCArrivalRwy, IFRArrivalRunway).Name)
             cd = PreferredApprType
         End If
 
@@ -241,7 +241,7 @@ SkipSTARCheck:
                                     ' Since 110 > 1.25 × 80 = 100, the STAR is treated as too
                                     ' long.
                                     If DistToNewApp > 1.25 * DistToOrigApp Then
-                                        Dim TURNTOHDG As Integer = Geo.GetMagneticCourseDegrees(PrevWpt.Position, mActiveApproachPlan.ActiveWaypoints.FirstOrDefault.Position, MagVar)
+                                        Dim TURNTOHDG As Integer = Geo.GetMagneticCourseDegrees(ReconcilePos, mActiveApproachPlan.ActiveWaypoints.FirstOrDefault.Position, MagVar)
                                         If TURNTOHDG > 0 Then
                                             ' The STAR is replaced only if the direct course to
                                             ' the approach start is within 70° of the runway
