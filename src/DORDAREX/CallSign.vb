@@ -32,12 +32,14 @@ Public Class CallSign
         _strFull = ""
         _strFullTC = ""
         _strShortCS = ""
+        _strTail = ""
     End Sub
     Public Sub Load()
         If gAppDataMgr Is Nothing = False Then
             Me._strFull = ""
             Me._strFullTC = ""
             Me._strShortCS = ""
+            Me._strTail = ""
             Dim str As String = gAppDataMgr.GetValue(CallSignSettingKey.CallSignType, "")
             If String.IsNullOrEmpty(str) Then
                 Type = CallSignType.GA
@@ -104,8 +106,9 @@ Public Class CallSign
         gAppDataMgr.SetBooleanValue(CallSignSettingKey.IsHeavy, Me.IsHeavy, True)
         gAppDataMgr.SetValue(CallSignSettingKey.Call_Sign, Me.Call_Sign, True)
         gAppDataMgr.SetValue(CallSignSettingKey.FlightTailNumber, Me.FlightTailNumber, True)
+        gAppDataMgr.SetValue(CallSignSettingKey.AirlineCode, Me.AirlineCode, True)
 
-        ' Writes the settings store once, after all four values are set.
+        ' Writes the settings store once, after all five values are set.
         gAppDataMgr.SaveAppSettings()
     End Sub
 
