@@ -30,7 +30,7 @@ Partial Public Class Controller
             '** Finding and Creating Airport, ApproachPlan, FlightPlan **
             Dim rRwy As Runway = Nothing
 
-            Trace.WriteLine("*** ATC_APPR_ILS 1 ***" & Rwy.Name & ", " & Rwy.Airport.ICAO_Code & ", " & Now.ToLongTimeString)
+            Trace.WriteLine("*** ATC_APPR_ILS 1 ***" & Rwy?.Name & ", " & Rwy?.Airport?.ICAO_Code & ", " & Now.ToLongTimeString)
 
 
             If Rwy Is Nothing Then
@@ -164,7 +164,7 @@ Partial Public Class Controller
 
             ' An assigned SiTi or LDA approach to the same runway is kept unchanged.
             If Not gATC.AssignedApproach Is Nothing AndAlso {"SiTi Rwy 34 RS", "LDA"}.Contains(gATC.AssignedApproach.ApproachTypeName.Trim) AndAlso
-                gATC.AssignedApproach.RunwayName = Rwy.Name Then
+                Rwy IsNot Nothing AndAlso gATC.AssignedApproach.RunwayName = Rwy.Name Then
                 ' the assigned approach already fits this runway
 
             ElseIf Rwy Is Nothing Then
