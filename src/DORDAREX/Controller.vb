@@ -150,7 +150,7 @@ Partial Public Class Controller
 				Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A3A) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A4D)
 				SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 			Else
-				If (LeadSpeed - gAcft.IASKts) < 10 Then
+				If gAcft.IASKts < LeadSpeed Then
 					cdf12a09453d3cfeda2fe21cbb1d3c80a = 0
 				Else
 					' Repeat when IAS fell less than 20 kt since the last call, for example from
@@ -190,7 +190,7 @@ Partial Public Class Controller
 			If gAcft.IASKts < LeadSpeed Then
 				c558e57478a05d72ce085f9cc7f36b927 = 0
 			Else
-				If c558e57478a05d72ce085f9cc7f36b927 - gAcft.IASKts < 20 OrElse mAltitudeSpeedRestrrictionRepeat > 4 Then
+				If c558e57478a05d72ce085f9cc7f36b927 - gAcft.IASKts < 20 OrElse mAltitudeSpeedRestrrictionRepeat > 3 Then
 					Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A6E) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33AA9)
 					SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 					If (mAltitudeSpeedRestrrictionRepeat > 3) Then
