@@ -182,7 +182,7 @@ Public Class FINALApproach
         ActiveApproachLegs.AddRange(FinalApproachLegs)
         ' MissedApproachStartIndex must have a value here and must not exceed the leg count, or
         ' RemoveRange throws.
-        ActiveApproachLegs.RemoveRange(MissedApproachStartIndex, ActiveApproachLegs.Count - MissedApproachStartIndex)
+        ActiveApproachLegs.RemoveRange(ActiveApproachLegs.Count - FinalApproachLegs.Count + MissedApproachStartIndex, FinalApproachLegs.Count - MissedApproachStartIndex)
         FinalApproachLegs.RemoveRange(MissedApproachStartIndex, FinalApproachLegs.Count - MissedApproachStartIndex)
         FinalApproachRoute = CreateFPRoute(FinalApproachLegs, False, FPWptOwnerType.APPR, Airport.MagVar)
         _ActiveApproachRoute.AddRange(FinalApproachRoute)
@@ -234,15 +234,15 @@ Public Class FINALApproach
         End If
         ActiveApproachLegs.AddRange(tApprClone.FinalApproachLegs)
         MissedApproachStartIndex = tApprClone.MissedApproachStartIndex
-        ActiveApproachLegs.RemoveRange(MissedApproachStartIndex, ActiveApproachLegs.Count - MissedApproachStartIndex)
+        ActiveApproachLegs.RemoveRange(ActiveApproachLegs.Count - tApprClone.FinalApproachLegs.Count + MissedApproachStartIndex, tApprClone.FinalApproachLegs.Count - MissedApproachStartIndex)
         ' This list is the clone's own list, so trimming it also trims the instance the clone was
         ' taken from.
         FinalApproachLegs = tApprClone.FinalApproachLegs
         FinalApproachLegs.RemoveRange(MissedApproachStartIndex, FinalApproachLegs.Count - MissedApproachStartIndex)
         FinalApproachRoute = CreateFPRoute(FinalApproachLegs, False, FPWptOwnerType.APPR, Airport.MagVar)
-        ActiveApproachRoute.AddRange(FinalApproachRoute)
+        _ActiveApproachRoute.AddRange(FinalApproachRoute)
 
-        MissedApproachLegs = tApprClone.MissedApproachLegs
+        MissedApproachLegs = tApprClone.TERP_Legs.ToList
         MissedApproachLegs.RemoveRange(0, MissedApproachStartIndex - 1)
         MissedApproachRoute = CreateFPRoute(MissedApproachLegs, True, FPWptOwnerType.APPR, Airport.MagVar)
     End Sub
@@ -324,7 +324,7 @@ Public Class FINALApproach
             End If
         End If
         ' The first point is set 1000 ft above the highest terrain found on its first leg.
-        tRtn(0).TargetAltitude = GetMaxElevation(tRtn(0).Position, tRtn(1).Position, 0.75, 100, 3) + 1000
+        tRtn(0).TargetAltitude = GetMaxElevation(tRtn(0).Position, If(tRtn.Count > 1, tRtn(1).Position, FirstWpt.Position), 0.75, 100, 3) + 1000
         Dim HighestAlt As Integer = tRtn(0).TargetAltitude
         For Idx As Integer = 0 To tRtn.Count - 2
             Dim tMinAlt As Integer = GetMaxElevation(tRtn(Idx).Position, tRtn(Idx + 1).Position, 0.5, 100, 1)
@@ -332,7 +332,6 @@ Public Class FINALApproach
             tRtn(Idx + 1).TrackDistance = GetDistanceNM(tRtn(Idx).Position, tRtn(Idx + 1).Position)
             tRtn(Idx + 1).TargetAltitude = Math.Max(FirstWpt.TargetAltitude, tMinAlt + 1500)
             tRtn(Idx + 1).PreviousWaypoint = tRtn(Idx)
-            tRtn(Idx + 1).TargetAltitude = tMinAlt
         Next
         ' Working backward, each point is raised to at least the altitude of the point after it,
         ' so the vectors never climb. 3000, 2500, 4000 becomes 4000, 4000, 4000.
@@ -476,7 +475,7 @@ Public Class FINALApproach
             Dim OptimalCourse As Integer = GetMagneticCourseDegrees(CurPosition, NextWaypoint.Position, Airport.MagVar)
             Dim TurnToCurrentBearingAngle As Single = TurnToBearingDegrees(Heading, OptimalCourse)
             'Keep the aircraft on the optimal course (smallest fractional change to current bearing)
-            OptimalCourse = GetMagneticCourseDegrees(GetLatLonOfRadialDistanceNM(CurPosition.Latitude, CurPosition.Longitude, Heading, ((TurnToCurrentBearingAngle / 3) * Speed) / 3600), NextWaypoint.Position, Airport.MagVar)
+            OptimalCourse = GetMagneticCourseDegrees(GetLatLonOfRadialDistanceNM(CurPosition.Latitude, CurPosition.Longitude, Heading, ((Math.Abs(TurnToCurrentBearingAngle) / 3) * Speed) / 3600), NextWaypoint.Position, Airport.MagVar)
             Return OptimalCourse
         End Get
     End Property
@@ -553,8 +552,10 @@ Public Class FINALApproach
                     Return "RNV"
                 Case ApproachType.ILSorLOCTypeApproaches
                     Return "ILS"
-                Case ApproachType.GLOBALNAVIGATIONSATELLITESYSTEM, ApproachType.VORorTACAndDMEorTACA
+                Case ApproachType.GLOBALNAVIGATIONSATELLITESYSTEM
                     Return "GNSS"
+                Case ApproachType.VORorTACAndDMEorTACA
+                    Return "VOR"
                 Case ApproachType.VORDME
                     Return "VOR DME"
                 Case ApproachType.VORRNAV, ApproachType.DMERNAV
