@@ -37,7 +37,7 @@ Partial Public Class FltPlan
         If query Is Nothing OrElse query.Count = 0 Then
 
             Dim tList = (From apt In DestinationAirport.APPRTransitions
-                    Where STAR.ActiveWaypoints.Last.Position = apt.TERP_Legs(0).Position).ToList
+                    Select apt).ToList
 
             Dim apptQuery = (From apt In tList
                     Order By Geo.DistanceFeet(apt.TERP_Legs.First.Position, STAR.ActiveWaypoints.Last.Position))
@@ -71,7 +71,7 @@ Partial Public Class FltPlan
     ''' <param name="STAR"></param>
     ''' <remarks>sets the ActiveAPPRTransition of Appr</remarks>
     Private Sub ResolveFinalAPPRTransition(ByRef Appr As FINALApproach, STAR As STARPlan)
-        Dim aptList As List(Of APPRTransition) = GetFinalAPPRTransitions(STAR)
+        Dim aptList As List(Of APPRTransition) = If(GetFinalAPPRTransitions(STAR), New List(Of APPRTransition))
         Dim activeTran = (From apt In aptList
                     Where apt.Active).FirstOrDefault
         ' When no transition is active, this sets the transition to Nothing.
@@ -87,7 +87,7 @@ Partial Public Class FltPlan
     ''' <param name="Appr"></param>
     ''' <param name="STAR"></param>
     Private Function GetActiveAPPRTransition(Appr As FINALApproach, STAR As STARPlan) As APPRTransition
-        Dim aptList As List(Of APPRTransition) = GetFinalAPPRTransitions(STAR)
+        Dim aptList As List(Of APPRTransition) = If(GetFinalAPPRTransitions(STAR), New List(Of APPRTransition))
         Return (From apt In aptList
                     Where apt.Active).FirstOrDefault
 
@@ -158,7 +158,7 @@ Partial Public Class FltPlan
 
         ' Without a STAR, the approach keeps whatever ActiveAPPRTransition it already had.
         If STAR IsNot Nothing Then
-            Dim apptTrans = (From apt In GetFinalAPPRTransitions(STAR)
+            Dim apptTrans = (From apt In If(GetFinalAPPRTransitions(STAR), New List(Of APPRTransition))
                              Where apt.Active
                              Select apt).FirstOrDefault
             ' When no transition is active, this clears the approach's transition to Nothing.
@@ -221,7 +221,7 @@ Partial Public Class FltPlan
 
         Route.Insert(Index, Wpt)
 
-        If Index = 0 OrElse Index = Route.Count Then
+        If Index = 0 OrElse Index = Route.Count - 1 Then
             UpdatePlanFromRouteChange()
         End If
 
@@ -300,7 +300,7 @@ Partial Public Class FltPlan
         ' makes index point at the waypoint that follows it.
         Dim index = Route.FindIndex(AddressOf Wpt.SameID) + 1
 
-        If index < Route.Count AndAlso index > -1 Then
+        If index < Route.Count AndAlso index > 0 Then
             With Route(index)
                 ' The follower takes over Wpt's leg distance, so legs of 10 and 15 become one leg
                 ' of 25 and the total along the route stays the same.
@@ -328,7 +328,9 @@ Partial Public Class FltPlan
 
         ' index - 1 is Wpt's own slot. It is removed last, after its PreviousWaypoint has been
         ' read to relink the follower.
-        Route.RemoveAt(index - 1)
+        If index > 0 Then
+            Route.RemoveAt(index - 1)
+        End If
 
     End Sub
     Public Sub InsertWaypoint(RouteIndex As Integer, Wpt As FPWpt)
@@ -396,9 +398,11 @@ Partial Public Class FltPlan
             If index > -1 Then
                 ActiveRouteWpts.Insert(index, Wpt)
 
-                ' The target must already have a PreviousWaypoint for this relinking.
+                ' The target's PreviousWaypoint, when it has one, is relinked to Wpt.
                 Wpt.PreviousWaypoint = Route(RouteIndex).PreviousWaypoint
-                Route(RouteIndex).PreviousWaypoint.SubsequentWaypoint = Wpt
+                If Wpt.PreviousWaypoint IsNot Nothing Then
+                    Wpt.PreviousWaypoint.SubsequentWaypoint = Wpt
+                End If
 
                 Route(RouteIndex).PreviousWaypoint = Wpt
                 Wpt.SubsequentWaypoint = Route(RouteIndex)
@@ -438,9 +442,13 @@ Partial Public Class FltPlan
             Wpt.PreviousWaypoint = Route(RouteIndex - 1)
             Route(RouteIndex - 1).SubsequentWaypoint = Wpt
             ' Route(RouteIndex + 1) is the target, which always exists because RouteIndex was
-            ' below the old count. At index 0 no links are set.
+            ' below the old count.
             Wpt.SubsequentWaypoint = Route(RouteIndex + 1)
             Route(RouteIndex + 1).PreviousWaypoint = Wpt
+        Else
+            Wpt.PreviousWaypoint = Nothing
+            Wpt.SubsequentWaypoint = Route(1)
+            Route(1).PreviousWaypoint = Wpt
         End If
 
     End Sub
@@ -475,7 +483,7 @@ Partial Public Class FltPlan
             End If
         End If
 
-        If Index = 0 OrElse Index = ActiveRouteWpts.Count Then
+        If Index = 0 OrElse Index = ActiveRouteWpts.Count - 1 Then
             UpdatePlanFromRouteChange()
         End If
 
