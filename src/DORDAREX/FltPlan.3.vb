@@ -22,6 +22,7 @@ Partial Public Class FltPlan
                     Trace.WriteLine("Invalid xml file")
                     Trace.WriteLine(ex.ToString)
                     MessageBox.Show(Me, "Invalid xml file: " & filePath & vbLf & vbLf & ex.Message, "Invalid file", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                    Exit Sub
                 End Try
                 Dim ATCwaypointList As XmlNodeList = Nothing
                 ' Holds every ATCWaypoint element. The SID, STAR and approach searches use this
@@ -34,7 +35,7 @@ Partial Public Class FltPlan
                     ' rounds half to even, e.g. "3500.5" gives 3500 and "3500.7" gives 3501.
                     Dim cruisingAlt As String = doc.GetElementsByTagName("CruisingAlt")(0).InnerText
                     If cruisingAlt IsNot Nothing Then
-                        gDefaultCruiseAlt = CInt(Double.Parse(cruisingAlt))
+                        gDefaultCruiseAlt = CInt(Double.Parse(cruisingAlt, System.Globalization.CultureInfo.InvariantCulture))
                     Else
                         gDefaultCruiseAlt = 0
                     End If
@@ -207,7 +208,7 @@ Partial Public Class FltPlan
                         Dim node = wptList(i)
                         Dim countryCode As String = ""
                         If node("ICAO") IsNot Nothing Then
-                            Dim icaoRegion = node("ICAO").GetElementsByTagName("ICAORegion")
+                            Dim icaoRegion As XmlNode = node("ICAO")("ICAORegion")
                             If icaoRegion IsNot Nothing Then
                                 countryCode = icaoRegion.InnerText
                             End If
@@ -221,7 +222,7 @@ Partial Public Class FltPlan
                             Case "AIRPORT"
                                 '--> airport object
                                 If i > 0 Then
-                                    If i < completewaypointList.Count - 1 Then 'the FS file can potentially contain a series of "throwaway" waypoints at the beginning of the flight plan. This fix will avoid having a waypoint with departure airport code...
+                                    If i < wptList.Count - 1 Then 'the FS file can potentially contain a series of "throwaway" waypoints at the beginning of the flight plan. This fix will avoid having a waypoint with departure airport code...
                                         Dim apt As Airport = FlightData.GetAirport(wptName, False, True)
                                         If apt IsNot Nothing Then
                                             ActiveRouteWpts.Add(New FPWpt(apt))
