@@ -18,10 +18,9 @@ Public Class SerializableTaxiPt
             ParkType = Pt.ParkType
             UserModified = Pt.UserModified
             Airport_Id = Pt.Airport_Id
-            ' If Airport is not loaded, this line throws and the catch ends the copy, so
-            ' Airport_ICAO and Position keep their defaults.
-            Airport_ICAO = Pt.Airport.ICAO_Code
             Position = Pt.Position
+            ' If Airport is not loaded, Airport_ICAO keeps its default.
+            If Pt.Airport IsNot Nothing Then Airport_ICAO = Pt.Airport.ICAO_Code
         Catch ex As Exception
             Dim ErrorStr As String = ex.ToString
         End Try
@@ -130,7 +129,7 @@ Public Class TaxiPoint
         Set(value As Single)
             Position.Longitude = value
             If Not _PositionLatLon.IsEmpty Then _PositionLatLon.Lng = value
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("PositionLon"))
+            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("PositionLatLon"))
         End Set
         Get
             Return Position.Longitude
@@ -153,8 +152,8 @@ Public Class TaxiPoint
 
     Public Overrides Function Equals(obj As Object) As Boolean
         If TypeOf (obj) Is TaxiPoint Then
-            ' Equality uses Id alone, so two points not yet given an Id (both 0) count as equal
-            ' whatever their position.
+            ' Equality uses Id; a point not yet given an Id (0) equals only itself.
+            If Id = 0 Then Return ReferenceEquals(obj, Me)
             If obj.Id = Id Then Return True
         End If
         Return False
