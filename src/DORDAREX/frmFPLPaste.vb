@@ -11,6 +11,7 @@ Public Class frmFPLPaste
         Me.chkSimBriefImportCallSign.Checked = gAppDataMgr.GetBooleanValue(KEY_FPLPasteOptions_SimBriefImportCallSign, False).Value
         Me.chkImportProcedures.Checked = gAppDataMgr.GetBooleanValue(KEY_FPLPasteOptions_SimBriefImportProcedures, False).Value
         gHidePilotId = gAppDataMgr.GetBooleanValue(KEY_FPLPasteOptions_HidePilotId, False).Value
+        Me.chkHidePilotId.Checked = gHidePilotId
 
         If sLastFPLSource <> "" Then
             ' Setting the selection raises SelectedIndexChanged, which fills the notes label and
@@ -146,8 +147,7 @@ Public Class frmFPLPaste
 
                 Dim sXMLFetchStatus As String
                 ' If this element or any element read below is missing, Item(0) is Nothing and the
-                ' access throws. The outer Catch then only traces it, unless the message mentions
-                ' 404.
+                ' access throws. The outer Catch then shows a message and traces it.
                 sXMLFetchStatus = xmlResponse.GetElementsByTagName("fetch").Item(0).InnerText
 
                 If String.IsNullOrEmpty(sXMLFetchStatus) OrElse sXMLFetchStatus.ToLower <> "success" Then
@@ -343,9 +343,11 @@ Public Class frmFPLPaste
                 Me.DialogResult = DialogResult.OK
             Catch ex As Exception
                 ' A WebException for an HTTP 404 carries "(404)" in its message. All other errors
-                ' are only traced.
+                ' show a general import message. Every error is traced.
                 If ex.Message.Contains("404") Then
                     result = MessageBox.Show(Me, "Error while calling SimBrief API.  Please verify your SimBrief ID.")
+                Else
+                    result = MessageBox.Show(Me, "Import ERROR!")
                 End If
                 Call Trace.WriteLine("***** ERROR IMPORTING FLT PLAN *****  " & ex.ToString)
             Finally
@@ -401,7 +403,7 @@ Public Class frmFPLPaste
                     ' the procedure segment labels. Otherwise the token is tried as an airway
                     ' name. fpVia <> Nothing is true only for a non-empty string, because VB
                     ' compares Nothing as "".
-                    If previousWp(iOldWp.Position) < 500 OrElse lstRouteWpts(iX - 1).Length = 1 OrElse (previousWp(iOldWp.Position) < 2000 AndAlso fpVia <> Nothing) _
+                    If previousWp(iOldWp.Position) < 500 OrElse (iX > 0 AndAlso lstRouteWpts(iX - 1).Length = 1) OrElse (previousWp(iOldWp.Position) < 2000 AndAlso fpVia <> Nothing) _
                                     OrElse (previousWp(iOldWp.Position) < 3000 AndAlso fpVia IsNot Nothing AndAlso rGPSFp.ActiveRouteWpts.Count > 1 AndAlso Math.Abs(Geo.GetTurnToCourseDegrees(CInt(Geo.GetTrueCourseDegrees(rGPSFp.ActiveRouteWpts.Item(rGPSFp.ActiveRouteWpts.Count - 2).Position, rGPSFp.ActiveRouteWpts.Last.Position)), CInt(Geo.GetTrueCourseDegrees(rGPSFp.ActiveRouteWpts.Last.Position, iOldWp.Position)))) < 90) OrElse {"STAR TRANSITION", "APPROACH", "APCH TRANS", "IAP"}.Contains(fpVia) Then
                         curWp = New FPWpt(iOldWp)
                     ElseIf FlightData.GetAirway(lstRouteWpts(iX).Trim.ToUpper) IsNot Nothing Then
