@@ -34,7 +34,7 @@ Partial Public Class frmGrammarHelper
         End If
         If InBaseGrammar.Items.Count > 0 Then
             ' Rules named with a leading "$" print only their heading, not their items.
-            If InBaseGrammar.Name.First <> "$" Then
+            If String.IsNullOrEmpty(v) OrElse v.First <> "$" Then
                 For Each node As GrammarItem In InBaseGrammar.Items
                     PrintSubNodes(node)
                 Next
@@ -84,6 +84,8 @@ Partial Public Class frmGrammarHelper
                 Dim devices As MMDeviceCollection = enumerator.EnumerateAudioEndPoints(DataFlow.Capture, DeviceState.Active)
                 Dim defaultDevice As MMDevice = enumerator.GetDefaultAudioEndpoint(DataFlow.Capture, Role.Multimedia)
                 s.AppendLine("Using device: " & defaultDevice.FriendlyName)
+                defaultDevice.Dispose()
+                enumerator.Dispose()
                 s.AppendLine("Translating using Grammar: " & RecoEng.RecognizerInfo.Name)
                 s.AppendLine("Description: " & RecoEng.RecognizerInfo.Description)
                 s.AppendLine("Culture : " & RecoEng.RecognizerInfo.Culture.DisplayName)
