@@ -151,7 +151,7 @@ Partial Public Module modP2ADataGlobal
                             Select Case .Last.TurnDirection
                                 Case TurnDirection.Left, TurnDirection.Right
                                 Case Else
-                                    .Last.TurnDirection = Geo.TurnToBearingTurnDirection(magRadial, Geo.GetTrueCourseDegrees(ArcCenT, ApprTran.Airport.Position))
+                                    .Last.TurnDirection = Geo.TurnToBearingTurnDirection(magRadial, Geo.GetMagneticCourseDegrees(ArcCenT, ApprTran.Airport.Position, AptMagVar))
                             End Select
                             Fp.AddRange(CreateDMEArcRoute(.Last, arcStP, ArcCenT, ExitR, ExitDist, .Last.TurnDirection, 4, AptMagVar, True))
 
@@ -164,7 +164,7 @@ Partial Public Module modP2ADataGlobal
                                 Else
                                     If .Count > 1 AndAlso .ElementAtOrDefault(.Count - 2).Position IsNot Nothing AndAlso .Last.Position IsNot Nothing Then WptItem.Track = Geo.GetMagneticCourseDegrees(.ElementAtOrDefault(.Count - 2).Position, .Last.Position, AptMagVar)
                                 End If
-                                If .Count > 1 Then
+                                If .Count > 1 AndAlso .ElementAtOrDefault(.Count - 2).Position IsNot Nothing Then
                                     WptItem.TrackDistance = Geo.GetDistanceNM(.ElementAtOrDefault(.Count - 2).Position, .Last.Position)
                                 Else
                                     WptItem.TrackDistance = 0
