@@ -70,8 +70,9 @@ Module modGMapGlobal
         MapPointList.Clear()
         LineOffsetPoints = Nothing
 
-        ' RemoveAll works on the caller's list, so waypoints with no position or an empty position
-        ' are removed from the flight plan itself, not only from what is drawn.
+        ' RemoveAll works on a copy of the caller's list, so waypoints with no position or an empty
+        ' position are left out of what is drawn, and the flight plan itself is not changed.
+        Route = New List(Of FPWpt)(Route)
         Dim cnt As Integer = Route.RemoveAll(Function(fw As FPWpt) fw.Position Is Nothing OrElse fw.Position.IsEmpty)
         ' With fewer than two positioned waypoints this returns before anything is drawn. The
         ' overlay keeps whatever it held before.
@@ -251,7 +252,7 @@ Module modGMapGlobal
     Public Sub DisplayMissedApprRoute(Route As List(Of FPWpt), RouteOverlay As GMap.NET.WindowsForms.GMapOverlay, Map As GMap.NET.WindowsForms.GMapControl, RouteColor As Color, RouteWidth As Integer, TextBrush As Brush)
 
         GMapClearOverlay(Map, RouteOverlay)
-        ' This builds a new list, so unlike DisplayRoute the caller's list is not changed.
+        ' This builds a new list, so like DisplayRoute the caller's list is not changed.
         ' Waypoints with no position are left out.
         Dim MissedWpts As List(Of FPWpt) = (From fw In Route Where fw.Position IsNot Nothing Select fw).ToList
         If MissedWpts Is Nothing Then Exit Sub
