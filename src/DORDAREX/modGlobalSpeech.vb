@@ -140,15 +140,16 @@ Partial Public Module modGlobalSpeech
                         ' The type code is lower-cased only for the comparison. For example,
                         ' "Gate" at the departure airport becomes "DGate". The destination airport
                         ' is consulted only when there is no departure airport. With no flight
-                        ' plan, on the ground gives D, and airborne or no aircraft gives A.
+                        ' plan or no controller airport, on the ground gives D, and airborne or no
+                        ' aircraft gives A.
                         If {"pushback", "apron", "gate"}.Contains(sTC.ToLower) Then
-                            If Not gATCFlightPlan Is Nothing AndAlso Not gATCFlightPlan.DepartureAirport Is Nothing Then
+                            If Not gATCFlightPlan Is Nothing AndAlso Not gATCFlightPlan.DepartureAirport Is Nothing AndAlso gATCListener.ATCController.Airport IsNot Nothing Then
                                 If gATCListener.ATCController.Airport.ICAO_Code = gATCFlightPlan.DepartureAirport.ICAO_Code Then
                                     sTC = "D" & sTC
                                 Else
                                     sTC = "A" & sTC
                                 End If
-                            ElseIf Not gATCFlightPlan Is Nothing AndAlso Not gATCFlightPlan.DestinationAirport Is Nothing Then
+                            ElseIf Not gATCFlightPlan Is Nothing AndAlso Not gATCFlightPlan.DestinationAirport Is Nothing AndAlso gATCListener.ATCController.Airport IsNot Nothing Then
                                 If gATCListener.ATCController.Airport.ICAO_Code = gATCFlightPlan.DestinationAirport.ICAO_Code Then
                                     sTC = "A" & sTC
                                 Else
@@ -167,7 +168,7 @@ Partial Public Module modGlobalSpeech
 
                             End If
                         End If
-                        If {"Departure", "Arrival"}.Contains(sTC.ToLower) Then
+                        If {"departure", "arrival"}.Contains(sTC.ToLower) Then
                             sTC = "TWR"
                         End If
 
