@@ -36,6 +36,7 @@ Public Class ucWaypoint
 
     Private Sub SetControls()
 
+        TableLayoutPanel1.SetColumnSpan(lblName, 1)
         ' With a single object as DataSource, Current is that waypoint.
         Select Case CType(bsFPWpt.Current, FPWpt).Type
 
@@ -76,6 +77,8 @@ Public Class ucWaypoint
 
         If wpt.TargetAltitudeCalculated() Then
             lblAltTitle.Text = "ALT*"
+        Else
+            lblAltTitle.Text = "ALTITUDE"
         End If
     End Sub
 
@@ -182,6 +185,7 @@ Public Class ucWaypoint
             e.Graphics.DrawPath(pen, ph)
             pen.Dispose()
         End If
+        ph.Dispose()
     End Sub
 
     ''' <summary>
