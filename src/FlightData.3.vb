@@ -113,7 +113,7 @@ Partial Public Class FlightData
             Return FoundWpt
         ElseIf FoundFix IsNot Nothing Then
             ' Looks for other fixes with the same identifier within 25 NM of the one found.
-            Dim CloseFixes = GetNearbyNavFixes(Ident, FoundFix.Position, 25)
+            Dim CloseFixes = GetNearbyNavFixes(Ident, FoundFix.Position, 25).OrderBy(Function(f) Geo.GetDistanceNM(FoundFix.Position, f.Position)).ToList
             Dim CurrFix As NavFix = FoundFix
             If CloseFixes.Count > 0 Then CurrFix = CloseFixes(0)
             ' The first nearby fix is the default. Answering No switches to the second.
