@@ -91,7 +91,8 @@ Partial Public Class FlightData
 		If fdcs.Count > 0 Then
 			fdcs = fdcs.OrderBy(Function(z) z.Position.GetDistanceTo(Pos))
 			For Each fdc In fdcs
-				' Frequency.Value throws for any in-range NDB with no frequency.
+				' In-range NDBs with no frequency are skipped.
+				If Not fdc.Frequency.HasValue Then Continue For
 				Dim f = New FreqDisplay With {.Frequency = fdc.Frequency.Value, .FullNameStacked = fdc.FullNameStacked, .FullName = fdc.FullNameStacked, .ShortName = fdc.ShortName, .Tag = fdc}
 				freqCol.Add(f)
 			Next
