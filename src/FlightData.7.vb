@@ -21,7 +21,7 @@ Partial Public Class FlightData
             Dim AptBase = DB_Base.Airports.Include(NameOf(Airport.Gates)).Include(NameOf(Airport.TaxiPaths)).Where(Function(P) P.ICAO_Code = ICAOCode).Select(Function(P) P).FirstOrDefault
             ' If the airport exists only in DB_Dyno, it is returned without any taxi layout copied
             ' in.
-            If AptBase IsNot Nothing Then
+            If AptBase IsNot Nothing AndAlso Apt.TaxiPaths.Count = 0 Then
 
                 'Esto lo he hecho xq sino no va. No entiendo xq.
                 'Si hago aqui Apt.TaxiPoints = AptBase.TaxiPoints, luego me devuelve una lista de referencia a AptBase, \
