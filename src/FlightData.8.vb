@@ -72,7 +72,20 @@ Partial Public Class FlightData
     Public Shared Function GetAirwaySegments(AwyName As String, FmFixIdentifier As String, ToFixIdentifier As String) As List(Of AirwaySegment)
         Dim Awy As Airway = DB_Dyno.Airways.Where(Function(A) A.Identifier = AwyName).Select(Function(A) A).FirstOrDefault
         If Awy IsNot Nothing Then
-            Return Awy.AirwaySegments.Where(Function(Sg) Sg.AirwayType = Awy.AirwayType).Select(Function(Sg) Sg).ToList
+            Dim Segs As List(Of AirwaySegment) = Awy.AirwaySegments.Where(Function(Sg) Sg.AirwayType = Awy.AirwayType).Select(Function(Sg) Sg).ToList
+            ' Walk the chain of segments from the from-fix until the to-fix is reached.
+            For Each Start As AirwaySegment In Segs.Where(Function(S) S.Fix1Identifier = FmFixIdentifier OrElse S.Fix2Identifier = FmFixIdentifier).ToList
+                Dim Path As New List(Of AirwaySegment)
+                Dim Cur As String = FmFixIdentifier
+                Dim Seg As AirwaySegment = Start
+                Do While Seg IsNot Nothing
+                    Path.Add(Seg)
+                    Cur = If(Seg.Fix1Identifier = Cur, Seg.Fix2Identifier, Seg.Fix1Identifier)
+                    If Cur = ToFixIdentifier Then Return Path
+                    Seg = Segs.FirstOrDefault(Function(S) Not Path.Contains(S) AndAlso (S.Fix1Identifier = Cur OrElse S.Fix2Identifier = Cur))
+                Loop
+            Next
+            Return New List(Of AirwaySegment)
         Else
             Return New List(Of AirwaySegment)
         End If
