@@ -108,7 +108,7 @@ Partial Public Class FltPlan
         ' airport.
         If Me.Route(0).Type = FPWaypointType.Airport Then
             DepartureAirport = FlightData.GetAirport(Route(0).Identifier, True, True)
-            DepartureAirportICAOCode = DepartureAirport.ICAO_Code
+            If DepartureAirport IsNot Nothing Then DepartureAirportICAOCode = DepartureAirport.ICAO_Code
             RaiseEvent DepartureAirportChanged(Me.DepartureAirport)
         End If
 
@@ -117,7 +117,7 @@ Partial Public Class FltPlan
 
         If Me.Route.Last.Type = FPWaypointType.Airport Then
             DestinationAirport = FlightData.GetAirport(Route.Last.Identifier, True, True)
-            DestinationAirportICAOCode = DestinationAirport.ICAO_Code
+            If DestinationAirport IsNot Nothing Then DestinationAirportICAOCode = DestinationAirport.ICAO_Code
             RaiseEvent DestinationAirportChanged(Me.DestinationAirport)
         End If
     End Sub
@@ -398,7 +398,10 @@ Partial Public Class FltPlan
         Me.IsValidating = True
 
         If Not SuppressBuildRte Then Call BuildFPRoute(False)
-        If Route.Count < 1 Then Exit Sub    'No waypoints so nothing to do
+        If Route.Count < 1 Then    'No waypoints so nothing to do
+            Me.IsValidating = False
+            Exit Sub
+        End If
 
 
         'Calculate distances, bearings and tracks for route segments
