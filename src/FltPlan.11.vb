@@ -281,7 +281,7 @@ Partial Public Class FltPlan
                         Select Case rtewpt.SpeedConstraint
                             Case WptSpeedConstraint.None
                                 If gATCIgnoresSpeedLimits Then
-                                    rtewpt.TargetSpeed = CInt(Min(CSng(rtewpt.TargetSpeed), Me.PlanGrndSpeed))
+                                    rtewpt.TargetSpeed = CInt(Me.PlanGrndSpeed)
                                     'always use cruise GSpeed for VFR and full IFR Enroute when the ATC ignores speed limits is chosen
                                     rtewpt.TargetSpeedCalculated = True
                                 Else
@@ -358,12 +358,6 @@ Partial Public Class FltPlan
 
     Public Sub Save(ByVal FilePath As String)
 
-        ' The old file is removed first because FileMode.CreateNew below throws when the file
-        ' exists.
-        If File.Exists(FilePath) Then
-            File.Delete(FilePath)
-        End If
-
         If String.IsNullOrEmpty(Me.Name) OrElse Me.Name = "New Flight Plan" Then
             ' An unnamed plan takes its name from the path with the folder token removed.
             Me.Name = FilePath.Replace("DEFAULT_FLIGHT_PLAN_FOLDER", "")
@@ -420,10 +414,21 @@ Partial Public Class FltPlan
 
         Try
 
-            Dim FPstream As New FileStream(FilePath, FileMode.CreateNew, FileAccess.ReadWrite)
-            Dim sw As New StreamWriter(FPstream)
+            Dim buffer As New MemoryStream()
+            Dim sw As New StreamWriter(buffer)
             Dim serializer As New XmlSerializer(GetType(SerializableFltPlan))
             serializer.Serialize(sw, sFP)
+            sw.Flush()
+
+            ' The old file is removed just before writing because FileMode.CreateNew below throws
+            ' when the file exists.
+            If File.Exists(FilePath) Then
+                File.Delete(FilePath)
+            End If
+
+            Dim FPstream As New FileStream(FilePath, FileMode.CreateNew, FileAccess.ReadWrite)
+            buffer.WriteTo(FPstream)
+            FPstream.Close()
             sw.Close()
             sw.Dispose()
 
@@ -493,9 +498,10 @@ Partial Public Class FltPlan
 
             Dim mstream = New MemoryStream()
             Dim serial = New XmlSerializer(GetType(SerializableFltPlan))
-            Dim xmlWriter = New XmlTextWriter(mstream, Encoding.UTF8)
+            Dim xmlWriter = New XmlTextWriter(mstream, New UTF8Encoding(False))
             serial.Serialize(xmlWriter, sFP)
-            Return New UTF8Encoding().GetString(CType(xmlWriter.BaseStream(), MemoryStream).GetBuffer())
+            xmlWriter.Flush()
+            Return New UTF8Encoding().GetString(mstream.ToArray())
 
         Catch e As Exception
             Trace.WriteLine("In flightplan.ToXMLString")
