@@ -10,9 +10,9 @@ Partial Public Class FltPlan
 
     Public Function ImportFlightPlanDatabaseFltPlan(Text As String) As Boolean
         Try
-            ' Only CRLF pairs are removed, so entries must be separated by bare LF characters.
-            ' Text on either side of a CRLF is joined into one entry.
-            Text = Text.Replace("" & Chr(13) & Chr(10) & "", "")
+            ' CRLF pairs become LF, so entries may be separated by CRLF or bare LF characters.
+            ' Text on either side of a CRLF becomes separate entries.
+            Text = Text.Replace("" & Chr(13) & Chr(10) & "", Chr(10))
 
             Dim SR As New IO.StringReader(Text)
             Dim wHold As String
