@@ -273,13 +273,13 @@ Partial Public Class FltPlan
 		'	above will ensure that slat and slon are initialised
 
 		Dim bConvert As Boolean = Single.TryParse(slat.Substring(0, slat.Length - 1), lat)
-		If bConvert Then Single.TryParse(slon.Substring(0, slon.Length - 1), lon)
+		If bConvert Then bConvert = Single.TryParse(slon.Substring(0, slon.Length - 1), lon)
 
 		If bConvert Then
 			' Values too large for degrees are read as degrees and minutes digits. 5430 becomes
-			' 54.3 and 500 becomes 5.0, then W makes it -5.0.
-			If lat > 90 Then lat = lat / 100
-			If lon > 180 Then lon = lon / 100
+			' 54.5 and 500 becomes 5.0, then W makes it -5.0.
+			If lat > 90 Then lat = CSng(Math.Truncate(lat / 100) + (lat Mod 100) / 60)
+			If lon > 180 Then lon = CSng(Math.Truncate(lon / 100) + (lon Mod 100) / 60)
 
 			If slat.Last = "S" Then lat *= -1
 
@@ -355,6 +355,7 @@ Partial Public Class FltPlan
 				If ActiveRouteWpts.Count = 0 Then
 					Pos = DepartureAirport.Position
 				Else
+					Pos = ActiveRouteWpts.Last.Position
 					' Once the route has a waypoint, a short entry before the last fix is read as
 					' an airway name. The loop then advances to the fix that follows it.
 					If lst(ptr).Length < 7 Then
@@ -380,7 +381,12 @@ Partial Public Class FltPlan
 
 							Try
 								Dim Aw As Airway = FlightData.GetAirway(Via, FlightPlanLastFix.Identifier, NextWpt.Identifier)
-								If Aw IsNot Nothing Then AddAirway(FlightPlanLastFix.Fix, NextWpt, Aw)
+								If Aw IsNot Nothing Then
+									AddAirway(FlightPlanLastFix.Fix, NextWpt, Aw)
+									' When the leg is joined by an airway, the fix itself is not added
+									' here.
+									Continue For
+								End If
 
 							Catch ex As Exception
 								Trace.WriteLine("Error in FPWpt Obj - ImportRealWorldFltPlan")
@@ -388,9 +394,6 @@ Partial Public Class FltPlan
 
 							End Try
 
-							' When the leg is joined by an airway, the fix itself is not added
-							' here.
-							Continue For
 						End If
 					End If
 
