@@ -396,9 +396,9 @@ Partial Public Class FltPlan
                         Dim lFoundRwy As String = ""
                         If Not rwyElements Is Nothing AndAlso rwyElements.Count > 0 Then
                             ' The runway string is the file's runway index prefixed with
-                            ' RW_PREFIX. The active departure runway applies only when the file
+                            ' "RW". The active departure runway applies only when the file
                             ' has no index.
-                            lFoundRwy = "RW_PREFIX" & rwyElements(0).InnerText
+                            lFoundRwy = "RW" & rwyElements(0).InnerText
                         Else
                             lFoundRwy = DepartureAirport.ActiveDepartureRunway.Name
                         End If
@@ -427,13 +427,13 @@ Partial Public Class FltPlan
                         ActiveSTARPlan = DestinationAirport.CreateSTARPlan(DestinationAirport.ActiveArrivalRunway.Name, newSTAR.Name, enrTrans)
 
                         ' A STAR that cannot be built for the active arrival runway is retried on
-                        ' the STAR's own runway, and the IFR arrival runway is then cleared.
+                        ' the STAR's own runway, and the IFR arrival runway is then set to that runway.
                         If ActiveSTARPlan Is Nothing Then
                             ' Le STAR ne commence pas au seuil des pistes sélectionnées 
                             ActiveSTARPlan = DestinationAirport.CreateSTARPlan(newSTAR.RunwayName, newSTAR.Name, enrTrans)
                             If Not ActiveSTARPlan Is Nothing Then
                                 Dim rwy As Runway = DestinationAirport.GetRunway(newSTAR.RunwayName)
-                                DestinationAirport.SetIFRArrivalRunway(Nothing, False)
+                                DestinationAirport.SetIFRArrivalRunway(rwy, True)
                             End If
                         End If
                     End If
