@@ -85,9 +85,13 @@ Partial Public Class FltPlan
                                 Dim newWpt As FPWpt = New FPWpt(aFix)
 
                                 'Check if has via
-                                newWpt.Via = singleNode.Attributes("ViaAirway").Value
-                                ' The waypoint's owner is the airway looked up by its via name.
-                                newWpt.Owner = FlightData.GetAirway(newWpt.Via)
+                                If singleNode.Attributes("ViaAirway") IsNot Nothing Then
+                                    newWpt.Via = singleNode.Attributes("ViaAirway").Value
+                                    ' The waypoint's owner is the airway looked up by its via name.
+                                    newWpt.Owner = FlightData.GetAirway(newWpt.Via)
+                                Else
+                                    newWpt.Via = "DCT"
+                                End If
 
                                 Me.AddWaypoint(newWpt)
                             End If
@@ -214,13 +218,19 @@ Partial Public Class FltPlan
                             Dim wptFreq As String = waypointCommentNodes.Item(cptWpt).InnerText
                             ' The frequency is the text after the first "(" up to the next space.
                             ' For example, a comment of "SOME NAME (113.90 VOR)" gives "113.90".
-                            wptFreq = wptFreq.Substring(wptFreq.IndexOf("(") + 1)
-                            wptFreq = wptFreq.Substring(0, wptFreq.IndexOf(" "))
+                            If wptFreq.IndexOf("(") >= 0 AndAlso wptFreq.IndexOf(" ", wptFreq.IndexOf("(")) >= 0 Then
+                                wptFreq = wptFreq.Substring(wptFreq.IndexOf("(") + 1)
+                                wptFreq = wptFreq.Substring(0, wptFreq.IndexOf(" "))
+                            Else
+                                wptFreq = "0"
+                            End If
 
                             Dim wptComment As String = waypointCommentNodes.Item(cptWpt).InnerText
                             ' The name is the text before " (". The character just before "(" is
                             ' dropped, assuming it is a space.
-                            wptComment = wptComment.Substring(0, wptComment.IndexOf("(") - 1)
+                            If wptComment.IndexOf("(") > 0 Then
+                                wptComment = wptComment.Substring(0, wptComment.IndexOf("(") - 1)
+                            End If
 
                             ' A navaid found too far from the file's position (more than 0.5 by
                             ' DistanceTo) is replaced by a new low VOR built from the file. Only
@@ -315,9 +325,12 @@ Partial Public Class FltPlan
             Next
         End If
         ' The name is still 8 characters only when nothing was appended in the loop, so
-        ' parseCounter (the number of names scanned) is used. An empty list gives suffix 00.
-        ' Counts of 100 or more give three digits.
+        ' parseCounter (the number of names scanned) is used, raised until the name is not taken.
+        ' An empty list gives suffix 00. Counts of 100 or more give three digits.
         If newName.Length = 8 Then
+            Do While routeNames.Contains(newName & parseCounter.ToString().PadLeft(2, "0"c))
+                parseCounter += 1
+            Loop
             newName = newName & parseCounter.ToString().PadLeft(2, "0"c)
         End If
         Return newName
