@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports GMap.NET
@@ -110,7 +111,11 @@ Partial Public Class FltPlan
                 ' Consecutive waypoints on the same airway collapse into one segment. The previous
                 ' exit identifier is swapped for this one. Example: A direct, then B, C, D via J1
                 ' gives ",A,J1,B", then ",A,J1,C", then ",A,J1,D".
-                sb.Replace(lastIdent, thiswpt.Identifier)
+                Dim exitPos As Integer = sb.ToString().LastIndexOf("," & lastIdent)
+                If exitPos >= 0 Then
+                    sb.Remove(exitPos + 1, lastIdent.Length)
+                    sb.Insert(exitPos + 1, thiswpt.Identifier)
+                End If
 
             ElseIf thiswpt.Via <> "DIRECT" AndAlso thiswpt.Via <> lastViaName Then
 
@@ -269,7 +274,7 @@ Partial Public Class FltPlan
         For Each wpt In ActiveRouteWpts
             If Not wpt.Identifier = "DIRECT" Then
                 sb.AppendLine("Waypoint" & count & "=1," & wpt.FltFactorShortIdentifier)
-                sb.AppendLine("Waypoint" & count & "Pos=" & wpt.Position.Latitude & "," & wpt.Position.Longitude)
+                sb.AppendLine("Waypoint" & count & "Pos=" & Convert.ToString(wpt.Position.Latitude, CultureInfo.InvariantCulture) & "," & Convert.ToString(wpt.Position.Longitude, CultureInfo.InvariantCulture))
                 count += 1
             End If
         Next
