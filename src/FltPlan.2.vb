@@ -374,7 +374,7 @@ Partial Public Class FltPlan
             If DestinationAirport Is Nothing Then
                 Return Nothing
             Else
-                Return DestinationAirport.GetRecommendedSTARPlan(Me, "")
+                Return DestinationAirport.GetRecommendedSTARPlan(Me, RWName)
             End If
         End Get
     End Property
@@ -569,7 +569,7 @@ Partial Public Class FltPlan
 
                                 ' Only candidates whose course from the leg start is within 90
                                 ' degrees of the leg's own course are kept.
-                                If Math.Abs(Geo.GetTrueCourseDegrees(Wpt.PreviousWaypoint.Position, Wpt.Position) - Geo.GetTrueCourseDegrees(Wpt.PreviousWaypoint.Position, New GeoPoint(CSng(Lat), CSng(Lon)))) < 90 Then
+                                If Math.Abs(((Geo.GetTrueCourseDegrees(Wpt.PreviousWaypoint.Position, Wpt.Position) - Geo.GetTrueCourseDegrees(Wpt.PreviousWaypoint.Position, New GeoPoint(CSng(Lat), CSng(Lon)))) Mod 360 + 540) Mod 360 - 180) < 90 Then
                                     Dim FoundFix As NavFix = FlightData.GetNavFix(New GeoPoint(CSng(Lat), CSng(Lon)))
                                     ' An existing fix at the rounded position is used only if its
                                     ' identifier starts with a digit. Otherwise an unnamed point
