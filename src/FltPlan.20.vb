@@ -32,11 +32,10 @@ Partial Public Class FltPlan
                             If Not str.ToString.Contains(w.Identifier) Then
                                 Dim m = FlightData.GetNavFix(w.Identifier, "")
                                 If m IsNot Nothing Then
-                                    str.Append("DCT " & w.Identifier)
+                                    str.Append("DCT " & w.Identifier & " ")
                                 End If
                             End If
                         Next
-                        str.Append(" ")
                     Else
                         str.Append("DCT ")
                         ' Without SID waypoints, only the last SID fix is written, and not when it
@@ -91,7 +90,7 @@ Partial Public Class FltPlan
                         lastVia = wpt.Via.Trim()
                     ElseIf lastWP <> "" AndAlso lastVia = wpt.Via Then
                         ' If the previous waypoitn is still the same airway then make sure it is ok.
-                        str.Replace(lastWP & " ", "") ' Remove it
+                        If str.ToString.EndsWith(" " & lastWP & " ") Then str.Remove(str.Length - lastWP.Length - 1, lastWP.Length + 1) ' Remove it
                     ElseIf gExportSIDSTARWaypoints Then
                         ' Make sure everything is delimited
                         str.Append("DCT ")
@@ -165,7 +164,7 @@ Partial Public Class FltPlan
                 End If
             Else
                 ' This runs whenever there is no approach or approach export is off.
-                str.Append("DCT ")
+                If Not str.ToString.EndsWith("DCT ") Then str.Append("DCT ")
             End If
             ' The destination is written only when it is a runway or an airport. Otherwise the
             ' text ends with "DCT ".
