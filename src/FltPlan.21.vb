@@ -122,6 +122,11 @@ Partial Public Class FltPlan
             End If
         End If
 
+        ' Entries the loop below does not write are dropped first, so the count matches the lines.
+        WptList.RemoveAll(Function(P) P.Type = FPWaypointType.TOD OrElse
+                              (P.Type = FPWaypointType.TERP_Leg AndAlso
+                               FlightData.GetNearestNavFix(P.Identifier, P.Position) Is Nothing))
+
         ' The +2 counts the departure and destination airport lines written around the loop. For
         ' example, 5 route entries give 7.
         msb.AppendLine(mHStr("2B001300") & CStr(WptList.Count + 2))
