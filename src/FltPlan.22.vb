@@ -42,7 +42,7 @@ Partial Public Class FltPlan
             FormatElevation(CInt(DestinationAirport.ElevationFt)))
         FpString.AppendLine("1 " & DepartureAirport.Name)
         FpString.AppendLine("1 " & DestinationAirport.Name)
-        FpString.AppendLine("1 " & DepartureAirportICAOCode & Chr(34) & Chr(44) & Chr(34) & DepartureAirportICAOCode & Chr(34) & Chr(44) & _
+        FpString.AppendLine("1 0" & Chr(34) & DepartureAirportICAOCode & Chr(34) & Chr(44) & Chr(34) & DepartureAirportICAOCode & Chr(34) & Chr(44) & _
             Geo.DecLatToDeg(DepartureAirport.Position.Latitude.Value, False, False) & Chr(44) & Geo.DecLonToDeg(DepartureAirport.Position.Longitude.Value, False, False) & _
             Chr(44) & FormatElevation(CInt(DepartureAirport.ElevationFt)) & _
             Chr(34) & Chr(44) & Chr(44) & Chr(44) & Chr(44))
@@ -92,6 +92,7 @@ Partial Public Class FltPlan
             For Each wpt In Route.Where(Function(w) Not String.IsNullOrEmpty(w.Identifier)).Select(Function(w) w).ToList
                 ' A failure on one waypoint is traced and the loop moves on without advancing
                 ' the number.
+                Dim LineStart = FpString.Length
                 Try
                     ' These kinds have no fixed nav point to export and are left out.
                     If {FPWaypointType.Unknown, FPWaypointType.UserDefined, FPWaypointType.VFRPatternPoint, FPWaypointType.TOD, FPWaypointType.ArcSegment}.Contains(wpt.Type) Then Continue For
@@ -145,6 +146,7 @@ Partial Public Class FltPlan
                     End If
                     WptCount += 1
                 Catch ex As System.Exception
+                    FpString.Length = LineStart
                     Trace.WriteLine("Error Exporting Route Waypoints to FS9 File:")
                     Trace.WriteLine(ex.ToString)
                 End Try
