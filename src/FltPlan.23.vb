@@ -84,8 +84,7 @@ Partial Public Class FltPlan
             End Select
             sb.AppendLine("Type=" & strType & ",")
             sb.AppendLine("RegionCode=" & WptRegion & ",")
-            sb.AppendLine("Waypoint=" & _Waypoint.Position.Latitude & ",")
-            sb.AppendLine("" & _Waypoint.Position.Longitude & "")
+            sb.AppendLine("Waypoint=" & _Waypoint.Position.Latitude & "," & _Waypoint.Position.Longitude & "")
             sb.AppendLine("")
 
             sb.AppendLine("")
