@@ -87,7 +87,11 @@ Partial Public Class FltPlan
 
             For Each fpw As FPWpt In routeWpts
 
-                strb.AppendLine("    <ATCWaypoint id=""" & fpw.Identifier.Replace("K", "").Replace("@", "").Replace("*", "") & """>")
+                Dim fwpName As String = fpw.Identifier.Replace("*", "").Replace("@", "").Trim
+                If fpw.Type = FPWaypointType.Airport AndAlso fwpName.StartsWith("K") AndAlso StringContainsOneOf(fwpName, {"K0", "K1", "K2", "K3", "K4", "K5", "K6", "K7", "K8", "K9"}.ToList) Then
+                    fwpName = fwpName.Remove(0, 1)
+                End If
+                strb.AppendLine("    <ATCWaypoint id=""" & fwpName & """>")
 
                 ' These types are all written as Intersection. Types not listed below fall through
                 ' to their enum name verbatim.
@@ -144,7 +148,6 @@ Partial Public Class FltPlan
                     End If
 
                 End If
-                Dim fwpName As String = fpw.Identifier.Replace("K", "").Replace("*", "").Replace("@", "").Trim
 
                 strb.AppendLine("        <ICAO>")
                 strb.AppendLine("            <ICAOIdent Type=""string"">" & fwpName & "</ICAOIdent>")
@@ -161,6 +164,7 @@ Partial Public Class FltPlan
 
                 ' A failure on one waypoint, including an invalid cast of its Tag, is traced and
                 ' the loop moves on to the next waypoint instead of aborting the export.
+                Dim wptStart As Integer = strb.Length
                 Try
 
                     If Not String.IsNullOrEmpty(wpt.Identifier) Then
@@ -168,7 +172,11 @@ Partial Public Class FltPlan
                         ' These types produce no ATCWaypoint element at all.
                         If Not {FPWaypointType.Unknown, FPWaypointType.VFRPatternPoint, FPWaypointType.TOD, FPWaypointType.ArcSegment}.Contains(wpt.Type) Then
 
-                            strb.AppendLine("    <ATCWaypoint id=""" & wpt.Identifier.Replace("K", "").Replace("@", "").Replace("*", "") & """>")
+                            Dim wptName As String = wpt.Identifier.Replace("*", "").Replace("@", "").Trim
+                            If wpt.Type = FPWaypointType.Airport AndAlso wptName.StartsWith("K") AndAlso StringContainsOneOf(wptName, {"K0", "K1", "K2", "K3", "K4", "K5", "K6", "K7", "K8", "K9"}.ToList) Then
+                                wptName = wptName.Remove(0, 1)
+                            End If
+                            strb.AppendLine("    <ATCWaypoint id=""" & wptName & """>")
 
                             If {FPWaypointType.Named, FPWaypointType.UnNamed, FPWaypointType.Unknown, FPWaypointType.Waypoint, FPWaypointType.ArcAnchor, FPWaypointType.Terminal_Waypoint}.Contains(wpt.Type) Then
 
@@ -292,8 +300,6 @@ Partial Public Class FltPlan
                             ' region nor ident.
                             If wpt.Type <> FPWaypointType.UserDefined Then
 
-                                Dim wptName As String = wpt.Identifier.Replace("K", "").Replace("*", "").Replace("@", "").Trim
-
                                 strb.AppendLine("        <ICAO>")
 
                                 Dim regionCode As String = ""
@@ -338,6 +344,7 @@ Partial Public Class FltPlan
                     End If
 
                 Catch ex As Exception
+                    strb.Length = wptStart
                     Trace.WriteLine("Error exporting waypoint to MSFS flight plan")
                     Trace.WriteLine(ex.ToString)
                 End Try
