@@ -232,9 +232,9 @@ Partial Public Class FltPlan
 
         End If
 
-        ' Unlike route waypoints, the destination's Type line keeps a "-StraightLeg" suffix. Its
+        ' Like route waypoints, the destination's Type line carries no "-StraightLeg" suffix. Its
         ' Origin_ICAO uses the plain label.
-        sFlightData.AppendLine("Type=" & DestAptLabel & "-StraightLeg")
+        sFlightData.AppendLine("Type=" & DestAptLabel)
         sFlightData.AppendLine("ICAO_ID=")
         sFlightData.AppendLine("LLA=" & Geo.DecLatToDeg(DestinationAirport.Position.Latitude.Value, True, True) & "," & Geo.DecLonToDeg(DestinationAirport.Position.Longitude.Value, True, True) & "," & CInt(DestinationAirport.ElevationFt) & ".00")
         sFlightData.AppendLine("WayPointName=")
