@@ -8,9 +8,9 @@ Partial Public Class FltPlan
 
         'Add one for departure, one for destination
         Dim RouteHeadeNumberOfnWaypoints As Integer = ActiveRouteWpts.Count + 2
-        ' Subtracts one at most, however many waypoints have an empty identifier, while the loop
+        ' Subtracts one for each waypoint with an empty identifier, as the loop
         ' below skips every such waypoint.
-        If ActiveRouteWpts.FindIndex(Function(WpInList) WpInList.Identifier = "") > -1 Then RouteHeadeNumberOfnWaypoints = RouteHeadeNumberOfnWaypoints - 1
+        RouteHeadeNumberOfnWaypoints = RouteHeadeNumberOfnWaypoints - ActiveRouteWpts.FindAll(Function(WpInList) WpInList.Identifier = "").Count
 
         sb.AppendLine(RouteHeadeNumberOfnWaypoints.ToString)
         sb.AppendLine("")
