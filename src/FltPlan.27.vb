@@ -28,20 +28,20 @@ Partial Public Class FltPlan
         ' "EDDF" give "EDDMEDDF".
         Dim NewCoRTe As String = DepartureAirportICAOCode & DestinationAirportICAOCode
         If IO.File.Exists(FilePath) Then
-            Dim reader As New FileIO.TextFieldParser(FilePath)
+            Using reader As New FileIO.TextFieldParser(FilePath)
             reader.TextFieldType = FileIO.FieldType.Delimited
             reader.Delimiters = {PERIOD}
             Dim Row
             While Not reader.EndOfData
                 Row = reader.ReadFields()
-                ' The second field of each stored record holds the route name. Every name starting
+                ' The first field of each stored record holds the route name. Every name starting
                 ' with the airport pair is collected, so suffixed variants count as taken too.
-                If CStr(Row(1)).Trim.StartsWith(NewCoRTe) Then
-                    ExistingCoRtes.Add(Row(1))
+                If CStr(Row(0)).Trim.StartsWith(NewCoRTe) Then
+                    ExistingCoRtes.Add(Row(0))
                 End If
             End While
             reader.Close()
-            reader.Dispose()
+            End Using
             ' When overwriting, the plain pair name is kept here; whether a stored name is reused
             ' is decided after the record is built, by comparing content.
             If Not gOverwriteExistingExportFiles Then
@@ -150,7 +150,7 @@ Partial Public Class FltPlan
                                     ' point is removed from the record, so the airway runs on to
                                     ' this point. E.g. "UL608.ABC." followed by DEF via UL608
                                     ' becomes "UL608.DEF.".
-                                    sb.Replace(PreviousId & PERIOD, "") ' Cause the VIA should be exported later as additional Wpt.
+                                    If sb.ToString.EndsWith(PreviousId & PERIOD) Then sb.Length -= (PreviousId & PERIOD).Length ' Cause the VIA should be exported later as additional Wpt.
                                 End If
                             End If
                         End If
@@ -278,7 +278,7 @@ Partial Public Class FltPlan
                 sr.Close()
             End Using
             ' A trailing "." or ":" is stripped before anything is appended.
-            If FileContent.Last = "." OrElse FileContent.Last = ":" Then FileContent = FileContent.Remove(FileContent.Length - 1, 1)
+            If FileContent.Length > 0 AndAlso (FileContent.Last = "." OrElse FileContent.Last = ":") Then FileContent = FileContent.Remove(FileContent.Length - 1, 1)
             ' If the identical record is already in the file, nothing is added, but the file is
             ' still rewritten below.
             If Not FileContent.Contains(sb.ToString.Trim) Then
