@@ -17,24 +17,27 @@ Partial Public Class FltPlan
             If IO.File.Exists(FilePath) Then
 
                 ' Each record is split on the quote-comma-quote sequence, so field 0 is the text
-                ' up to the first value and field 1 is the route name.
-                Dim sr As New FileIO.TextFieldParser(FilePath)
+                ' up to and including the route name and field 1 is the departure code.
+                Using sr As New FileIO.TextFieldParser(FilePath)
                 sr.TextFieldType = FileIO.FieldType.Delimited
                 sr.Delimiters = {"','"}
                 While Not sr.EndOfData
 
                     Dim row As Object = sr.ReadFields
-                    Dim fistCorte As String = CType(row(1), String).Trim
+                    If CType(row, String()).Length < 2 Then Continue While
+                    Dim fistCorte As String = CType(row(0), String)
+                    fistCorte = fistCorte.Substring(fistCorte.LastIndexOf("'"c) + 1).Trim
 
                     If fistCorte.StartsWith(cortname) Then
 
-                        CoRtes.Add(CType(row(1), String))
+                        CoRtes.Add(fistCorte)
 
                     End If
                 End While
 
                 sr.Close()
                 sr.Dispose()
+                End Using
 
                 ' When existing files may not be overwritten, the name is made distinct from the
                 ' collected names before the record is built.
@@ -59,7 +62,7 @@ Partial Public Class FltPlan
 
                 sb.Append(rwyname & "','" & Me.ActiveSIDPlan.Name & "','")
                 ' The last SID waypoint is written as the point where the SID ends.
-                sb.Append(Me.ActiveSIDPlan.ActiveWaypoints.Last.Identifier & "','")
+                If Me.ActiveSIDPlan.ActiveWaypoints.Count > 0 Then sb.Append(Me.ActiveSIDPlan.ActiveWaypoints.Last.Identifier & "','")
 
             Else
 
@@ -121,7 +124,7 @@ Partial Public Class FltPlan
 
                 If waypt.Identifier <> "DIS" Then
 
-                    If sb.ToString.Trim.Split(" "c).Last <> waypt.Identifier Then
+                    If sb.ToString.EndsWith("'" & waypt.Identifier & "','") = False Then
                         Dim viaHandled As Boolean = False
                         If Me.ActiveSIDPlan Is Nothing Then
                             If waypt Is Rtecheckedcopy(0) Then 'is SID Trans
@@ -132,7 +135,7 @@ Partial Public Class FltPlan
                             End If
                         End If
                         If Not viaHandled Then
-                            If {"DCT", "", "DIR"}.Contains(waypt.Via.Trim) OrElse (Me.ActiveSIDPlan IsNot Nothing AndAlso Me.ActiveSIDPlan.ActiveWaypoints.Last.Identifier = waypt.Identifier) Then
+                            If {"DCT", "", "DIR"}.Contains(waypt.Via.Trim) OrElse (Me.ActiveSIDPlan IsNot Nothing AndAlso Me.ActiveSIDPlan.ActiveWaypoints.Count > 0 AndAlso Me.ActiveSIDPlan.ActiveWaypoints.Last.Identifier = waypt.Identifier) Then
                                 sb.Append("'" & "DCT" & "','")
                                 vianame = ""
                             Else
@@ -151,7 +154,7 @@ Partial Public Class FltPlan
                                             ' Consecutive waypoints on the same airway collapse to
                                             ' the airway name plus its last point, so the previous
                                             ' waypoint's field is taken out again.
-                                            sb.Replace(prevwpt & "','", "")
+                                            If sb.ToString.EndsWith(prevwpt & "','") Then sb.Remove(sb.Length - prevwpt.Length - 3, prevwpt.Length + 3)
                                         End If
                                     End If
                                 End If
@@ -237,7 +240,7 @@ Partial Public Class FltPlan
 
                 ' An existing file that ends with neither ";" nor ")" gets a ")" before the new
                 ' record is appended.
-                If CStr(fileFormatStr.Last) <> ";" Then
+                If fileFormatStr.Length > 0 AndAlso CStr(fileFormatStr.Last) <> ";" Then
                     If CStr(fileFormatStr.Last) <> ")" Then
                         fileFormatStr &= ")"
                     End If
@@ -271,6 +274,7 @@ Partial Public Class FltPlan
 
                                 Dim newname As String = GenerateUniqueID(cortname, CoRtes)
                                 sb.Replace(cortname, newname)
+                                cortname = newname
 
                             End If
 
@@ -322,9 +326,9 @@ Partial Public Class FltPlan
         sb.Append(Math.Abs(Math.Round(wpt.Position.Latitude.Value, 3)))
         sb.Append("/")
         If wpt.Position.Longitude >= 0 Then
-            sb.Append("N")
+            sb.Append("E")
         Else
-            sb.Append("S")
+            sb.Append("W")
         End If
         sb.Append(Math.Abs(Math.Round(wpt.Position.Longitude.Value, 3)))
         '----
