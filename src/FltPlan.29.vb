@@ -36,7 +36,7 @@ Partial Public Class FltPlan
 
                 ClearFlightPlan()
 
-                Dim reader As New TextFieldParser(filePath)
+                Using reader As New TextFieldParser(filePath)
                 reader.TextFieldType = FieldType.Delimited
                 reader.Delimiters = New String() {Chr(9)}
                 ' Raised for the whole import and lowered after the route is built.
@@ -63,7 +63,7 @@ Partial Public Class FltPlan
                                 ' Strips the arrival runway from the approach name, so
                                 ' ARRIVAL_STAR_PROC must come before ARRIVAL_APP to set arrRW
                                 ' first.
-                                APPName = parts(1).Replace(arrRW, "")
+                                APPName = If(String.IsNullOrEmpty(arrRW), parts(1), parts(1).Replace(arrRW, ""))
                             Else
                                 STARTrans = ""
                             End If
@@ -116,7 +116,7 @@ Partial Public Class FltPlan
                         Case parts(0).StartsWith("USERWPT")
                             If parts(0).Contains("USERWPT") Then
                                 flds = parts(1).Split(","c)
-                                Dim FLPWpt As GeoPoint = New GeoPoint(CSng(flds(0)), CSng(flds(1)))
+                                Dim FLPWpt As GeoPoint = New GeoPoint(Single.Parse(flds(0), System.Globalization.CultureInfo.InvariantCulture), Single.Parse(flds(1), System.Globalization.CultureInfo.InvariantCulture))
                                 thisWp = FlightData.GetNearestNavFix(userWptName, FLPWpt)
                                 newFPW = New FPWpt(thisWp)
                                 ActiveRouteWpts.Add(newFPW)
@@ -128,6 +128,7 @@ Partial Public Class FltPlan
                             End If
                     End Select
                 End While
+                End Using
 
                 If String.IsNullOrEmpty(SIDName) = False Then
                     ' Concatenating with "" turns a runway that was never read (Nothing) into an
@@ -303,8 +304,8 @@ Partial Public Class FltPlan
                                     End If
                                 Case "ENRTFIX", "11"
                                     Dim eWpt As GeoPoint = New GeoPoint
-                                    eWpt.Latitude = CSng(pairs(4))
-                                    eWpt.Longitude = CSng(pairs(5))
+                                    eWpt.Latitude = Single.Parse(pairs(4), System.Globalization.CultureInfo.InvariantCulture)
+                                    eWpt.Longitude = Single.Parse(pairs(5), System.Globalization.CultureInfo.InvariantCulture)
                                     Dim thisFix As FPWpt
                                     ' Seven-character identifiers are looked up as user waypoints.
                                     ' Nothing is added when GetUserWpt returns Nothing.
@@ -319,7 +320,7 @@ Partial Public Class FltPlan
                                         Dim nr As NavFix = FlightData.GetNearestNavFix(Wpt, eWpt)
                                         'this is thrown off in oceanic regions (110E, Indonesia)
                                         ' the problem is that GetNearestNavFix does not use a max range
-                                        If nr Is Nothing OrElse (nr IsNot Nothing AndAlso eWpt(nr.Position) > 0.5) Then
+                                        If nr Is Nothing OrElse (nr IsNot Nothing AndAlso GetDistanceNM(eWpt, nr.Position) > 0.5) Then
                                             nr = New NavFix With {.Identifier = pairs(1), .Type = NavFixType.Named, .Position = eWpt, .MagVar = 0}
                                         End If
                                         thisFix = AddWaypoint(nr)
@@ -329,14 +330,14 @@ Partial Public Class FltPlan
                                         End If
                                     End If
                                 Case "", "28"
-                                    Dim llPos As GeoPoint = New GeoPoint With {.Latitude = CSng(pairs(4)), .Longitude = CSng(pairs(5))}
+                                    Dim llPos As GeoPoint = New GeoPoint With {.Latitude = Single.Parse(pairs(4), System.Globalization.CultureInfo.InvariantCulture), .Longitude = Single.Parse(pairs(5), System.Globalization.CultureInfo.InvariantCulture)}
                                     Dim llWpt As FPWpt = New FPWpt With {.Identifier = pairs(1), .TargetAltitude = CInt(pairs(3)), .Position = llPos}
                                     llWpt.Via = Terminator
                                     ActiveRouteWpts.Add(llWpt)
                                 Case "ENRTVOR", "3"
                                     Dim eWpt As GeoPoint = New GeoPoint
-                                    eWpt.Latitude = CSng(pairs(4))
-                                    eWpt.Longitude = CSng(pairs(5))
+                                    eWpt.Latitude = Single.Parse(pairs(4), System.Globalization.CultureInfo.InvariantCulture)
+                                    eWpt.Longitude = Single.Parse(pairs(5), System.Globalization.CultureInfo.InvariantCulture)
                                     Dim thisVOR As VOR = FlightData.GetNearestVOR(Wpt, eWpt)
                                     If thisVOR IsNot Nothing Then
                                         Dim FPWptV As FPWpt = AddWaypoint(thisVOR)
@@ -353,8 +354,8 @@ Partial Public Class FltPlan
 
                                 Case "ENRTNDB", "2"
                                     Dim eWpt As GeoPoint = New GeoPoint
-                                    eWpt.Latitude = CSng(pairs(4))
-                                    eWpt.Longitude = CSng(pairs(5))
+                                    eWpt.Latitude = Single.Parse(pairs(4), System.Globalization.CultureInfo.InvariantCulture)
+                                    eWpt.Longitude = Single.Parse(pairs(5), System.Globalization.CultureInfo.InvariantCulture)
                                     Dim thisNDB As NDB = FlightData.GetNearestNDB(Wpt, eWpt)
                                     If thisNDB IsNot Nothing Then
                                         Dim FPWptN As FPWpt = AddWaypoint(thisNDB)
@@ -390,6 +391,7 @@ Partial Public Class FltPlan
                     Trace.WriteLine(ex.ToString)
                 Finally
                     gFlightPlanLoading = False
+                    reader.Close()
                 End Try
 
                 If ActiveRouteWpts.Count > 0 Then
