@@ -87,7 +87,7 @@ Partial Public Class FltPlan
                     Return Nothing
                 End If
             End If
-            startRouteEndIndex = Route.IndexOf(WithThisCruiseAlt)
+            startRouteEndIndex = Route.Count - 1
             If WithThisCruiseAlt IsNot Nothing Then
                 ' The last occurrence by reference is used, and the cruise point must not come
                 ' before the start fix.
@@ -118,14 +118,14 @@ Partial Public Class FltPlan
                 ' procedure speeds stay as they are.
                 If Route(i).TargetSpeed = 0 AndAlso Route(i).SpeedConstraint = SpeedConstraint.None Then
                     If Route(i).TargetAltitude <= 10000 Then
-                        Route(i).TargetSpeed = Math.Min(Route(i).TargetSpeed, 250)
+                        Route(i).TargetSpeed = Math.Min(If(PlanGrndSpeed > 0, PlanGrndSpeed, _FMSCruiseSpeed), 250)
                     Else
                         If Route(i + 1).TargetAltitude <= 10000 Then
                             ' This waypoint is above 10000 ft and the next is at or below it, so
                             ' the speed for this leg comes from GetMaxAutoSpeedAloft for the pair.
                             Route(i).TargetSpeed = GetMaxAutoSpeedAloft(Route(i), Route(i + 1))
                         Else
-                            Route(i).TargetSpeed = Math.Min(Route(i).TargetSpeed, PlanGrndSpeed)
+                            Route(i).TargetSpeed = If(PlanGrndSpeed > 0, PlanGrndSpeed, _FMSCruiseSpeed)
                         End If
                     End If
                 End If
