@@ -106,7 +106,7 @@ Partial Public Class FltPlan
                                     End If
 
                                 Case "11"
-                                    geo_cur_point = New GeoPoint With {.Latitude = CSng(arrLine(3)), .Longitude = CSng(arrLine(4))}
+                                    geo_cur_point = New GeoPoint With {.Latitude = Single.Parse(arrLine(3), System.Globalization.CultureInfo.InvariantCulture), .Longitude = Single.Parse(arrLine(4), System.Globalization.CultureInfo.InvariantCulture)}
 
                                     ' Seven-character identifiers are treated as user airports
                                     ' rather than looked up as navigation fixes.
@@ -133,13 +133,13 @@ Partial Public Class FltPlan
                                         End If
                                     End If
                                 Case "28"
-                                    geo_cur_point = New GeoPoint With {.Latitude = CSng(arrLine(3)), .Longitude = CSng(arrLine(4))}
+                                    geo_cur_point = New GeoPoint With {.Latitude = Single.Parse(arrLine(3), System.Globalization.CultureInfo.InvariantCulture), .Longitude = Single.Parse(arrLine(4), System.Globalization.CultureInfo.InvariantCulture)}
                                     wptNew = New FPWpt With {.Identifier = CStr(arrLine(1)), .TargetAltitude = CInt(arrLine(2)), .Position = geo_cur_point}
                                     Me.ActiveRouteWpts.Add(wptNew)
 
                                 Case "3"
 
-                                    geo_cur_point = New GeoPoint With {.Latitude = CSng(arrLine(3)), .Longitude = CSng(arrLine(4))}
+                                    geo_cur_point = New GeoPoint With {.Latitude = Single.Parse(arrLine(3), System.Globalization.CultureInfo.InvariantCulture), .Longitude = Single.Parse(arrLine(4), System.Globalization.CultureInfo.InvariantCulture)}
                                     Dim dctNewVOR As VOR
                                     dctNewVOR = FlightData.GetNearestVOR(strID, geo_cur_point)
 
@@ -158,7 +158,7 @@ Partial Public Class FltPlan
                                 Case "2"
 
                                     Dim dctNewNDB As NDB
-                                    geo_cur_point = New GeoPoint With {.Latitude = CSng(arrLine(3)), .Longitude = CSng(arrLine(4))}
+                                    geo_cur_point = New GeoPoint With {.Latitude = Single.Parse(arrLine(3), System.Globalization.CultureInfo.InvariantCulture), .Longitude = Single.Parse(arrLine(4), System.Globalization.CultureInfo.InvariantCulture)}
                                     dctNewNDB = FlightData.GetNearestNDB(strID, geo_cur_point)
 
                                     ' A beacon with no matching NDB in the navigation data is
@@ -178,16 +178,15 @@ Partial Public Class FltPlan
                                     Dim sngLON As Single
                                     Dim localeairport As Airport
                                     Dim localeobj As Object
-                                    sngLAT = CSng(arrLine(3))
-                                    sngLON = CSng(arrLine(4))
+                                    sngLAT = Single.Parse(arrLine(3), System.Globalization.CultureInfo.InvariantCulture)
+                                    sngLON = Single.Parse(arrLine(4), System.Globalization.CultureInfo.InvariantCulture)
                                     geo_cur_point = New GeoPoint
                                     geo_cur_point.Latitude = sngLAT
                                     geo_cur_point.Longitude = sngLON
 
                                     ' Only the first four characters of the identifier are looked
-                                    ' up. A shorter identifier makes Substring throw, which ends
-                                    ' the whole read through the Catch block.
-                                    localeairport = FlightData.GetAirport(arrLine(1).Substring(0, 4), True, True)
+                                    ' up. A shorter identifier is looked up whole.
+                                    localeairport = FlightData.GetAirport(If(strID.Length > 4, strID.Substring(0, 4), strID), True, True)
                                     If localeairport IsNot Nothing Then
                                         ' The first type-1 airport becomes the departure and every
                                         ' later one replaces the destination.
@@ -227,6 +226,8 @@ Partial Public Class FltPlan
 
                 Finally
 
+
+                    parser.Close()
 
                     ' Each leg distance is measured from the previous waypoint, so the loop starts
                     ' at index 1. The first waypoint has no inbound leg.
