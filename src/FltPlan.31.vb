@@ -155,7 +155,7 @@ Partial Public Class FltPlan
                         If FPW.TargetAltitude > FPW.FirstAltitude Then
                             FPW.TargetAltitude = CInt(FPW.FirstAltitude)
                         Else
-                            FPW.TargetAltitude = CruiseAltitude
+                            FPW.TargetAltitude = Math.Min(CruiseAltitude, CInt(FPW.FirstAltitude))
                         End If
                     Case Else
                         FPW.TargetAltitude = CruiseAltitude
