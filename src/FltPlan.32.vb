@@ -68,7 +68,7 @@ Partial Public Class FltPlan
                 ReverseRoute.Item(Ind).TargetSpeedCalculated = False
             ElseIf ReverseRoute(Ind).SecondSpeed.HasValue AndAlso ReverseRoute(Ind).SecondSpeed <> 0 Then
                 ReverseRoute.Item(Ind).TargetSpeed = ReverseRoute.Item(Ind).SecondSpeed.Value
-                ReverseRoute.Item(Ind).TargetAltitudeCalculated = False
+                ReverseRoute.Item(Ind).TargetSpeedCalculated = False
             ElseIf DepEndSpeed > 0 AndAlso ReverseRoute.Item(Ind).SpeedConstraint = SpeedConstraint.NoRestriction Then
                 ReverseRoute.Item(Ind).TargetSpeed = DepEndSpeed
                 ReverseRoute.Item(Ind).TargetSpeedCalculated = True
