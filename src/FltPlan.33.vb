@@ -54,7 +54,7 @@ Partial Public Class FltPlan
                                             ' Any nonzero SecondSpeed takes precedence over the
                                             ' carried and planned speeds.
                                             .Item(X).TargetSpeed = CInt(.Item(X).SecondSpeed)
-                                            .Item(X).TargetAltitudeCalculated = False
+                                            .Item(X).TargetSpeedCalculated = False
                                         Else
                                             If CurrSpeed > 0 Then
                                                 ' Only unrestricted waypoints take the carried
@@ -311,7 +311,7 @@ Partial Public Class FltPlan
                                     Else
                                         If .Item(X).SecondSpeed Then
                                             .Item(X).TargetSpeed = CInt(.Item(X).SecondSpeed)
-                                            .Item(X).TargetAltitudeCalculated = False
+                                            .Item(X).TargetSpeedCalculated = False
                                         Else
                                             If PlanSpeed > 0 AndAlso .Item(X).SpeedConstraint = SpeedConstraint.NoRestriction Then
                                                 .Item(X).TargetSpeed = PlanSpeed
