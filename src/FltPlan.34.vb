@@ -189,9 +189,9 @@ Partial Public Class FltPlan
                         Dim XTODT As Double = TODDescendToWpt.TrackDistance - XTODD
                         ' The leg into the target becomes the descent distance, and XTODT is what
                         ' remains before the TOD.
-                        TODDescendToWpt.TrackDistance = XTODD
                         Dim loc As GeoPoint = Geo.GetIntermediatePoint(TODDescendToWpt.PreviousWaypoint.Position, _
                             TODDescendToWpt.Position, XTODT / TODDescendToWpt.TrackDistance)
+                        TODDescendToWpt.TrackDistance = XTODD
                         Dim tNavFix As New NavFix With {
                             .Type = NavFixType.UserDefined,
                             .MagVar = TODDescendToWpt.MagVar,
