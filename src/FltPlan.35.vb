@@ -17,12 +17,14 @@ Partial Public Class FltPlan
         If (vFoundNavFix IsNot Nothing) Then
             vIndex = Me.Route.IndexOf(vFoundNavFix)
             If (vIndex > -1) Then
-                ' Relies on the removed waypoint having a following waypoint to take over its
+                ' When the removed waypoint has a following waypoint, that waypoint takes over its
                 ' track distance.
-                vWpt = Me.Route(vIndex + 1)
-                ' For example, if the removed fix carries 12 and the next waypoint 30, the next
-                ' waypoint ends up with 42.
-                vWpt.TrackDistance += Me.Route(vIndex).TrackDistance ' We add the milage between the remove fix to the point after it so the total milage stays correct
+                If (vIndex < Me.Route.Count - 1) Then
+                    vWpt = Me.Route(vIndex + 1)
+                    ' For example, if the removed fix carries 12 and the next waypoint 30, the next
+                    ' waypoint ends up with 42.
+                    vWpt.TrackDistance += Me.Route(vIndex).TrackDistance ' We add the milage between the remove fix to the point after it so the total milage stays correct
+                End If
                 Me.Route.Remove(vFoundNavFix)
             End If
         End If
@@ -101,8 +103,10 @@ Partial Public Class FltPlan
         If (vFoundNavFix IsNot Nothing) Then
             vIndex = Me.Route.IndexOf(vFoundNavFix)
             If (vIndex > -1) Then
-                vWpt = Me.Route(vIndex + 1)
-                vWpt.TrackDistance += Me.Route(vIndex).TrackDistance ' We add the milage between the remove fix to the point after it so the total milage stays correct
+                If (vIndex < Me.Route.Count - 1) Then
+                    vWpt = Me.Route(vIndex + 1)
+                    vWpt.TrackDistance += Me.Route(vIndex).TrackDistance ' We add the milage between the remove fix to the point after it so the total milage stays correct
+                End If
                 Me.Route.Remove(vFoundNavFix)
             End If
         End If
