@@ -28,11 +28,13 @@ Partial Public Class FltPlan
         If CurrentLeg IsNot Nothing Then
             Dim CurrentPoint As Integer = Me.Route.IndexOf(CurrentLeg)
             If CurrentPoint > -1 Then
-                Dim NextLeg As FPWpt = Me.Route(CurrentPoint + 1)
-                ' The removed fix's track distance is folded into the following leg, so the
-                ' route's total distance is unchanged. For example, legs of 40 and 25 become one
-                ' leg of 65.
-                NextLeg.TrackDistance = NextLeg.TrackDistance + Route(CurrentPoint).TrackDistance
+                If CurrentPoint + 1 < Me.Route.Count Then
+                    Dim NextLeg As FPWpt = Me.Route(CurrentPoint + 1)
+                    ' The removed fix's track distance is folded into the following leg, so the
+                    ' route's total distance is unchanged. For example, legs of 40 and 25 become one
+                    ' leg of 65.
+                    NextLeg.TrackDistance = NextLeg.TrackDistance + Route(CurrentPoint).TrackDistance
+                End If
                 Me.Route.Remove(CurrentLeg)
             End If
         End If
@@ -185,7 +187,7 @@ Partial Public Class FltPlan
                     CurrentAirwaySegments.First.NavFix1.Identifier = FromNavFix.Identifier AndAlso
                     CurrentAirwaySegments.Last.NavFix2.Identifier = ToNavFix.Identifier) Then
                 NewWaypoints.Add(New FPWpt(CurrentAirwaySegments.First.NavFix1, CurrentAirwaySegments.First.NavFix2, Airway, Me.CurrentDirection))
-                For Each segment In CurrentAirwaySegments
+                For Each segment In CurrentAirwaySegments.Skip(1)
                     NewWaypoints.Add(New FPWpt(segment.NavFix1, segment.NavFix2, Airway, Me.CurrentDirection))
                 Next
             ElseIf CurrentDirection = AirwaySegmentDirection.Backward OrElse
@@ -196,7 +198,7 @@ Partial Public Class FltPlan
                 ' Backward chains were found by walking against the stored segment order. Swapping
                 ' NavFix2 and NavFix1 makes the waypoints run from FromNavFix toward ToNavFix.
                 NewWaypoints.Add(New FPWpt(CurrentAirwaySegments.First.NavFix2, CurrentAirwaySegments.First.NavFix1, Airway, Me.CurrentDirection))
-                For Each segment In CurrentAirwaySegments
+                For Each segment In CurrentAirwaySegments.Skip(1)
                     NewWaypoints.Add(New FPWpt(segment.NavFix2, segment.NavFix1, Airway, Me.CurrentDirection))
                 Next
             End If
