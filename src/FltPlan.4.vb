@@ -48,7 +48,7 @@ Partial Public Class FltPlan
                             allSTARwyt(iwpt).TargetAltitude = CInt(Math.Round((allSTARwyt(iwpt - 1).TargetAltitude - rate * allSTARwyt(iwpt).TrackDistance) / 100, 0) * 100)
                         Next
                     End If
-                    entrypoundany = allSTARwyt.FindIndex(nextRestriction, Function(w As FPWpt) w.WptType = FPWpt.enuWptType.entrypoint OrElse w.WptType = FPWpt.enuWptType.anywhere) 'careful as this is the end of the area we've just processed, so we must not miss first points in second loop (solved by setting the startIndex)
+                    entrypoundany = allSTARwyt.FindIndex(Math.Max(nextRestriction, curEntryPoundIdx + 1), Function(w As FPWpt) w.WptType = FPWpt.enuWptType.entrypoint OrElse w.WptType = FPWpt.enuWptType.anywhere) 'careful as this is the end of the area we've just processed, so we must not miss first points in second loop (solved by setting the startIndex)
                     curEntryPoundIdx = entrypoundany
                 End While
             End If
