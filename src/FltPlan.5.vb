@@ -60,9 +60,9 @@ Partial Public Class FltPlan
 
             End If
 
-            ' FindIndex returns the first STAR waypoint in route order, not the last.
-            IdxlastStarWpt = (ClbWpts.FindIndex(Function(x) x.OwnerType = FPWptOwnerType.STAR))
-            ' When the first STAR waypoint is the end waypoint, the end moves to the first airport
+            ' FindLastIndex returns the last STAR waypoint in route order.
+            IdxlastStarWpt = (ClbWpts.FindLastIndex(Function(x) x.OwnerType = FPWptOwnerType.STAR))
+            ' When the last STAR waypoint is the end waypoint, the end moves to the first airport
             ' waypoint and the STAR index to the end waypoint.
             If IdxlastStarWpt = IdxEndWpt Then
                 IdxEndWpt = ClbWpts.FindIndex(Function(x) x.OwnerType = FPWptOwnerType.AIRPORT)
@@ -89,7 +89,7 @@ Partial Public Class FltPlan
                 Exit Sub
             End If
 
-            Dim Actualgrndspd As Integer = GetActualGrndSpeedOrAvg()
+            Dim Actualgrndspd As Integer = If(ActualGndSpeed > 0, ActualGndSpeed, GetActualGrndSpeedOrAvg())
 
             ' With more than two waypoints, a gap between STAR and end, no approach waypoints and
             ' the second waypoint off cruise, the simple TOD is skipped.
@@ -110,6 +110,7 @@ Partial Public Class FltPlan
             Dim d1 As Double = Math.Max((CruiseAltitude - Math.Max(ClbWpts(1).TargetAltitude, gMinApproachAGL)) / DescentRate, 0) * PlanGrndSpeed / 60
             Dim d2 As Single = ClbWpts(0).Position(ClbWpts(1).Position)
             ' With more than two waypoints, the TOD must fit on the STAR-to-end leg instead.
+            If ClbWpts.Count > 2 AndAlso IdxlastStarWpt < 0 Then GoTo ComplexCase
             If ClbWpts.Count > 2 Then d2 = ClbWpts(IdxlastStarWpt).Position(ClbWpts(IdxEndWpt).Position)
 
             Dim CmpwptLatLon As GeoPoint = Nothing
@@ -162,9 +163,8 @@ Partial Public Class FltPlan
                                                           .TargetAltitudeCalculated = True}
                     ClbWpts(1).TrackDistance = d1
                     TODDistance += d1
-                    ' This uses Route position 1 even though ClbWpts(1) was found in the filtered
-                    ' list.
-                    InsertWaypoint(1, TODWaypoint)
+                    ' The TOD goes just ahead of ClbWpts(1) in Route.
+                    InsertWaypoint(Me.Route.IndexOf(ClbWpts(1)), TODWaypoint)
                     ClbWpts(0).TargetSpeed = 0
                 End If
 
@@ -183,7 +183,7 @@ ComplexCase:
                     If IdxEndWpt > 1 Then
                         If IdxEndWpt > IdxlastStarWpt Then
                             ClbWpts.RemoveRange(IdxEndWpt, ClbWpts.Count - IdxEndWpt)
-                            ClbWpts.RemoveRange(0, IdxlastStarWpt)
+                            ClbWpts.RemoveRange(0, Math.Max(IdxlastStarWpt, 0))
                         End If
                     End If
                 End If
@@ -201,10 +201,17 @@ ComplexCase:
                 ' EndWpt is appended so the first pass has an Idx + 1.
                 ClbWpts.Add(EndWpt)
 
-                ' -1 when there is no TOC in the list, which keeps Idx < tocidx false.
+                ' -1 when there is no TOC in Route, which keeps Idx < tocidx false. Otherwise it is
+                ' the position the TOC would take in this list.
                 Dim tocidx = -1
                 If TOCWaypoint IsNot Nothing Then
-                    tocidx = ClbWpts.IndexOf(TOCWaypoint)
+                    Dim tocRouteIdx As Integer = Me.Route.IndexOf(TOCWaypoint)
+                    If tocRouteIdx > -1 Then
+                        tocidx = 0
+                        For i As Integer = 0 To ClbWpts.Count - 1
+                            If Me.Route.IndexOf(ClbWpts(i)) > -1 AndAlso Me.Route.IndexOf(ClbWpts(i)) < tocRouteIdx Then tocidx = i + 1
+                        Next
+                    End If
                 End If
 
 
@@ -302,9 +309,9 @@ ComplexCase:
                                 ' 1 minute leg gives ptDistTime 0.5, so the speed lies halfway
                                 ' between this waypoint's speed and the actual ground speed. The
                                 ' 0.1 min floor keeps a zero ETE from making the ratio 0. The
-                                ' ratio is not clamped to 1.
+                                ' ratio is clamped to 1.
                                 Dim TargetTime = CDbl(ClbWpts(Idx).TargetAltitude - 10000) / tmpDescentRate ' time to reach FL100
-                                Dim ptDistTime = Math.Max(0.1, ClbWpts(Idx + 1).TrackETE.TotalMinutes) / TargetTime
+                                Dim ptDistTime = Math.Min(1.0, Math.Max(0.1, ClbWpts(Idx + 1).TrackETE.TotalMinutes) / TargetTime)
                                 TargetSpeed = CInt(ptDistTime * ClbWpts(Idx).TargetSpeed + (1 - ptDistTime) * Actualgrndspd)
                             Else
                                 TargetSpeed = CInt(Math.Min(PlanGrndSpeed, 250.0))

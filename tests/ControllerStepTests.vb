@@ -225,7 +225,7 @@ Public Class ControllerStepTests
                         MoveTo(Geo.GetLatLonOfRadialDistanceNM(osi, course + 180, nm), 6000)
                         gOnMainSecondTimerFired()
                     Next
-                    Assert.Equal("KSJC", gATCFlt.NextWaypoint.Identifier)
+                    Assert.Equal("TOD", gATCFlt.NextWaypoint.Identifier)
 
                     MoveTo(New GeoPoint(37.37F, -121.97F), 4000)
                     gRadioStack.Com1Freq = 120.1F

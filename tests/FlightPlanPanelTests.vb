@@ -176,13 +176,14 @@ Public Class FlightPlanPanelTests
                                               End Sub, Function(f) f.ucAirwaySelect1.Label1.Text <> "Select Airway")
                 Answering(Nothing, AddressOf panel.btnWptAdd.PerformClick)
                 Assert.DoesNotContain("SAU", offered)
-                Assert.Equal({"KSFO", "SAU", "SFO", "OSI", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+                Assert.Equal({"KSFO", "SAU", "SFO", "OSI", "TOD", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
                 gGPSFlightPlan = Nothing
             End Sub)
     End Sub
 
     ' RoutAdd on SAU of the plan Oakland - SAU - OSI - San Jose: V27 to OSI, the plan's next fix,
-    ' puts SFO between them, in the plan and its grid at once.
+    ' puts SFO between them, in the plan and its grid at once; the top of descent stays before
+    ' San Jose.
     <Fact>
     Public Sub AirwayToThePlansNextFixJoinsIt()
         RunWithin(60,
@@ -199,7 +200,7 @@ Public Class FlightPlanPanelTests
                                                   f.ucAirwaySelect1.btnLoad.PerformClick()
                                               End Sub, Function(f) f.ucAirwaySelect1.Label1.Text <> "Select Airway")
                 Answering(Nothing, AddressOf panel.btnWptAdd.PerformClick)
-                Dim expected = {"KOAK", "SAU", "SFO", "OSI", "KSJC"}
+                Dim expected = {"KOAK", "SAU", "SFO", "OSI", "TOD", "KSJC"}
                 Assert.Equal(expected, plan.Route.Select(Function(w) w.Identifier))
                 Assert.Equal(expected, panel.dgvFltPln.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, FPWpt).Identifier))
                 gGPSFlightPlan = Nothing
@@ -224,7 +225,7 @@ Public Class FlightPlanPanelTests
                                            f.btnLoad.PerformClick()
                                        End Sub)
                 Answering(Nothing, AddressOf panel.btnAPPRAdd.PerformClick)
-                Assert.Equal({"KSJC", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, plan.Route.Select(Function(w) w.Identifier))
+                Assert.Equal({"KSJC", "TOD", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, plan.Route.Select(Function(w) w.Identifier))
                 gGPSFlightPlan = Nothing
             End Sub)
     End Sub
