@@ -52,7 +52,7 @@ Partial Public Class FltPlan
             CalcRNAVApproachDescent()
             ' The first at-or-above constrained approach waypoint anchors the descent instead of
             ' the runway end.
-            lastWPT = Me.ActiveApproachPlan.AtOrAboveAltitudeConstrainedWaypoints.First
+            lastWPT = Me.ActiveApproachPlan.AtOrAboveAltitudeConstrainedWaypoints.FirstOrDefault
             If lastWPT Is Nothing Then
                 lastWPT = modifiedRoute.Last
                 Dim lastTargetAlt As Integer = lastWPT.TargetAltitude + modP2ADataGlobal.gIFRPatternAGL
@@ -116,7 +116,7 @@ Partial Public Class FltPlan
             Dim lowestAltIndex As Integer = modifiedRoute.FindIndex(firstIndex, Function(w As FPWpt) (w.FirstAltitude * w.SecondAltitude) <> 0)
             Dim index As Integer
 
-            For index = lastIndex To firstIndex + 1 Step -1
+            For index = lastIndex - 1 To firstIndex + 1 Step -1
 
                 ' Set Speed for all inbound waypoints (prior to TOD)
                 If lowestAltIndex = -1 OrElse index < lowestAltIndex Then modifiedRoute(index).TargetSpeed = PlanGrndSpeed
