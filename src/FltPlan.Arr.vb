@@ -224,30 +224,32 @@ Partial Public Class FltPlan
         Dim endIDX As Integer = wptlst.Count - 1
         Dim startIDX As Integer = wptlst.IndexOf(cwpt)
 
-        ' Nothing to plan when cwpt is the final waypoint.
-        If startIDX >= endIDX Then Exit Sub
+        ' Nothing to plan when cwpt is the final waypoint or is not on the STAR.
+        If startIDX < 0 OrElse startIDX >= endIDX Then Exit Sub
 
         Dim duration As Single = 0
         Dim estdist_mins As Single = 0
 
         ' The loop limits are read once, so changing endIDX inside does not change the range. The
         ' While below moves i itself.
-        For i As Integer = endIDX To startIDX Step -1
+        For i As Integer = endIDX - 1 To startIDX Step -1
             If constrdList.Count = 0 Then
                 duration += wptlst(i).TrackDistance
                 Continue For
             End If
 
-            constraintIDX = wptlst.FindIndex(Function(x) x.TargetAltitude = constrdList.Last.FirstAltitude)
+            constraintIDX = wptlst.FindIndex(Function(x) Not IsNothing(x) AndAlso x.Navaid = constrdList.Last.Navaid)
 
             ' Consumes the legs between the anchor and the constrained waypoint. duration holds
             ' nautical miles, estdist_mins holds minutes. The Count - 1 bound keeps i + 1 in
             ' range.
-            While i > constraintIDX AndAlso (i < wptlst.Count - 1 AndAlso i > -1)
+            While i >= constraintIDX AndAlso (i < wptlst.Count - 1 AndAlso i > -1)
                 duration += wptlst(i + 1).TrackDistance
                 estdist_mins += wptlst(i + 1).TrackETE.TotalMinutes
                 i -= 1
             End While
+            ' Back onto the constrained waypoint.
+            i += 1
 
             ' Also stops aper_nm from dividing by zero.
             If duration > 0 Then
@@ -263,9 +265,9 @@ Partial Public Class FltPlan
 
                         ' 4000 ft over 20 nm is 200 ft per nm, so a 12 nm leg adds 2400.
                         Dim aper_nm As Single = dalt / duration
-                        For j As Integer = Math.Min(wptlst.Count - 2, endIDX) To i Step -1
+                        For j As Integer = Math.Min(wptlst.Count - 2, endIDX - 1) To i Step -1
                             wptlst(j).TargetAltitude = Math.Round((wptlst(j + 1).TargetAltitude +
-                                                        (aper_nm * wptlst(j).TrackDistance)) / 100, 0) * 100
+                                                        (aper_nm * wptlst(j + 1).TrackDistance)) / 100, 0) * 100
                         Next
 
                         ' The next stretch starts from this constrained waypoint.
@@ -280,15 +282,15 @@ Partial Public Class FltPlan
                         ' minute. 6000 ft at 1500 needs 4 minutes.
                         If (dalt / Me.DescentRate) > estdist_mins Then
                             Dim aper_nm As Single = dalt / duration
-                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX) To i Step -1
+                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX - 1) To i Step -1
                                 wptlst(j).TargetAltitude = Math.Round((wptlst(j + 1).TargetAltitude +
-                                                            (aper_nm * wptlst(j).TrackDistance)) / 100, 0) * 100
+                                                            (aper_nm * wptlst(j + 1).TrackDistance)) / 100, 0) * 100
                             Next
 
                         Else
-                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX) To i Step -1
+                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX - 1) To i Step -1
                                 wptlst(j).TargetAltitude = Math.Round((wptlst(j + 1).TargetAltitude +
-                                                            (Me.DescentRate * wptlst(j).TrackETE.TotalMinutes)) / 100, 0) * 100
+                                                            (Me.DescentRate * wptlst(j + 1).TrackETE.TotalMinutes)) / 100, 0) * 100
                             Next
                         End If
 
@@ -303,9 +305,9 @@ Partial Public Class FltPlan
 
                         If dalt > 0 Then
                             Dim aper_nm As Single = dalt / duration
-                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX) To i Step -1
+                            For j As Integer = Math.Min(wptlst.Count - 2, endIDX - 1) To i Step -1
                                 wptlst(j).TargetAltitude = Math.Round((wptlst(j + 1).TargetAltitude +
-                                                        (aper_nm * wptlst(j).TrackDistance)) / 100, 0) * 100
+                                                        (aper_nm * wptlst(j + 1).TrackDistance)) / 100, 0) * 100
                             Next
                         End If
 
