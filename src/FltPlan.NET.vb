@@ -20,6 +20,7 @@ Partial Public Class FltPlan
         Dim myTextFieldParser As Microsoft.VisualBasic.FileIO.TextFieldParser
         Dim currentRow As String()
         myTextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(filePath)
+        Using myTextFieldParser
         myTextFieldParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
         myTextFieldParser.Delimiters = {";"}
 
@@ -82,7 +83,7 @@ Partial Public Class FltPlan
                             ' so at least nine items are read.
                             Dim FPWaypoint As String = a(1).Trim
 
-                            If a(4) = "Airport," Then 'Can happen only for departure and arrival 
+                            If a(4).Trim = "Airport" Then 'Can happen only for departure and arrival 
                                 If currentRow(0).EndsWith("0") Then
                                     SetDeparture(FPWaypoint, False)
                                 End If
@@ -212,6 +213,7 @@ Partial Public Class FltPlan
                 End Select
             End If
         Loop
+        End Using
 
         ' The "_TMPC" suffix on the identifier marks every point that was created here rather than
         ' found in the database.
