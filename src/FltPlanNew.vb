@@ -16,6 +16,9 @@ Partial Public Class FltPlan
     Public Sub ExportToXPlaneFMSFile(FilePath As String)
 
         Dim sb As New StringBuilder
+        Dim _culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+        Try
 
         ' These header lines are fixed text and are written the same for every route.
         sb.AppendLine("I")
@@ -48,8 +51,8 @@ Partial Public Class FltPlan
                             End If
                             ' Each point line is "KEYWORD ident,altitude,latitude,longitude". A
                             ' VOR named ABC at 5000, 47.5, 8.5 gives "VOR ABC,5000,47.5,8.5". The
-                            ' numbers are joined with the current culture's formatting, so the
-                            ' decimal separator follows the machine's settings.
+                            ' numbers are joined with the invariant culture's formatting, so the
+                            ' decimal separator is always a point.
                             sb.AppendLine("DESRWY " & _ident & "," & wp.TargetAltitude & "," & wp.Position.Latitude & "," & wp.Position.Longitude)
                         Case FPWaypointType.NDB
                             sb.AppendLine("NDB " & wp.Identifier & "," & wp.TargetAltitude & "," & wp.Position.Latitude & "," & wp.Position.Longitude)
@@ -183,6 +186,9 @@ Partial Public Class FltPlan
 
         ' The file ends by repeating the cycle line from the header.
         sb.AppendLine("CYCLE 1910")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = _culture
+        End Try
 
         Using _file As New StreamWriter(FilePath)
             _file.Write(sb.ToString)
