@@ -42,9 +42,9 @@ Public Class FuelPoint
             ' Position stores Single, so the value is rounded while coord keeps the full
             ' Double.
             Position.Longitude = CSng(value)
-            ' A coord created here is never rebuilt from Position; its latitude stays 0 until
-            ' set.
-            If coord Is Nothing Then coord = New GMap.NET.PointLatLng()
+            ' A coord created here is never rebuilt from Position; its latitude is taken from
+            ' Position, or 0 until set.
+            If coord Is Nothing Then coord = New GMap.NET.PointLatLng(If(Position.Latitude.HasValue, CDbl(Position.Latitude.Value), 0.0), value)
             If coord IsNot Nothing Then coord.Lng = value
         End Set
     End Property
@@ -58,7 +58,7 @@ Public Class FuelPoint
         End Get
         Set(ByVal value As Double)
             Position.Latitude = CSng(value)
-            If coord Is Nothing Then coord = New GMap.NET.PointLatLng()
+            If coord Is Nothing Then coord = New GMap.NET.PointLatLng(value, Position_Longitude)
             If coord IsNot Nothing Then coord.Lat = value
         End Set
     End Property
