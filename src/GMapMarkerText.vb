@@ -105,7 +105,7 @@ Public Class GMapMarkerText
             Return _scale
         End Get
         Set(ByVal value As Single)
-            If Not _scale.Equals(value) Then
+            If Not _scale.Equals(value / 12.0F) Then
                 If value < 1.0F Then
                     value = 1.0F
                 ElseIf value > 18.0F Then
@@ -203,7 +203,7 @@ Public Class GMapMarkerText
         Dim textBelowOffset As Point = New Point(0, 0)
 
         If Not String.IsNullOrEmpty(TextAbove) Then
-            Dim textAboveSize As Size = TextRenderer.MeasureText(g, TextAbove, Font, New Size(30, 10))
+            Dim textAboveSize As Size = TextRenderer.MeasureText(g, TextAbove, FontAbove, New Size(30, 10))
 
             ' With no main text, textBox is still the empty default, so this label is placed
             ' relative to the marker position itself.
@@ -235,7 +235,7 @@ Public Class GMapMarkerText
         End If
 
         If Not String.IsNullOrEmpty(TextBelow) Then
-            Dim textBelowSize As Size = TextRenderer.MeasureText(g, TextBelow, Font, New Size(30, 10))
+            Dim textBelowSize As Size = TextRenderer.MeasureText(g, TextBelow, FontBelow, New Size(30, 10))
 
             ' Without a main box, the label starts half its own height below the marker. Otherwise
             ' it starts 2 pixels below the main box.
