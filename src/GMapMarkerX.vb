@@ -181,6 +181,9 @@ Public Class GMapMarkerX
         Set(value As Image)
             ' Assigning the same image object again does nothing.
             If Not (Object.ReferenceEquals(sourceImage, value)) Then
+                If renderedImage IsNot Nothing AndAlso Not (Object.ReferenceEquals(sourceImage, renderedImage)) Then
+                    renderedImage.Dispose()
+                End If
                 sourceImage = value
                 ' Also set the displayed image to the same
                 renderedImage = value
@@ -223,7 +226,7 @@ Public Class GMapMarkerX
                     value = (value + 360) Mod 360
                 End If
                 bearingValue = value
-                If (bearingValue <> 0) Then
+                If (bearingValue <> 0 OrElse Not Object.ReferenceEquals(sourceImage, renderedImage)) Then
                     UpdateRenderedImage()
                 End If
 
@@ -243,18 +246,20 @@ Public Class GMapMarkerX
 
             ' The source image belongs to the caller, so only a bitmap generated earlier is
             ' disposed.
+            Dim newImage As New Bitmap(width, height)
             If Not (Object.ReferenceEquals(sourceImage, renderedImage)) Then
                 renderedImage.Dispose()
             End If
 
-            renderedImage = New Bitmap(width, height)
-            Dim gr As Graphics = Graphics.FromImage(renderedImage)
-            ' Translate, rotate, translate back: this rotates about the centre of the canvas
-            ' rather than its top-left corner.
-            gr.TranslateTransform(width / 2, height / 2)
-            gr.RotateTransform(bearingValue)
-            gr.TranslateTransform(-width / 2, -height / 2)
-            gr.DrawImage(sourceImage, 0, 0, renderedImage.Width + 1, renderedImage.Height + 1)
+            renderedImage = newImage
+            Using gr As Graphics = Graphics.FromImage(renderedImage)
+                ' Translate, rotate, translate back: this rotates about the centre of the canvas
+                ' rather than its top-left corner.
+                gr.TranslateTransform(width / 2, height / 2)
+                gr.RotateTransform(bearingValue)
+                gr.TranslateTransform(-width / 2, -height / 2)
+                gr.DrawImage(sourceImage, 0, 0, renderedImage.Width + 1, renderedImage.Height + 1)
+            End Using
             ' Sets Size and re-centres the offset to match the new bitmap.
             ImageSize = renderedImage.Size
         Catch ex As Exception
@@ -349,13 +354,15 @@ Public Class GMapMarkerX
                 ' the label box.
                 Dim textSize As System.Drawing.Size = System.Windows.Forms.TextRenderer.MeasureText(g, Text, Font, New Size(30, 12))
 
-                ' DrawString aligns against its start point: Far ends the text there, Center
-                ' centres it, and Near starts it there.
+                ' The label box is placed left of, centred on or right of the point, and the
+                ' text starts inside it.
                 Select Case HorizontalTextPosition
                     Case HorizontalOffset.Left
-                        format.Alignment = StringAlignment.Far
+                        format.Alignment = StringAlignment.Near
+                        textPoint.Offset(-(textSize.Width + 4), 0)
                     Case HorizontalOffset.Center
-                        format.Alignment = StringAlignment.Center
+                        format.Alignment = StringAlignment.Near
+                        textPoint.Offset(-(textSize.Width + 4) / 2, 0)
                     Case HorizontalOffset.Right
                         format.Alignment = StringAlignment.Near
                     Case Else
@@ -408,9 +415,11 @@ Public Class GMapMarkerX
                 If DrawTextBackground Then
                     Dim backBrush As New SolidBrush(Me.BackColor)
                     g.FillRectangle(backBrush, textRect)
+                    backBrush.Dispose()
                 End If
 
                 g.DrawString(Text, Font, Brush, textRect.X + 2, textRect.Y + 2, format)
+                format.Dispose()
             End If
         Catch ex As Exception
 
