@@ -23,7 +23,7 @@ Public Class GMapSectionalMapProvider
     ''' Runs once per application domain, before Instance is first read.
     ''' </summary>
     Shared Sub New()
-        urlFormat = "http://{1}.tile.viaggiatreno.it/maps/TWEB4-073-RLR-IT/0-14-0/7-3/gds/{2}/{3}/{4}"
+        urlFormat = "http://{0}.tile.viaggiatreno.it/maps/TWEB4-073-RLR-IT/0-14-0/7-3/gds/{1}/{2}/{3}"
         instanceValue = New GMapSectionalMapProvider()
     End Sub
 
@@ -47,6 +47,7 @@ Public Class GMapSectionalMapProvider
             Return Nothing
         End Try
 
+        Using response
         If response.StatusCode = HttpStatusCode.OK OrElse response.StatusCode = HttpStatusCode.MovedPermanently OrElse response.StatusCode = HttpStatusCode.Found Then
             If response.ContentType.StartsWith(contentType, StringComparison.OrdinalIgnoreCase) Then
                 Using responseStream As Stream = response.GetResponseStream()
@@ -68,6 +69,7 @@ Public Class GMapSectionalMapProvider
                 End Using
             End If
         End If
+        End Using
         Return Nothing
     End Function
 
@@ -117,7 +119,7 @@ Public Class GMapSectionalMapProvider
         If (zoom > 3) Then
             If (zoom < 12) Then
                 Dim tileUrl As String = MakeTileImageUrl(pos, CShort(zoom), String.Empty)
-                Dim folderUrl As String = "http://tiles.example/sectional/" & tileUrl.Substring(tileUrl.IndexOf("6", 10))
+                Dim folderUrl As String = "http://tiles.example/sectional/" & tileUrl.Substring(tileUrl.IndexOf("/gds/") + 5)
                 Try
                     tile = GetTileImageUsingHttp(folderUrl)
                 Catch ex As Exception
