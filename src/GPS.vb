@@ -241,6 +241,9 @@ Public Class GPS
                                         NextWaypoint.Passed = True
                                         SetNextWaypoint(followingWpt)
                                     End With
+                                    If NextWaypoint Is Nothing OrElse NextWaypoint.NextWaypoint Is Nothing Then
+                                        Exit Sub
+                                    End If
                                 End If
                             End If
                             ' Capture radius in NM is 0.2 by default. An overfly waypoint uses a
