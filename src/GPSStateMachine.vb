@@ -86,7 +86,7 @@ Public Class GPSStateMachine
             Dim Trig As String = System.Enum.GetName(GetType(GPSTrigger), ST.Trigger)
 
             ' A trigger with no public method of this exact name is skipped.
-            f = tp.GetMethod("check" & Trig)
+            f = tp.GetMethod("Check" & Trig)
             If f IsNot Nothing Then f.Invoke(Me, Nothing)
 
 
