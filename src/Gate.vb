@@ -127,8 +127,8 @@ Public Class Gate
         ' The getter returns the cached list itself. Assigning it back through the setter is what
         ' rewrites Name with the new code.
         Dim als As List(Of String) = Me.AirlineCodes
-        als.Add(AL.ICAO_Code)
         Me.AssignedAirlines.Add(AL)
+        als.Add(AL.ICAO_Code)
         Me.AirlineCodes = als
     End Sub
 
@@ -180,13 +180,13 @@ Public Class Gate
             _AirlineCodes = _AirlineCodes.ConvertAll(Function(al) al.ToUpper)
             Dim airlinestring As String = String.Join("|", _AirlineCodes)
             If Not String.IsNullOrEmpty(Me.Name) Then
-                Dim nametype As List(Of String) = Me.Name.Split({","}, StringSplitOptions.RemoveEmptyEntries).ToList
-                If Not String.IsNullOrEmpty(airlinestring) Then
-                    If nametype.Count = 1 Then
+                Dim nametype As List(Of String) = Me.Name.Split(",").ToList
+                If nametype.Count = 1 Then
+                    If Not String.IsNullOrEmpty(airlinestring) Then
                         nametype.Add(airlinestring)
-                    ElseIf nametype.Count > 1 Then
-                        nametype(1) = airlinestring
                     End If
+                ElseIf nametype.Count > 1 Then
+                    nametype(1) = airlinestring
                 End If
                 Me.Name = String.Join(",", nametype)
             Else
@@ -234,7 +234,7 @@ Public Class Gate
             End If
             ' Rebuilt from Position on every read, so Position is the source the map point
             ' follows.
-            Me._PositionLatLon = New GMap.NET.PointLatLng(Me.Position.Latitude, Me.Position.Longitude)
+            Me._PositionLatLon = New GMap.NET.PointLatLng(Me.Position_Latitude, Me.Position_Longitude)
             Return Me._PositionLatLon
         End Get
         Set(value As GMap.NET.PointLatLng?)
