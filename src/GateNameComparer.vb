@@ -8,8 +8,9 @@ Public Class GateNameComparer
             ' Natural order puts "A2" before "A10".
             Return StringLogicalComparer.Compare(x.GateName, y.GateName)
         Else
-            ' If either gate is Nothing, x sorts first.
-            Return -1
+            ' A gate that is Nothing sorts before any other gate.
+            If x Is y Then Return 0
+            Return If(x Is Nothing, -1, 1)
         End If
     End Function
 
