@@ -36,7 +36,7 @@ Public Class Helipad
         End Get
         Set(value As Double)
             Position.Longitude = value
-            If _PositionLatLon Is Nothing Then _PositionLatLon = New GMap.NET.PointLatLng
+            If _PositionLatLon Is Nothing Then _PositionLatLon = New GMap.NET.PointLatLng(Position_Latitude, value)
             If _PositionLatLon IsNot Nothing Then _PositionLatLon.Lng = value
         End Set
     End Property
@@ -49,7 +49,7 @@ Public Class Helipad
         End Get
         Set(value As Double)
             Position.Latitude = value
-            If _PositionLatLon Is Nothing Then _PositionLatLon = New GMap.NET.PointLatLng
+            If _PositionLatLon Is Nothing Then _PositionLatLon = New GMap.NET.PointLatLng(value, Position_Longitude)
             If _PositionLatLon IsNot Nothing Then _PositionLatLon.Lat = value
         End Set
     End Property
