@@ -118,7 +118,7 @@ Public Class ILS
         Get
             ' "EDDF", "ILS" and runway "25L" give "EDDF ILS25L", with no space before the runway
             ' name.
-            Return Airport_ICAO & " " & TypeName & Runway.Name
+            Return Airport_ICAO & " " & TypeName & Runway?.Name
         End Get
     End Property
 
