@@ -51,9 +51,9 @@ Partial Public Class ILSSum
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        ' For example, 47.12 * 100 + (-122.46 * 100) + 110.3 * 1000 gives 102766 after rounding to
-        ' Integer.
-        Return Math.Round(Me.Position.Latitude.Value, 2) * 100 + Math.Round(Me.Position.Longitude.Value, 2) * 100 + Me.Frequency * 1000
+        ' Only the frequency is used, since positions that are Near may differ. For example,
+        ' 110.3 * 1000 gives 110300 after rounding to Integer.
+        Return CInt(Me.Frequency * 1000)
     End Function
 
 End Class
