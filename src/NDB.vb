@@ -105,12 +105,12 @@ Partial Public Class NDB
                         Dim validChars = (From ch In NameChars
                                           Where (ch >= "A"c AndAlso ch <= "z"c) OrElse ch = " "c)
                         Dim newSB As New System.Text.StringBuilder
-                        Dim appendedSB = newSB.Append(NameChars.ToArray)
+                        Dim appendedSB = newSB.Append(validChars.ToArray)
                         Dim fixedName As String = newSB.ToString.ToLower
                         Dim words() As String = fixedName.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)
-                        ' Words are lowercased first, so "SAN JUAN" becomes "San Juan" and a
-                        ' lone "PX1" stays "px1". Distinct drops repeated words, so "NORTH
-                        ' NORTH" becomes "North".
+                        ' Only letters and spaces are kept and words are lowercased first, so
+                        ' "SAN JUAN" becomes "San Juan" and a lone "PX1" becomes "px". Distinct
+                        ' drops repeated words, so "NORTH NORTH" becomes "North".
                         If words.Count > 1 OrElse words(0).Length > 3 Then
                             'IF more than one word, OR if the only word is longer than 3 characters (to exclude codes such as PX1 or MX1), then capitalize
                             fixedName = String.Join(" ", (From word In words Select (Char.ToUpper(word(0)) & word.Substring(1).ToLower)).Distinct.ToList)
