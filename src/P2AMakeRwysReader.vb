@@ -52,6 +52,7 @@ Public Class P2AMakeRwysReader
                     IsOpen = True
                 End If
 
+                Try
                 ' TRUNCATE runs outside any transaction and resets the identity seed. The old
                 ' gates are gone before the bulk copy starts.
                 Dim RowsAffected As Integer = DB.Database.ExecuteSqlCommand("TRUNCATE TABLE Gate")
@@ -60,9 +61,11 @@ Public Class P2AMakeRwysReader
                 ' FlightData.DB_Base and not from DB. Both must address the same database.
                 Me.BulkInsertWithAutoIncrementId(Constr, "Gate", GatesList)
 
+                Finally
                 If IsOpen Then
                     DB.Database.Connection.Close()
                 End If
+                End Try
 
 
             Else
@@ -89,6 +92,7 @@ Public Class P2AMakeRwysReader
 
         Catch ex As Exception
             Dim msg As String = ex.ToString
+            Throw
         End Try
     End Sub
 
@@ -184,6 +188,8 @@ Public Class P2AMakeRwysReader
                             If propertyValue IsNot Nothing Then
                                 ' This is a late-bound call. The referenced object must expose Id.
                                 values(i) = propertyValue.Id
+                            Else
+                                values(i) = DBNull.Value
                             End If
 
                         End If
@@ -196,6 +202,7 @@ Public Class P2AMakeRwysReader
             End Using
         Catch ex As Exception
             Dim msg As String = ex.ToString
+            Throw
         End Try
 
     End Sub
@@ -218,7 +225,7 @@ Public Class P2AMakeRwysReader
             Dim rowCount As Integer = IO.File.ReadAllLines(FILE_NAME).Count
             Dim PercentBlock As Integer = rowCount / 100
 
-            Dim TextFieldParser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME)
+            Using TextFieldParser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME)
             TextFieldParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             TextFieldParser.Delimiters = New String() {","}
 
@@ -285,6 +292,7 @@ Public Class P2AMakeRwysReader
                 End If
 
             End While
+            End Using
 
         End If
 
@@ -402,6 +410,7 @@ Public Class P2AMakeRwysReader
                         IsOpen = True
                     End If
 
+                    Try
                     ' TRUNCATE runs outside any transaction and resets identity seeds. The old
                     ' rows are gone before the bulk copy starts.
                     DB.Database.ExecuteSqlCommand("TRUNCATE TABLE TaxiPoint")
@@ -414,9 +423,11 @@ Public Class P2AMakeRwysReader
                     BulkInsertWithAutoIncrementId(Constr, "TaxiPoint", NewTaxiPointList)
                     BulkInsertWithAutoIncrementId(Constr, "TaxiPathTaxiPoint", TaxiPathTaxiPointList)
 
+                    Finally
                     If IsOpen Then
                         DB.Database.Connection.Close()
                     End If
+                    End Try
 
                 End If
 
@@ -437,6 +448,7 @@ Public Class P2AMakeRwysReader
 
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -555,8 +567,8 @@ Public Class P2AMakeRwysReader
     End Function
 
     ''' <summary>
-    ''' Parses every airport in the file. It returns False on any exception, and then the caller's
-    ''' lists are left untouched.
+    ''' Parses every airport in the file. Any exception is passed on, and then the caller's lists
+    ''' are left untouched.
     ''' </summary>
     Private Function PopulateTaxi(FilePath As String, ByRef NewTaxiwayList As List(Of TaxiPath), ByRef NewTaxiPointList As List(Of TaxiPoint), TaxiPathTaxiPointList As List(Of TaxiPathTaxiPoint)) As Boolean
         Try
@@ -571,7 +583,7 @@ Public Class P2AMakeRwysReader
                 Dim rowCount As Integer = IO.File.ReadAllLines(FILE_NAME).Count
                 Dim PercentBlock As Integer = rowCount / 100
 
-                Dim TextFieldParser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME)
+                Using TextFieldParser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME)
                 TextFieldParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
                 TextFieldParser.Delimiters = New String() {","}
 
@@ -615,14 +627,15 @@ Public Class P2AMakeRwysReader
                             newTxPath.Name = TaxiName
                             newTxPath.Width = Single.Parse(Elements(Lelements))
                             newTxPath.Type = TaxiPathType.Taxi
+                            NewTaxiwayList2get.Add(newTxPath)
 
                             Dim txPoint0Position As New GeoPoint(Single.Parse(Elements(Lelements + 1)), Single.Parse(Elements(Lelements + 2)))
                             Dim newTxPoint As TaxiPoint
-                            ' Points are matched against the airport's TaxiPoints collection, and
-                            ' new points are added to it. A node shared within one airport yields
-                            ' one point.
-                            Dim txPoint As TaxiPoint = (From t In CurrentApt.TaxiPoints
-                                                        Where t.Position.Matches(txPoint0Position)).FirstOrDefault
+                            ' Points are matched against the points made in this parse for the same
+                            ' airport, and new points are also added to the airport's TaxiPoints
+                            ' collection. A node shared within one airport yields one point.
+                            Dim txPoint As TaxiPoint = (From t In NewTaxiPointList2get
+                                                        Where t.Airport_Id = CurrentApt.Id AndAlso t.Position.Matches(txPoint0Position)).FirstOrDefault
 
                             If txPoint IsNot Nothing Then
                                 newTxPoint = txPoint
@@ -640,16 +653,18 @@ Public Class P2AMakeRwysReader
                                 NewTaxiPointList2get.Add(newTxPoint)
                                 CurrentApt.TaxiPoints.Add(newTxPoint)
 
-                                Dim atxpointItem As New TaxiPathTaxiPoint
-                                atxpointItem.TaxiPaths_Id = TaxiPathCounter
-                                atxpointItem.TaxiPoints_Id = TaxiPointCounter
-
                             End If
+
+                            ' Each path is linked to both its end points, new or shared.
+                            Dim atxpointItem As New TaxiPathTaxiPoint
+                            atxpointItem.TaxiPaths_Id = TaxiPathCounter
+                            atxpointItem.TaxiPoints_Id = newTxPoint.Id
+                            NewTaxiPathTaxiPointList2get.Add(atxpointItem)
 
                             Dim txPoint2Position As New GeoPoint(Single.Parse(Elements(Lelements + 5)), Single.Parse(Elements(Lelements + 6)))
 
                             Dim newTxPoint2 As TaxiPoint
-                            Dim txPoint2 As TaxiPoint = (From t In CurrentApt.TaxiPoints Where t.Position.Matches(txPoint2Position)).FirstOrDefault
+                            Dim txPoint2 As TaxiPoint = (From t In NewTaxiPointList2get Where t.Airport_Id = CurrentApt.Id AndAlso t.Position.Matches(txPoint2Position)).FirstOrDefault
 
                             If txPoint2 IsNot Nothing Then
                                 newTxPoint2 = txPoint2
@@ -665,11 +680,15 @@ Public Class P2AMakeRwysReader
                                 NewTaxiPointList2get.Add(newTxPoint2)
                                 CurrentApt.TaxiPoints.Add(newTxPoint2)
 
-                                Dim atxpointItem As New TaxiPathTaxiPoint
+
+                            End If
+
+                            ' A zero-length segment has one point, which is linked once.
+                            If newTxPoint2 IsNot newTxPoint Then
+                                atxpointItem = New TaxiPathTaxiPoint
                                 atxpointItem.TaxiPaths_Id = TaxiPathCounter
-                                atxpointItem.TaxiPoints_Id = TaxiPointCounter
-
-
+                                atxpointItem.TaxiPoints_Id = newTxPoint2.Id
+                                NewTaxiPathTaxiPointList2get.Add(atxpointItem)
                             End If
 
                             Lelements = Lelements + 4
@@ -679,6 +698,7 @@ Public Class P2AMakeRwysReader
                     End If
 
                 End While
+                End Using
 
             End If
 
@@ -686,12 +706,12 @@ Public Class P2AMakeRwysReader
             ' The lists are handed back only after the whole file has parsed.
             NewTaxiwayList = NewTaxiwayList2get
             NewTaxiPointList = NewTaxiPointList2get
-            TaxiPathTaxiPointList = NewTaxiPathTaxiPointList2get
+            TaxiPathTaxiPointList.AddRange(NewTaxiPathTaxiPointList2get)
 
             Return True
 
         Catch ex As Exception
-            Return False
+            Throw
         End Try
 
     End Function
