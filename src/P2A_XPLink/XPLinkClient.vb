@@ -66,6 +66,7 @@ Public Class XPLinkClient
         If c IsNot Nothing Then
             c.CXPDispose()
         End If
+        Connected = False
     End Sub
 
     Public Function RegisterDataRef(ByVal name As String, ByVal Type As RefReturnType, Optional ByVal GroupName As String = "Common") As DataRef
@@ -90,10 +91,10 @@ Public Class XPLinkClient
 
         Dim RetData As DataRefsMsg
         RetData = getDRefs(Request)
-        ' Returns only once a reply has at least 9 entries, at least one entry whose name ends in
-        ' "not found", and no "Results for " entry with an empty value. Until then the same
+        ' Returns only once a reply has at least as many entries as were requested and no
+        ' "Results for " entry with an empty value. Until then the same
         ' request is sent again with no retry limit or delay.
-        While RetData Is Nothing OrElse RetData.DataRefs.Count < 9 OrElse Not RetData.DataRefs.Any(Function(dr) dr.Name IsNot Nothing AndAlso dr.Name.EndsWith("not found")) OrElse RetData.DataRefs.Any(Function(dr) dr.Name IsNot Nothing AndAlso dr.Name.StartsWith("Results for ") AndAlso String.IsNullOrEmpty(dr.Value))
+        While RetData Is Nothing OrElse RetData.DataRefs.Count < DRList.Count OrElse RetData.DataRefs.Any(Function(dr) dr.Name IsNot Nothing AndAlso dr.Name.StartsWith("Results for ") AndAlso String.IsNullOrEmpty(dr.Value))
             RetData = getDRefs(Request)
         End While
         Return If(RetData IsNot Nothing, RetData.DataRefs, New List(Of DataRef))
@@ -113,6 +114,7 @@ Public Class XPLinkClient
         ' registers.
         Dim DRList As List(Of DataRef) = GetDataRefs("Common")
         Dim AITFList As List(Of AIInfoXP) = New List(Of AIInfoXP)()
+        Dim UserKept As Boolean = False
 
         If DRList Is Nothing OrElse DRList.Count = 0 Then Return AITFList
 
@@ -155,12 +157,14 @@ Public Class XPLinkClient
                 Dim PPosXAry As List(Of String) = aPPosXDrf.Value.Split(New String() {"|"}, StringSplitOptions.RemoveEmptyEntries).ToList()
                 Dim PPosYAry As List(Of String) = aPPosYDrf.Value.Split(New String() {"|"}, StringSplitOptions.RemoveEmptyEntries).ToList()
 
-                PPosXAry.RemoveAll(Function(item) item = "nan")
-                PPosYAry.RemoveAll(Function(item) item = "nan")
+                ' "nan" entries are blanked, not removed, so indices stay aligned; the cast below
+                ' then drops that aircraft.
+                PPosXAry = PPosXAry.Select(Function(item) If(item = "nan", String.Empty, item)).ToList()
+                PPosYAry = PPosYAry.Select(Function(item) If(item = "nan", String.Empty, item)).ToList()
 
                 ' Clamps the loop to the shortest of plane_count, ids, lat and lon so those four
                 ' lists can be indexed without going out of range. For example, count 5, ids 5,
-                ' lat 4 after "nan" removal and lon 5 gives 4 records.
+                ' lat 4 and lon 5 gives 4 records.
                 MaxAITF = {MaxAITF, IDAry.Count, PPosXAry.Count, PPosYAry.Count}.Min()
 
 
@@ -239,6 +243,7 @@ Public Class XPLinkClient
                                 NewAI.GroundSpeed = 0
 
                                 AITFList.Add(NewAI)
+                                If i = 0 Then UserKept = True
 
                             End If
                         End If
@@ -253,9 +258,9 @@ Public Class XPLinkClient
             ex.ToString()
         End Try
 
-        If AITFList.Count > 0 Then
-            ' Drops the first record kept, taken as the user's own aircraft (index 0 in the
-            ' simulator lists), so the result holds only other traffic.
+        If UserKept AndAlso AITFList.Count > 0 Then
+            ' Drops the first record when it was kept from index 0 in the simulator lists (the
+            ' user's own aircraft), so the result holds only other traffic.
             AITFList.RemoveAt(0)
         End If
 
