@@ -17,6 +17,8 @@ Public Class RndPanel
     ''' </summary>
     Private _borderPen As New Pen(Me._borderColor, BorderWidth)
     Private _graphicsPath As Drawing2D.GraphicsPath
+    Private _regionSize As Size
+    Private _regionRadius As Integer
 
 #End Region
 
@@ -29,22 +31,25 @@ Public Class RndPanel
         End Get
         Set(ByVal value As Color)
             Me._borderColor = value
-            Me._borderPen = New Pen(Me._borderColor, BorderWidth)
+            Me._borderPen.Color = Me._borderColor
             Me.Invalidate()
         End Set
     End Property
 
     ''' <summary>
     ''' The gradient uses BackColor at both ends, giving a solid fill. The region is rebuilt on
-    ''' every paint, so a resize takes effect at the next repaint.
+    ''' a paint after the size or corner radius changes, so a resize takes effect at the next repaint.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         Dim rect As Rectangle = Me.ClientRectangle
-        Dim gradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rect, Me.BackColor, Me.BackColor, Drawing2D.LinearGradientMode.Vertical)
-        e.Graphics.FillRectangle(gradientBrush, rect)
-        gradientBrush.Dispose()
+        If rect.Width > 0 AndAlso rect.Height > 0 Then
+            Dim gradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rect, Me.BackColor, Me.BackColor, Drawing2D.LinearGradientMode.Vertical)
+            e.Graphics.FillRectangle(gradientBrush, rect)
+            gradientBrush.Dispose()
+        End If
         Me.SetRegion(e)
         DrawBorder(e.Graphics)
+        MyBase.OnPaint(e)
 
     End Sub
 
@@ -104,6 +109,10 @@ Public Class RndPanel
 
     Private Sub SetRegion(ByVal e As System.Windows.Forms.PaintEventArgs)
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        If _graphicsPath IsNot Nothing AndAlso Me._regionSize = Me.Size AndAlso Me._regionRadius = Me.CornerRadius Then
+            Return
+        End If
+        If _graphicsPath IsNot Nothing Then _graphicsPath.Dispose()
         _graphicsPath = New Drawing2D.GraphicsPath()
         _graphicsPath.StartFigure()
 
@@ -126,7 +135,11 @@ Public Class RndPanel
         _graphicsPath.CloseFigure()
         ' The region clips both painting and mouse hit-testing, so the area outside the corners is
         ' not drawn and takes no clicks.
+        Dim oldRegion As Region = Me.Region
+        Me._regionSize = Me.Size
+        Me._regionRadius = Me.CornerRadius
         Me.Region = New Region(_graphicsPath)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
 
 
     End Sub
