@@ -211,9 +211,9 @@ Imports System.Xml.Serialization
         ' 2. if found need to find next AltitudeConstrained WPt in list if not last
         Dim NWNxtIndex As Integer
         If NWIndex < ActiveWaypoints.Count - 1 Then
-            ' The search starts at NWIndex itself, so NextWpt is returned when it is constrained
-            ' and not yet passed. If NextWpt is the last waypoint, the result is Nothing.
-            NWNxtIndex = ActiveWaypoints.FindIndex(NWIndex, Function(x) AOBIdents.Contains(x.Identifier) AndAlso Not x.Passed)
+            ' The search starts after NWIndex, so NextWpt itself is never returned.
+            ' If NextWpt is the last waypoint, the result is Nothing.
+            NWNxtIndex = ActiveWaypoints.FindIndex(NWIndex + 1, Function(x) AOBIdents.Contains(x.Identifier) AndAlso Not x.Passed)
         Else
             NWNxtIndex = -1
         End If
@@ -453,9 +453,9 @@ Imports System.Xml.Serialization
                     TPos = tRwy.OppositeRunway.Position
                 Else
                     ' With no opposite runway, the point is projected from the runway position on
-                    ' the reciprocal bearing. LengthFt / 6000 sets the distance, so 9000 ft gives
+                    ' the runway bearing. LengthFt / 6000 sets the distance, so 9000 ft gives
                     ' 1.5. Mod 360 keeps the bearing within 0 to 359.
-                    TPos = Geo.GetLatLonOfRadialDistanceNM(tRwy.Position, (tRwy.Heading + 180 + Airport.MagVar) Mod 360, tRwy.LengthFt / 6000)
+                    TPos = Geo.GetLatLonOfRadialDistanceNM(tRwy.Position, (tRwy.Heading + 360 + Airport.MagVar) Mod 360, tRwy.LengthFt / 6000)
                 End If
                 DepWpt = New FPWpt With {.Tag = Airport, .Position = TPos, .Type = FPWaypointType.Runway, .TargetAltitude = tRwy.Elevation, .OwnerType = FPWptOwnerType.SID, .AltitudeConstraint = AltitudeConstraint.NoRestriction, .FirstAltitude = tRwy.Elevation, .Identifier = Airport.ICAO_Code, .Name = tRwy.Name, .Via = "DIRECT TO"}
             End If
