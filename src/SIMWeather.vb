@@ -130,7 +130,7 @@ Public Class SIMWeather
             Dim sLines() As String = File.ReadAllLines(gASNWeatherFolder & "")
             For Each sLine As String In sLines
                 Dim iPos As Integer = sLine.IndexOf("")
-                If iPos > 2 AndAlso iPos < 5 Then
+                If iPos > 2 AndAlso iPos < 5 AndAlso sLine.Length >= iPos * 2 + 2 Then
                     Dim sICAO As String = sLine.Substring(0, iPos)
                     Dim sICAO2 As String = sLine.Substring(iPos + 2, sICAO.Length)
                     If sICAO = sICAO2 Then
@@ -176,6 +176,7 @@ Public Class SIMWeather
                     Loop
                     iStart = sWX.IndexOf(ICAOCode, iStart + 1)
                     Dim iEnd As Integer = sWX.IndexOf("", iStart + 1)
+                    If iEnd < 0 Then iEnd = sWX.Length
                     ' Seven characters, the length of a METAR time group such as 121850Z.
                     Dim sTime As String = sWX.Substring(sWX.IndexOf("", iStart) + 1, 7)
                     Dim sMetar As String = sWX.Substring(iStart, iEnd - iStart)
@@ -306,6 +307,7 @@ Public Class SIMWeather
                     Return Nothing
                 Else
                     Dim iEnd As Integer = sWX.IndexOf("", iStart + 1)
+                    If iEnd < 0 Then iEnd = sWX.Length
                     Dim sTime As String = sWX.Substring(sWX.IndexOf("", iStart) + 1, 7)
                     ' If the first match does not carry a numeric time, the next match after iEnd
                     ' is tried once. A second failure returns Nothing. For example, "121850Z"
@@ -316,6 +318,7 @@ Public Class SIMWeather
                             Return Nothing
                         End If
                         iEnd = sWX.IndexOf("", iStart + 1)
+                        If iEnd < 0 Then iEnd = sWX.Length
                         sTime = sWX.Substring(sWX.IndexOf("", iStart) + 1, 7)
                     End If
                     If Not IsNumeric(sTime.Substring(0, 4)) Then
@@ -350,6 +353,7 @@ Public Class SIMWeather
                     Return sTAF
                 End If
                 Dim iEnd As Integer = sWX.IndexOf("", iStart + 1)
+                If iEnd < 0 Then iEnd = sWX.Length
                 sTAF = sWX.Substring(iStart, iEnd - iStart)
             End If
         End If
@@ -444,11 +448,11 @@ Public Class SIMWeather
                                 If IsNumeric(xNode.InnerText) Then
                                     If oAirport IsNot Nothing Then
                                         ' Converted from true to magnetic by subtracting MagVar,
-                                        ' with 360 added. The sum is not wrapped, e.g. 90 with
-                                        ' MagVar 10 gives 440.
-                                        oMetar.WindDirection = CInt(Val(xNode.InnerText) - oAirport.MagVar + 360)
+                                        ' with 360 added. The sum is wrapped into 0-359, e.g. 90
+                                        ' with MagVar 10 gives 80.
+                                        oMetar.WindDirection = CInt(Val(xNode.InnerText) - oAirport.MagVar + 360) Mod 360
                                     Else
-                                        oMetar.WindDirection = CInt(Val(xNode.InnerText) + 360)
+                                        oMetar.WindDirection = CInt(Val(xNode.InnerText) + 360) Mod 360
                                     End If
                                     oMetar.WindDirStr = oMetar.WindDirection.ToString
                                 Else
@@ -534,7 +538,7 @@ Public Class SIMWeather
         Dim sFile As String = Nothing
         If File.Exists(gXplaneRootWXFolder & "") Then
             sFile = gXplaneRootWXFolder & ""
-        Else
+        ElseIf Directory.Exists(gXplaneRootWXFolder) Then
             Dim sFiles() As String = Directory.GetFiles(gXplaneRootWXFolder)
             If sFiles.Any(Function(sName) sName.ToUpper().Contains("")) Then
                 sFile = (From sName In sFiles
@@ -603,6 +607,7 @@ Public Class SIMWeather
                             Return Nothing
                         Else
                             Dim iEnd As Integer = sWX.IndexOf("", iStart)
+                            If iEnd < 0 Then iEnd = sWX.Length
                             Dim sMetar As String = sWX.Substring(iStart, iEnd - iStart)
                             Return XPWeather.DecodeMETARString(sWX.Substring(sWX.IndexOf("", iStart) + 1, 7), sMetar)
                         End If
