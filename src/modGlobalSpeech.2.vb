@@ -305,7 +305,8 @@ nowxatall:
                     AirportWX = FlightData.GetNearestWeatherWithAltimeter(Apt.Position, 100)
                     altQ = AirportWX.Altimeter
                     altA = AirportWX.QNH
-                    ATISText.Append("." & FlightData.GetAirport(AirportWX.ICAO, False, True).SpokenAltimeter & " at " & FlightData.GetAirport(AirportWX.ICAO, False, True).SpokenName & ".")
+                    Dim af As Airport = FlightData.GetAirport(AirportWX.ICAO, False, True)
+                    If af IsNot Nothing Then ATISText.Append("." & af.SpokenAltimeter & " at " & af.SpokenName & ".")
                 Else
                     ATISText.Append(" altimeter " & Apt.SpokenAltimeter & ".")
                 End If
