@@ -52,7 +52,8 @@ Partial Public Module modGlobalSpeech
             PRQNH = nearestwithAlt.QNH
             ' Both the spoken altimeter and the name come from the nearest station's airport
             ' record, not from Apt.
-            sb.Append(", Altimeter from nearest station at " & FlightData.GetAirport(nearestwithAlt.ICAO, False, True).SpokenAltimeter & " at " & FlightData.GetAirport(nearestwithAlt.ICAO, False, True).SpokenName & ", ")
+            Dim af As Airport = FlightData.GetAirport(nearestwithAlt.ICAO, False, True)
+            If af IsNot Nothing Then sb.Append(", Altimeter from nearest station at " & af.SpokenAltimeter & " at " & af.SpokenName & ", ")
         Else
             sb.Append(", Altimeter " + Apt.SpokenAltimeter + ", ")
         End If
