@@ -84,7 +84,7 @@ Partial Public Class FltPlan
             End Select
             sb.AppendLine("Type=" & strType & ",")
             sb.AppendLine("RegionCode=" & WptRegion & ",")
-            sb.AppendLine("Waypoint=" & _Waypoint.Position.Latitude & "," & _Waypoint.Position.Longitude & "")
+            sb.AppendLine("Waypoint=" & Convert.ToString(_Waypoint.Position.Latitude, Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(_Waypoint.Position.Longitude, Globalization.CultureInfo.InvariantCulture) & "")
             sb.AppendLine("")
 
             sb.AppendLine("")
