@@ -81,11 +81,11 @@ Public Class TaxiRoute
         Try
             Dim x As MemoryStream = New System.IO.MemoryStream
             Dim xs As New XmlSerializer(Me.GetType())
-            Dim xsWriter As New XmlTextWriter(x, System.Text.Encoding.UTF8)
+            Dim xsWriter As New XmlTextWriter(x, New System.Text.UTF8Encoding(False))
             xs.Serialize(xsWriter, Me)
             Dim utf8e As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
             x = xsWriter.BaseStream
-            Return utf8e.GetString(x.GetBuffer())
+            Return utf8e.GetString(x.ToArray())
         Catch ex As Exception
             Dim z = ex.Message
             ' Any serialization failure yields an empty string.
