@@ -137,4 +137,58 @@ Public Class FlightPlanTests
                 gGPSFlightPlan = Nothing
             End Sub)
     End Sub
+
+    ' An en-route fix whose name holds a K (EPICK) is exported to the simulator's file with its
+    ' name whole, as its id and its ICAO ident.
+    <Fact>
+    Public Sub ExportedSimulatorPlanKeepsTheKOfAFixName()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                Assert.NotNull(plan.AddWaypoint("EPICK", New GeoPoint(36.95F, -121.95F)))
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".PLN")
+                Try
+                    plan.ExportToMSFSFile(file)
+                    Assert.Equal({"KSFO", "OSI", "EPICK", "KSJC"}, XDocument.Load(file).Descendants("ATCWaypoint").Select(Function(w) w.Attribute("id").Value))
+                    Assert.Equal({"KSFO", "OSI", "EPICK", "KSJC"}, XDocument.Load(file).Descendants("ICAOIdent").Select(Function(i) i.Value))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
+    ' A plan pasted in the fix list format with two fixes imports with both of them.
+    <Fact>
+    Public Sub PastedPlanImportsItsTwoFixes()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New frmFPLPaste
+                    f.Show()
+                    f.cbSourceFormat.SelectedItem = "AirwayPackage"
+                    f.txtPastedInput.Text = "KSFO  SAU  OSI  KSJC"
+                    f.btnFPLImport.PerformClick()
+                End Using
+                Assert.Equal({"KSFO", "SAU", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
+                gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
+
+    ' A FltPlanGo plan pasted one entry a line, as a text editor copies it (CR LF), imports with its
+    ' fix and both airports.
+    <Fact>
+    Public Sub PastedFltPlanGoPlanImportsItsLines()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New frmFPLPaste
+                    f.Show()
+                    f.cbSourceFormat.SelectedItem = "FltPlanGo"
+                    f.txtPastedInput.Text = "KSFO" & vbCrLf & "OSI" & vbCrLf & "KSJC"
+                    f.btnFPLImport.PerformClick()
+                End Using
+                Assert.Equal({"KSFO", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
+                gGPSFlightPlan = Nothing
+            End Sub)
+    End Sub
 End Class
