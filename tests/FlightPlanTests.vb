@@ -120,6 +120,29 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' A company route exported a second time to the A320's file (the export always writes the
+    ' same file) is added under a fresh name, next to the first.
+    <Fact>
+    Public Sub CompanyRouteExportedTwiceGetsANewName()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                gGPSFlightPlan = plan
+                gOverwriteExistingExportFiles = False
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".coRte")
+                Try
+                    plan.ExportToFFA320_CoRte_File(file)
+                    plan.ExportToFFA320_CoRte_File(file)
+                    Dim text = IO.File.ReadAllText(file)
+                    Assert.Contains("VALUES ('KSFOKSJC','KSFO'", text)
+                    Assert.Contains("VALUES ('KSFOKSJC01','KSFO'", text)
+                Finally
+                    IO.File.Delete(file)
+                    gGPSFlightPlan = Nothing
+                End Try
+            End Sub)
+    End Sub
+
     ' A plan pasted in the fix list format (entries two spaces apart) imports with its fix and both
     ' airports, even without a cruise altitude or speed.
     <Fact>
