@@ -191,12 +191,12 @@ Public Class SerializablePath
     End Sub
 
     Public Sub Init(Pth As TaxiPath)
-        ' Any exception is swallowed, which can leave a partly filled copy. For example, a missing
-        ' Airport stops the copy after Airport_Id.
+        ' Any exception is swallowed, which can leave a partly filled copy. A missing Airport
+        ' leaves only Airport_ICAO at its default.
         Try
             Me.Id = Pth.Id
             Me.Airport_Id = Pth.Airport_Id
-            Me.Airport_ICAO = Pth.Airport.ICAO_Code
+            If Pth.Airport IsNot Nothing Then Me.Airport_ICAO = Pth.Airport.ICAO_Code
             Me.Type = Pth.Type
             Me.SurfaceType = Pth.SurfaceType
             Me.Width = Pth.Width
