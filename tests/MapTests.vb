@@ -44,6 +44,27 @@ Public Class MapTests
         End Using
     End Sub
 
+    ' A waypoint of the plan not yet resolved to a position is left off the map's route line, and
+    ' stays in the plan.
+    <Fact>
+    Public Sub WaypointWithoutPositionStaysInThePlan()
+        RunWithin(30, Sub() WaypointWithoutPositionStaysInThePlanOnUIThread())
+    End Sub
+
+    Private Sub WaypointWithoutPositionStaysInThePlanOnUIThread()
+        Using map = NewMap()
+            Dim overlay As New GMapOverlay("route")
+            GMapAddOverlay(map, overlay)
+            Dim plan = FlightPlanTests.BayPlan()
+            plan.InsertWptFPRoute(2, New FPWpt("NEWFX", Nothing, FPWaypointType.Waypoint))
+
+            DisplayFlightPlanRoute(plan, overlay, map, Color.Magenta, 2, Brushes.Black)
+
+            Assert.Equal(3, overlay.Routes.Single.Points.Count)
+            Assert.Equal({"KSFO", "OSI", "NEWFX", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+        End Using
+    End Sub
+
     ' A route across the 180th meridian is drawn as two lines, one each side, so that no line
     ' runs the long way round the world.
     <Fact>
