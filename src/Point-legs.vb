@@ -100,7 +100,7 @@ Public Class DME
         Set(value As Double)
             ' Position keeps Single precision while the map point keeps the full Double value.
             Position.Longitude = CType(value, Single)
-            If _pll Is Nothing Then _pll = New GMap.NET.PointLatLng
+            If _pll Is Nothing Then _pll = New GMap.NET.PointLatLng(Position_Latitude, value)
             _pll.Lng = value
         End Set
     End Property
@@ -115,7 +115,7 @@ Public Class DME
         End Get
         Set(value As Double)
             Position.Latitude = CType(value, Single)
-            If _pll Is Nothing Then _pll = New GMap.NET.PointLatLng
+            If _pll Is Nothing Then _pll = New GMap.NET.PointLatLng(value, Position_Longitude)
             _pll.Lat = value
         End Set
     End Property
