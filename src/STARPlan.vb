@@ -281,7 +281,7 @@ Public Class STARPlan
                                     {STARSegmentType.RNAVRunwayTransition, STARSegmentType.RunwayTransition}.Contains(s.STARSegmentType.Value) Select s).FirstOrDefault
         Me.CommonRouteSTAR = (From s In Apt.STARs Where s.Name = STARName AndAlso
                               {STARSegmentType.RNAVCommonRoute, STARSegmentType.CommonRoute}.Contains(s.STARSegmentType.Value) Select s).FirstOrDefault
-        Me.EnrouteTransitionSTAR = (From s In Apt.STARs Where s.Name = STARName AndAlso s.TransitionWaypoint.Identifier = TransitionName AndAlso
+        Me.EnrouteTransitionSTAR = (From s In Apt.STARs Where s.Name = STARName AndAlso s.TransitionWaypoint IsNot Nothing AndAlso s.TransitionWaypoint.Identifier = TransitionName AndAlso
                                     {STARSegmentType.RNAVEnrouteTransition, STARSegmentType.EnrouteTransition}.Contains(s.STARSegmentType.Value) Select s).FirstOrDefault
 
         Init()
