@@ -116,6 +116,28 @@ Public Class SayItTests
             End Sub)
     End Sub
 
+    ' With no plan in the GPS, the IFR departure runway is still the one into the wind.
+    <Fact>
+    Public Sub IfrDepartureRunwayWithoutAGpsPlanIsTheOneIntoTheWind()
+        RunWithin(60,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    FSUIPC.SimulatedSim.WindDirection = 290
+                    FSUIPC.SimulatedSim.WindSpeedKnots = 12
+                    Dim ksfo = FlightData.GetAirport("KSFO")
+                    PumpUntil(Function()
+                                  gForceWxUpdate = True
+                                  Return ksfo.CurrentWindSpeed = 12
+                              End Function)
+                    ksfo.SetIFRDepartureRunway()
+                    Assert.StartsWith("28", ksfo.IFRDepartureRunway.Name)
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ' Say It Help opens before Connect with each controller's phrases, and Save Training writes
     ' the training phrases into the program's Grammar folder, which it makes when missing.
     <Fact>
