@@ -170,6 +170,22 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' With NorCal Approach and no waypoint ahead (past the plan's last fix), an altitude asked for
+    ' is still answered.
+    <Fact>
+    Public Sub AltitudeAskedForWithNoWaypointAheadIsAnswered()
+        InSession(
+            Sub()
+                MoveTo(New GeoPoint(37.37F, -121.97F), 6000)
+                gATCFlt.State.State = FlightState.EnRouteIFR
+                gATCFlt.NextWaypoint = Nothing
+                gRadioStack.Com1Freq = 120.1F
+                Dim cs = getPhoneticCallSign(False)
+
+                Assert.Contains("descend and maintain", Say("Approach " & cs & " request four thousand"))
+            End Sub)
+    End Sub
+
     ' Cleared with a squawk that the transponder is set to, handed to Departure after take-off: the
     ' check-in is answered with radar contact.
     <Fact>
