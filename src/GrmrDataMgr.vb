@@ -17,11 +17,10 @@ Public Class GrmrDataMgr
         Dim readPath As String = If(File.Exists(FpathName), FpathName, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "GrammarData.xml"))
         If File.Exists(readPath) Then
             Try
-                Dim reader As New StreamReader(readPath)
-                Dim serializer As New XmlSerializer(GrmrDataItems.GetType)
-                GrmrDataItems = CType(serializer.Deserialize(reader), List(Of GrammarData))
-                reader.Close()
-                reader.Dispose()
+                Using reader As New StreamReader(readPath)
+                    Dim serializer As New XmlSerializer(GrmrDataItems.GetType)
+                    GrmrDataItems = CType(serializer.Deserialize(reader), List(Of GrammarData))
+                End Using
             Catch ex As Exception ' Create a new data item
                 GrmrDataItems = New List(Of GrammarData)
             End Try
