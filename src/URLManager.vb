@@ -49,9 +49,9 @@ Public Class URLManager
 
     Public Sub Load()
         If File.Exists(FileName) Then
-            Dim reader As New StreamReader(FileName)
-            theURLList = CType(_serializer.Deserialize(reader), List(Of URLObject))
-            reader.Close()
+            Using reader As New StreamReader(FileName)
+                theURLList = CType(_serializer.Deserialize(reader), List(Of URLObject))
+            End Using
             'sort list by name
             Dim SortedList = From c In theURLList Order By c.Name
         End If
