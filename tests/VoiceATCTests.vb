@@ -116,6 +116,40 @@ Public Class VoiceATCTests
             End Sub)
     End Sub
 
+    ' In a west wind (the 28s active) the turn to the plan's first fix, more than 45 degrees off the
+    ' runway, is given with the take-off as a heading of three digits.
+    <Fact>
+    Public Sub TakeoffTurnIsGivenAsAHeading()
+        RunWithin(120,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    FSUIPC.SimulatedSim.WindDirection = 290
+                    FSUIPC.SimulatedSim.WindSpeedKnots = 12
+                    Dim ksfo = FlightData.GetAirport("KSFO")
+                    Do
+                        gForceWxUpdate = True
+                        LetTheSimulatorLinkRun()
+                    Loop Until ksfo.CurrentWindSpeed = 12
+                    ksfo.SetActiveRunways(True)
+                    gATCFlightPlan = gGPSFlightPlan
+                    gATCFlightPlan.FileFltPlan()
+                    Dim cs = getPhoneticCallSign(False)
+                    gRadioStack.Com1Freq = 121.8F
+                    Say("Ground " & cs & " ready to taxi")
+                    FSUIPC.SimulatedSim.Latitude = gATC.AssignedRunway.Position.Latitude
+                    FSUIPC.SimulatedSim.Longitude = gATC.AssignedRunway.Position.Longitude
+                    LetTheSimulatorLinkRun()
+                    gRadioStack.Com1Freq = 120.5F
+                    Assert.Matches("left turn heading (Zero|One|Two|Three) \w+ \w+ degrees", Say("Tower " & cs & " ready for departure"))
+                Finally
+                    gATCFlightPlan = Nothing
+                    EndSession()
+                    FlightData.GetAirport("KSFO").SetActiveRunways(True)
+                End Try
+            End Sub)
+    End Sub
+
     ' A radio check answered on the tuned frequency (no controller has the flight yet) leaves
     ' push-to-talk working: the next press starts the recogniser.
     <Fact>
