@@ -797,7 +797,7 @@ Public Class frmSIDs
     ''' </summary>
     Private Function GetSIDsPerRunwayTransition(ByVal RwyNameTransition As String) As List(Of String)
         Return (From item In Me.Airport.SIDs
-                Where item.TransitionWaypoint.Identifier = RwyNameTransition).Select(Function(X) X.Name).Distinct.ToList
+                Where item.TransitionWaypoint IsNot Nothing AndAlso item.TransitionWaypoint.Identifier = RwyNameTransition).Select(Function(X) X.Name).Distinct.ToList
     End Function
 
     ''' <summary>

@@ -434,7 +434,7 @@ Public Class frmSTARs
 
         ' Enroute transition starting at the selected transition waypoint
         enrouteTransition = (From pos In star.EnrouteTransitions
-                             Where pos.TransitionWaypoint.Identifier = SelectedtransitionName
+                             Where pos.TransitionWaypoint IsNot Nothing AndAlso pos.TransitionWaypoint.Identifier = SelectedtransitionName
                              Select pos).FirstOrDefault
         If Not enrouteTransition Is Nothing Then transPts.AddRange((From leg In enrouteTransition.TERP_Legs Select leg).ToArray)
 
@@ -729,7 +729,7 @@ Public Class frmSTARs
     End Function
     Private Function GetSTARNamesForTransition(seekTransitionWaypoint As String) As List(Of String)
 
-        Dim starNames = (From starPos In Me.Airport.STARs Where starPos.TransitionWaypoint.Identifier = seekTransitionWaypoint Select starPos.Name).Distinct.ToList
+        Dim starNames = (From starPos In Me.Airport.STARs Where starPos.TransitionWaypoint IsNot Nothing AndAlso starPos.TransitionWaypoint.Identifier = seekTransitionWaypoint Select starPos.Name).Distinct.ToList
         Return starNames
     End Function
 
