@@ -158,9 +158,13 @@ Public Class SoundTests
         Dim sounds As New List(Of TimeSpan)
         If Not IO.Directory.Exists(mOut) Then Return sounds
         For Each f In IO.Directory.GetFiles(mOut, "*.wav").OrderBy(Function(n) n)
-            Using s As New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite), wav As New WaveFileReader(s)
-                If sampleRate = 0 OrElse wav.WaveFormat.SampleRate = sampleRate Then sounds.Add(wav.TotalTime)
-            End Using
+            Try
+                Using s As New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite), wav As New WaveFileReader(s)
+                    If sampleRate = 0 OrElse wav.WaveFormat.SampleRate = sampleRate Then sounds.Add(wav.TotalTime)
+                End Using
+            Catch ex As IO.EndOfStreamException
+                ' a playback that has just begun on another thread: its file has no header yet
+            End Try
         Next
         Return sounds
     End Function
