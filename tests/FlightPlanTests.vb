@@ -143,21 +143,14 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
-    ' A plan pasted in the fix list format (entries two spaces apart) imports with its fix and both
-    ' airports, even without a cruise altitude or speed.
+    ' A plan pasted in the fix list format (entries two spaces apart) imports with its fixes (one or
+    ' two) and both airports, even without a cruise altitude or speed.
     <Fact>
     Public Sub PastedPlanImportsItsFixAndAirports()
         RunWithin(60,
             Sub()
-                Assert.True(FlightData.Init())
-                Using f As New frmFPLPaste
-                    f.Show()
-                    f.cbSourceFormat.SelectedItem = "AirwayPackage"
-                    f.txtPastedInput.Text = "KSFO  OSI  KSJC"
-                    f.btnFPLImport.PerformClick()
-                End Using
-                Assert.Equal({"KSFO", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
-                gGPSFlightPlan = Nothing
+                Assert.Equal({"KSFO", "OSI", "KSJC"}, PastedRoute("AirwayPackage", "KSFO  OSI  KSJC"))
+                Assert.Equal({"KSFO", "SAU", "OSI", "KSJC"}, PastedRoute("AirwayPackage", "KSFO  SAU  OSI  KSJC"))
             End Sub)
     End Sub
 
@@ -180,38 +173,24 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
-    ' A plan pasted in the fix list format with two fixes imports with both of them.
-    <Fact>
-    Public Sub PastedPlanImportsItsTwoFixes()
-        RunWithin(60,
-            Sub()
-                Assert.True(FlightData.Init())
-                Using f As New frmFPLPaste
-                    f.Show()
-                    f.cbSourceFormat.SelectedItem = "AirwayPackage"
-                    f.txtPastedInput.Text = "KSFO  SAU  OSI  KSJC"
-                    f.btnFPLImport.PerformClick()
-                End Using
-                Assert.Equal({"KSFO", "SAU", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
-                gGPSFlightPlan = Nothing
-            End Sub)
-    End Sub
-
     ' A FltPlanGo plan pasted one entry a line, as a text editor copies it (CR LF), imports with its
     ' fix and both airports.
     <Fact>
     Public Sub PastedFltPlanGoPlanImportsItsLines()
-        RunWithin(60,
-            Sub()
-                Assert.True(FlightData.Init())
-                Using f As New frmFPLPaste
-                    f.Show()
-                    f.cbSourceFormat.SelectedItem = "FltPlanGo"
-                    f.txtPastedInput.Text = "KSFO" & vbCrLf & "OSI" & vbCrLf & "KSJC"
-                    f.btnFPLImport.PerformClick()
-                End Using
-                Assert.Equal({"KSFO", "OSI", "KSJC"}, gGPSFlightPlan.Route.Select(Function(w) w.Identifier))
-                gGPSFlightPlan = Nothing
-            End Sub)
+        RunWithin(60, Sub() Assert.Equal({"KSFO", "OSI", "KSJC"}, PastedRoute("FltPlanGo", "KSFO" & vbCrLf & "OSI" & vbCrLf & "KSJC")))
     End Sub
+
+    ''' <summary>The route of the plan that the paste window imports from the text pasted in the format.</summary>
+    Private Shared Function PastedRoute(format As String, text As String) As String()
+        Assert.True(FlightData.Init())
+        Using f As New frmFPLPaste
+            f.Show()
+            f.cbSourceFormat.SelectedItem = format
+            f.txtPastedInput.Text = text
+            f.btnFPLImport.PerformClick()
+        End Using
+        Dim route = gGPSFlightPlan.Route.Select(Function(w) w.Identifier).ToArray
+        gGPSFlightPlan = Nothing
+        Return route
+    End Function
 End Class

@@ -99,6 +99,12 @@ Public Class SayItTests
                     ksfo.SetIFRDepartureRunway()
                     Assert.StartsWith("28", ksfo.IFRDepartureRunway.Name)
                     Assert.Equal("Arrivals and Departures on two eight right and two eight left", GetSpokenActiveRunways(ksfo))
+                    ' with no plan in the GPS, the departure runway is still one of them
+                    Dim plan = gGPSFlightPlan
+                    gGPSFlightPlan = Nothing
+                    ksfo.SetIFRDepartureRunway()
+                    Assert.StartsWith("28", ksfo.IFRDepartureRunway.Name)
+                    gGPSFlightPlan = plan
 
                     Dim forcePilotRunway = gForcePilotRunwaySelect
                     gMatchSIMRwy = True
@@ -112,28 +118,6 @@ Public Class SayItTests
                     gMatchSIMRwy = False
                     EndSession()
                     FlightData.GetAirport("KSFO").SetActiveRunways(True)
-                End Try
-            End Sub)
-    End Sub
-
-    ' With no plan in the GPS, the IFR departure runway is still the one into the wind.
-    <Fact>
-    Public Sub IfrDepartureRunwayWithoutAGpsPlanIsTheOneIntoTheWind()
-        RunWithin(60,
-            Sub()
-                Try
-                    StartSessionAtSanFrancisco(withPlan:=False)
-                    FSUIPC.SimulatedSim.WindDirection = 290
-                    FSUIPC.SimulatedSim.WindSpeedKnots = 12
-                    Dim ksfo = FlightData.GetAirport("KSFO")
-                    PumpUntil(Function()
-                                  gForceWxUpdate = True
-                                  Return ksfo.CurrentWindSpeed = 12
-                              End Function)
-                    ksfo.SetIFRDepartureRunway()
-                    Assert.StartsWith("28", ksfo.IFRDepartureRunway.Name)
-                Finally
-                    EndSession()
                 End Try
             End Sub)
     End Sub
