@@ -96,6 +96,7 @@ Public Class STAR
         ' Always rebuilds the route, unlike ActiveSTARRoute, which rebuilds only when the cached
         ' route is missing or empty.
         _ActiveSTARRoute = CreateFPRoute(FullSTARTERP_Legs, False, FPWptOwnerType.STAR, Airport.MagVar.Value)
+        _TotalDistance = 0
     End Sub
     <Xml.Serialization.XmlIgnore()>
     Public Property TODDescendToAltitude As Integer
