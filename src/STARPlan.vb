@@ -201,15 +201,16 @@ Public Class STARPlan
         Dim NextWptNdx As Integer = Me.ActiveWaypoints.IndexOf(NextWpt)
         If NextWptNdx > -1 Then
             Dim SpeedWptNdx As Integer = -1
+            Dim Speed As Single = 0
             For Each Wpt In SpeedWpts
                 SpeedWptNdx = Me.ActiveWaypoints.IndexOf(Wpt)
-                ' This returns the speed of the first speed-constrained waypoint in route order
-                ' that lies before NextWpt, not the one nearest to it.
+                ' This returns the speed of the last speed-constrained waypoint in route order
+                ' that lies before NextWpt, the one nearest to it.
                 If SpeedWptNdx < NextWptNdx AndAlso SpeedWptNdx > -1 Then
-                    Return Wpt.FirstSpeed.Value
+                    Speed = Wpt.FirstSpeed.Value
                 End If
             Next
-            Return 0
+            Return Speed
         Else
             ' Nothing converts to 0 for a Single, so an unknown NextWpt also gives 0.
             Return Nothing
