@@ -9,8 +9,8 @@ Public Class SceneryConfigFileReader
 
         Dim i = 0
         ' Everything before the first line containing "[AREA" is skipped. A file with no such line
-        ' runs past the end of the array and throws.
-        While FileContents(i).Contains("[AREA") = False
+        ' yields an empty list.
+        While i < FileContents.Length AndAlso FileContents(i).Contains("[AREA") = False
             i += 1
         End While
 
@@ -35,7 +35,7 @@ Public Class SceneryConfigFileReader
                 Case s.Contains("TextureID")
                     cse.TextureID = s.Substring(10)
                 Case s.Contains("LocalFilePath")
-                    cse.LocalFilePath = s.Substring(6)
+                    cse.LocalFilePath = s.Substring(14)
                 Case s.Contains("Layer")
                     cse.Layer = s.Substring(6)
                 Case s.Contains("Active")
