@@ -23,6 +23,7 @@ Public Class SerializableGate
     Public Property Position As New GeoPoint
 
     Public Sub Init(Gte As Gate)
+        Id = Gte.Id
         Airport_Id = Gte.Airport_Id
         ' Requires Gte.Airport to be loaded; a null Airport throws here.
         Airport_ICAO = Gte.Airport.ICAO_Code
