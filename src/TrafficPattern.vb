@@ -373,7 +373,7 @@ Public Class TrafficPattern
             Me.ActiveWaypoints.Add(FP)
             If Pt.Name = "PtPerp2Runway" Then
                 Dim TurnDir As TurnDirection
-                If Me.PatternDirection.ToLower = "L" Then
+                If Me.PatternDirection.ToUpper = "L" Then
                     TurnDir = TurnDirection.TurnRight
                 Else
                     TurnDir = TurnDirection.TurnLeft
@@ -388,6 +388,7 @@ Public Class TrafficPattern
                 ActiveWaypoints.AddRange(Turn2FinalPoints)
             End If
         Next
+        If Not PatternPoints.ContainsKey("XwindLine") Then PatternPoints.Add("XwindLine", ptXwind)
     End Sub
 
     Private Sub SetMinPatternPointsAltitude(ByRef patternpts As Dictionary(Of String, PatternGeoPoint))
@@ -504,7 +505,7 @@ Public Class TrafficPattern
                         PatternEntryPtCrs = Math.Round(Geo.GetMaxElevationAlongPath(CurPosition, tmpCrs, Dme, 1) / 100, 0) * 100 + gMinApproachAGL
                     End If
                 End If
-                If PatternEntryPtCrs > NextPatternPt.MinAltitude Then
+                If NextPatternPt Is PatternEntryPoint AndAlso PatternEntryPtCrs > NextPatternPt.MinAltitude Then
                     NextPatternPt.MinAltitude = PatternEntryPtCrs
                 End If
                 Return NextPatternPt.MinAltitude
@@ -527,7 +528,7 @@ Public Class TrafficPattern
             Dim Turn As Single = Geo.TurnToBearingDegrees(Heading, BrgTrue)
             ' The turn takes Turn / 3 seconds at 3 degrees per second, flown at Speed / 3600 NM
             ' per second. Example: a 90 degree turn at 120 kt covers 30 * 120 / 3600 = 1 NM.
-            Dim dist As Single = Turn / 3 * Speed / 3600 ' 3 degrees per second
+            Dim dist As Single = Math.Abs(Turn) / 3 * Speed / 3600 ' 3 degrees per second
             ' The bearing is taken again from where the aircraft will be after that turn distance
             ' on its current heading, which leads the turn.
             BrgTrue = Geo.GetMagneticCourseDegrees(Geo.GetLatLonOfRadialDistanceNM(CurPosition.Latitude, CurPosition.Longitude, Heading, dist), NextPatternPt.GeoPt, Me.Airport.MagVar.Value)
