@@ -94,7 +94,7 @@ Partial Public Class VOR
                         Dim chars() As Char = Me.Name.Replace(": ", " ").Replace("-", " ").ToCharArray()
                         Dim filteredChars = chars.Where(Function(c) (c >= "A"c AndAlso c <= "z"c) OrElse c = " "c)
                         Dim sb As New System.Text.StringBuilder
-                        sb.Append(chars.ToArray())
+                        sb.Append(filteredChars.ToArray())
 
                         Dim FN As String = sb.ToString().ToLower()
                         ' A name made only of separators leaves no parts, and the exception from
@@ -154,7 +154,7 @@ Partial Public Class VOR
 
     Public Overrides Function GetHashCode() As Integer
         ' A frequency of 113.9 adds 113900 to the identifier's hash.
-        Dim N As Single? = Me.Frequency * 1000
+        Dim N As Single? = If(Me.Frequency, 0.0F) * 1000
         Dim H As Single = Me.Identifier.GetHashCode()
         N += H
         Return CInt(N)
