@@ -9,7 +9,7 @@ Imports System.Drawing.Drawing2D
     Dim c_ButtonVisibleArea As New Drawing.Rectangle
     Dim m_gradientBackColor As Boolean
     Dim m_borderwidth As Integer
-    Dim m_RoundCorners As Integer
+    Dim m_RoundCorners As Integer = 8
     Dim m_ButtonState As CustomButtonState
     Dim m_ShadeColor As Color
     ''' <summary>
@@ -319,6 +319,8 @@ Imports System.Drawing.Drawing2D
         'Gem udvidelse.
         c_ButtonVisibleArea = rect
 
+        path.Dispose()
+
     End Sub
     ''' <summary>
     ''' Records the loaded size, position and font size as the fixed baseline for all later resizes.
@@ -366,7 +368,11 @@ Imports System.Drawing.Drawing2D
                 ' Font size comes from the baseline, so repeated resizes do not compound. Only
                 ' family and size carry over, so style is dropped. A zero width or height makes
                 ' the ratio 0, and Font rejects size 0.
-                Label1.Font = New Font(Label1.Font.FontFamily.Name, bounds_old_font_size * resize_control_inside)
+                If resize_control_inside > 0 Then
+                    Label1.Font = New Font(Label1.Font.FontFamily.Name, bounds_old_font_size * resize_control_inside)
+                End If
+            ElseIf Label1.Font.Size <> bounds_old_font_size Then
+                Label1.Font = New Font(Label1.Font.FontFamily.Name, bounds_old_font_size)
             End If
 
         End If
