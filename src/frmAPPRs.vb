@@ -331,7 +331,7 @@ Public Class frmAPPRs
         mLoading = False
         bsRunways.DataSource = runwayNames
         If bsRunways.Count > 0 Then
-          If Not String.IsNullOrEmpty(Airport.ActiveArrivalRunway.Name) Then
+          If Airport.ActiveArrivalRunway IsNot Nothing AndAlso Not String.IsNullOrEmpty(Airport.ActiveArrivalRunway.Name) Then
             ' Setting the position to 0 before the lookup makes sure a change is raised even when
             ' the index is unchanged. If the active runway is not in the list, the lookup gives -1
             ' and the binding clamps the position to 0.
@@ -423,7 +423,7 @@ Public Class frmAPPRs
   Private Sub DisplayTransition(ByVal theTrans As APPRTransition, ByVal drawColor As Color, ByVal isSel As Boolean, ByVal bListAllWpts As Boolean)
     If theTrans Is Nothing Then Exit Sub
 
-    Dim legs = theTrans.TERP_Legs
+    Dim legs = theTrans.TERP_Legs.ToList()
     ' The first final approach leg is appended so the drawn transition joins the start of the
     ' approach.
     legs.Add(theTrans.FINALApproach.TERP_Legs.First)
@@ -455,6 +455,7 @@ Public Class frmAPPRs
   Private Function GetFINALApproaches(ByVal rwyName As String) As List(Of String)
     ' The approach binding holds these full-name strings. SelectedItem and Current are therefore
     ' strings, not approach objects.
+    If Airport.FINALApproaches Is Nothing Then Return New List(Of String)
     Return (From apr As FINALApproach In Airport.FINALApproaches Where apr.RunwayName = rwyName Select apr.FullName Distinct).ToList
   End Function
 
@@ -509,7 +510,7 @@ Public Class frmAPPRs
         mCurrentTransName = cbTransitions.SelectedItem
 
         tableRoute.Controls.Clear()
-        DisplayTransition(SelectedTransition, mTransitionColors(bsApproaches.Position + 1), True, True)
+        DisplayTransition(SelectedTransition, mTransitionColors(bsTransitions.Position + 1), True, True)
         DisplayApproach(SelectedFINALApproach, True, True)
 
       End If

@@ -208,7 +208,8 @@ Public Class FlightPlanPanelTests
     End Sub
 
     ' Appr on a plan from San Jose via MENLO: ILS 28L with its MENLO transition joins the route
-    ' with its fixes DUMBA and AXMUL and the runway threshold.
+    ' with its fixes DUMBA and AXMUL and the runway threshold; the transition drawn on the map
+    ' keeps its own legs (the approach's first leg is drawn with it, not added to it).
     <Fact>
     Public Sub IlsApproachJoinsWithItsFixes()
         RunWithin(60,
@@ -218,14 +219,18 @@ Public Class FlightPlanPanelTests
                 plan.DestinationAirport = FlightData.GetAirport("KSFO")
                 plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
                 Dim panel = ShowPanel(plan)
+                Dim trans As APPRTransition = Nothing, finalLeg As TERP_Leg = Nothing
                 WhenShown(Of frmAPPRs)(Sub(f)
                                            f.cbRunways.SelectedItem = "28L"
                                            Raise(f.cbRunways, "OnSelectionChangeCommitted", EventArgs.Empty)
                                            f.cbTransitions.SelectedItem = "MENLO"
+                                           trans = f.SelectedTransition
+                                           finalLeg = f.SelectedFINALApproach.TERP_Legs.First
                                            f.btnLoad.PerformClick()
                                        End Sub)
                 Answering(Nothing, AddressOf panel.btnAPPRAdd.PerformClick)
                 Assert.Equal({"KSJC", "TOD", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, plan.Route.Select(Function(w) w.Identifier))
+                Assert.DoesNotContain(finalLeg, trans.TERP_Legs)
                 gGPSFlightPlan = Nothing
             End Sub)
     End Sub
