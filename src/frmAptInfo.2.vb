@@ -90,11 +90,11 @@ Partial Public Class frmAptInfo
 
             Dim arrivalRwys = (
                     From r As Runway In apt.ArrivalRunways
-                    Select r.InUseThreshold)
+                    Select r.InUseThreshold).Distinct
             Dim arrivalList = arrivalRwys.ToList
             Dim departureRwys = (
                     From r As Runway In apt.DepartureRunways
-                    Select r.InUseThreshold)
+                    Select r.InUseThreshold).Distinct
             Dim departureList = departureRwys.ToList
 
             ' An empty list shows "n/a" instead of an empty string.
@@ -262,6 +262,8 @@ Partial Public Class frmAptInfo
                 apt.Init(True)
                 ' Removing before adding keeps one subscription per handler when the same airport
                 ' is assigned again. Removing a handler that was never added does nothing.
+                Dim oldApt = CType(bsAirport.Current, Airport)
+                If oldApt IsNot Nothing Then RemoveHandler oldApt.CurrentWeatherChanged, AddressOf WeatherChanged
                 RemoveHandler apt.CurrentWeatherChanged, AddressOf WeatherChanged
                 AddHandler apt.CurrentWeatherChanged, AddressOf WeatherChanged
                 RemoveHandler XPWeather.WeatherRefreshed, AddressOf WeatherRefreshed
