@@ -129,7 +129,6 @@ Partial Public Class frmAptInfo
             gatesOverlay.Clear()
 
             controlEvnts = True
-            Pens.Blue.Clone.Color = 3
 
             gateItems = apt.GateList
             For Each gt As Gate In gateItems
@@ -153,7 +152,6 @@ Partial Public Class frmAptInfo
             gatesOverlay.Clear()
             controlEvnts = True
 
-            Pens.Blue.Clone.Color = 3
             ' Draws the gates in gatesList, not apt.GateList. Each view item wraps its Gate in
             ' Object. The map only refreshes when there is at least one gate.
             If gatesList.Count > 0 Then
@@ -340,6 +338,9 @@ Partial Public Class frmAptInfo
         If value IsNot Nothing Then
             ' The table is rebuilt in this order: the ARTCC entry if one is found, then the
             ' airport controllers sorted by Category, then a blank controller last.
+            For Each oldView As Control In tableFreqs.Controls.Cast(Of Control)().ToList()
+                oldView.Dispose()
+            Next
             tableFreqs.Controls.Clear()
             Dim arctc As ATCController = GetARTCController(value.Position)
             If arctc IsNot Nothing Then
