@@ -41,6 +41,7 @@ Partial Public Class frmAptInfo
             towerDiamondGoogleMarker.Tag = Me.mTowerMarker.Tag
             Me.mGMapOverlay.Markers.Remove(Me.mTowerMarker)
             Me.mGMapOverlay.Markers.Add(towerDiamondGoogleMarker)
+            Me.mTowerMarker = towerDiamondGoogleMarker
 
             ' The gate details below are read from cbGates after this position change.
             Me.bsGates.Position = Me.bsGates.IndexOf(marker.Tag)
@@ -192,7 +193,7 @@ Partial Public Class frmAptInfo
 
     Private Sub comboAirlines_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles comboAirlines.SelectionChangeCommitted
 
-        If Me.chkGateAirlineFilter.Checked Then
+        If Me.chkGateAirlineFilter.Checked AndAlso Me.comboAirlines.SelectedItem IsNot Nothing AndAlso Me.comboAirlines.SelectedItem.Airline IsNot Nothing Then
             ' As with the type filter, the airline choice is saved only while the airline filter
             ' is on.
             gAppDataMgr.SetValue("GateAirlineFilterType", Me.comboAirlines.SelectedItem.Airline.DisplayName, True)
