@@ -110,7 +110,7 @@ Partial Public Class frmAutoPilot
             dispHeading.DataBindings.Clear()
             dispHeading.Text = (Val(dispHeading.Text) - 1).ToString & " " & Chr(176)
         Else
-            dispHeading.Text = (Math.Truncate(Val(dispHeading.Text) / 5) * 5 - 5).ToString & " " & Chr(176)
+            dispHeading.Text = (Math.Ceiling(Val(dispHeading.Text) / 5) * 5 - 5).ToString & " " & Chr(176)
         End If
     End Sub
 
@@ -207,7 +207,7 @@ Partial Public Class frmAutoPilot
             dispIAS.DataBindings.Clear()
             dispIAS.Text = (Val(dispIAS.Text) - 1).ToString & " Kts"
         Else
-            dispIAS.Text = (Math.Truncate(Val(dispIAS.Text) / 5) * 5 - 5).ToString & " Kts"
+            dispIAS.Text = (Math.Ceiling(Val(dispIAS.Text) / 5) * 5 - 5).ToString & " Kts"
         End If
     End Sub
 
@@ -297,7 +297,7 @@ Partial Public Class frmAutoPilot
             dispCourse.DataBindings.Clear()
             dispCourse.Text = (Val(dispCourse.Text) - 1).ToString & " " & Chr(176)
         Else
-            dispCourse.Text = (Math.Truncate(Val(dispCourse.Text) / 5) * 5 - 5).ToString & " " & Chr(176)
+            dispCourse.Text = (Math.Ceiling(Val(dispCourse.Text) / 5) * 5 - 5).ToString & " " & Chr(176)
         End If
     End Sub
 

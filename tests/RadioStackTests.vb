@@ -25,7 +25,7 @@ Public Class RadioStackTests
 
     ' The autopilot window: heading 270 and V/S +700 typed on the number pad reach the simulator
     ' as typed, V/S -700 with the pad's +/- key; an altitude bump up, then one down, each step from
-    ' the altitude shown.
+    ' the altitude shown; heading down held (its click repeats) steps 1, then down to the next five.
     <Fact>
     Public Sub AutopilotValuesTypedOnThePadReachTheSimulator()
         RunWithin(30,
@@ -46,6 +46,11 @@ Public Class RadioStackTests
                         Press(frm.btnAltitudeValueUp)
                         Press(frm.btnAltitudeValueDn)
                         Assert.Equal(5950, FSUIPC.SimulatedSim.APAltitudeFeet, 0) ' 6050, then down to the hundred less 50
+
+                        frm.bsRadioStack.ResetBindings(False)
+                        Raise(frm.btnHeadingValueDn, "OnClick", EventArgs.Empty) ' held: the button repeats its click
+                        Press(frm.btnHeadingValueDn)
+                        Assert.Equal(265, FSUIPC.SimulatedSim.APHeading, 0) ' 269, then 265
                     End Using
                 Finally
                     EndSession()
