@@ -132,12 +132,12 @@ Public Class frmCallSign
             End Select
 
             chkHeavy.Checked = gCallSign.IsHeavy
-            txtAirlineMfg.Text = gCallSign.Call_Sign
             txtFlightTailNumber.Text = gCallSign.FlightTailNumber
             If String.IsNullOrEmpty(gCallSign.AirlineCode) = False Then
                 txtAirlineCode.Text = gCallSign.AirlineCode
                 SearchAirline()
             End If
+            txtAirlineMfg.Text = gCallSign.Call_Sign
         End If
     End Sub
 End Class
