@@ -256,6 +256,8 @@ Public Class frmComFreq
                 End If
 
             End If
+        ElseIf gSim IsNot Nothing Then
+            RemoveHandler gSim.HalfSecondTimerFired, AddressOf RefreshBindings
         End If
     End Sub
 
@@ -331,7 +333,7 @@ Public Class frmComFreq
             Case "TWR"
                 ctlrType = ATCControllerType.Tower
             Case "Approach"
-                ctlrType = ATCControllerType.Departure
+                ctlrType = ATCControllerType.Approach
             Case "Center"
                 ctlrType = ATCControllerType.Center
             Case "APP"

@@ -4,7 +4,7 @@ Public Class RadioWindowTests
 
     ' The radio window's search: by ICAO code it lists Oakland's controllers; the nearest
     ' search for towers around the aircraft parked at San Francisco lists San Francisco and
-    ' Oakland Tower, nearest first.
+    ' Oakland Tower, nearest first; for approach, NorCal Approach.
     <Fact>
     Public Sub SearchListsControllersByICAOAndNearest()
         RunWithin(30,
@@ -21,6 +21,10 @@ Public Class RadioWindowTests
                         frm.cbFreqType.SelectedItem = "TWR"
                         frm.btnSearchNearest.PerformClick()
                         Assert.Equal({"San Francisco Tower", "Oakland Tower"}, frm.bsControllers.Cast(Of ATCController).Select(Function(c) c.Name))
+
+                        frm.cbFreqType.SelectedItem = "Approach"
+                        frm.btnSearchNearest.PerformClick()
+                        Assert.Equal({"NorCal Approach"}, frm.bsControllers.Cast(Of ATCController).Select(Function(c) c.Name).Distinct)
                     End Using
                 Finally
                     EndSession()
