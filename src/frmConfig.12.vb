@@ -160,7 +160,7 @@ Partial Public Class frmConfig
             dv.VoiceVolume = CInt(voicevol)
         Next
 
-        gATCVoices.Voices.ForEach(Function(v) v.VoiceVolume = voicevol)
+        gATCVoices.Voices.ForEach(Sub(v) v.VoiceVolume = CInt(voicevol))
 
         ' Saving writes the new volumes to the same file that the reload button reads.
         gATCVoices.Save(ATC_VOICES_FILE)
