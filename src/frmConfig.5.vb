@@ -53,10 +53,11 @@ Partial Public Class frmConfig
             lblSayItButtonNumber.Text = gcNotAvail
         End If
         If gSayItHotKeyEnabled Then ' if we're using a hot key
+            ' frmHotKeySet stores Ctrl, Alt and Shift as RButton, LButton and MButton (2, 1, 4).
             Select Case gSayItKeyMod    ' show modifier followed by Key
-                Case System.Windows.Forms.Keys.LButton
-                    LblSayItHotKey.Text = "Ctrl-" & gSayItKeyCode.ToString
                 Case System.Windows.Forms.Keys.RButton
+                    LblSayItHotKey.Text = "Ctrl-" & gSayItKeyCode.ToString
+                Case System.Windows.Forms.Keys.LButton
                     LblSayItHotKey.Text = "Alt-" & gSayItKeyCode.ToString
                 Case System.Windows.Forms.Keys.MButton
                     LblSayItHotKey.Text = "Shift-" & gSayItKeyCode.ToString
@@ -76,11 +77,11 @@ Partial Public Class frmConfig
         chkPlayChatterHotKeyEnabled.Checked = gPlayChatterHotKeyEnabled
         If gPlayChatterHotKeyEnabled Then ' if we're using a hot key
             Select Case gPlayChatterKeyMod    ' show modifier followed by Key
-                Case System.Windows.Forms.Keys.Control
-                    LblPlayChatterHotKey.Text = "Alt-" & gPlayChatterKeyCode.ToString
-                Case System.Windows.Forms.Keys.Alt
+                Case System.Windows.Forms.Keys.RButton
                     LblPlayChatterHotKey.Text = "Ctrl-" & gPlayChatterKeyCode.ToString
-                Case System.Windows.Forms.Keys.Shift
+                Case System.Windows.Forms.Keys.LButton
+                    LblPlayChatterHotKey.Text = "Alt-" & gPlayChatterKeyCode.ToString
+                Case System.Windows.Forms.Keys.MButton
                     LblPlayChatterHotKey.Text = "Shift-" & gPlayChatterKeyCode.ToString
                 Case Else   ' if no modifier show only the Key
                     LblPlayChatterHotKey.Text = gPlayChatterKeyCode.ToString
@@ -98,11 +99,11 @@ Partial Public Class frmConfig
         chkSpchAsstHotKeyEnabled.Checked = gSpchAsstHotKeyEnabled
         If gSpchAsstHotKeyEnabled Then ' if we're using a hot key
             Select Case gSpchAsstKeyMod    ' show modifier followed by Key
-                Case System.Windows.Forms.Keys.Control
-                    lblSpchAsstHotKey.Text = "Alt-" & gSpchAsstKeyCode.ToString
-                Case System.Windows.Forms.Keys.Alt
+                Case System.Windows.Forms.Keys.RButton
                     lblSpchAsstHotKey.Text = "Ctrl-" & gSpchAsstKeyCode.ToString
-                Case System.Windows.Forms.Keys.Shift
+                Case System.Windows.Forms.Keys.LButton
+                    lblSpchAsstHotKey.Text = "Alt-" & gSpchAsstKeyCode.ToString
+                Case System.Windows.Forms.Keys.MButton
                     lblSpchAsstHotKey.Text = "Shift-" & gSpchAsstKeyCode.ToString
                 Case Else   ' if no modifier show only the Key
                     lblSpchAsstHotKey.Text = gSpchAsstKeyCode.ToString
@@ -121,9 +122,9 @@ Partial Public Class frmConfig
         If gSpeechOutputHotKeyEnabled Then ' if we're using a hot key
             Select Case gSpeechOutputKeyMod    ' show modifier followed by Key
                 Case ModifierKeys.Control
-                    lblSpeechOutputHotKey.Text = "Alt-" & gSpeechOutputKeyCode.ToString
-                Case ModifierKeys.Alt
                     lblSpeechOutputHotKey.Text = "Ctrl-" & gSpeechOutputKeyCode.ToString
+                Case ModifierKeys.Alt
+                    lblSpeechOutputHotKey.Text = "Alt-" & gSpeechOutputKeyCode.ToString
                 Case ModifierKeys.Shift
                     lblSpeechOutputHotKey.Text = "Shift-" & gSpeechOutputKeyCode.ToString
                 Case Else   ' if no modifier show only the Key
@@ -198,9 +199,12 @@ Partial Public Class frmConfig
             ' The enabled flag is saved only when the dialog returns OK. Cancel leaves the stored
             ' flag as it was.
             gAppDataMgr.SetBooleanValue(My.Resources.ChkSpchAsstHotKeyEnabled, gSpchAsstHotKeyEnabled, True)
+            If gSpchAsstHotKeyEnabled AndAlso chkSpchAsstHotKeyEnabled.Checked Then gSim.InitSpchAsstKey() ' no CheckedChanged follows, so register the key here
             ' Setting Checked raises CheckedChanged only when the value changes. That handler
             ' saves the flag again and activates or deactivates the Speech Assistant key in gSim.
             InitSpchAsstInfo()
+        ElseIf gSpchAsstHotKeyEnabled Then
+            gSim.InitSpchAsstKey()      ' register the old key again
         End If
     End Sub
 
@@ -303,6 +307,8 @@ Partial Public Class frmConfig
             ' flag as it was.
             gAppDataMgr.SetBooleanValue(My.Resources.ChkSayItHotKeyEnabled, gSayItHotKeyEnabled, True)
             InitSayItInfo()
+        ElseIf gSayItHotKeyEnabled Then
+            gSim.InitSayItKey()      ' register the old key again
         End If
     End Sub
 

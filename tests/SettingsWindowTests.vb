@@ -61,4 +61,34 @@ Public Class SettingsWindowTests
                 End Using
             End Sub)
     End Sub
+
+    ' A Say It hot key kept with Ctrl, as the hotkey dialog stores it (Ctrl as RButton), shows as
+    ' Ctrl-F5 in the settings window.
+    <Fact>
+    Public Sub SayItHotKeyShowsItsModifier()
+        RunWithin(30,
+            Sub()
+                Dim kept = (From a In gAppDataMgr.AppSettings Select New AppSetting With {.Name = a.Name, .Value = a.Value}).ToList
+                Try
+                    Using main As New frmP2AMain
+                        main.Show()
+                        Application.DoEvents()
+                        gSayItKeyCode = Keys.F5
+                        gSayItKeyMod = Keys.RButton
+                        gSayItHotKeyEnabled = True
+                        Using frm = OpenSettingsWindow(main)
+                            Assert.Equal("Ctrl-F5", frm.LblSayItHotKey.Text)
+                        End Using
+                    End Using
+                Finally
+                    gAppDataMgr.AppSettings = kept
+                    gAppDataMgr.SaveAppSettings()
+                    gSayItHotKeyEnabled = False
+                    gSayItKeyCode = Keys.None
+                    gSayItKeyMod = Keys.None
+                    If gSim IsNot Nothing Then gSim.ShutDown()
+                    gSim = Nothing
+                End Try
+            End Sub)
+    End Sub
 End Class
