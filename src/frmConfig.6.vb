@@ -87,7 +87,6 @@ Partial Public Class frmConfig
         ' again.
         chkXPDRModeButtonEnabled.Checked = False
         gAppDataMgr.SetBooleanValue(ControlStr.XPDRJoystickBtnEnabled, False, True)
-        chkXPDRModeKeyEnabled.Checked = False
         gXPDRJoystickBtnEnabled = False
         lblXPDRJoystickDeviceName.Text = ControlStr.StrNone
         lblXPDRButtonNumber.Text = ControlStr.StrNone
@@ -113,7 +112,9 @@ Partial Public Class frmConfig
         myFrmHK.TopMost = True
         ' Existing registrations for this key are dropped before the capture dialog opens. Only an
         ' OK result below changes the enabled state.
-        modSimGlobal.gSim.mXPDRKey.ClearHotKeyRegistrations()
+        If modSimGlobal.gSim IsNot Nothing Then
+            modSimGlobal.gSim.mXPDRKey.ClearHotKeyRegistrations()
+        End If
         Dim tResults As DialogResult = myFrmHK.ShowDialog()
         If tResults = DialogResult.OK Then
             ' Val returns 0 for an empty or non-numeric string, so a missing or cleared key value
@@ -125,6 +126,9 @@ Partial Public Class frmConfig
                 modSimGlobal.gXPDRHotKeyEnabled = False
             End If
             ShowXPDRControls()
+        End If
+        If modSimGlobal.gXPDRHotKeyEnabled AndAlso modSimGlobal.gSim IsNot Nothing Then
+            modSimGlobal.gSim.InitXPDRKey()
         End If
     End Sub
 
