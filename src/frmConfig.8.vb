@@ -78,6 +78,7 @@ Partial Public Class frmConfig
     Private Sub numATCVol2_Validated(sender As Object, e As EventArgs) Handles numATCVol2.Validated
         gATC2Volume = CInt(numATCVol2.Value)
         gAppDataMgr.SetValue(Demangler.Secret_Map(109441), CStr(numATCVol2.Value), True)
+        Call gOnControllerVolumeChanged()
     End Sub
 
     Private Sub numATCVol3_Validated(sender As Object, e As EventArgs) Handles numATCVol3.Validated
