@@ -508,12 +508,14 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
         If gSim IsNot Nothing Then
             If gAcft IsNot Nothing Then
                 P = New PointLatLng(gAcft.Lat, gAcft.lng)
+                If Me.acftMarker IsNot Nothing Then Me.mgrOvrMarkAircraft.Markers.Remove(Me.acftMarker)
                 Me.acftMarker = New GMapMarkerX(P, imgAirplane, 18, gAcft.TrueHeading)
                 Me.acftMarker.IsHitTestVisible = False
                 Me.mgrOvrMarkAircraft.Markers.Add(acftMarker)
-                GMapAddOverlay(GMap1, Me.mgrOvrMarkAircraft)
+                If Not GMap1.Overlays.Contains(Me.mgrOvrMarkAircraft) Then GMapAddOverlay(GMap1, Me.mgrOvrMarkAircraft)
 
                 GMapSetPosition(GMap1, P)
+                RemoveHandler gAcft.PositionChanged, AddressOf Me.acft_PositionChanged
                 AddHandler gAcft.PositionChanged, AddressOf Me.acft_PositionChanged
             End If
         End If
@@ -710,8 +712,14 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
     ''' </summary>
     Private Sub frmDirectTo_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible Then
+            If Me.acftMarker IsNot Nothing AndAlso gAcft IsNot Nothing Then
+                RemoveHandler gAcft.PositionChanged, AddressOf Me.acft_PositionChanged
+                AddHandler gAcft.PositionChanged, AddressOf Me.acft_PositionChanged
+            End If
             Call RefreshOverlays()
             modGMapGlobal.GMapZoomAndCenterRoutes(Me.GMap1, "DirectTo")
+        ElseIf gAcft IsNot Nothing Then
+            RemoveHandler gAcft.PositionChanged, AddressOf Me.acft_PositionChanged
         End If
     End Sub
     ''' <summary>
@@ -741,19 +749,19 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
                         objNextWaypoint = objDirectToObject
 
                     Case DirectToType.VOR
-                        ' VOR, NDB and INT lookups by identifier use gAcft.Position, so they need
-                        ' a connected aircraft.
-                        objDirectToObject = FlightData.GetNearestVOR(CStr(ttMarkerTag), gAcft.Position)
+                        ' VOR, NDB and INT lookups by identifier use the aircraft position, or
+                        ' the map centre when no aircraft is connected.
+                        objDirectToObject = FlightData.GetNearestVOR(CStr(ttMarkerTag), LookupPosition())
                     Case DirectToType.NDB
-                        objDirectToObject = FlightData.GetNearestNDB(ttMarkerTag, gAcft.Position)
+                        objDirectToObject = FlightData.GetNearestNDB(ttMarkerTag, LookupPosition())
                     Case DirectToType.INT
-                        objDirectToObject = FlightData.GetNearestNavFix(CStr(ttMarkerTag), gAcft.Position)
+                        objDirectToObject = FlightData.GetNearestNavFix(CStr(ttMarkerTag), LookupPosition())
                     Case Else
 
                 End Select
             Case TypeOf ttMarkerTag Is FPWpt
-                ' An FPWpt tag sets only the next waypoint. objDirectToObject stays Nothing, and
-                ' the callers that check it stop there.
+                ' An FPWpt tag is both the target and the next waypoint.
+                objDirectToObject = ttMarkerTag
                 objNextWaypoint = ttMarkerTag
             Case TypeOf ttMarkerTag Is NavFix
                 Select Case Me.DirectToType
@@ -801,6 +809,10 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
             End Select
         End If
     End Sub
+    Private Function LookupPosition() As GeoPoint
+        If gAcft IsNot Nothing Then Return gAcft.Position
+        Return New GeoPoint(GMapGetPosition(GMap1).Lat, GMapGetPosition(GMap1).Lng)
+    End Function
     Private Sub txtIdentifier_MouseClick(sender As Object, e As MouseEventArgs) Handles txtIdentifier.MouseClick
         gDlgAlphaPad.Text = "Enter Direct To Identifier"
         ' gDlgAlphaPad is shared, so it is cleared before showing to drop a previous entry.
