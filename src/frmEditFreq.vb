@@ -22,7 +22,7 @@ Public Class frmEditFreq
         Dim CD = (From d In db.Airports.Include("ATCControllers")
         Where d.Id = id).Select(Function(row) row).FirstOrDefault()
 
-        Debug.Assert(CD.Id = id)
+        Debug.Assert(CD Is Nothing OrElse CD.Id = id)
         Return CD
     End Function
     Private Sub btnDeleteController_Click(sender As Object, e As EventArgs) Handles btnDeleteController.Click
@@ -37,6 +37,7 @@ lists for the airport. This action cannot be undone.",
         Try
             Cursor = Cursors.WaitCursor
             Dim rc As Boolean = CType(bsCtlrAirports.Current, Airport).ATCControllers.Remove(ctlr)
+            db.ATCControllers.Remove(ctlr)
             bsControllers.RemoveCurrent()
             bsControllers.ResetBindings(False)
             If cbControllers.SelectedItem IsNot Nothing Then
@@ -73,6 +74,8 @@ lists for the airport. This action cannot be undone.",
             Cursor = Cursors.Default
         Catch ex As Exception
             Dim msg = ex.ToString
+            Cursor = Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.MsgBoxSetForeground, "Add Controller")
         End Try
     End Sub
 
@@ -105,7 +108,7 @@ lists for the airport. This action cannot be undone.",
     Private Sub bsControllers_CurrentChanged(sender As Object, e As EventArgs) Handles bsControllers.CurrentChanged
         If mCurrentCtlr IsNot Nothing AndAlso Not mCurrentCtlr.Equals(bsControllers.Current) Then
             Cursor = Cursors.WaitCursor
-            db.SaveChangesAsync()
+            db.SaveChanges()
             Cursor = Cursors.Default
         End If
         ' Mono's BindingSource drops the designer's DataMember (ATCControllers) when DataSource is set
@@ -174,6 +177,8 @@ lists for the airport. This action cannot be undone.",
             Me.Hide()
         Catch ex As Exception
             Dim ss As String = ex.ToString
+            Cursor = Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.MsgBoxSetForeground, "Save Changes")
         End Try
     End Sub
 End Class
