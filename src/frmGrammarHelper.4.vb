@@ -154,18 +154,20 @@ Partial Public Class frmGrammarHelper
 
                 ' The directory is joined by plain concatenation, so gGrammarDirectory must end
                 ' with a path separator.
-                Dim GrammarWriter As XmlWriter = XmlWriter.Create(gGrammarDirectory & "NearAirport.xml")
-                GrammarDoc.WriteSrgs(GrammarWriter)
-                GrammarWriter.Close()
+                Using GrammarWriter As XmlWriter = XmlWriter.Create(gGrammarDirectory & "NearAirport.xml")
+                    GrammarDoc.WriteSrgs(GrammarWriter)
+                    GrammarWriter.Close()
+                End Using
 
                 If File.Exists(gGrammarDirectory & "NearAirport.xml") = True Then
                     'Create a new Srgs docFilUnencryptes
                     Dim SML As New SrgsDocument(gGrammarDirectory & "NearAirport.xml")
 
                     'Compile it
-                    Dim cmps As New FileStream(gGrammarDirectory & "NearAirport.cfg", FileMode.Create)
-                    SrgsGrammarCompiler.Compile(SML, cmps)
-                    cmps.Close()
+                    Using cmps As New FileStream(gGrammarDirectory & "NearAirport.cfg", FileMode.Create)
+                        SrgsGrammarCompiler.Compile(SML, cmps)
+                        cmps.Close()
+                    End Using
                 End If
 
                 'Delete the XML File
@@ -176,10 +178,17 @@ Partial Public Class frmGrammarHelper
                 ' The name is what the lookup at the top of this method matches on, so the next
                 ' rebuild can find this grammar and unload it.
                 VSgrammar.Name = "NearAirports"
+                Dim cfgPath As String = gGrammarDirectory & "NearAirport.cfg"
+                Dim onLoaded As EventHandler(Of LoadGrammarCompletedEventArgs) = Nothing
+                onLoaded = Sub(s As Object, args As LoadGrammarCompletedEventArgs)
+                               If args.Grammar Is VSgrammar Then
+                                   RemoveHandler RecoEng.LoadGrammarCompleted, onLoaded
+                                   'Remove the Grammar File
+                                   File.Delete(cfgPath)
+                               End If
+                           End Sub
+                AddHandler RecoEng.LoadGrammarCompleted, onLoaded
                 RecoEng.LoadGrammarAsync(VSgrammar)
-
-                'Remove the Grammar File
-                File.Delete(gGrammarDirectory & "NearAirport.cfg")
 
             End If
 
@@ -255,7 +264,7 @@ Partial Public Class frmGrammarHelper
                             "PEDRO",
                             "LOS",
                             "SARASOTA",
-                            "MUNICIPAL"}.Contains(word.ToLower) Then
+                            "MUNICIPAL"}.Contains(word.ToUpper) Then
 
 
                             ' The outer loop walks a copy of the group list, so removing a whole
@@ -264,7 +273,7 @@ Partial Public Class frmGrammarHelper
                                 'Remove the array from the list
                                 Dim result As Boolean = NearbyAirportWordGroups.Remove(NearbyAirportWords)
                             Else
-                                Dim result As Boolean = NearbyAirportWords.ToList.Remove(word)
+                                NearbyAirportWords(Array.IndexOf(NearbyAirportWords, word)) = String.Empty
                             End If
 
                         End If
@@ -366,7 +375,7 @@ Partial Public Class frmGrammarHelper
 
             Dim PersonalGrammarFilename As String = gGrammarDirectory & "PersonalTraining.txt"
             ' This truncates any previous file, so an empty list leaves an empty file. Any failure
-            ' in this handler is ignored without a message.
+            ' in this handler is shown to the user.
             File.Create(PersonalGrammarFilename).Close()
 
             'Loop through the list and write each phrase
@@ -377,6 +386,7 @@ Partial Public Class frmGrammarHelper
             File.WriteAllText(PersonalGrammarFilename, PersonalGrammar.ToString)
 
         Catch ex As Exception
+            Dim ret As MsgBoxResult = MsgBox(ex.ToString, MsgBoxStyle.MsgBoxSetForeground)
 
         End Try
     End Sub
