@@ -30,8 +30,8 @@ Partial Public Class frmGrammarHelper
         End If
         Dim arrivalAirport As Airport = FlightData.GetAirport(txtArrivalICAO.Text, True, True)
         If arrivalAirport Is Nothing Then
-            txtArrivalICAO.Text = My.Resources.DefaultDepartureAirport
-            arrivalAirport = GetAirport(My.Resources.DefaultDepartureAirport, False, True)
+            txtArrivalICAO.Text = My.Resources.DefaultArrivalAirport
+            arrivalAirport = GetAirport(My.Resources.DefaultArrivalAirport, False, True)
         End If
         Dim phoneticCallsign As String = ""
         ' The active ATC flight's callsign takes precedence over the one built from form input.
@@ -162,6 +162,9 @@ Partial Public Class frmGrammarHelper
                     If nearestWpt.SubsequentWaypoint Is Nothing Then
                         Continue For
                     End If
+                    If gAcft.GSKts = 0 Then
+                        Continue For
+                    End If
                     Dim d = Now.ToUniversalTime().TimeOfDay
                     ' This is travel time in seconds, with the distance measured in the same miles
                     ' as the knots. For example, 30 / 120 * 3600 = 900 s.
@@ -175,7 +178,6 @@ Partial Public Class frmGrammarHelper
 
                 Case "[[[runways]]]"
                     Dim runwaysBuilder As StringBuilder = New StringBuilder()
-                    phrase = phrase.Replace(".[[[runways]]]", "").Replace("[[[runways]]]", "")
                     If deptAirport IsNot Nothing Then
                         ' Departure runways are used for every phrase type except "Heard by ATC",
                         ' which uses arrival runways.
@@ -187,7 +189,7 @@ Partial Public Class frmGrammarHelper
                                     Dim newText = phrase.Replace("[[[runways]]]", ".[[[runways]]]" & rnwy.SpokenName)
                                     runwaysBuilder.AppendLine(newText)
                                 Next
-                            Else
+                            ElseIf deptAirport.Runways.Count > 0 Then
                                 Dim newText = phrase.Replace("[[[runways]]]", ".[[[runways]]]" & deptAirport.Runways.First().SpokenName)
                                 runwaysBuilder.AppendLine(newText)
                             End If
@@ -211,7 +213,7 @@ Partial Public Class frmGrammarHelper
 
 
                     ' The phrase becomes the joined lines, each ending in a line break.
-                    phrase = runwaysBuilder.ToString()
+                    phrase = runwaysBuilder.ToString().Replace(".[[[runways]]]", "").Replace("[[[runways]]]", "")
 
                 Case "[[[sqwk]]]"
                     phrase = phrase.Replace("[[[sqwk]]]", "sixty six")
