@@ -120,6 +120,7 @@ Partial Public Class frmGrammarMgr
     Private Sub BtnDeletePhrase_Click(sender As Object, e As EventArgs) Handles btnDeletePhrase.Click
         ' This must run before RemoveCurrent, which moves Current to another row. Both calls need
         ' a current row; RemoveCurrent throws InvalidOperationException when there is none.
+        If bsPhrases.Current Is Nothing Then Return
         Dim b As Boolean = GrmrMgr.GrmrDataItems.Remove(bsPhrases.Current)
         bsPhrases.RemoveCurrent()
     End Sub
@@ -146,12 +147,20 @@ Partial Public Class frmGrammarMgr
         Else
             BtnPractice.Text = "Practice"
             If RecoEng IsNot Nothing Then
-                ' Pausing only drops the engine reference, which unhooks its handlers; the next
+                ' Pausing cancels recognition and releases the engine, which unhooks its handlers; the next
                 ' Practice click builds a new engine through LoadPilotGrammar.
-                RecoEng = Nothing
+                ReleaseRecoEng()
             End If
         End If
 
+    End Sub
+
+    Private Sub ReleaseRecoEng()
+        Dim oldEng = RecoEng
+        RecoEng = Nothing
+        IsListening = False
+        oldEng.RecognizeAsyncCancel()
+        oldEng.Dispose()
     End Sub
 
     Private Sub SetPracticeText(pt As String)
@@ -268,6 +277,7 @@ Partial Public Class frmGrammarMgr
                     Trace.WriteLine("Recognizing speech")
                 Catch ex As Exception
                     Dim emsg = ex.ToString
+                    IsListening = False
                 End Try
             End If
         End If
@@ -286,7 +296,7 @@ Partial Public Class frmGrammarMgr
 
     Public Function LoadPilotGrammar() As Boolean
         If RecoEng IsNot Nothing Then
-            RecoEng = Nothing
+            ReleaseRecoEng()
         End If
         If PilotGrammar IsNot Nothing Then
             PilotGrammar = Nothing
@@ -365,7 +375,7 @@ Partial Public Class frmGrammarMgr
     ''' </summary>
     Public Function LoadPilotGrammarDB() As Boolean
         If RecoEng IsNot Nothing Then
-            RecoEng = Nothing
+            ReleaseRecoEng()
         End If
         Try
             Dim InstallRecognizers = SpeechRecognitionEngine.InstalledRecognizers
