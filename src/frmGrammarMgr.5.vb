@@ -58,9 +58,9 @@ Partial Public Class frmGrammarMgr
 
             If SaveGrammarDoc Then
                 Try
-                    Dim xWriter As System.Xml.XmlWriter = XmlWriter.Create(LocalDataPath & "\Speech\AirportTransition-Compiled.grxml")
-                    GramDoc.WriteSrgs(xWriter)
-                    xWriter.Close()
+                    Using xWriter As System.Xml.XmlWriter = XmlWriter.Create(LocalDataPath & "\Speech\AirportTransition-Compiled.grxml")
+                        GramDoc.WriteSrgs(xWriter)
+                    End Using
                 Catch ex As Exception
                     Dim Result As MsgBoxResult = MsgBox("Error saving AirportTransitionGrammar " & ex.ToString, MsgBoxStyle.MsgBoxSetForeground)
                 End Try
@@ -74,9 +74,9 @@ Partial Public Class frmGrammarMgr
 
                     Try
                         Dim compiledDoc = New SrgsDocument(LocalDataPath & "\Speech\AirportTransition-Compiled.grxml")
-                        Dim stream = New FileStream(LocalDataPath & "\Speech\AirportTransition.cgram", FileMode.Create)
-                        SrgsGrammarCompiler.Compile(compiledDoc, stream)
-                        stream.Close()
+                        Using stream = New FileStream(LocalDataPath & "\Speech\AirportTransition.cgram", FileMode.Create)
+                            SrgsGrammarCompiler.Compile(compiledDoc, stream)
+                        End Using
 
                     Catch ex As Exception
                         MsgBox("Error Loading and Compiling Airport/Transition Grammar " & ex.ToString, MsgBoxStyle.MsgBoxSetForeground)
@@ -85,11 +85,15 @@ Partial Public Class frmGrammarMgr
                 End If
                 ' This runs even when the .grxml is missing or compiling failed, so whatever
                 ' .cgram is already on disk is loaded.
-                Dim mygram = New Grammar(LocalDataPath & "\Speech\AirportTransition.cgram")
-                ' This name must match the one searched for above, or the next call cannot find
-                ' and unload this grammar.
-                mygram.Name = "AirportTransitionGrammar"
-                RecoEng.LoadGrammar(mygram)
+                Try
+                    Dim mygram = New Grammar(LocalDataPath & "\Speech\AirportTransition.cgram")
+                    ' This name must match the one searched for above, or the next call cannot find
+                    ' and unload this grammar.
+                    mygram.Name = "AirportTransitionGrammar"
+                    RecoEng.LoadGrammar(mygram)
+                Catch ex As Exception
+                    MsgBox("Error Loading Airport/Transition Grammar " & ex.ToString, MsgBoxStyle.MsgBoxSetForeground)
+                End Try
             End If
         End If
     End Sub
@@ -178,7 +182,7 @@ Partial Public Class frmGrammarMgr
         Else
             ' Non-airline call signs use only the last three characters, so "KLAX" gives "LAX".
             ' Names of three characters or fewer are used whole.
-            Return cAirline & ", " & GeneratePhonetic(IIf(cAirportNAV.Length > 3, cAirportNAV.Substring(cAirportNAV.Length - 3, 3), cAirportNAV))
+            Return cAirline & ", " & GeneratePhonetic(If(cAirportNAV.Length > 3, cAirportNAV.Substring(cAirportNAV.Length - 3, 3), cAirportNAV))
         End If
     End Function
     Private Function GetAirportTransition() As String
@@ -212,7 +216,7 @@ Partial Public Class frmGrammarMgr
         If gCallSign.Type = CallSignType.Airline Then
             Return GeneratePhonetic(cAirportNAV) & IIf(ifAirline, ", " & cAirline, "")
         Else
-            Return GeneratePhonetic(IIf(cAirportNAV.Length > 3, cAirportNAV.Substring(cAirportNAV.Length - 3, 3), cAirportNAV))
+            Return GeneratePhonetic(If(cAirportNAV.Length > 3, cAirportNAV.Substring(cAirportNAV.Length - 3, 3), cAirportNAV))
         End If
     End Function
 
