@@ -10,6 +10,7 @@ Imports System.Speech.Synthesis
 Imports System.Xml.Serialization
 Imports System.ServiceModel
 Imports System.Speech.Recognition
+Imports System.Text.RegularExpressions
 
 Partial Public Class frmGrammarMgr
     Inherits System.Windows.Forms.Form
@@ -37,7 +38,7 @@ Partial Public Class frmGrammarMgr
                 Case Is = "__"
                     sAtcSpeech = sAtcSpeech.Replace("__", strDisplayName)
                 Case Is = "ACFT"
-                    sAtcSpeech = sAtcSpeech.Replace("ACFT", "Cessna")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "ACFT", "Cessna")
                 Case Is = "DEPARTURE.CLEARANCENUMBER"
                     sAtcSpeech = sAtcSpeech.Replace("DEPARTURE.CLEARANCENUMBER", "three")
                 Case "AIRBORNE_SHORT_NBR"
@@ -111,7 +112,7 @@ Partial Public Class frmGrammarMgr
                     ' that text.
                     sAtcSpeech = sAtcSpeech.Replace("TIME_ZULU", GenerateTimePhonetic(Now.ToUniversalTime.TimeOfDay.ToString, True))
                 Case "WIND"
-                    sAtcSpeech = sAtcSpeech.Replace("WIND", "wind calm")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "WIND", "wind calm")
                 Case "QNH"
                     sAtcSpeech = sAtcSpeech.Replace("QNH", "altimeter two niner niner two")
                 Case "WIND.CURRENT"
@@ -123,15 +124,15 @@ Partial Public Class frmGrammarMgr
                 Case "HOLD_SHORT"
                     sAtcSpeech = sAtcSpeech.Replace("HOLD_SHORT", "hold short")
                 Case "TURN_DIR"
-                    sAtcSpeech = sAtcSpeech.Replace("TURN_DIR", "left")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "TURN_DIR", "left")
                 Case "SIDE"
                     sAtcSpeech = sAtcSpeech.Replace("SIDE", "left side")
                 Case "TURN_DIR_R"
-                    sAtcSpeech = sAtcSpeech.Replace("TURN_DIR", "right")
+                    sAtcSpeech = sAtcSpeech.Replace("TURN_DIR_R", "right")
                 Case "SIDE_R"
-                    sAtcSpeech = sAtcSpeech.Replace("SIDE", "right side")
+                    sAtcSpeech = sAtcSpeech.Replace("SIDE_R", "right side")
                 Case "TRAFFIC"
-                    sAtcSpeech = sAtcSpeech.Replace("TRAFFIC", "traffic two o'clock")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "TRAFFIC", "traffic two o'clock")
                 Case "POSITION"
                     sAtcSpeech = sAtcSpeech.Replace("POSITION", "five miles final")
                 Case "NEXT.FIX"
@@ -167,6 +168,10 @@ Partial Public Class frmGrammarMgr
         Else
             Return result & " " & strDisplayName
         End If
+    End Function
+
+    Private Function ReplaceToken(ByVal sText As String, ByVal sToken As String, ByVal sValue As String) As String
+        Return Regex.Replace(sText, "(?<![\w.])" & Regex.Escape(sToken) & "(?!\w|\.\w)", sValue.Replace("$", "$$"))
     End Function
 
 
