@@ -35,13 +35,14 @@ Public Class frmHotKeySet
         Select Case TargetName
 
             Case "ptt"
-                ' Left, Right and Middle label a modifier stored as LButton, RButton or MButton.
+                ' Left, Right and Middle label a modifier stored as LButton, RButton or MButton;
+                ' PTT stores the raw Alt, Control or Shift bits instead.
                 Select Case gPTTKeyMod
-                    Case Keys.LButton
+                    Case Keys.Alt
                         txtKeyCode.Text = "Left " & gPTTKeyCode.ToString
-                    Case Keys.RButton
+                    Case Keys.Control
                         txtKeyCode.Text = "Right " & gPTTKeyCode.ToString
-                    Case Keys.MButton
+                    Case Keys.Shift
                         txtKeyCode.Text = "Middle " & gPTTKeyCode.ToString
                     Case Else
                         txtKeyCode.Text = gPTTKeyCode.ToString
@@ -80,6 +81,17 @@ Public Class frmHotKeySet
                         txtKeyCode.Text = "Middle " & gSayItKeyCode.ToString
                     Case Else
                         txtKeyCode.Text = gSayItKeyCode.ToString
+                End Select
+            Case "SpchAsst"
+                Select Case gSpchAsstKeyMod
+                    Case Keys.LButton
+                        txtKeyCode.Text = "Left " & gSpchAsstKeyCode.ToString
+                    Case Keys.RButton
+                        txtKeyCode.Text = "Right " & gSpchAsstKeyCode.ToString
+                    Case Keys.MButton
+                        txtKeyCode.Text = "Middle " & gSpchAsstKeyCode.ToString
+                    Case Else
+                        txtKeyCode.Text = gSpchAsstKeyCode.ToString
                 End Select
             Case "PlayChatter"
                 Select Case gPlayChatterKeyMod
@@ -147,8 +159,8 @@ Public Class frmHotKeySet
     End Sub
 
     ''' <summary>
-    ''' Blanks the code, value and modifier settings of the target. Every target except ptt also has
-    ''' its feature flag switched off.
+    ''' Blanks the code, value and modifier settings of the target. Every target except ptt and
+    ''' PlayChatter also has its feature flag switched off.
     ''' </summary>
     Private Sub ClearKeyValue()
         Select Case TargetName
@@ -189,6 +201,12 @@ Public Class frmHotKeySet
                 gAppDataMgr.SetBooleanValue("SpeechOutputEnabled", False, True)
                 txtKeyCode.Text = ""
 
+            Case "PlayChatter"
+                gAppDataMgr.SetValue("PlayChatterKeyCode", "", True)
+                gAppDataMgr.SetValue(NameOf(gPlayChatterKeyCode), "", True)
+                gAppDataMgr.SetValue(NameOf(gPlayChatterKeyMod), "", True)
+                txtKeyCode.Text = ""
+
             Case "MiniKey"
                 gAppDataMgr.SetValue("MiniKeyCode", "", True)
                 gAppDataMgr.SetValue("MiniKeyValue", "", True)
@@ -216,6 +234,8 @@ Public Class frmHotKeySet
         ' An empty box after trimming means the key is removed from settings rather than saved.
         If String.IsNullOrEmpty(m_keycode) Then
             ClearKeyValue()
+        ElseIf m_keycodeVal = 0 Then
+            ' No key was captured in this dialog, so the existing key stays as it is.
         Else
 
             Select Case TargetName
@@ -260,7 +280,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gPlayChatterKeyMod = Keys.RButton
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gPlayChatterKeyMod = Keys.MButton
                         Case Keys.Alt
                             gPlayChatterKeyMod = Keys.LButton
@@ -281,7 +301,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gSpchAsstKeyMod = Keys.RButton
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gSpchAsstKeyMod = Keys.MButton
                         Case Keys.Alt
                             gSpchAsstKeyMod = Keys.LButton
@@ -303,7 +323,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gSpeechOutputKeyMod = P2A2021.ModifierKeys.Control
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gSpeechOutputKeyMod = P2A2021.ModifierKeys.Shift
                         Case Keys.Alt
                             gSpeechOutputKeyMod = P2A2021.ModifierKeys.Alt
@@ -321,7 +341,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gXPDRKeyMod = Keys.RButton
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gXPDRKeyMod = Keys.MButton
                         Case Keys.Alt
                             gXPDRKeyMod = Keys.LButton
@@ -341,7 +361,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gCopilotRespondToRadioKeyMod = Keys.RButton
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gCopilotRespondToRadioKeyMod = Keys.MButton
                         Case Keys.Alt
                             gCopilotRespondToRadioKeyMod = Keys.LButton
@@ -359,7 +379,7 @@ Public Class frmHotKeySet
                     Select Case m_modVal
                         Case Keys.Control
                             gMiniKeyMod = P2A2021.ModifierKeys.Control
-                        Case Keys.MButton
+                        Case Keys.Shift
                             gMiniKeyMod = P2A2021.ModifierKeys.Shift
                         Case Keys.Alt
                             gMiniKeyMod = P2A2021.ModifierKeys.Alt
@@ -408,7 +428,7 @@ Public Class frmHotKeySet
                         txtKeyCode.Text = "Right " & m_keycode
                     Case Keys.Alt
                         txtKeyCode.Text = "Left " & m_keycode
-                    Case Keys.MButton
+                    Case Keys.Shift
                         txtKeyCode.Text = "Middle " & m_keycode
                     Case Else
                         txtKeyCode.Text = m_keycode
@@ -428,6 +448,9 @@ Public Class frmHotKeySet
     Private Sub frmHotKeySet_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         ' Runs every time the form becomes visible, so a reused instance shows the current key for
         ' the present TargetName.
-        If Me.Visible Then SetFormValues()
+        If Me.Visible Then
+            m_keycodeVal = 0    ' a key captured at an earlier showing is not saved for this target
+            SetFormValues()
+        End If
     End Sub
 End Class

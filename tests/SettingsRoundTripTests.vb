@@ -5,7 +5,7 @@ Public Class SettingsRoundTripTests
 
     ' Settings changed in the running program (settings window, hotkey dialog, On Top, the window's
     ' size, place and splitters, saved when it closes) come back when the program starts again on
-    ' the same settings file.
+    ' the same settings file. The hotkey dialog opened again and Set with no key pressed keeps the key.
     <Fact>
     Public Sub SettingsComeBackAfterARestart()
         RunWithin(90,
@@ -26,6 +26,10 @@ Public Class SettingsRoundTripTests
                             hk.Show()
                             Raise(hk.txtKeyCode, "OnKeyDown", New KeyEventArgs(Keys.F8 Or Keys.Control))
                             Assert.Equal("Right F8", hk.txtKeyCode.Text)
+                            hk.btnSet.PerformClick()
+                        End Using
+                        Using hk As New frmHotKeySet With {.TargetName = "MiniKey"}
+                            hk.Show()
                             hk.btnSet.PerformClick()
                         End Using
                         main.btnOnTop.PerformClick()
