@@ -159,8 +159,8 @@ Public Class frmJoystickButtonSet
 
     Private Sub txtJoyBtnNumber_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtJoyBtnNumber.Validated
 
-        ' Val reads the leading number, so text with none, such as "----", gives 0.
-        mButtonValue = Val(txtJoyBtnNumber.Text)
+        ' "----" marks no button, so mButtonValue keeps the -1 it was loaded with; Val would read it as 0.
+        If txtJoyBtnNumber.Text <> "----" Then mButtonValue = Val(txtJoyBtnNumber.Text)
 
     End Sub
 
