@@ -844,7 +844,7 @@ Partial Class frmNavFreq
         Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 38.0!))
         Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 38.0!))
         Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
-        Me.TableLayoutPanel7.Controls.Add(Me.btnNDBs, 1, 0)
+        Me.TableLayoutPanel7.Controls.Add(Me.btnNDBs, 2, 0)
         Me.TableLayoutPanel7.Controls.Add(Me.btnVORs, 1, 0)
         Me.TableLayoutPanel7.Controls.Add(Me.btnILS, 3, 0)
         Me.TableLayoutPanel7.Dock = System.Windows.Forms.DockStyle.Fill
