@@ -128,6 +128,7 @@ Public Class frmNavFreq
 
     Private Sub frmUserSetCOMFreq_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Return Then
+            If txtICAO.Focused Then Exit Sub
             SetNewFreq()
             Me.Hide()
         ElseIf e.KeyCode = Keys.Back Then
@@ -184,6 +185,7 @@ Public Class frmNavFreq
     End Sub
 
     Private Sub frmUserSetCOMFreq_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If gSim IsNot Nothing AndAlso Not Me.Visible Then RemoveHandler gSim.HalfSecondTimerFired, AddressOf RefreshDatafields
         If Not Me.Visible Then Exit Sub
         If gSim Is Nothing Then Exit Sub
         RemoveHandler gSim.HalfSecondTimerFired, AddressOf RefreshDatafields
@@ -193,6 +195,10 @@ Public Class frmNavFreq
         ShowRadioChanged(gRadioStack.ActiveNavChannel)
         ShowNavChannel(gRadioStack.ActiveNavChannel)
         lblNewFreq.Text = ""
+    End Sub
+
+    Private Sub frmNavFreq_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        If gSim IsNot Nothing Then RemoveHandler gSim.HalfSecondTimerFired, AddressOf RefreshDatafields
     End Sub
 
     Private Sub btnSwap_Click(sender As Object, e As EventArgs) Handles btnSwap.Click
@@ -343,6 +349,7 @@ Public Class frmNavFreq
     End Sub
 
     Private Sub FillNavAids(NavType As String, ByVal Location As GeoPoint)
+        If gRadioStack Is Nothing Then Exit Sub
         If Location Is Nothing Then Exit Sub
         If Location.IsEmpty Then Exit Sub
 
@@ -376,7 +383,7 @@ Public Class frmNavFreq
             ' not start a second search.
             cbFreqType.SelectedItem = "VOR"
             If btnSearchNearest.ForeColor = Color.Lime Then
-                FillNavAids("VOR", gAcft.Position)
+                FillNavAids("VOR", If(gAcft Is Nothing, Nothing, gAcft.Position))
             ElseIf btnSearchICAO.ForeColor = Color.Lime Then
                 Dim apts = FlightData.GetAirport(txtICAO.Text, True, True)
                 If apts IsNot Nothing Then FillNavAids("VOR", apts.Position)
@@ -384,7 +391,7 @@ Public Class frmNavFreq
                 ' If no search mode is lit, the search defaults to the aircraft's position and
                 ' marks NEAREST as the mode.
                 btnSearchNearest.ForeColor = Color.Lime
-                FillNavAids("VOR", gAcft.Position)
+                FillNavAids("VOR", If(gAcft Is Nothing, Nothing, gAcft.Position))
             End If
         Else
             ' Clicking a lit type button only unlights it. The loaded list stays as it is.
@@ -404,13 +411,13 @@ Public Class frmNavFreq
             btnNDBs.ForeColor = Color.Lime
             cbFreqType.SelectedItem = "NDB"
             If btnSearchNearest.ForeColor = Color.Lime Then
-                FillNavAids("NDB", gAcft.Position)
+                FillNavAids("NDB", If(gAcft Is Nothing, Nothing, gAcft.Position))
             ElseIf btnSearchICAO.ForeColor = Color.Lime Then
                 Dim apts = FlightData.GetAirport(txtICAO.Text, True, True)
                 If apts IsNot Nothing Then FillNavAids("NDB", apts.Position)
             Else
                 btnSearchNearest.ForeColor = Color.Lime
-                FillNavAids("NDB", gAcft.Position)
+                FillNavAids("NDB", If(gAcft Is Nothing, Nothing, gAcft.Position))
             End If
         Else
             btnNDBs.ForeColor = Color.White
@@ -423,13 +430,13 @@ Public Class frmNavFreq
             btnILS.ForeColor = Color.Lime
             cbFreqType.SelectedItem = "ILS"
             If btnSearchNearest.ForeColor = Color.Lime Then
-                FillNavAids("ILS", gAcft.Position)
+                FillNavAids("ILS", If(gAcft Is Nothing, Nothing, gAcft.Position))
             ElseIf btnSearchICAO.ForeColor = Color.Lime Then
                 Dim apts = FlightData.GetAirport(txtICAO.Text, True, True)
                 If apts IsNot Nothing Then FillNavAids("ILS", apts.Position)
             Else
                 btnSearchNearest.ForeColor = Color.Lime
-                FillNavAids("ILS", gAcft.Position)
+                FillNavAids("ILS", If(gAcft Is Nothing, Nothing, gAcft.Position))
             End If
         Else
             btnILS.ForeColor = Color.White
