@@ -143,7 +143,7 @@ Partial Public Class frmP2AMain
                     Case CStr(PROMPT_UTC_TIME_IN)
                         If gATCFlightPlan IsNot Nothing AndAlso gAcft IsNot Nothing Then
                             Dim wpt As FPWpt = gATCFlightPlan.NearestWaypoint(gAcft.Position)
-                            If wpt IsNot Nothing AndAlso wpt.SubsequentWaypoint IsNot Nothing Then
+                            If wpt IsNot Nothing AndAlso wpt.SubsequentWaypoint IsNot Nothing AndAlso gAcft.GSKts > 0 Then
                                 Dim ts2 As TimeSpan = CDate(Now).ToUniversalTime.TimeOfDay
                                 '3600 seconds/hr
                                 Dim sec As Single = wpt.SubsequentWaypoint.TrackDistance / gAcft.GSKts * 3600
@@ -158,15 +158,18 @@ Partial Public Class frmP2AMain
                     ' separate GrammarData copy of the phrase to bsPhrases, so the returned phrase
                     ' still contains [|RW|].
                     Case "[|RW|]"
-                        Dim usrAP As Airport
-                        If gAcft.OnGround = True Then
+                        Dim usrAP As Airport = Nothing
+                        If gAcft IsNot Nothing AndAlso gAcft.OnGround = True Then
                             usrAP = gAcft.NearestLandAirport
+                        ElseIf gATCFlightPlan Is Nothing Then
+                            usrAP = Nothing
                         ElseIf ts.Contains("[DEP]") = True Then
                             usrAP = gATCFlightPlan.DepartureAirport
                         Else
                             usrAP = gATCFlightPlan.DestinationAirport
                         End If
                         'Add a New GramarData Phrase and Name for every Runway at the airport/user selected destination.
+                        If usrAP Is Nothing Then Exit Select
                         Dim rwy As Runway
                         ' Each variant copies ts as it stands at this point. Placeholders that
                         ' come after this token in the word order stay unfilled in the variants,
@@ -190,11 +193,11 @@ Partial Public Class frmP2AMain
                             End If
                             bsPhrases.Add(gdata)
                         Next
-                        sPhrase = usrAP.Runways(0).RwyName
+                        If usrAP.Runways.Count > 0 Then sPhrase = usrAP.Runways(0).RwyName
                         'Refresh the phrase bindings with the new phrases.
                         UIBindingSourceAction(bsPhrases, Sub(bs) bs.ResetBindings(False))
                     Case "[{RWY}]"
-                        If gATCListener.ATCController IsNot Nothing Then
+                        If gATCListener IsNot Nothing AndAlso gATCListener.ATCController IsNot Nothing Then
                             Dim rwy As Runway = Nothing
                             'Most likely this prompt is being requested by an ATC, so we should only say the assigned RW for the ATC being contacted.
                             If gATC.AssignedRunway IsNot Nothing Then
@@ -212,7 +215,7 @@ Partial Public Class frmP2AMain
                             End If
                             If rwy Is Nothing Then
                                 'Do we have an ATC Flight plan with an active departure runway?
-                                If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DepartureAirport.ActiveDepartureRunway IsNot Nothing Then
+                                If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DepartureAirport IsNot Nothing AndAlso gATCFlightPlan.DepartureAirport.ActiveDepartureRunway IsNot Nothing Then
                                     rwy = gATCFlightPlan.DepartureAirport.ActiveDepartureRunway
                                 ElseIf (gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlanType.VFR) Then
                                     'No ATC FPLN or VFR ATC FPLN, fall back to GPS FPLN
@@ -237,7 +240,7 @@ Partial Public Class frmP2AMain
                                         If gATC.AssignedRunway IsNot Nothing Then
                                             rwy = gATC.AssignedRunway
                                         Else
-                                            ts = ts.Replace("[ TO]", "").Replace("[TO ]", "").Replace("[{DST-RWY}]", "")
+                                            ts = ts.Replace("[FROM ]", "").Replace("[ FROM]", "").Replace("[ ]", "").Replace("[{RWY}]", "")
                                         End If
                                     End If
                                 Else
@@ -317,7 +320,7 @@ Partial Public Class frmP2AMain
                     Case CStr(PROMPT_FPLN_CRUISE_ALT)
                         If gATCFlightPlan IsNot Nothing Then
                             'Use the ATC FPLN if they have told us their cruise to get it.
-                            sPhrase = GenerateAltitudePhonetic(gATCFlightPlan.CruiseAltitude, gATCListener.ATCController.TransitionFlightLevelAltitude)
+                            sPhrase = GenerateAltitudePhonetic(gATCFlightPlan.CruiseAltitude, If(gATCListener IsNot Nothing AndAlso gATCListener.ATCController IsNot Nothing, gATCListener.ATCController.TransitionFlightLevelAltitude, 10000))
                             ts = ts.Replace(CStr(PROMPT_FPLN_CRUISE_ALT), sPhrase)
                         End If
                     Case CStr(PROMPT_NEXT_LOWER_ALT)
@@ -326,12 +329,12 @@ Partial Public Class frmP2AMain
                             ' Math.Round rounds ties to even, so 4349 becomes 4300, 4350 becomes
                             ' 4400 and 4250 becomes 4200.
                             Dim wrkAlt As Integer = Math.Round(gAcft.IndicatedAltitudeMSL / 100, 0) * 100
-                            sPhrase = GenerateAltitudePhonetic(wrkAlt, gATCListener.ATCController.TransitionFlightLevelAltitude)
+                            sPhrase = GenerateAltitudePhonetic(wrkAlt, If(gATCListener IsNot Nothing AndAlso gATCListener.ATCController IsNot Nothing, gATCListener.ATCController.TransitionFlightLevelAltitude, 10000))
                             ts = ts.Replace(CStr(PROMPT_NEXT_LOWER_ALT), sPhrase)
                         End If
                     Case CStr(PROMPT_ATC_ASSIGNED_ALT)
                         If gAcft IsNot Nothing Then
-                            sPhrase = GenerateAltitudePhonetic(gATC.AssignedAltitude, gATCListener.ATCController.TransitionFlightLevelAltitude)
+                            sPhrase = GenerateAltitudePhonetic(gATC.AssignedAltitude, If(gATCListener IsNot Nothing AndAlso gATCListener.ATCController IsNot Nothing, gATCListener.ATCController.TransitionFlightLevelAltitude, 10000))
                             ts = ts.Replace(CStr(PROMPT_ATC_ASSIGNED_ALT), sPhrase)
                         End If
                 End Select
