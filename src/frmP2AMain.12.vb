@@ -546,8 +546,9 @@ Partial Public Class frmP2AMain
                                         e As EventArgs) Handles txtCallSign.DoubleClick
         ' The call-sign dialog opens only when both the sim and the aircraft objects exist.
         If gSim IsNot Nothing AndAlso gAcft IsNot Nothing Then
-            Dim frm As New frmCallSign With {.StartPosition = FormStartPosition.CenterParent}
-            frm.ShowDialog()
+            Using frm As New frmCallSign With {.StartPosition = FormStartPosition.CenterParent}
+                frm.ShowDialog()
+            End Using
         End If
     End Sub
 #End Region
