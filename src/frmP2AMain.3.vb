@@ -144,8 +144,8 @@ Partial Public Class frmP2AMain
         Dim v1 = Color.Tan
         Dim sNew = System.Enum.GetName(GetType(GPSState), newState)
         Dim sPrev = System.Enum.GetName(GetType(GPSState), prevState)
-        ' Entries read new state first, then the previous one.
-        mConvGPSList.Add(sNew & " to " & sPrev)
+        ' Entries read previous state first, then the new one.
+        mConvGPSList.Add(sPrev & " to " & sNew)
     End Sub
 
     ''' <summary>
