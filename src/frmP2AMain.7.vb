@@ -155,8 +155,8 @@ Partial Public Class frmP2AMain
 
         'then overwrite with new distinct settings
 
-        gIgnoreAvionicsSwitch = gAppDataMgr.GetBooleanValue(acab("81bbba42-1a31-4d13-bc85-6fbecd9f781d"), False)
-        gIgnoreBatterySwitch = gAppDataMgr.GetBooleanValue(acab("7c704d7a-7b5c-41e4-880d-7822eff4a1d1"), False)
+        gIgnoreAvionicsSwitch = gAppDataMgr.GetBooleanValue(acab("81bbba42-1a31-4d13-bc85-6fbecd9f781d"), gIgnoreAvionicsSwitch)
+        gIgnoreBatterySwitch = gAppDataMgr.GetBooleanValue(acab("7c704d7a-7b5c-41e4-880d-7822eff4a1d1"), gIgnoreBatterySwitch)
 
         '2/28/18
 

@@ -101,6 +101,34 @@ Public Class SettingsRoundTripTests
             End Sub)
     End Sub
 
+    ' A settings file of an earlier release holds only the one setting that ignores both the
+    ' battery and the avionics switch, as true: the start keeps both switches ignored.
+    <Fact>
+    Public Sub EarlierReleasesSwitchSettingIsKept()
+        RunWithin(60,
+            Sub()
+                Dim kept = (From a In gAppDataMgr.AppSettings Select New AppSetting With {.Name = a.Name, .Value = a.Value}).ToList
+                Dim battery = gIgnoreBatterySwitch, avionics = gIgnoreAvionicsSwitch
+                Try
+                    gAppDataMgr.AppSettings.RemoveAll(Function(a) a.Name = acab("81bbba42-1a31-4d13-bc85-6fbecd9f781d") OrElse a.Name = acab("7c704d7a-7b5c-41e4-880d-7822eff4a1d1"))
+                    gAppDataMgr.SetBooleanValue(acab("edd7021e-5928-4c01-9ba4-780641e295ab"), True)
+                    Using main As New frmP2AMain
+                        main.Show()
+                        Application.DoEvents()
+                        Assert.True(gIgnoreBatterySwitch)
+                        Assert.True(gIgnoreAvionicsSwitch)
+                    End Using
+                Finally
+                    gAppDataMgr.AppSettings = kept
+                    gAppDataMgr.SaveAppSettings()
+                    gIgnoreBatterySwitch = battery
+                    gIgnoreAvionicsSwitch = avionics
+                    If gSim IsNot Nothing Then gSim.ShutDown()
+                    gSim = Nothing
+                End Try
+            End Sub)
+    End Sub
+
     ' A hotkey set for Say It fires on its first press as mono delivers it (the "was down" bit of
     ' lParam set), once while the key is held, and again on the next press.
     <Fact>
