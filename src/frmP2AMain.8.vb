@@ -113,7 +113,7 @@ Partial Public Class frmP2AMain
 
         If gSim Is Nothing Then Exit Sub
         If gAcft Is Nothing OrElse gRadioStack Is Nothing Then Exit Sub
-        If xpForm Is Nothing Then
+        If (xpForm Is Nothing) OrElse (xpForm.IsDisposed = True) Then
             xpForm = New frmXPNDR
             xpForm.Show()
             xpForm.Location = PointToScreen(New Point(panelRight.Left - xpForm.Width, panelRight.Top + 10))
@@ -277,7 +277,7 @@ Partial Public Class frmP2AMain
             PostPilotSetup(lApt)
         End If
 
-        If XPWeather.CurrentWeatherSource <> gcALC3A1C9 Then
+        If XPWeather.CurrentWeatherSource <> gcALC3A1C9 AndAlso gAcft IsNot Nothing AndAlso gAcft.NearestAirport IsNot Nothing Then
             Dim mw As METAR = XPWeather.GetWeather(gAcft.NearestAirport.ICAO_Code, True)
         End If
 
