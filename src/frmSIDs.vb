@@ -149,6 +149,8 @@ Public Class frmSIDs
                     IsMarkerClick = True
 
                     mAirport = value
+                    GMapSIDsMarkersOverlay.Clear()
+                    GMapSIDsRouteOverlay.Clear()
 
                     ' Center Airport On Map
                     ' -----------------------------------------------------
@@ -368,8 +370,11 @@ Public Class frmSIDs
         ' New Color Transparent
         Dim SIDColorTrans As Color = Color.FromArgb(25, SIDColor)
         ' Create Custom Pen
-        Dim transPen As Pen = New Pen(New SolidBrush(SIDColorTrans))
+        Dim transBrush As New SolidBrush(SIDColorTrans)
+        Dim transPen As Pen = New Pen(transBrush)
         transPen.Width = 1
+        transPen.Dispose()
+        transBrush.Dispose()
 
         ' Get Barycenter
         Dim Latitude As Double = Math.Round(LatLonLst.Sum(Function(X) X.Lat) / LatLonLst.Count, 2)
@@ -486,8 +491,11 @@ Public Class frmSIDs
             ' New Color Transparent
             Dim SIDColorTrans As Color = Color.FromArgb(25, SIDColor)
             ' Create Custom Pen
-            Dim transPen As Pen = New Pen(New SolidBrush(SIDColorTrans))
+            Dim transBrush As New SolidBrush(SIDColorTrans)
+            Dim transPen As Pen = New Pen(transBrush)
             transPen.Width = 1
+            transPen.Dispose()
+            transBrush.Dispose()
             ' display route
             DisplayRoute(CreateFPRoute(AddFPWaypoints(path.ToList, FPWptOwnerType.SID, SIDToDisplay.Name, Me.Airport.MagVar, SIDToDisplay), Me.Airport, SIDToDisplay.RunwayName, FPWptOwnerType.SID),
                                                        Overlay, GMap1, SIDColor, 4, Brushes.DarkBlue, False, False)
@@ -747,6 +755,7 @@ Public Class frmSIDs
     Private Sub btnSelectRecommendedSID_Click(sender As Object, e As EventArgs) Handles btnSelectRecommendedSID.Click
         If Airport.RecommendedSIDPlan IsNot Nothing Then
             SelectedSIDPlan = Airport.RecommendedSIDPlan
+            UpdateDatasources(SelectedSIDPlan.RunwayName)
             SelectedSIDName = SelectedSIDPlan.Name
             SelectedSIDRunwayName = SelectedSIDPlan.RunwayName
             SelectedSIDEnrouteTransitionName = SelectedSIDPlan.EnrouteTransitionName
@@ -769,6 +778,7 @@ Public Class frmSIDs
     ''' Records whose TransitionName is the runway name or empty are both included.
     ''' </summary>
     Private Function GetSIDsPerRunway(ByVal RwyName As String) As List(Of SID)
+        If Me.Airport.SIDs Is Nothing Then Return New List(Of SID)
         Return (From item In Me.Airport.SIDs
                 Where item.TransitionName = RwyName OrElse item.TransitionName = "").Select(Function(X) X).ToList
     End Function
@@ -778,6 +788,7 @@ Public Class frmSIDs
     ''' </summary>
     Private Function GetSIDTransitionsPerRunway(ByVal RwyName As String) As List(Of String)
         ' return a List of all Names of SIDs for this runway
+        If Me.Airport.SIDs Is Nothing Then Return New List(Of String)
         Return (From item In Me.Airport.SIDs
                 Where item.TransitionName = RwyName OrElse item.TransitionName = "").Select(Function(X) X.Name).Distinct.ToList
     End Function
@@ -813,7 +824,7 @@ Public Class frmSIDs
                 Airport.UserSelectedDepRwy = Nothing
             End If
             DisplayAllSIDs(RwyName)
-            GMapZoomAndCenterRoutes(GMap1, GMapSIDsTransRouteOverlay.Id)
+            GMapZoomAndCenterRoutes(GMap1, GMapSIDsRouteOverlay.Id)
         End If
     End Sub
 
@@ -874,7 +885,7 @@ Public Class frmSIDs
                 tableRoute.Controls.Clear()
                 bsPossibleTransPts.DataSource = Nothing
                 DisplayAllSIDs(SelectedSIDRunwayName)
-                GMapZoomAndCenterRoutes(GMap1, GMapSIDsTransRouteOverlay.Id)
+                GMapZoomAndCenterRoutes(GMap1, GMapSIDsRouteOverlay.Id)
 
             End If
 
