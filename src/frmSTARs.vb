@@ -163,6 +163,7 @@ Public Class frmSTARs
                 ' Set while the airport display is rebuilt. Marker clicks are dropped until it is
                 ' cleared.
                 settingSelectedSTARs = True
+                OtherMarkersOverlay.Clear()
                 pArp = value  ' update global
 
                 Dim airportPosition As GeoPoint = Airport.Position
@@ -358,6 +359,8 @@ Public Class frmSTARs
         Dim areaBrush = New SolidBrush(c)
         Dim areaPen = New Pen(areaBrush)
         areaPen.Width = 1
+        areaPen.Dispose()
+        areaBrush.Dispose()
 
         ' The label goes at the mean of the collected points, rounded to 2 decimals so near-equal
         ' labels collide in the Contains checks. For latitudes 45.10, 45.30 and 45.26 the mean is
@@ -500,9 +503,9 @@ Public Class frmSTARs
 
                         tableRoute.Controls.Add(wp)
                     End If
-                    i += 1
                 End If
             End If
+            i += 1
         Next
 
     End Sub
@@ -597,9 +600,9 @@ Public Class frmSTARs
                 ' starting at the clicked point. At 1, the current STAR and transition are
                 ' selected again. At 0 (transition view), the click is only consumed.
                 If nbSTARs > 1 Then
-                    Dim starNames As List(Of String) = GetSTARNamesList(Me.Airport.ActiveArrivalRunway.Name)
+                    Dim starNames As List(Of String) = GetSTARNamesList(SelectedSTARRunwayName)
                     Dim transitionName = myMarker.Tag.TransitionName
-                    ' Keeps the STARs of the active arrival runway that either name the clicked
+                    ' Keeps the STARs of the selected runway that either name the clicked
                     ' transition or start at it.
                     Dim modifSTARs = (From starPos In Me.Airport.STARs
                                       Where starNames.Contains(starPos.Name) AndAlso
