@@ -353,7 +353,7 @@ Public Class frmTERPs
                                 '<td><a href="avn/nfdc/28DaySub
                                 Do While iLastTitleStart > -1
                                     Dim iEndPDFStart As Integer = htmlCode.IndexOf("h4", iTitleStart)
-                                    sPdfType = htmlCode.Substring(iLastTitleStart + 4, htmlCode.IndexOf("h4", iLastTitleStart) - iLastTitleStart - 4)
+                                    sPdfType = htmlCode.Substring(iLastTitleStart + 4, htmlCode.IndexOf("</h4", iLastTitleStart + 4) - iLastTitleStart - 4)
 
                                     Dim cardti As ChartType
                                     ' ODP and any heading not listed are filed under Info.
