@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports System.Data.Entity
+Imports System.Globalization
 Imports System.IO
 
 Partial Public Class frmTaxiwayGateMnt
@@ -33,6 +34,11 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Read the gates file into gates. Only lines that start with the airport's ICAO code are used.
                 '--------------------------------------------------------------------------------
                 Dim thisAirport = CurAirport
+                If thisAirport Is Nothing Then
+                    gTaxiMntImportInProgress = False
+                    MsgBox(My.Resources.msgTaxiMntCancel, MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), My.Resources.msgAppNameDB)
+                    Return
+                End If
                 Dim curICAOCode As String = thisAirport.ICAO_Code
                 Dim lstGates As New List(Of Gate)
 
@@ -131,8 +137,8 @@ Partial Public Class frmTaxiwayGateMnt
 
                         Dim lat, lon As Double
                         ' A coordinate that does not parse stays 0 and the gate is still added.
-                        Double.TryParse(fields(3), lat)
-                        Double.TryParse(fields(4), lon)
+                        Double.TryParse(fields(3), NumberStyles.Float, CultureInfo.InvariantCulture, lat)
+                        Double.TryParse(fields(4), NumberStyles.Float, CultureInfo.InvariantCulture, lon)
                         newGate.Position = New GeoPoint(CSng(lat), CSng(lon))
 
                         If fields.Count > 8 Then
@@ -176,8 +182,10 @@ Partial Public Class frmTaxiwayGateMnt
                 MsgBox(My.Resources.msgTaxiMntCsvReadError, MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), My.Resources.msgTaxiMntCsvReadErrorTitle)
             End If
         Catch ex As Exception
-            ' Errors are only traced; the user gets no message.
+            ' Errors are traced, shown to the user and passed on to the worker's completion.
             Trace.WriteLine(My.Resources.dbgWriteReadTaxiwayError + ex.ToString)
+            MsgBox(My.Resources.msgTaxiMntCsvReadError & vbCrLf & ex.Message, MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), My.Resources.msgTaxiMntCsvReadErrorTitle)
+            Throw
         End Try
     End Sub
 

@@ -199,6 +199,8 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub cf4ba54c18bd9a5a60db0b91d29165f89(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
         gTaxiMntImportInProgress = False
+        ' A failed read was shown to the user by the worker; it is not reported as completed.
+        If e.Error IsNot Nothing Then Exit Sub
         c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
         Dim savedCount As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
         Dim result As MsgBoxResult = MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
