@@ -31,17 +31,15 @@ Partial Public Class frmTaxiwayGateMnt
                 Dim nodelist As Xml.XmlNodeList = airportdoc.GetElementsByTagName(My.Resources.name)
                 ' Errors reading the name are handled here and do not reach the outer handler.
                 Try
-                    If nodelist IsNot Nothing Then
+                    If nodelist IsNot Nothing AndAlso nodelist.Count > 0 Then
                         Result.Name = nodelist(0).InnerText
                     End If
                 Catch ex As Exception
                     Stop
                 End Try
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.country)
-                If nodelist IsNot Nothing Then
-                    ' Unlike the fields below, there is no Count check here. With no country
-                    ' element, nodelist(0) is Nothing, the outer handler catches the error and the
-                    ' call returns Nothing.
+                If nodelist IsNot Nothing AndAlso nodelist.Count > 0 Then
+                    ' With no country element, Country is left unset.
                     Result.Country = nodelist(0).InnerText
                 End If
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.state)
@@ -59,27 +57,27 @@ Partial Public Class frmTaxiwayGateMnt
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.longitude)
                 If nodelist IsNot Nothing Then
                     If nodelist.Count > 0 Then
-                        ' CDbl and CSng parse with the current culture's number format. Any text
-                        ' they cannot convert ends the whole call with Nothing.
-                        Result.Position_Longitude = CDbl(nodelist(0).InnerText)
+                        ' These values are parsed with the invariant number format. Any text
+                        ' that cannot be converted ends the whole call with Nothing.
+                        Result.Position_Longitude = Double.Parse(nodelist(0).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.latitude)
                 If nodelist IsNot Nothing Then
                     If nodelist.Count > 0 Then
-                        Result.Position_Latitude = CDbl(nodelist(0).InnerText)
+                        Result.Position_Latitude = Double.Parse(nodelist(0).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.elevation)
                 If nodelist IsNot Nothing Then
                     If nodelist.Count > 0 Then
-                        Result.Elevation = CSng(nodelist(0).InnerText)
+                        Result.Elevation = Single.Parse(nodelist(0).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
                 nodelist = airportdoc.GetElementsByTagName(My.Resources.magvar)
                 If nodelist IsNot Nothing Then
                     If nodelist.Count > 0 Then
-                        Result.MagVar = CSng(nodelist(0).InnerText)
+                        Result.MagVar = Single.Parse(nodelist(0).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
                 Dim nodelist2 As Xml.XmlNodeList = airportdoc.GetElementsByTagName(My.Resources.runwayname)
