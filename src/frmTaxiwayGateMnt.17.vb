@@ -26,7 +26,7 @@ Partial Public Class frmTaxiwayGateMnt
         Try
             ' Ids are assigned here, one past the highest stored Id; filterAptList is still empty,
             ' so with a highest Id of 500 the first new airport gets 501.
-            currAptIDPtr = currAptList.Last.Id + filterAptList.Count + 1
+            currAptIDPtr = If(currAptList.Count = 0, 0, currAptList.Last.Id) + filterAptList.Count + 1
 
             If reader Is Nothing Then
                 reader = XmlReader.Create(gFileDir & "\Airports.xml")
@@ -34,14 +34,14 @@ Partial Public Class frmTaxiwayGateMnt
                 connection_string = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
                 recCntr = 0
                 worker.ReportProgress(0)
-                reader.ReadToDescendant("Airport")
+                If reader.Name <> "Airport" Then reader.ReadToDescendant("Airport")
                 'Get the next Db sequence id
                 Dim rwList As List(Of Runway) = (From rn In c66196d167ec480b5a0ee30c3b1a39dc1.Runways Order By rn.Id Select rn).ToList()
                 ' Runway and ILS ids continue the same way from their tables' highest Id.
-                currRWIDPtr = rwList.Last.Id + 1
+                currRWIDPtr = If(rwList.Count = 0, 0, rwList.Last.Id) + 1
                 rwList.Clear()
                 Dim ilsList As List(Of ILS) = (From l In c66196d167ec480b5a0ee30c3b1a39dc1.ILSs Order By l.Id Select l).ToList()
-                currILSIDPtr = ilsList.Last.Id + 1
+                currILSIDPtr = If(ilsList.Count = 0, 0, ilsList.Last.Id) + 1
                 ilsList.Clear()
             End If
             Do While Not reader.EOF
@@ -87,6 +87,8 @@ Partial Public Class frmTaxiwayGateMnt
             Exit Sub
         Catch ex As Exception
             Dim t As String = ex.ToString
+            Trace.WriteLine(t)
+            MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
         Finally
             ' Runs on success, Exit Sub or exception, so the flag is cleared and the file is
             ' released.

@@ -168,6 +168,37 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' "Import and Update All" for P3D, with "Overwrite Taxiways At Modified Airports" ticked, empties
+    ' the airports and puts back those of the folder's Airports.xml, the first one of the file too,
+    ' its dot-decimal position read as such under a comma-decimal culture.
+    <Fact>
+    Public Sub P3DImportOfAllAirportsReloadsTheAirportsXmlAirports()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        File.WriteAllText(Path.Combine(folder, "flight1.cfg"), "[General]")
+        File.WriteAllText(Path.Combine(folder, "flight1.bgl"), "")
+        File.WriteAllText(Path.Combine(folder, "Airports.xml"),
+            "<Airports><Airport ICAO=""KHAF""><name>Half Moon Bay</name><latitude>37.513428</latitude><longitude>-122.501144</longitude></Airport></Airports>")
+        WithWindow("KSFO", folder,
+            Sub(f)
+                f.tabsMain.SelectedTab = f.tabImportScenery
+                f.rbImportFromP3D.Checked = True
+                f.chkOverwriteTaxiwaysAtModifiedAirports.Checked = True
+                Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+                Try
+                    f.btnImportTaxiwaysFromAllAirports.PerformClick()
+                    WaitFor(f.bkgwkrReadAllTaxiways, "Taxiway Import")
+                Finally
+                    Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+                    f.chkOverwriteTaxiwaysAtModifiedAirports.Checked = False
+                End Try
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim haf = db.Airports.Single
+                    Assert.Equal("Half Moon Bay", haf.Name)
+                    Assert.Equal(37.513428, haf.Position_Latitude, 5)
+                End Using
+            End Sub)
+    End Sub
+
     ' An earth-centres XML with two centres replaces the centre controllers and their boundary
     ' points (kept to single precision), and Show ARTCC Airspace draws the two airspaces.
     <Fact>
