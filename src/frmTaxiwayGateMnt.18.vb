@@ -13,8 +13,8 @@ Partial Public Class frmTaxiwayGateMnt
 
     ''' <summary>
     ''' This runs on the background worker and reads one runway per line into paths, points and
-    ''' links, saving everything at the end. Errors outside single rows are only written to the
-    ''' trace.
+    ''' links, saving everything at the end. Errors outside single rows are written to the
+    ''' trace, and a failed save is also shown to the user.
     ''' </summary>
     Private Sub cadf29238ed0c2df46989a602a08a1baa(ByVal worker As BackgroundWorker)
 
@@ -69,7 +69,7 @@ Partial Public Class frmTaxiwayGateMnt
                 c8e17e7d602d88266333b8f4caa9f5bad = 0
                 worker.ReportProgress(0)
 
-                Dim parser As New TextFieldParser(strFile)
+                Using parser As New TextFieldParser(strFile)
                 parser.TextFieldType = FieldType.Delimited
                 parser.Delimiters = New String() {A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(8729)}
 
@@ -184,6 +184,12 @@ Partial Public Class frmTaxiwayGateMnt
                     ' Rows for an unknown airport are skipped when adding airports is off or the
                     ' XML has no matching node.
                     If currentAirport IsNot Nothing Then
+
+                        Dim iPathCount As Integer = lstTaxiPaths.Count
+                        Dim iPointCount As Integer = lstTaxiPoints.Count
+                        Dim iLinkCount As Integer = lstPathPoints.Count
+                        Dim iAllCount As Integer = lstAllPoints.Count
+                        Dim iAirportCount As Integer = lstAirportPoints.Count
 
                         Try
 
@@ -431,15 +437,24 @@ Partial Public Class frmTaxiwayGateMnt
                         Catch ex As Exception
 
                             ' Any exception in a row drops the rest of that row, and its text is
-                            ' discarded. Paths, points and links already added for the row stay in
-                            ' the lists.
+                            ' written to the trace. Paths, points and links already added for the
+                            ' row are removed from the lists.
                             Dim s = ex.ToString
+                            Trace.WriteLine(s)
+
+                            lstTaxiPaths.RemoveRange(iPathCount, lstTaxiPaths.Count - iPathCount)
+                            lstTaxiPoints.RemoveRange(iPointCount, lstTaxiPoints.Count - iPointCount)
+                            lstPathPoints.RemoveRange(iLinkCount, lstPathPoints.Count - iLinkCount)
+                            lstAllPoints.RemoveRange(iAllCount, lstAllPoints.Count - iAllCount)
+                            lstAirportPoints.RemoveRange(iAirportCount, lstAirportPoints.Count - iAirportCount)
 
                         End Try
 
                     End If
 
                 End While
+
+                End Using
 
                 ' Links go in after paths and points because they refer to both. Runways and ILSs
                 ' are inserted only when new airports were created.
@@ -486,6 +501,8 @@ Partial Public Class frmTaxiwayGateMnt
                     ' If any bulk insert throws, the later inserts are skipped and 100 is never
                     ' reported.
                     Dim s = ex.ToString
+                    Trace.WriteLine(s)
+                    MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
 
                 End Try
 
