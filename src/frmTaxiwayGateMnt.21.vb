@@ -70,6 +70,7 @@ Partial Public Class frmTaxiwayGateMnt
             End If
         Else
             Dim lstAirlines As List(Of Airline) = GetFavoriteAirlines()
+            chklbGateAirlines.Items.Clear()
             chklbGateAirlines.Items.AddRange(lstAirlines.ToArray())
         End If
     End Sub
