@@ -124,22 +124,22 @@ Partial Public Class frmTaxiwayGateMnt
 
                         'Matching Taxipoint does not exist, so add it to the Airport
                         lCurrentAirport.TaxiPoints.Add(lNewTaxiPoint)
+                        lTaxipointsForInsertion.Add(lNewTaxiPoint)
                     Else
                         'Matching Taxipoint exists, so remember to replace it with the existing one
                         lTaxiPointsToBeReplaced.Add(lNewTaxiPoint)
-                        ' Matched points are put back at the end of the path's point list, after
-                        ' any new points that remain.
+                        ' Matched points take the place of the file points, keeping the path's
+                        ' point order.
                         lTaxipointsForInsertion.Add(lTaxiPointToReplaceWith)
                     End If
                 Next
 
                 'Now Delete/replace waypoints and fix added waypoints
-                If lTaxiPointsToBeReplaced.Count = 1 Then
-                    'Only one waypoint matched (start or end), and one needs to be added 
-                    Dim lSuccess = lNewTaxiPath.TaxiPoints.Remove(lTaxiPointsToBeReplaced(0))
-                ElseIf lTaxiPointsToBeReplaced.Count = 2 Then
-                    'Both new start and end points are existing Taxipoints, so purge the list.
+                If lTaxiPointsToBeReplaced.Count > 0 Then
+                    'One or more points are existing Taxipoints, so purge the list and rebuild it in order.
                     lNewTaxiPath.TaxiPoints.Clear()
+                Else
+                    lTaxipointsForInsertion.Clear()
                 End If
 
                 ' Add the existing Taxipoints to the new taxipath
@@ -173,7 +173,7 @@ Partial Public Class frmTaxiwayGateMnt
         '*********************************************************
         Dim gateSerializer As XmlSerializer
 
-        Dim lGateDataFile As StreamWriter
+        Dim lGateDataFile As StreamWriter = Nothing
         Dim lGates As List(Of Gate)
 
         ' Unlike restore, the file need not exist, because it is created or overwritten.
@@ -204,6 +204,9 @@ Partial Public Class frmTaxiwayGateMnt
             Return True
 
         Catch ex As Exception
+            If lGateDataFile IsNot Nothing Then
+                lGateDataFile.Close()
+            End If
             Trace.WriteLine("Error Loading Airport data from file " & ImportFile)
             ' A False result here makes the restore functions ask the user whether to continue
             ' without a backup.
