@@ -182,6 +182,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
     Private Sub btnDeleteAirline_Click(sender As Object, e As EventArgs) Handles btnDeleteAirline.Click
+        If adgvAirlines.CurrentRow Is Nothing Then Exit Sub
         Dim curRowRec = bsAirlines.Item(adgvAirlines.CurrentRow.Index)
         If curRowRec IsNot Nothing Then
             bsAirlines.Remove(curRowRec)
