@@ -252,7 +252,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub AddTaxiPath_SelectFirstPoint_Click(sender As Object, e As EventArgs) Handles AddTaxiPath_SelectFirstPoint.Click
         StartTaxiPath = False
         ' if on a point, set the first final end point
-        If MouseHasEnteredAMarker IsNot Nothing Then
+        If MouseHasEnteredAMarker IsNot Nothing AndAlso TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
             ' get the TaxiPoint from the marker
             Dim tp As TaxiPoint = CType(MouseHasEnteredAMarker.Tag, TaxiPoint)
             ' Retrieve first coming taxipath
@@ -333,7 +333,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub AddTaxiPath_SelectSecondPoint_Click(sender As Object, e As EventArgs) Handles AddTaxiPath_SelectSecondPoint.Click
         StartTaxiPath = False
         ' if on a point, set the final end point
-        If MouseHasEnteredAMarker IsNot Nothing Then
+        If MouseHasEnteredAMarker IsNot Nothing AndAlso TypeOf MouseHasEnteredAMarker.Tag Is TaxiPoint Then
             ' get the TaxiPoint from the marker
             Dim tp As TaxiPoint = CType(MouseHasEnteredAMarker.Tag, TaxiPoint)
             ' Add the taxipoint to the path

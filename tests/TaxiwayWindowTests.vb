@@ -60,6 +60,28 @@ Public Class TaxiwayWindowTests
             End Sub)
     End Sub
 
+    ' A taxi path started with the mouse on the aircraft, which is no taxi point, starts at the
+    ' point clicked, as on the bare map.
+    <Fact>
+    Public Sub TaxiPathStartedOnTheAircraftStartsAtThePointClicked()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gTaxiMntAptCode = "KSFO"
+                Using f As New frmTaxiwayGateMnt()
+                    f.Show()
+                    Application.DoEvents()
+                    f.tabsMain.SelectedTab = f.tabMap
+                    Dim ac = f.GMap1.Overlays.First(Function(o) o.Id = "planes").Markers.First
+                    Dim x = ac.LocalPosition.X + ac.Offset.X + ac.Size.Width \ 2, y = ac.LocalPosition.Y + ac.Offset.Y + ac.Size.Height \ 2
+                    Raise(f.GMap1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
+                    Raise(f.GMap1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
+                    f.AddTaxiPath_SelectFirstPoint.PerformClick()
+                    Assert.True(f.AddTaxiPath_SelectSecondPoint.Enabled)
+                End Using
+            End Sub)
+    End Sub
+
     ' An unknown code typed after Oakland, then San Francisco: the window shows San Francisco's
     ' runways, controllers and gates.
     <Fact>
