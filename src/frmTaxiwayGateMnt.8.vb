@@ -178,8 +178,10 @@ Partial Public Class frmTaxiwayGateMnt
                 End If
             End If
         Catch ex As Exception
+            Trace.WriteLine("Software error in DisplayRouteToRunway: " & ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No route")
         Finally
-            ' Restores the cursor on every path, including errors swallowed by the empty Catch.
+            ' Restores the cursor on every path, including errors reported by the Catch.
             SetCursor(Cursors.Default, Me)
         End Try
 
@@ -201,8 +203,8 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub DisplayRouteToGate()
         If bsGates.Current IsNot Nothing Then
-            ' ToGate keeps its previous value when no gate is current. It is not cleared here, so
-            ' afterwards DisplayRouteToRunway also follows the gate branch.
+            ' ToGate is cleared once the gate route is shown, so afterwards DisplayRouteToRunway
+            ' follows the runway branch.
             ToGate = bsGates.Current.Position
         End If
 
@@ -211,6 +213,7 @@ Partial Public Class frmTaxiwayGateMnt
         If Not FindAndDisplayRoute(CurAirport, ToGate, False) Then
             FindAndDisplayRoute(CurAirport, ToGate, True)
         End If
+        ToGate = Nothing
     End Sub
 #End Region
 
@@ -223,17 +226,22 @@ Partial Public Class frmTaxiwayGateMnt
     ''' when none does.
     ''' </summary>
     Private Function IsSoftwareInstalled() As Boolean
-        Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("REGISTRY_KEY_PATH")
-        Dim subKeyNames As List(Of String) = regKey.GetSubKeyNames.ToList
-        For Each subKeyName As String In subKeyNames
-            Dim subKey As RegistryKey = regKey.OpenSubKey(subKeyName)
-            If subKey IsNot Nothing Then
-                Dim keyValue As Object = subKey.GetValue("VALUE_NAME")
-                If keyValue IsNot Nothing AndAlso keyValue.Contains("PRODUCT_NAME") Then
-                    Return True
-                End If
+        Using regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("REGISTRY_KEY_PATH")
+            If regKey Is Nothing Then
+                Return False
             End If
-        Next
+            Dim subKeyNames As List(Of String) = regKey.GetSubKeyNames.ToList
+            For Each subKeyName As String In subKeyNames
+                Using subKey As RegistryKey = regKey.OpenSubKey(subKeyName)
+                    If subKey IsNot Nothing Then
+                        Dim keyValue As Object = subKey.GetValue("VALUE_NAME")
+                        If keyValue IsNot Nothing AndAlso keyValue.Contains("PRODUCT_NAME") Then
+                            Return True
+                        End If
+                    End If
+                End Using
+            Next
+        End Using
         Return False
     End Function
 
