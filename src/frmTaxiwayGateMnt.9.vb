@@ -49,8 +49,9 @@ Partial Public Class frmTaxiwayGateMnt
             ' Without this, Exited is never raised and the import after installation never starts.
             pInstaller.EnableRaisingEvents = True
             pInstaller.StartInfo = si
-            ' No SynchronizingObject is set, so Exited is raised on a thread-pool thread and
-            ' InstallerExited runs off the UI thread.
+            ' SynchronizingObject is the form, so Exited is marshalled and InstallerExited runs on
+            ' the UI thread.
+            pInstaller.SynchronizingObject = Me
             AddHandler pInstaller.Exited, AddressOf InstallerExited
             ' Start returns as soon as the installer launches, so OK means "started", not
             ' "installed". The import continues in InstallerExited.
@@ -220,6 +221,7 @@ Partial Public Class frmTaxiwayGateMnt
                             ' The global in-progress flag is reset here because no worker will
                             ' start to reset it.
                             gTaxiMntImportInProgress = False
+                            SetCursor(Cursors.Default, Me)
                             bkgwkrReadAptTaxiways.CancelAsync()
                             Exit Sub
                         End If
