@@ -62,7 +62,7 @@ Public Class frmXPNDR
     ' Getter for the Label TEXT property
     Private Function GetLabelText(ByVal Lbl As Label) As String
         If Lbl.InvokeRequired Then
-            Lbl.Invoke(New getLabelTextDelegate(AddressOf GetLabelText), Lbl)
+            Return CStr(Lbl.Invoke(New getLabelTextDelegate(AddressOf GetLabelText), Lbl))
         Else
             Return Lbl.Text
         End If
@@ -121,10 +121,10 @@ Public Class frmXPNDR
         If shift Xor (numericEntry = 0 AndAlso Val = 0) Then
             ' A display already holding four characters is cleared, so the next digit starts a new
             ' code. For example, "1200" then 5 gives "5".
-            If shift = (numericEntry = 4) Then
-                SetLabelText(lblDisplay, "")
-            ElseIf shift = (Val > 7) Then ' Can't enter an 8 or 9
+            If shift = (Val > 7) Then ' Can't enter an 8 or 9
                 Exit Sub
+            ElseIf shift = (numericEntry = 4) Then
+                SetLabelText(lblDisplay, "")
             End If
             SetLabelText(lblDisplay, GetLabelText(lblDisplay) & CStr(Val))
         End If
@@ -276,7 +276,7 @@ Public Class frmXPNDR
         ' ShowDialog throws on a form that is already visible, so the pad is opened only when
         ' hidden.
         If gDlgAlphaPad.Visible = False Then
-            gDlgAlphaPad.Location = Me.PointToScreen(New Point(Me.Right - gDlgAlphaPad.Width, Me.Top))
+            gDlgAlphaPad.Location = New Point(Me.Right - gDlgAlphaPad.Width, Me.Top)
 
             Dim dlgResult As DialogResult = gDlgAlphaPad.ShowDialog(Me)
             If gDlgAlphaPad.DialogResult = DialogResult.OK Then
