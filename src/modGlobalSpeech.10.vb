@@ -136,6 +136,8 @@ Partial Public Module modGlobalSpeech
                     WasTeen = True
             End Select
         Next
+        ' A tens word with no following digit word still needs its units digit.
+        If WasTeen Then SB.Append("0")
         Try
             ' Val reads the leading numeric part of the built string and yields 0 for an empty
             ' string.
@@ -172,17 +174,20 @@ Partial Public Module modGlobalSpeech
 
         Dim Words As List(Of String) = Input.Trim.Split(" ").ToList
         Dim GateStr As StringBuilder = New StringBuilder
+        Dim ZeroSpoken As Boolean = False
         For Each Word In Words
             ' Number words are matched case-insensitively against this list. Other words are read
             ' as phonetic letters.
             If GateComponents.Contains(Word.ToLower) Then
                 Dim NumOut As Integer = SpokenNumberToInteger(Word)
-                ' A trailing zero gets the next single digit, so 20 then 1 gives "21" rather than
+                Dim AfterZero As Boolean = ZeroSpoken
+                ZeroSpoken = (Word.ToLower = "zero")
+                ' A trailing zero not spoken as zero gets the next single digit, so 20 then 1 gives "21" rather than
                 ' "201". A spoken zero after a trailing zero replaces it with another zero, so 10
                 ' then 0 stays "10".
                 If NumOut < 10 Then ' 1-9 overwrite a trailing zero
                     If GateStr.Length > 0 Then ' there is something here
-                        If GateStr.ToString.Last = "0" Then ' it is a zero - overwrite
+                        If GateStr.ToString.Last = "0" AndAlso Not AfterZero Then ' it is a zero - overwrite
                             GateStr.Remove(GateStr.Length - 1, 1) ' remove the last 0
                             GateStr.Append(NumOut) ' replace with number
                             Continue For
@@ -192,7 +197,7 @@ Partial Public Module modGlobalSpeech
                 ' Two trailing zeros take a 10-99 value, so 200 then 15 gives "215".
                 If NumOut < 100 Then ' 10-99
                     If GateStr.Length > 1 Then ' there is something here
-                        If GateStr.ToString.Substring(GateStr.Length - 2, 2) = "00" Then ' it is a zeros - overwrite
+                        If GateStr.ToString.Substring(GateStr.Length - 2, 2) = "00" AndAlso Not AfterZero Then ' it is a zeros - overwrite
                             GateStr.Remove(GateStr.Length - 2, 2) ' remove the last two
                             GateStr.Append(NumOut) ' replace with number
                             Continue For
@@ -201,6 +206,7 @@ Partial Public Module modGlobalSpeech
                 End If
                 GateStr.Append(NumOut)
             Else
+                ZeroSpoken = False
                 ' A single-character word, such as a letter already spelled out, is appended as
                 ' spoken.
                 If Word.Length > 1 Then

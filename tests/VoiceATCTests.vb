@@ -188,4 +188,12 @@ Public Class VoiceATCTests
                 End Try
             End Sub)
     End Sub
+
+    ' A gate said digit by digit keeps its spoken zeros ("one zero one" is gate 101), and a heading
+    ' ending in a tens word keeps its units zero ("two seventy" is 270).
+    <Fact>
+    Public Sub SpokenGateAndHeadingKeepTheirZeros()
+        Assert.Equal("101", SpokenGateToGateName("one zero one"))
+        Assert.Equal(270, SpokenHeadingToInteger("two seventy"))
+    End Sub
 End Class
