@@ -66,7 +66,7 @@ Partial Public Module modGlobalSpeech
                     ' values. Plain subtraction: headings 270 and 262 give 8, which counts as
                     ' parallel use.
                     Dim diff = ArrRwyHeading - DepRwyHeading
-                    If Math.Abs(diff.Value) <= 10 Then
+                    If Math.Abs(diff.Value) <= 10 OrElse Math.Abs(diff.Value) >= 350 Then
                         sb.Append("Arrivals and Departures on ")
 
                         For Each Rwy In ArrivalRwySpokenNames
