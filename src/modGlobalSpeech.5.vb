@@ -286,7 +286,7 @@ Partial Public Module modGlobalSpeech
 
                 ' While an interrupt is pending the output stays initialised but silent;
                 ' UnInterruptAudio starts it once the count drops back to zero.
-                If gAudioInterruptCount < 1 Then
+                If gAudioInterruptCount < 1 AndAlso Not gAudioIsMuted Then
                     ce8ea35e4ff66abc5475fd5997c7e3417.Play()
                 End If
             End If
