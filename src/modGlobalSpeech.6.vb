@@ -191,7 +191,7 @@ Partial Public Module modGlobalSpeech
             For Each tp As TaxiPath In taxipaths
                 If Not String.IsNullOrEmpty(tp.Name) Then
                     If tp.Type = TaxiPathType.Runway Then
-                        PhoneticStr.Append("runway " + SpokenRunwayFromRunwayName(tp.RwyName))
+                        PhoneticStr.Append("runway " + SpokenRunwayFromRunwayName(tp.RwyName) + " ")
                     ElseIf StringContainsOneOf(tp.Name, New String() {"XX", "AS", "MT", "TA", "RW"}.ToList) Then
                         PhoneticStr.Append(tp.Name + " ")
                     ElseIf StringContainsOneOf(tp.Name, New String() {"Echo", "Papa", "Slant"}.ToList) OrElse tp.Name.Length > 3 Then
@@ -260,7 +260,7 @@ Partial Public Module modGlobalSpeech
                         PhoneticStr.Append("hold short runway " + CType(hp.Runway, Runway).SpokenName)
                         namelist.Add(hp.RunwayName)
                     Else
-                        PhoneticStr.Append("hold short runway " + CType(hp.Runway, Runway).SpokenName)
+                        PhoneticStr.Append(", hold short runway " + CType(hp.Runway, Runway).SpokenName)
                         namelist.Add(hp.RunwayName)
                     End If
                 End If
