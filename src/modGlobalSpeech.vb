@@ -143,6 +143,8 @@ Partial Public Module modGlobalSpeech
         End If
         If File.Exists(updatedPath) Then
             Try
+                If gWaveOut IsNot Nothing Then gWaveOut.Stop()
+                If gMP3File IsNot Nothing Then gMP3File.Dispose()
                 gMP3File = New AudioFileReader(updatedPath)
 
                 Dim stream = New WaveChannel32(gMP3File)
