@@ -323,7 +323,7 @@ Partial Public Module modP2ADataGlobal
                                                 ' the nearest 100.
                                                 Dim TurnMin As Double = Math.Abs(TurnDeg) / 180
                                                 Dim LegMin As Single = LegDist / DepartureSpeed * 60
-                                                wpt.TargetAltitude = CInt(Math.Round((LastArrWpt.TargetAltitude + gGPSFlightPlan.ClimbRate * (TurnMin + LegMin)) / 100, 0) * 100)
+                                                wpt.TargetAltitude = CInt(Math.Round((LastArrWpt.TargetAltitude + ClimbRate * (TurnMin + LegMin)) / 100, 0) * 100)
                                             End If
 
                                             ' Turns of 90 degrees or less just take the new
@@ -596,10 +596,10 @@ Partial Public Module modP2ADataGlobal
 
                                                     Dim wpt_Lat As Double = CreateFPRoute.Last.Position.Latitude.Value
                                                     Dim wpt_Lng As Double = CreateFPRoute.Last.Position.Longitude.Value
-                                                    Dim wpt_Brg As Double = CDbl(wpt.Tag.Track Mod 360)
+                                                    Dim wpt_Brg As Double = CDbl((wpt.Tag.Track + Apt.MagVar + 360) Mod 360)
                                                     Dim Wpt_Lat_End As Double = NextLeg.Position.Latitude.Value
                                                     Dim Wpt_Lng_End As Double = NextLeg.Position.Longitude.Value
-                                                    Dim Wpt_Brg_End As Double = NextLeg.MagCourse.Value
+                                                    Dim Wpt_Brg_End As Double = CDbl((NextLeg.MagCourse.Value + Apt.MagVar.Value + 360) Mod 360)
 
                                                     Dim NewPos As GeoPoint = Geo.GetIntersectionOfRadialsDeg(wpt_Lat, wpt_Lng, wpt_Brg, Wpt_Lat_End, Wpt_Lng_End, Wpt_Brg_End)
                                                     ' When there is no intersection, or one more than
@@ -634,7 +634,11 @@ Partial Public Module modP2ADataGlobal
                                         ElseIf Leg.NavFix.Type = 9 Then
                                             Dim Rnw As Runway = Apt.GetRunway(Leg.NavFix.Identifier)
                                             If Rnw IsNot Nothing Then
-                                                StartPos = Rnw.OppositeRunway.Position
+                                                If Rnw.OppositeRunway IsNot Nothing Then
+                                                    StartPos = Rnw.OppositeRunway.Position
+                                                Else
+                                                    StartPos = Geo.GetLatLonOfRadialDistanceNM(Rnw.Position, CSng((Rnw.Heading + 180 + Apt.MagVar) Mod 360), CSng(Rnw.LengthFt / 6000))
+                                                End If
                                             Else
                                                 StartPos = Leg.Position
                                             End If
@@ -652,7 +656,7 @@ Partial Public Module modP2ADataGlobal
                                                 StartAlt = CInt(Apt.Elevation)
                                             End If
                                             Dim AltDiff As Integer? = Leg.FirstAltitude - StartAlt
-                                            Dim ClimbMin As Double? = AltDiff / gGPSFlightPlan.ClimbRate
+                                            Dim ClimbMin As Double? = AltDiff / ClimbRate
                                             Dim Speed As Object = IIf(OwnerType = FPWptOwnerType.SID, DepartureSpeed, ApproachSpeed)
                                             ' A positive leg speed overrides the default
                                             ' departure or approach speed.
@@ -896,7 +900,7 @@ Partial Public Module modP2ADataGlobal
                                                     ' intersected with the reciprocal of the next leg's
                                                     ' true course through the next leg's fix.
                                                     Dim NewPos As GeoPoint = Geo.GetIntersectionOfRadialsDeg(CreateFPRoute.Last.Position.Latitude.Value, CreateFPRoute.Last.Position.Longitude.Value,
-                                                                                                             CDbl(Leg.MagCourse Mod 360),
+                                                                                                             CDbl((Leg.MagCourse + Apt.MagVar + 360) Mod 360),
                                                                                                              NextLeg.Position.Latitude.Value, NextLeg.Position.Longitude.Value,
                                                                                                              CDbl((NextCourse + 180) Mod 360))
                                                     ' When there is no intersection, or one over 100 NM
