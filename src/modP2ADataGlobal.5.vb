@@ -6,6 +6,7 @@ Imports System.Net.Sockets
 
 Imports System.Management
 Imports System.Diagnostics
+Imports System.Text.RegularExpressions
 
 
 Partial Public Module modP2ADataGlobal
@@ -104,9 +105,9 @@ Partial Public Module modP2ADataGlobal
             ArcRoute.Add(wpt)
 
         Next
-        ArcRoute.Last.TrackDistance = sLegDist
 
         If ArcRoute.Count > 0 Then
+            ArcRoute.Last.TrackDistance = sLegDist
             ' Without NameLastWpt the last point keeps its numbered identifier and only receives
             ' the total distance.
             If NameLastWpt = True Then
@@ -182,6 +183,7 @@ Partial Public Module modP2ADataGlobal
         Dim rad As Single = CtrPos(startPos)
         Dim sLegDist As Single = 0
         Dim LatLonPts As List(Of GeoPoint) = Geo.GetDMEArcRoute(CtrPos, startPos, endPos, rad, TurnDir, DegreesOfArcBetweenPts)
+        If LatLonPts Is Nothing Then Return ArcRoute
         Dim wpt As FPWpt
         For Each LatLonPt In LatLonPts
             wpt = New FPWpt(Leg)
@@ -191,9 +193,8 @@ Partial Public Module modP2ADataGlobal
             wpt.Type = FPWaypointType.ArcSegment
             wpt.Via = "Dir"
             If ArcRoute.Count > 0 Then
-                ' sLegDist is never reset, so each TrackDistance is a running total from the first
-                ' point rather than one segment's length.
-                sLegDist += ArcRoute.Last().Position(LatLonPt)
+                ' sLegDist holds the length of the segment arriving here from the previous point.
+                sLegDist = ArcRoute.Last().Position(LatLonPt)
             End If
             wpt.TrackDistance = sLegDist
             ArcRoute.Add(wpt)
@@ -257,7 +258,7 @@ Partial Public Module modP2ADataGlobal
     Public Function FixName(tName As String) As String
 
         ' Order matters: each call works on the previous result, and calls that map a word to
-        ' itself only upper-case the name and pad that word with spaces.
+        ' itself only upper-case the name.
         tName = FixName(tName, "ST", "SAINT")
         tName = FixName(tName, "SAINT", "SAINT")
         tName = FixName(tName, "STE", "SAINTE")
@@ -286,7 +287,7 @@ Partial Public Module modP2ADataGlobal
         tName = FixName(tName, "AFB", "AIRFORCE BASE")
         tName = FixName(tName, "AIRFORCE BASE", "AIRFORCE BASE")
         tName = FixName(tName, "USAF", "AIRFORCE BASE")
-        tName = FixName(tName, "AIRFORCE", "AIRFORCE BASE")
+        If Not tName.ToUpper.Contains("AIRFORCE BASE") Then tName = FixName(tName, "AIRFORCE", "AIRFORCE BASE")
         tName = FixName(tName, "NAS", "NAVY AIR STATION")
         tName = FixName(tName, "BCH", "BEACH")
         tName = FixName(tName, "BRG", "BRIDGE")
@@ -306,10 +307,8 @@ Partial Public Module modP2ADataGlobal
         If nm.ToUpper.StartsWith(oldStr.ToUpper & " ") OrElse
             nm.ToUpper.Contains(" " & oldStr.ToUpper & " ") OrElse
             nm.ToUpper.EndsWith(" " & oldStr.ToUpper) Then
-            ' The test only accepts oldStr as a whole word, but Replace then changes every
-            ' occurrence in the upper-cased name, including inside longer words, and pads the new
-            ' text with spaces that are never collapsed.
-            Return nm.ToUpper.Replace(oldStr.ToUpper, " " & newStr & " ")
+            ' Only whole-word occurrences, bounded by spaces or the ends of the name, are replaced.
+            Return Regex.Replace(nm.ToUpper, "(?<![^ ])" & Regex.Escape(oldStr.ToUpper) & "(?![^ ])", newStr)
         End If
         Return nm
     End Function

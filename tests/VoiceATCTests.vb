@@ -196,4 +196,15 @@ Public Class VoiceATCTests
         Assert.Equal("101", SpokenGateToGateName("one zero one"))
         Assert.Equal(270, SpokenHeadingToInteger("two seventy"))
     End Sub
+
+    ' The name controllers say for an airport or navaid has its abbreviations written out once,
+    ' and leaves the other words whole.
+    <Fact>
+    Public Sub SpokenNameWritesOutItsAbbreviations()
+        RunWithin(30,
+            Sub()
+                Assert.Equal("SAINT AUGUSTINE", FixName("St Augustine"))
+                Assert.Equal("TRAVIS AIRFORCE BASE", FixName("Travis AFB"))
+            End Sub)
+    End Sub
 End Class
