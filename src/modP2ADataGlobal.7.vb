@@ -212,6 +212,7 @@ Partial Public Module modP2ADataGlobal
                 ' With fewer than 10 matches a free numbered slot is sought. Otherwise the oldest
                 ' file's name is reused.
                 If AircraftFiles.Count < 10 Then
+                    Dim StartName As String = BaseName
                     For i = 0 To AircraftFiles.Count - 1
                         Dim FileName As String = AircraftFiles(i).Name
                         Dim NameExtIndex As Integer = BaseName.LastIndexOf(".")
@@ -223,13 +224,13 @@ Partial Public Module modP2ADataGlobal
                         End If
                         ' The text between BaseName and the first dot is the index, e.g.
                         ' "Flight03.log" gives "03". This assumes the name starts with BaseName.
-                        Dim FileIndex As String = FileName.Substring(0, FileName.IndexOf(".")).Substring(BaseName.Length)
+                        Dim FileIndex As String = If(FileName.IndexOf(".") > -1, FileName.Substring(0, FileName.IndexOf(".")), FileName).Substring(BaseName.Length)
                         If IsNumeric(FileIndex) Then
                             ' The first position whose index differs from i is a gap. It is padded
                             ' to two digits, e.g. i = 2 gives "Flight02".
                             If Val(FileIndex) <> i Then
                                 Dim NewFileName As String = BaseName & i.ToString.PadLeft(2, "0")
-                                If Not File.Exists(FilePath + "\" + NewFileName + Ext) Then
+                                If Not File.Exists(FilePath + "\" + NewFileName + If(Ext = "" OrElse Ext.StartsWith("."), "", ".") + Ext) Then
                                     BaseName = NewFileName
                                     Exit For
                                 Else
@@ -244,7 +245,7 @@ Partial Public Module modP2ADataGlobal
                         End If
                     Next
                     ' With no gap found, the count is appended, e.g. 3 matches give "Flight03".
-                    If Not IsNumeric(BaseName.Last) Then
+                    If BaseName = StartName Then
                         BaseName = BaseName & AircraftFiles.Count.ToString.PadLeft(2, "0")
                     End If
                 Else
@@ -354,9 +355,9 @@ Partial Public Module modP2ADataGlobal
         X /= (6 * polygon_area)
         Y /= (6 * polygon_area)
 
-        ' If the values are negative, the polygon is
-        ' oriented counterclockwise so reverse the signs.
-        If (X < 0) Then
+        ' If the signed area is positive, the polygon is
+        ' oriented clockwise so reverse the signs.
+        If (SignedPolygonArea(points.ToArray()) > 0) Then
             X = -X
             Y = -Y
         End If

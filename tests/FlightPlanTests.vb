@@ -143,6 +143,24 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' Export without overwriting: a plan name ending in a digit, exported once and once more (as
+    ' KSFOKSJC2.1), is given a new name the third time, not the first export's.
+    <Fact>
+    Public Sub ThirdExportOfANameEndingInADigitGetsANewName()
+        RunWithin(30,
+            Sub()
+                Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N"))).FullName
+                Try
+                    IO.File.WriteAllText(Path.Combine(dir, "KSFOKSJC2.pln"), "")
+                    IO.File.WriteAllText(Path.Combine(dir, "KSFOKSJC2.1.pln"), "")
+                    Dim fresh = GetNewFileName(dir, "KSFOKSJC2", ".pln")
+                    Assert.False(IO.File.Exists(fresh), fresh)
+                Finally
+                    Directory.Delete(dir, True)
+                End Try
+            End Sub)
+    End Sub
+
     ' A plan pasted in the fix list format (entries two spaces apart) imports with its fixes (one or
     ' two) and both airports, even without a cruise altitude or speed.
     <Fact>
