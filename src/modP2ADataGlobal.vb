@@ -166,9 +166,9 @@ Partial Public Module modP2ADataGlobal
     Private mCounterValue As Object = 0
 
     Public Function RandomBoolean() As Boolean
-        ' A new generator is built on every call; Next(0, 2) yields 0 or 1, so True comes back
-        ' when it yields 1.
-        Dim rgen As Random = New Random()
+        ' One generator is built on the first call and kept for later calls; Next(0, 2) yields 0 or 1,
+        ' so True comes back when it yields 1.
+        Static rgen As Random = New Random()
         Return rgen.Next(0, 2) > 0
     End Function
 
@@ -291,12 +291,12 @@ Partial Public Module modP2ADataGlobal
         ' A missing waypoint counts as past here. The GeoPoint overload instead returns False when
         ' a position is Nothing.
         If Wpt1 Is Nothing OrElse Wpt2 Is Nothing Then Return True
-        ' No MagVar is passed, so the segment course is computed with a variation of 0.
-        Return PositionIsPastSegment(Pos, Wpt1.Position, Wpt2.Position)
+        ' The segment course is computed with Wpt2's magnetic variation.
+        Return PositionIsPastSegment(Pos, Wpt1.Position, Wpt2.Position, Wpt2.MagVar)
     End Function
     Public Function PositionIsAbeamSegment(ByVal Pos As GeoPoint, Wpt1 As FPWpt, Wpt2 As FPWpt) As Boolean
-        ' Wpt1 and Wpt2 are dereferenced unguarded, and the segment course uses a variation of 0.
-        Return PositionIsAbeamSegment(Pos, Wpt1.Position, Wpt2.Position)
+        ' Wpt1 and Wpt2 are dereferenced unguarded, and the segment course uses Wpt2's magnetic variation.
+        Return PositionIsAbeamSegment(Pos, Wpt1.Position, Wpt2.Position, Wpt2.MagVar)
     End Function
 
     ''' <summary>
