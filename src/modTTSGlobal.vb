@@ -792,12 +792,12 @@ Module modTTSGlobal
                     If ATC.IsDestinationController = True Then
                         'Assign Destination Tower Voice Rate and Volume
                         ATC.CurrentVoiceRate = gSpeechRateDestTower
-                        ATC.CurrentVoiceVolume = gDestTwrVolume
+                        ATC.CurrentVoiceVolume = CInt(gDestTwrVolume * gVolume)
                         mCurrentRateKey = _ATCDestTwrAVRate
                     Else
                         'Assign Tower Voice Rate and Volume
                         ATC.CurrentVoiceRate = gSpeechRateTower
-                        ATC.CurrentVoiceVolume = gTwrVolume
+                        ATC.CurrentVoiceVolume = CInt(gTwrVolume * gVolume)
                         mCurrentRateKey = _ATCTwrAVRate
                     End If
                 Else
@@ -839,7 +839,7 @@ Module modTTSGlobal
                         ATC.CurrentVoiceName = mLastATISVoiceName
                     ElseIf (ATC.Airport Is Nothing = False AndAlso mLastATISAirport Is Nothing = False AndAlso ATC.Airport.ICAO_Code <> mLastATISAirport.ICAO_Code) OrElse String.IsNullOrEmpty(mLastATISVoiceName) = True Then
                         'New airport or no ATIS voice yet so assign a voice
-                        ProcessVoiceAssignment(ATC, mLastATISVoiceName, VoiceGender.Male)
+                        ProcessVoiceAssignment(ATC, "", VoiceGender.Male)
                         mLastATISVoiceName = ATC.CurrentVoiceName
                         mLastATISAirport = ATC.Airport
                     End If
@@ -1065,7 +1065,7 @@ Module modTTSGlobal
             Select Case ATC.Type
                 Case ATCControllerType.App_Dep
                     If (From State In {FlightState.DepartureVFR, FlightState.DepartureIFR, FlightState.TakeoffVFR, FlightState.TakeoffIFR}).Contains(gATCFlt.State.State) = True Then
-                        mCurrentRateKey = _ATCDepAVRate
+                        mCurrentRateKey = _ATCAppAVRate
                         ' The volume is read with Val from the setting saved under the role's rate
                         ' key. A missing setting gives 60 and non-numeric text gives 0; for
                         ' example, "75" with gVolume 0.8 gives 60.
@@ -1074,7 +1074,7 @@ Module modTTSGlobal
                         ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
                         gAppVolume = ATC.CurrentVoiceVolume
                     Else
-                        mCurrentRateKey = _ATCAppAVRate
+                        mCurrentRateKey = _ATCDepAVRate
                         Dim newVolume As Double = Val(gAppDataMgr.GetValue(mCurrentRateKey, "60"))
 
                         ATC.CurrentVoiceVolume = CInt(newVolume * gVolume)
@@ -1232,7 +1232,7 @@ Module modTTSGlobal
                 ' SpeechSynthesizer.Volume accepts 0 to 100 and Rate accepts -10 to 10. A value
                 ' outside these ranges raises an exception that the Catch below only traces, and
                 ' the phrase is not spoken.
-                speechSynthesizerATC.Volume = CInt(gATCListener.ATCController.ATC.CurrentVoiceVolume * gVolume)
+                speechSynthesizerATC.Volume = CInt(gATCListener.ATCController.ATC.CurrentVoiceVolume)
                 speechSynthesizerATC.Rate = CInt(gATCListener.ATCController.ATC.CurrentVoiceRate)
 
                 If SpeakCompleteEventHandler Is Nothing Then
