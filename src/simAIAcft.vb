@@ -35,7 +35,7 @@ Public Class simAIAcft
 
             If gAcft IsNot Nothing Then
                 If Distance <= gTrafficAlertProximity Then
-                    If Math.Abs(gAcft.ActualAltitudeMSL - Altitude) <= gTrafficVertSeparationFt Then
+                    If Math.Abs(gAcft.ActualAltitudeMSL - Altitude) <= Geo.ConvertAltitudeFt(gTrafficVertSeparationFt, False) Then
                         Return True
                     End If
                 End If

@@ -52,6 +52,31 @@ Public Class TrafficTests
             End Sub)
     End Sub
 
+    ' With metric units, traffic 4000 ft above the aircraft is within the 5000 ft alert separation;
+    ' traffic 7000 ft above is not.
+    <Fact>
+    Public Sub TrafficAlertKeepsTheSeparationInMetricUnits()
+        RunWithin(30,
+            Sub()
+                Dim units = gUnitsOfMeasure
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    gUnitsOfMeasure = InternationalUnitValue.Metric
+                    FSUIPC.SimulatedSim.AltitudeFeet = 3000
+                    LetTheSimulatorLinkRun()
+                    FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 10, .Latitude = 37.65, .Longitude = -122.35, .AltitudeFeet = 7000, .ATCIdentifier = "UAL78"})
+                    FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 11, .Latitude = 37.65, .Longitude = -122.35, .AltitudeFeet = 10000, .ATCIdentifier = "DAL90"})
+                    Dim near As simAIAcft = New FSUIPC.AIPlaneInfo(10L)
+                    Dim above As simAIAcft = New FSUIPC.AIPlaneInfo(11L)
+                    Assert.True(near.TrafficAlert)
+                    Assert.False(above.TrafficAlert)
+                Finally
+                    gUnitsOfMeasure = units
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ' The airport information window's METAR line is the simulator's weather in METAR form.
     <Fact>
     Public Sub MetarLineShowsTheSimulatorsWeather()
