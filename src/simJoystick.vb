@@ -41,10 +41,11 @@ Public Class simJoystick
                 ' same effect.
                 If value > -1 Then
                     If Devices.Count > 0 Then
-                        _activeDeviceIndex = value
                         LastButtonGuid = Devices.Item(value).InstanceGuid
+                        _activeDeviceIndex = value
                         If Not LastButtonGuid.Equals(Guid.Empty) Then
-                            Dim directInputObj As New DirectInput
+                            ReleaseActiveJoystick()
+                            Using directInputObj As New DirectInput
                             _ActiveJoystick = New Joystick(directInputObj, LastButtonGuid)
                             ' The buffer size is set before Acquire, because DirectInput fixes it
                             ' once the device is acquired.
@@ -59,31 +60,31 @@ Public Class simJoystick
                                     _buttonCount -= 3
                                 End If
                             End If
-                            directInputObj.Dispose()
+                            End Using
 
                             ' Polling starts only after a device has been acquired.
                             Me.aTimer.Start()
                             Trace.WriteLine("Activated device index: " & value & " - device acquired")
                         Else
                             aTimer.Stop()
-                            _ActiveJoystick = Nothing
+                            ReleaseActiveJoystick()
                             Trace.WriteLine("Device index is invalid: " & value)
                         End If
                     Else
                         aTimer.Stop()
-                        _ActiveJoystick = Nothing
+                        ReleaseActiveJoystick()
                         Trace.WriteLine("Device index is invalid: " & value)
                     End If
                 Else
                     aTimer.Stop()
-                    _ActiveJoystick = Nothing
+                    ReleaseActiveJoystick()
                     Trace.WriteLine("Device index is invalid: " & value)
                 End If
 
 
             Catch ex As Exception
                 aTimer.Stop()
-                _ActiveJoystick = Nothing
+                ReleaseActiveJoystick()
                 Trace.WriteLine("setActiveDeviceIndex method failed, could not find joystick")
                 Trace.WriteLine(ex.ToString)
             End Try
@@ -110,7 +111,7 @@ Public Class simJoystick
                 Trace.WriteLine("setActiveDeviceName method failed, could not find joystick name")
                 Trace.WriteLine(ex.ToString)
                 aTimer.Stop()
-                _ActiveJoystick = Nothing
+                ReleaseActiveJoystick()
             End Try
         End Set
     End Property
@@ -170,6 +171,7 @@ Public Class simJoystick
                 If gSettingJoystick OrElse
                     {gPTTJoyName, gMiniJoyName, gSayItJoyName, gXPDRJoyName}.Contains(ActiveJoystick.Information.ProductName) Then
 
+                    SyncLock _joyButtonsPressed
                     _joyState = ActiveJoystick.GetCurrentState
 
                     For btnNo As Integer = 0 To ButtonCount - 1
@@ -186,6 +188,7 @@ Public Class simJoystick
                             End If
                         End If
                     Next
+                    End SyncLock
 
                 End If
 
@@ -197,6 +200,11 @@ Public Class simJoystick
 
         End Try
 
+    End Sub
+
+    Private Sub ReleaseActiveJoystick()
+        If _ActiveJoystick IsNot Nothing Then _ActiveJoystick.Dispose()
+        _ActiveJoystick = Nothing
     End Sub
 #Region "Variables"
 
