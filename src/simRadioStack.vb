@@ -92,7 +92,7 @@ Partial Public Class simRadioStack
                     ' candidate holds the same Airport instance.
                     Return (From c In ATCCntrls Where c.Airport Is gATC.AssignedATCController.Airport).Select(Function(c) c).FirstOrDefault
                 End If
-            ElseIf gGPSFlightPlan IsNot Nothing AndAlso gAcft.OnGround = False Then
+            ElseIf gGPSFlightPlan IsNot Nothing AndAlso gAcft IsNot Nothing AndAlso gAcft.OnGround = False Then
                 Dim res As ATCController = Nothing
                 If gGPSFlightPlan.DepartureAirport IsNot Nothing Then res = ATCCntrls.Find(Function(c) c.Airport Is gGPSFlightPlan.DepartureAirport)
                 If res Is Nothing Then
