@@ -46,10 +46,10 @@ Public Class ucAirwaySelect
                         Function(asg) asg.NavFix1_Id = fromID).
                         Select(Function(asg) asg.Airway).ToList
                     bsAirways.DataSource = alist
-                    ' Stepping to -1 first makes the move to 0 a real change, so PositionChanged
-                    ' fires and the to-waypoint list is rebuilt for the first airway.
-                    bsAirways.Position = -1
+                    ' The handler is called directly so the to-waypoint list is rebuilt for the
+                    ' first airway even when the position does not change.
                     bsAirways.Position = 0
+                    bsAirways_PositionChanged(bsAirways, EventArgs.Empty)
                 Else
                     bsAirways.DataSource = Nothing
                 End If
