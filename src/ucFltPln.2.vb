@@ -28,10 +28,10 @@ Partial Public Class ucFltPln
                 Dim LastSTARFATCfixIndex As Integer = gATCFlightPlan.Route.FindLastIndex(Function(Wpt As FPWpt) As Boolean
                                                                                              Return Wpt.OwnerType = FPWptOwnerType.STAR
                                                                                          End Function)
-                NextWptIdx = gATCFlightPlan.Route.FindIndex(LastSTARFATCfixIndex + 1, Function(Wpt) As Boolean
+                Dim NextATCWptIdx As Integer = gATCFlightPlan.Route.FindIndex(LastSTARFATCfixIndex + 1, Function(Wpt) As Boolean
                                                                                            Return Wpt Is ToWpt
                                                                                        End Function)
-                For i As Integer = NextWptIdx - 1 To 0 Step -1
+                For i As Integer = NextATCWptIdx - 1 To 0 Step -1
                     gATCFlightPlan.Route(i).Passed = True
                 Next
             End If
@@ -40,7 +40,7 @@ Partial Public Class ucFltPln
             Dim skipCount As Integer = gGPSFlightPlan.Route.Where(Function(Wpt) As Boolean
                                                                             Return Wpt.Passed
                                                                         End Function).Select(Function(Wpt) Wpt).Count
-            ' When gATCFlightPlan exists, NextWptIdx holds the index from the ATC route, and the
+            ' NextWptIdx holds the index from the GPS route, and the
             ' count of passed waypoints from the GPS route is taken off it. For example, index 5
             ' with 5 waypoints passed gives position 0.
             NextWptIdx -= skipCount
