@@ -34,10 +34,10 @@ Partial Public Class ucFltPln
                                         If (lFP.ActiveSTARPlan IsNot Nothing AndAlso lFP.ActiveSTARPlan.AtOrAboveAltitudeConstraints.Count > 0) OrElse (lFP.ActiveApproachPlan IsNot Nothing AndAlso lFP.ActiveApproachPlan.AtOrAboveAltitudeConstraints.Count > 0) Then
                                             'Check the highest at or above constraint.
                                             Dim lMaxAltitudeConstraint As Integer = 0
-                                            If lFP.ActiveSTARPlan IsNot Nothing Then
+                                            If lFP.ActiveSTARPlan IsNot Nothing AndAlso lFP.ActiveSTARPlan.AtOrAboveAltitudeConstraints.Count > 0 Then
                                                 lMaxAltitudeConstraint = lFP.ActiveSTARPlan.AtOrAboveAltitudeConstraints.Max
                                             End If
-                                            If lFP.ActiveApproachPlan IsNot Nothing Then
+                                            If lFP.ActiveApproachPlan IsNot Nothing AndAlso lFP.ActiveApproachPlan.AtOrAboveAltitudeConstraints.Count > 0 Then
                                                 lMaxAltitudeConstraint = Math.Max(lMaxAltitudeConstraint, lFP.ActiveApproachPlan.AtOrAboveAltitudeConstraints.Max)
                                             End If
                                             ' This only warns. The cruise altitude stays as
@@ -126,7 +126,7 @@ Partial Public Class ucFltPln
                                                 lNewTgtAlt = mFPWpt.FirstAltitude
                                             End If
                                         Case AltitudeConstraint.AtAltitude1, AltitudeConstraint.ATC_AtAltitude, AltitudeConstraint.UserSet_AtAlt '"At Altitude 1"
-                                            mFPWpt.TargetAltitude = mFPWpt.FirstAltitude
+                                            lNewTgtAlt = mFPWpt.FirstAltitude
                                         Case AltitudeConstraint.BelowAltitude1, AltitudeConstraint.ATC_BelowAltitude, AltitudeConstraint.UserSet_BelowAlt '"At or Below Altitude 1"
                                             lbetweenAT1AT2 = False
                                             If lNewAlt <= mFPWpt.FirstAltitude Then
@@ -177,6 +177,7 @@ Partial Public Class ucFltPln
                                     gGPSFlightPlan = bsFltPln.Current
                                     gOnGPSFlightPlanChanged(bsFltPln.Current)
                                 Catch ex As Exception
+                                    MessageBox.Show(Me, ex.Message, c_WP_At_Altitude1, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 Finally
                                     Cursor = Cursors.Default
                                 End Try
