@@ -149,6 +149,7 @@ Partial Public Class ucFltPln
                                                     Else
                                                         gGPSFlightPlan.Route(ij).TargetSpeed = Math.Min(gGPSFlightPlan.PlanGrndSpeed, 250)
                                                     End If
+                                                    gGPSFlightPlan.Route(ij).TargetSpeedCalculated = True
                                                 End If
                                                 gGPSFlightPlan.Route(ij).SecondSpeed = 0
                                                 If TypeOf gGPSFlightPlan.Route(ij).Tag Is TERP_Leg Then
@@ -223,14 +224,15 @@ Partial Public Class ucFltPln
                                                     gFPWpt1.TargetSpeed = CType(num1, Integer)
                                                 Else
                                                     gFPWpt1.TargetSpeed = CType(Math.Min(num1, 250), Integer)
-                                                    gOnGPSFlightPlanChanged(CType(bsFltPln.Current, FltPlan))
                                                 End If
                                                 gFPWpt1.TargetSpeedCalculated = False
                                             End If
                                         End If
                                     End If
                                     Me.UIBindingSourceAction(bsRoute, AddressOf Me.RefreshBindingSource)
+                                    gOnGPSFlightPlanChanged(CType(bsFltPln.Current, FltPlan))
                                 Catch ex As Exception
+                                    MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 Finally
                                     Me.Cursor = Cursors.Default
                                 End Try
