@@ -155,7 +155,7 @@ Partial Public Class ucFltPln
                 End If
 
             Catch exx As Exception
-                exx.ToString()
+                MessageBox.Show(Me, exx.Message, "Flight plan update", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Finally
                 ' Restores the cursor even when a step above throws.
