@@ -36,7 +36,7 @@ Partial Public Class ucMap
                         ' Only when the STAR ends on the approach's first fix is the second-last
                         ' waypoint taken, so the "YOU" point does not sit on the approach start.
                         ' This needs at least two active waypoints.
-                        If gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
+                        If gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.Count > 1 AndAlso gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
                             centerPt = gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints(gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.Count - 2).Position
                             centerHdg = gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints(gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.Count - 2).Track
                         Else
@@ -44,7 +44,7 @@ Partial Public Class ucMap
                             centerHdg = gGPSFlightPlan.ActiveSTARPlan.ActiveWaypoints.LastOrDefault.Track
                         End If
                     ElseIf gGPSFlightPlan.ActiveRouteWpts.Count > 0 Then
-                        If gGPSFlightPlan.ActiveApproachPlan IsNot Nothing AndAlso gGPSFlightPlan.ActiveRouteWpts.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
+                        If gGPSFlightPlan.ActiveApproachPlan IsNot Nothing AndAlso gGPSFlightPlan.ActiveRouteWpts.Count > 1 AndAlso gGPSFlightPlan.ActiveRouteWpts.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
                             centerPt = gGPSFlightPlan.ActiveRouteWpts(gGPSFlightPlan.ActiveRouteWpts.Count - 2).Position
                             centerHdg = gGPSFlightPlan.ActiveRouteWpts(gGPSFlightPlan.ActiveRouteWpts.Count - 2).Track
                         Else
@@ -52,7 +52,7 @@ Partial Public Class ucMap
                             centerHdg = gGPSFlightPlan.ActiveRouteWpts.LastOrDefault.Track
                         End If
                     ElseIf gGPSFlightPlan.ActiveSIDPlan IsNot Nothing Then
-                        If gGPSFlightPlan.ActiveApproachPlan IsNot Nothing AndAlso gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
+                        If gGPSFlightPlan.ActiveApproachPlan IsNot Nothing AndAlso gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints.Count > 1 AndAlso gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints.Last.Identifier = gGPSFlightPlan.ActiveApproachPlan.FinalApproachRoute.First.Identifier Then
                             centerPt = gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints(gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints.Count - 2).Position
                             centerHdg = gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints(gGPSFlightPlan.ActiveSIDPlan.ActiveWaypoints.Count - 2).Track
                         Else
