@@ -345,9 +345,9 @@ Partial Public Class ucMap
             If btnNDBs.BackColor = Color.DarkGoldenrod Then
                 ShowHideNDBs()  'only shows if within viewable area
             End If
-            ' Fixes are rebuilt here only when the fix overlay already holds markers, so an empty
-            ' fix overlay stays empty through pan and zoom.
-            If gNavFixesOverlay.Markers.Count > 0 Then
+            ' Fixes are rebuilt here when fixes are switched on or the fix overlay still holds
+            ' markers to clear.
+            If gShowFixesOverlay OrElse gNavFixesOverlay.Markers.Count > 0 Then
                 GMapClearOverlay(GMap1, gNavFixesOverlay)
                 Dim fixSymbol As Image  'the symbol used for this fix type
                 If gShowDayMap Then fixSymbol = FIX_ICON Else fixSymbol = FIX_ICON_night

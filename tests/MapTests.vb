@@ -116,4 +116,36 @@ Public Class MapTests
                 End Using
             End Sub)
     End Sub
+
+    ' Fixes switched on on the map show again when the map pans away, to where there are none,
+    ' and back.
+    <Fact>
+    Public Sub FixesShowAgainAfterPanningAwayAndBack()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
+                    f.Controls.Add(map)
+                    f.Show()
+                    Dim until = Now.AddSeconds(20)
+                    While Not map.GMap1.Overlays.Any(Function(o) o.Id = "controlcoll") AndAlso Now < until
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                    End While
+                    Threading.Thread.Sleep(500)
+                    Application.DoEvents()
+                    map.GMap1.Zoom = 9
+                    map.GMap1.Position = New PointLatLng(37.6, -122.1)
+                    map.btnIntersection.PerformClick()
+                    Dim fixes = map.GMap1.Overlays.Single(Function(o) o.Id = "fixesview")
+                    Dim shown = fixes.Markers.Count
+                    Assert.True(shown > 0)
+                    map.GMap1.Position = New PointLatLng(10, 10)
+                    Assert.Equal(0, fixes.Markers.Count)
+                    map.GMap1.Position = New PointLatLng(37.6, -122.1)
+                    Assert.Equal(shown, fixes.Markers.Count)
+                End Using
+            End Sub)
+    End Sub
 End Class
