@@ -176,7 +176,7 @@ Partial Public Class ucMap
             End If
             ' The zoom is recorded here so the next call can compare against it.
             depMapZoom = GMapGetZoom(GMap1)
-        ElseIf GMapGetZoom(GMap1) < ZoomLevelTresholdA + 1 Then
+        ElseIf GMapGetZoom(GMap1) >= ZoomLevelTresholdA Then
             'zooming out - check if zoomout was from lower layer
             'countersweep - because objects maynot have beendrawn yet.
             zoomincrease = False
@@ -222,7 +222,7 @@ Partial Public Class ucMap
                 If depMapZoom > ZoomLevelTresholdA Then Exit Sub
             End If
             depMapZoom = GMapGetZoom(GMap1)
-        ElseIf GMapGetZoom(GMap1) < ZoomLevelTresholdA + 1 Then
+        ElseIf GMapGetZoom(GMap1) >= ZoomLevelTresholdA Then
             'zooming out - check if zoomout was from lower layer
             'countersweep - because objects maynot have beendrawn yet.
             zoomincrease = False
