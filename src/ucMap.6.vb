@@ -45,7 +45,7 @@ Partial Public Class ucMap
                         ' altitude.
                         Dim pth As TaxiPath = simAcft.Taxiway
                         If simAcft.AIInfo IsNot Nothing Then
-                            txt = simAcft.ATCIdentifier & " " & simAcft.RunwayAssigned & " Taxi on: " & IIf(pth IsNot Nothing, pth.Name & "　", "") & Math.Round(simAcft.Distance, 1).ToString & "　Com1: " & simAcft.Com1 & "　Rel Brg: " & Math.Round(New Decimal(simAcft.RelativeBearingTo), 0) & "　Hdg: " & Math.Round(simAcft.HeadingMag, 0) & "　" & simAcft.DepartureAirportICAO & "-" & simAcft.DestinationAirportICAO & "　GS: " & Math.Round(simAcft.GroundSpeed, 0) & "　" & [Enum].GetName(GetType(FSUIPC.AITrafficStatus), simAcft.State)
+                            txt = simAcft.ATCIdentifier & " " & simAcft.RunwayAssigned & " Taxi on: " & If(pth IsNot Nothing, pth.Name & "　", "") & Math.Round(simAcft.Distance, 1).ToString & "　Com1: " & simAcft.Com1 & "　Rel Brg: " & Math.Round(New Decimal(simAcft.RelativeBearingTo), 0) & "　Hdg: " & Math.Round(simAcft.HeadingMag, 0) & "　" & simAcft.DepartureAirportICAO & "-" & simAcft.DestinationAirportICAO & "　GS: " & Math.Round(simAcft.GroundSpeed, 0) & "　" & [Enum].GetName(GetType(FSUIPC.AITrafficStatus), simAcft.State)
                         Else
                             txt = Math.Round(simAcft.Distance, 1).ToString & " Rel Brg: " & Math.Round(New Decimal(simAcft.RelativeBearingTo), 0) & " Hdg: " & Math.Round(simAcft.HeadingMag, 0) & "　"
                         End If
