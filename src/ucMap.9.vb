@@ -188,7 +188,7 @@ Partial Public Class ucMap
                     Dim d As Double = Geo.GetDistanceNM(oP2PStart, p0)
                     Dim tc As Single = Geo.GetTrueCourseDegrees(oP2PStart, p0)
 
-                    If d <> 0 AndAlso tc <> 0 Then
+                    If d <> 0 Then
                         Dim window1 As MsgBoxResult = MsgBox(sDistTC & d & sAt & tc, MsgBoxStyle.OkCancel Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
                     End If
                     oP2PStart = Nothing
