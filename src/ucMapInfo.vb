@@ -212,7 +212,7 @@ Public Class ucMapInfo
             End If
             ' Red if either the active departure runway or the active arrival runway is outside
             ' its wind or length limits.
-            If Apt.ActiveDepartureRunway.WithinWindAndMinLengthLimits AndAlso Apt.ActiveArrivalRunway.WithinWindAndMinLengthLimits Then
+            If (Apt.ActiveDepartureRunway Is Nothing OrElse Apt.ActiveDepartureRunway.WithinWindAndMinLengthLimits) AndAlso (Apt.ActiveArrivalRunway Is Nothing OrElse Apt.ActiveArrivalRunway.WithinWindAndMinLengthLimits) Then
                 SetLblTextColor(lblRight, Color.White)
             Else
                 SetLblTextColor(lblRight, Color.Red)
@@ -429,7 +429,7 @@ Public Class ucMapInfo
                             sbText.Append("CAVOK")
                         ElseIf Wx.CloudDecks.Count = 1 Then
                             Dim dd As CloudDeck = Wx.CloudDecks(0)
-                            If dd.BaseInFeet > 0 Then sbText.Append("ft " & dd.BaseInFeet & "ft. ")
+                            If dd.BaseInFeet > 0 Then sbText.Append("@" & dd.BaseInFeet & "ft. ")
                             sbText.Append(System.Enum.GetName(Apt.CurrentWeather.SkyCondition.GetType, dd.CloudCoverage) & " Cover ")
                         Else
                             For Each dd In Wx.CloudDecks

@@ -117,6 +117,23 @@ Public Class MapTests
             End Sub)
     End Sub
 
+    ' The map's info panel for an airport with no runways says so.
+    <Fact>
+    Public Sub InfoPanelShowsAnAirportWithoutRunways()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Using f As New Form
+                    Dim info As New ucMapInfo
+                    f.Controls.Add(info)
+                    f.Show()
+                    info.InfoObject = New Airport With {.ICAO_Code = "ZZZZ", .Name = "No Runway Field", .Elevation = 10, .Position = New GeoPoint(37.5F, -122.2F)}
+                    info.UpdateInfoObject()
+                    Assert.Equal("No Runways available.", info.lblRight.Text)
+                End Using
+            End Sub)
+    End Sub
+
     ' Fixes switched on on the map show again when the map pans away, to where there are none,
     ' and back.
     <Fact>
