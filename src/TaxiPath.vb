@@ -191,8 +191,8 @@ Public Class SerializablePath
     End Sub
 
     Public Sub Init(Pth As TaxiPath)
-        ' Any exception is swallowed, which can leave a partly filled copy. A missing Airport
-        ' leaves only Airport_ICAO at its default.
+        ' A missing Airport leaves Airport_ICAO empty. Any other exception is passed on to the
+        ' caller.
         Try
             Me.Id = Pth.Id
             Me.Airport_Id = Pth.Airport_Id
@@ -210,7 +210,7 @@ Public Class SerializablePath
             Next
 
         Catch ex As Exception
-            ex.ToString()
+            Throw
         End Try
 
     End Sub
