@@ -22,7 +22,7 @@ Public Class SerializableTaxiPt
             ' If Airport is not loaded, Airport_ICAO keeps its default.
             If Pt.Airport IsNot Nothing Then Airport_ICAO = Pt.Airport.ICAO_Code
         Catch ex As Exception
-            Dim ErrorStr As String = ex.ToString
+            Throw
         End Try
     End Sub
 
