@@ -396,7 +396,7 @@ Public Class ApproachPlan
   End Property
 
   ''' <summary>
-  ''' Returns the earliest speed-constrained waypoint before NextWpt. Nothing from a Single function
+  ''' Returns the last speed-constrained waypoint before NextWpt. Nothing from a Single function
   ''' yields 0, so 0 means no constraint. An empty list gives index -1, so the loop never sees a
   ''' Nothing list.
   ''' </summary>
@@ -406,11 +406,12 @@ Public Class ApproachPlan
     Dim NextNdx As Integer = Me.ActiveWaypoints.IndexOf(NextWpt)
     If NextNdx > -1 Then
       Dim fpNdx As Integer = -1
+      Dim Speed As Single = 0
       For Each fpW In colSpeedConstr
         fpNdx = Me.ActiveWaypoints.IndexOf(fpW)
-        If fpNdx > -1 AndAlso fpNdx < NextNdx Then Return fpW.FirstSpeed.Value
+        If fpNdx > -1 AndAlso fpNdx < NextNdx Then Speed = fpW.FirstSpeed.Value
       Next
-      Return Nothing
+      Return Speed
     Else
       Return Nothing
     End If
