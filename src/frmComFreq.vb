@@ -155,6 +155,7 @@ Public Class frmComFreq
 
     Private Sub frmComFreq_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
+            If txtICAO.Focused Then Exit Sub
             SetFreqFromEntry()
             ' The entry is not cleared here; VisibleChanged clears it on the next show.
             Me.Hide()
