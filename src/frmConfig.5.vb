@@ -306,6 +306,7 @@ Partial Public Class frmConfig
             ' The enabled flag is saved only when the dialog returns OK. Cancel leaves the stored
             ' flag as it was.
             gAppDataMgr.SetBooleanValue(My.Resources.ChkSayItHotKeyEnabled, gSayItHotKeyEnabled, True)
+            If gSayItHotKeyEnabled AndAlso chkSayItHotKeyEnabled.Checked Then gSim.InitSayItKey() ' no CheckedChanged follows, so register the key here
             InitSayItInfo()
         ElseIf gSayItHotKeyEnabled Then
             gSim.InitSayItKey()      ' register the old key again
@@ -357,7 +358,10 @@ Partial Public Class frmConfig
             ' The enabled flag is saved only when the dialog returns OK. Cancel leaves the stored
             ' flag as it was.
             gAppDataMgr.SetBooleanValue(My.Resources.ChkPlayChatterHotKeyEnabled, gPlayChatterHotKeyEnabled, True)
+            If gPlayChatterHotKeyEnabled AndAlso chkPlayChatterHotKeyEnabled.Checked Then gSim.InitPlayChatterKey() ' no CheckedChanged follows, so register the key here
             InitPlayChatterInfo()
+        ElseIf gPlayChatterHotKeyEnabled Then
+            gSim.InitPlayChatterKey()      ' register the old key again
         End If
     End Sub
 
