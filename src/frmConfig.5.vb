@@ -153,10 +153,6 @@ Partial Public Class frmConfig
         gAppDataMgr.SetValue(My.Resources.SayItJoyName, "", True)
         chkSayItJoystickBtnEnabled.Checked = False    ' Uncheck the joystick enabled checkbox
         gAppDataMgr.SetBooleanValue(My.Resources.chkSayItJoyBtnEnabled, False, True)
-        ' Unchecking raises chkSayItHotKeyEnabled_CheckedChanged. That handler also saves the Say
-        ' It hot key as disabled and, when gSim exists, deactivates it. So clearing the joystick
-        ' button turns off the hot key as well.
-        chkSayItHotKeyEnabled.Checked = False         ' and the keyboard one
         gSayItJoystickBtnEnabled = False
         lblSayItJoystickDeviceName.Text = gcNone      ' reset the label on this form
         lblSayItButtonNumber.Text = gcNone            ' clear the label on this form that shows the joystick button assigned to Say It!
