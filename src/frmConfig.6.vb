@@ -182,12 +182,13 @@ Partial Public Class frmConfig
         If modSimGlobal.gXPDRHotKeyEnabled Then
             ' Only a single modifier is matched. A combination such as Ctrl+Shift falls to Case
             ' Else and shows the key code alone.
+            ' frmHotKeySet stores Ctrl, Alt and Shift as RButton, LButton and MButton (2, 1, 4).
             Select Case modSimGlobal.gXPDRKeyMod
-                Case Keys.Control
+                Case Keys.RButton
                     LblXPDRHotKey.Text = ControlStr.StrCtrlPlus + modSimGlobal.gXPDRKeyCode.ToString
-                Case Keys.Alt
+                Case Keys.LButton
                     LblXPDRHotKey.Text = ControlStr.StrAltPlus + modSimGlobal.gXPDRKeyCode.ToString
-                Case Keys.Shift
+                Case Keys.MButton
                     LblXPDRHotKey.Text = ControlStr.StrShftPlus + modSimGlobal.gXPDRKeyCode.ToString
                 Case Else
                     LblXPDRHotKey.Text = modSimGlobal.gXPDRKeyCode.ToString
