@@ -331,6 +331,8 @@ Partial Public Class frmConfig
             gAppDataMgr.SetBooleanValue(ControlStr.MinimizeHotKeyEnabled, gMiniHotKeyEnabled, True)
             ShowMiniControls()
             gInitMiniKey()
+        ElseIf gMiniHotKeyEnabled Then
+            gInitMiniKey()      ' register the old key again
         End If
     End Sub
 
