@@ -773,9 +773,9 @@ apt.LongestRunwayLengthFt > 5000).Select(Function(apt) apt).ToList
                         objNextWaypoint = objDirectToObject
 
                     Case DirectToType.VOR
-                        objDirectToObject = FlightData.GetNearestVOR(CStr(ttMarkerTag.Identifier), gAcft.Position)
+                        objDirectToObject = FlightData.GetNearestVOR(CStr(ttMarkerTag.Identifier), LookupPosition())
                     Case DirectToType.NDB
-                        objDirectToObject = FlightData.GetNearestNDB(ttMarkerTag.Identifier, gAcft.Position)
+                        objDirectToObject = FlightData.GetNearestNDB(ttMarkerTag.Identifier, LookupPosition())
                     Case DirectToType.INT
                         ' In INT mode the clicked fix is used as is. In the other modes it is
                         ' looked up again by its identifier in that mode's data.
