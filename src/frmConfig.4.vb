@@ -367,14 +367,14 @@ Partial Public Class frmConfig
 
     Private Sub LoadCopilotRespondToRadioHotKey()
         chkEnableCopilotRespondToRadioHotKey.Checked = gEnableCopilotRespondToRadioHotKey
-        ' This modifier is compared against Keys.LButton, RButton and MButton, whose values are 1,
-        ' 2 and 4, and those are shown as Ctrl, Alt and Shift. The PTT modifier is compared
-        ' against Keys.Shift, Control and Alt, so the two stored modifier formats are not
-        ' interchangeable.
+        ' This modifier is compared against Keys.RButton, LButton and MButton, whose values are 2,
+        ' 1 and 4 (frmHotKeySet's Ctrl, Alt and Shift), and those are shown as Ctrl, Alt and Shift.
+        ' The PTT modifier is compared against Keys.Shift, Control and Alt, so the two stored
+        ' modifier formats are not interchangeable.
         Select Case gCopilotRespondToRadioKeyMod
-            Case Keys.LButton
-                lblCopilotRespondToRadioKeyCode.Text = "Ctrl+" & gCopilotRespondToRadioKeyCode.ToString()
             Case Keys.RButton
+                lblCopilotRespondToRadioKeyCode.Text = "Ctrl+" & gCopilotRespondToRadioKeyCode.ToString()
+            Case Keys.LButton
                 lblCopilotRespondToRadioKeyCode.Text = "Alt+" & gCopilotRespondToRadioKeyCode.ToString()
             Case Keys.MButton
                 lblCopilotRespondToRadioKeyCode.Text = "Shift+" & gCopilotRespondToRadioKeyCode.ToString()
