@@ -53,7 +53,7 @@ Public Class URLManager
                 theURLList = CType(_serializer.Deserialize(reader), List(Of URLObject))
             End Using
             'sort list by name
-            Dim SortedList = From c In theURLList Order By c.Name
+            theURLList = (From c In theURLList Order By c.Name Select c).ToList()
         End If
     End Sub
 
