@@ -48,12 +48,14 @@ Partial Public Module modGlobalSpeech
         If PRAlt = 0 Then
             'No local Altimeter setting in Weather Report - get from nearest...
             Dim nearestwithAlt As METAR = FlightData.GetNearestWeatherWithAltimeter(Apt.Position, 100)
-            PRAlt = nearestwithAlt.Altimeter
-            PRQNH = nearestwithAlt.QNH
-            ' Both the spoken altimeter and the name come from the nearest station's airport
-            ' record, not from Apt.
-            Dim af As Airport = FlightData.GetAirport(nearestwithAlt.ICAO, False, True)
-            If af IsNot Nothing Then sb.Append(", Altimeter from nearest station at " & af.SpokenAltimeter & " at " & af.SpokenName & ", ")
+            If nearestwithAlt IsNot Nothing Then
+                PRAlt = nearestwithAlt.Altimeter
+                PRQNH = nearestwithAlt.QNH
+                ' Both the spoken altimeter and the name come from the nearest station's airport
+                ' record, not from Apt.
+                Dim af As Airport = FlightData.GetAirport(nearestwithAlt.ICAO, False, True)
+                If af IsNot Nothing Then sb.Append(", Altimeter from nearest station at " & af.SpokenAltimeter & " at " & af.SpokenName & ", ")
+            End If
         Else
             sb.Append(", Altimeter " + Apt.SpokenAltimeter + ", ")
         End If

@@ -197,6 +197,30 @@ Public Class VoiceATCTests
         Assert.Equal(270, SpokenHeadingToInteger("two seventy"))
     End Sub
 
+    ' A weather readback whose report has no altimeter, with no station within 100 NM that has
+    ' one (the simulator gives no pressure, and reports are fetched afresh at each read), is read.
+    <Fact>
+    Public Sub WeatherWithoutAnAltimeterNearbyIsStillRead()
+        RunWithin(30,
+            Sub()
+                Dim refresh = gWXRefreshTime
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    gWXRefreshTime = 0
+                    FSUIPC.SimulatedSim.QNHMillibars = 0
+                    Assert.Contains("Temp / Dewpoint", getWeatherReadback(FlightData.GetAirport("KSFO")))
+                    ' the airports' reports have the standard pressure again for the next tests
+                    FSUIPC.SimulatedSim.QNHMillibars = 1013.25
+                    For Each apt In FlightData.Airports
+                        Dim wx = apt.CurrentWeather
+                    Next
+                Finally
+                    gWXRefreshTime = refresh
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ' The name controllers say for an airport or navaid has its abbreviations written out once,
     ' and leaves the other words whole.
     <Fact>
