@@ -114,7 +114,7 @@ Partial Public Class frmGrammarMgr
                 Case "WIND"
                     sAtcSpeech = ReplaceToken(sAtcSpeech, "WIND", "wind calm")
                 Case "QNH"
-                    sAtcSpeech = sAtcSpeech.Replace("QNH", "altimeter two niner niner two")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "QNH", "altimeter two niner niner two")
                 Case "WIND.CURRENT"
                     sAtcSpeech = sAtcSpeech.Replace("WIND.CURRENT", "wind calm")
                 Case "QNH.CURRENT"
@@ -126,7 +126,7 @@ Partial Public Class frmGrammarMgr
                 Case "TURN_DIR"
                     sAtcSpeech = ReplaceToken(sAtcSpeech, "TURN_DIR", "left")
                 Case "SIDE"
-                    sAtcSpeech = sAtcSpeech.Replace("SIDE", "left side")
+                    sAtcSpeech = ReplaceToken(sAtcSpeech, "SIDE", "left side")
                 Case "TURN_DIR_R"
                     sAtcSpeech = sAtcSpeech.Replace("TURN_DIR_R", "right")
                 Case "SIDE_R"
