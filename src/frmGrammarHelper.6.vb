@@ -204,7 +204,7 @@ Partial Public Class frmGrammarHelper
                                     Dim newText = phrase.Replace("[[[runways]]]", ".[[[runways]]]" & rnwy.SpokenName)
                                     runwaysBuilder.AppendLine(newText)
                                 Next
-                            Else
+                            ElseIf arrivalAirport.Runways.Count > 0 Then
                                 Dim newText = phrase.Replace("[[[runways]]]", ".[[[runways]]]" & arrivalAirport.Runways.First().SpokenName)
                                 runwaysBuilder.AppendLine(newText)
                             End If
