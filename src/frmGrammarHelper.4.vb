@@ -94,11 +94,9 @@ Partial Public Class frmGrammarHelper
                 End If
                 Dim ArrivalApt As Airport = FlightData.GetAirport(txtArrivalICAO.Text, True, True)
 
-                ' An arrival that cannot be found falls back to KSRQ, not to the KTPA used for an
-                ' empty box.
                 If ArrivalApt Is Nothing Then 'Still Can't find the airport in the database
-                    txtArrivalICAO.Text = "KSRQ"
-                    ArrivalApt = FlightData.GetAirport("KSRQ", False, True)
+                    txtArrivalICAO.Text = "KTPA"
+                    ArrivalApt = FlightData.GetAirport("KTPA", False, True)
                 End If
 
                 'Remove existing location rule so we can add/replace it
@@ -106,7 +104,7 @@ Partial Public Class frmGrammarHelper
                     Dim result As Boolean = GrammarDoc.Rules.Remove("NearbyAirports")
                 End If
 
-                ' If even the KSRQ lookup returns Nothing, a one-word rule still leaves the
+                ' If even a default lookup returns Nothing, a one-word rule still leaves the
                 ' document with a NearbyAirports rule.
                 If Not DepartApt Is Nothing AndAlso Not ArrivalApt Is Nothing Then
                     SaveNearbyAirportNames(DepartApt, ArrivalApt, 25, GrammarDoc)
