@@ -259,7 +259,7 @@ Partial Public Class frmP2AMain
                             End If
                         End If
                     Case "[{DST-RWY}]"
-                        If gATCListener.ATCController IsNot Nothing Then
+                        If gATCListener IsNot Nothing AndAlso gATCListener.ATCController IsNot Nothing Then
                             Dim rwy As Runway = Nothing
                             'Most likely this prompt is being requested by an ATC, so we should only say the assigned RW for the ATC being contacted.
                             If gATC.AssignedRunway IsNot Nothing Then
@@ -273,7 +273,7 @@ Partial Public Class frmP2AMain
                             End If
                             If rwy Is Nothing Then
                                 'Do we have an ATC Flight plan with an active arrival runway?
-                                If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport.ActiveArrivalRunway IsNot Nothing Then
+                                If gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport IsNot Nothing AndAlso gATCFlightPlan.DestinationAirport.ActiveArrivalRunway IsNot Nothing Then
                                     rwy = gATCFlightPlan.DestinationAirport.ActiveArrivalRunway
                                 ElseIf (gATCFlightPlan Is Nothing OrElse gATCFlightPlan.Type = FlightPlanType.VFR) Then
                                     'No ATC FPLN or VFR ATC FPLN, fall back to GPS FPLN
