@@ -455,6 +455,8 @@ Public Class frmSTARs
         Dim areaBrush = New SolidBrush(c)
         Dim areaPen = New Pen(areaBrush)
         areaPen.Width = 1
+        areaPen.Dispose()
+        areaBrush.Dispose()
 
         ShowProcPathsForAProc(transPts, SelectedSTARsOverlay, star.RouteColor)
 
