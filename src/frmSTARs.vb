@@ -751,7 +751,7 @@ Public Class frmSTARs
                 Airport.UserSelectedArrRwy = Nothing
             End If
             DisplayAllSTARs(RwyName)
-            GMapZoomAndCenterRoutes(GMap1, "selectedroutes")
+            GMapZoomAndCenterRoutes(GMap1, "routes")
         End If
     End Sub
 
@@ -806,7 +806,7 @@ Public Class frmSTARs
 
                 DisplayAllSTARs(SelectedSTARRunwayName)
 
-                GMapZoomAndCenterRoutes(GMap1, "selectedroutes")
+                GMapZoomAndCenterRoutes(GMap1, "routes")
             End If
         End If
     End Sub
