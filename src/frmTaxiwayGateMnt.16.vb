@@ -94,13 +94,13 @@ Partial Public Class frmTaxiwayGateMnt
                                 NewRunway.LengthFt = CInt(node.Item(My.Resources.RunwayLength).InnerText)
                             End If
                             If node.Item(My.Resources.RunwayHeading) IsNot Nothing Then
-                                NewRunway.Heading = CSng(node.Item(My.Resources.RunwayHeading).InnerText)
+                                NewRunway.Heading = Single.Parse(node.Item(My.Resources.RunwayHeading).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                             End If
                             If node.Item(My.Resources.RunwayLatitude) IsNot Nothing Then
-                                NewRunway.Position_Latitude = CSng(node.Item(My.Resources.RunwayLatitude).InnerText)
+                                NewRunway.Position_Latitude = Single.Parse(node.Item(My.Resources.RunwayLatitude).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                             End If
                             If node.Item(My.Resources.RunwayLongitude) IsNot Nothing Then
-                                NewRunway.Position_Longitude = CSng(node.Item(My.Resources.RunwayLongitude).InnerText)
+                                NewRunway.Position_Longitude = Single.Parse(node.Item(My.Resources.RunwayLongitude).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                             End If
                             If node.Item(My.Resources.Pattern) IsNot Nothing Then
                                 ' The stored flag is the inverse of the record's text: "True"
@@ -116,7 +116,7 @@ Partial Public Class frmTaxiwayGateMnt
                                 NewRunway.PatternDirection = node.Item(My.Resources.PatternDirection).InnerText
                             End If
                             If node.Item(My.Resources.PatternAltitude) IsNot Nothing Then
-                                NewRunway.PatternAltitude = CSng(node.Item(My.Resources.PatternAltitude).InnerText)
+                                NewRunway.PatternAltitude = Single.Parse(node.Item(My.Resources.PatternAltitude).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                                 If NewRunway.PatternAltitude > 0 Then
                                     ' This converts metres to feet, for example 300 * 3.281 =
                                     ' 984.3. Only positive values are converted, so 0 or a
@@ -201,9 +201,9 @@ Partial Public Class frmTaxiwayGateMnt
                                     ' The ILS takes the airport's MagVar, so magvar must be parsed
                                     ' before the runway loop. It also copies the runway's id and
                                     ' position as they are at this point.
-                                    Dim NewILS As New ILS With {.Id = NextIlsId, .MagVar = Result.MagVar, .Frequency = CSng(FreqNode.InnerText), .Airport_ICAO = Result.ICAO_Code, .Runway_Id = NewRunway.Id, .Position_Latitude = NewRunway.Position_Latitude, .Position_Longitude = NewRunway.Position_Longitude}
+                                    Dim NewILS As New ILS With {.Id = NextIlsId, .MagVar = Result.MagVar, .Frequency = Single.Parse(FreqNode.InnerText, System.Globalization.CultureInfo.InvariantCulture), .Airport_ICAO = Result.ICAO_Code, .Runway_Id = NewRunway.Id, .Position_Latitude = NewRunway.Position_Latitude, .Position_Longitude = NewRunway.Position_Longitude}
                                     If node.Item(My.Resources.Bearing) IsNot Nothing Then
-                                        NewILS.Bearing = CSng(node.Item(My.Resources.Bearing).InnerText)
+                                        NewILS.Bearing = Single.Parse(node.Item(My.Resources.Bearing).InnerText, System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                     NewRunway.ILSs.Add(NewILS)
                                     ' The ILS counter only moves on when an ILS is actually
