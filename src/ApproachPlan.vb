@@ -806,7 +806,7 @@ Public Class ApproachPlan
     Dim tmpWpt As FPWpt = cSTAR.ActiveWaypoints.Last
     ' If the STAR ends on the first final approach point, the leg before it gives the reference
     ' track.
-    If tmpWpt.Identifier = pWpt.Identifier Then tmpWpt = cSTAR.ActiveWaypoints.Item(cSTAR.ActiveWaypoints.Count - 2)
+    If cSTAR.ActiveWaypoints.Count > 1 AndAlso tmpWpt.Identifier = pWpt.Identifier Then tmpWpt = cSTAR.ActiveWaypoints.Item(cSTAR.ActiveWaypoints.Count - 2)
     If tmpWpt.Track = 0 Then
       If cSTAR.ActiveWaypoints.Count > 2 Then
         For i = 1 To cSTAR.ActiveWaypoints.Count - 1
