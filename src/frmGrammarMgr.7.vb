@@ -352,7 +352,7 @@ Partial Public Class frmGrammarMgr
         Else
             Me.btnPracticeDB.Text = "Use Practice DB"
             If Not RecoEng Is Nothing Then
-                RecoEng = Nothing
+                ReleaseRecoEng()
             End If
 
         End If
