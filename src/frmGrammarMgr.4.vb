@@ -97,9 +97,9 @@ Partial Public Class frmGrammarMgr
         ' saved last and ignores the changes made above.
         If SaveGrammarDoc Then
             Try
-                Dim Xmlfile = XmlWriter.Create(gGrammarPath & gGrammarSourceXML)
-                GramDoc.WriteSrgs(Xmlfile)
-                Xmlfile.Close()
+                Using Xmlfile = XmlWriter.Create(gGrammarPath & gGrammarSourceXML)
+                    GramDoc.WriteSrgs(Xmlfile)
+                End Using
             Catch ee As Exception
                 MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
             End Try
@@ -111,19 +111,23 @@ Partial Public Class frmGrammarMgr
             If File.Exists(gGrammarPath & gGrammarSourceXML) Then
                 Try
                     Dim Fin As New SrgsDocument(gGrammarPath & gGrammarSourceXML)
-                    Dim Fster As New FileStream(gGrammarPath & gGrammarCompiled, FileMode.Create)
-                    SrgsGrammarCompiler.Compile(Fin, Fster)
-                    Fster.Close()
+                    Using Fster As New FileStream(gGrammarPath & gGrammarCompiled, FileMode.Create)
+                        SrgsGrammarCompiler.Compile(Fin, Fster)
+                    End Using
                 Catch ee As Exception
                     MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
                 End Try
             End If
 
-            Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
-                .Name = gGrammarName
-        }
-            ' Loads synchronously, unlike the async loads in the full rebuilds.
-            RecoEng.LoadGrammar(FileGram)
+            Try
+                Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
+                    .Name = gGrammarName
+            }
+                ' Loads synchronously, unlike the async loads in the full rebuilds.
+                RecoEng.LoadGrammar(FileGram)
+            Catch ee As Exception
+                MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
+            End Try
         End If
 
     End Sub
