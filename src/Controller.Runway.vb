@@ -27,7 +27,7 @@ Partial Public Class Controller
 			' the previously assigned runway is kept.
 			If Airport.AirportOperationsType <> FlightPlanType.VFR Then
 				' An empty name is passed when the pilot requested no runway.
-				Airport.SetUpVFRArrivalOperations(gAcft.Position, CStr(IIf(pRunway Is Nothing, "", pRunway.Name)))
+				Airport.SetUpVFRArrivalOperations(gAcft.Position, CStr(If(pRunway Is Nothing, "", pRunway.Name)))
 				gATC.AssignedRunway = Airport.VFRArrivalRunway
 			End If
 		End If
@@ -211,7 +211,7 @@ Partial Public Class Controller
 		Else
 
 			If Airport.AirportOperationsType <> FlightPlanType.VFR Then
-				Airport.SetUpVFRArrivalOperations(gAcft.Position, CStr(IIf(pRunway Is Nothing, "", pRunway.Name)))
+				Airport.SetUpVFRArrivalOperations(gAcft.Position, CStr(If(pRunway Is Nothing, "", pRunway.Name)))
 				gATC.AssignedRunway = Airport.VFRArrivalRunway
 			End If
 		End If
