@@ -61,7 +61,7 @@ Partial Public Class Controller
                                     w2Alt = firstWpt.FirstAltitude
                                 End If
                             End If
-                            Dim minACAlt As Object = IIf(approach.AtOrAboveAltitudeConstraints.Count > 0, approach.AtOrAboveAltitudeConstraints.Max, 0)
+                            Dim minACAlt As Object = If(approach.AtOrAboveAltitudeConstraints.Count > 0, approach.AtOrAboveAltitudeConstraints.Max, 0)
                             ' If either altitude is below the highest at-or-above constraint of
                             ' the approach, the pilot is told to hold present altitude rather than
                             ' descend to the fix.
@@ -268,7 +268,7 @@ Partial Public Class Controller
                                         ElseIf {AltitudeConstraint.AtAltitude1, AltitudeConstraint.AboveAltitude1, AltitudeConstraint.ATC_AboveAltitude, AltitudeConstraint.ATC_AtAltitude}.Contains(hh.AltitudeConstraint) Then
                                             w2Alt = hh.FirstAltitude
                                         End If
-                                        Dim minACAlt As Object = IIf(ss.AtOrAboveAltitudeConstraints.Count > 0, ss.AtOrAboveAltitudeConstraints.Max, 0)
+                                        Dim minACAlt As Object = If(ss.AtOrAboveAltitudeConstraints.Count > 0, ss.AtOrAboveAltitudeConstraints.Max, 0)
                                         If wptAlt < minACAlt OrElse w2Alt < minACAlt Then
                                             rs &= "maintain present altitude until cleared for approach to avoid a lower stop altitude; "
                                             rst &= "stop at present altitude and wait until cleared for approach to avoid lower stop altitude; "
