@@ -239,21 +239,13 @@ Partial Public Class frmConfig
         gPTTHotKeyEnabled = chkPTTHotKeyEnabled.Checked
         gAppDataMgr.SetBooleanValue(ApplicationData.kPTTHotKeyEnabled, gPTTHotKeyEnabled, True)
         If gPTTHotKeyEnabled Then
-            gPTTKeyCode = ParseStoredKeys(gAppDataMgr.GetValue(ApplicationData.kConfigPTTHotKeyCode, ""))
-            gPTTKeyMod = ParseStoredKeys(gAppDataMgr.GetValue(ApplicationData.kConfigPTTHotKeyModStr, ""))
+            gPTTKeyCode = CType(CInt(Val(gAppDataMgr.GetValue(ApplicationData.kConfigPTTHotKeyCode, ""))), Keys)
+            gPTTKeyMod = CType(CInt(Val(gAppDataMgr.GetValue(ApplicationData.kConfigPTTHotKeyModStr, ""))), Keys)
             Call LoadPTTHotKey()
         Else
             Me.lblPTTKeyCode.Text = NOT_DEFINED_CODE
         End If
     End Sub
-
-    Private Shared Function ParseStoredKeys(value As String) As Keys
-        Dim n As Integer
-        If Integer.TryParse(value, n) Then
-            Return CType(n, Keys)
-        End If
-        Return Keys.None
-    End Function
 
 #End Region
 
