@@ -367,15 +367,6 @@ Public Class frmSIDs
             DisplaySIDRoute(sidTrs, Overlay, SIDColor)
         Next
 
-        ' New Color Transparent
-        Dim SIDColorTrans As Color = Color.FromArgb(25, SIDColor)
-        ' Create Custom Pen
-        Dim transBrush As New SolidBrush(SIDColorTrans)
-        Dim transPen As Pen = New Pen(transBrush)
-        transPen.Width = 1
-        transPen.Dispose()
-        transBrush.Dispose()
-
         ' Get Barycenter
         Dim Latitude As Double = Math.Round(LatLonLst.Sum(Function(X) X.Lat) / LatLonLst.Count, 2)
         Dim Longitude As Double = Math.Round(LatLonLst.Sum(Function(X) X.Lng) / LatLonLst.Count, 2)
@@ -488,14 +479,6 @@ Public Class frmSIDs
             ' Drops repeated legs by TERP_Leg equality before drawing and listing.
             path = path.Distinct.ToList
 
-            ' New Color Transparent
-            Dim SIDColorTrans As Color = Color.FromArgb(25, SIDColor)
-            ' Create Custom Pen
-            Dim transBrush As New SolidBrush(SIDColorTrans)
-            Dim transPen As Pen = New Pen(transBrush)
-            transPen.Width = 1
-            transPen.Dispose()
-            transBrush.Dispose()
             ' display route
             DisplayRoute(CreateFPRoute(AddFPWaypoints(path.ToList, FPWptOwnerType.SID, SIDToDisplay.Name, Me.Airport.MagVar, SIDToDisplay), Me.Airport, SIDToDisplay.RunwayName, FPWptOwnerType.SID),
                                                        Overlay, GMap1, SIDColor, 4, Brushes.DarkBlue, False, False)

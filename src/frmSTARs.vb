@@ -354,14 +354,6 @@ Public Class frmSTARs
         ShowProcPathsForAProc(starCommonRoutesOrEnrouteT, myOverlay, routeColor)
         routePts.Add(starCommonRoutesOrEnrouteT.TERP_Legs.First.PositionLatLon)
 
-        Dim c = Color.FromArgb(25, routeColor)
-
-        Dim areaBrush = New SolidBrush(c)
-        Dim areaPen = New Pen(areaBrush)
-        areaPen.Width = 1
-        areaPen.Dispose()
-        areaBrush.Dispose()
-
         ' The label goes at the mean of the collected points, rounded to 2 decimals so near-equal
         ' labels collide in the Contains checks. For latitudes 45.10, 45.30 and 45.26 the mean is
         ' 135.66 / 3 = 45.22.
@@ -450,13 +442,6 @@ Public Class frmSTARs
         transPts.AddRange(star.TERP_Legs.ToArray)
         ' remove duplicates
         transPts = transPts.Distinct.ToList
-        Dim c = Color.FromArgb(25, routeColor)
-
-        Dim areaBrush = New SolidBrush(c)
-        Dim areaPen = New Pen(areaBrush)
-        areaPen.Width = 1
-        areaPen.Dispose()
-        areaBrush.Dispose()
 
         ShowProcPathsForAProc(transPts, SelectedSTARsOverlay, star.RouteColor)
 
