@@ -154,7 +154,6 @@ Partial Public Class frmGrammarHelper
                 ' with a path separator.
                 Using GrammarWriter As XmlWriter = XmlWriter.Create(gGrammarDirectory & "NearAirport.xml")
                     GrammarDoc.WriteSrgs(GrammarWriter)
-                    GrammarWriter.Close()
                 End Using
 
                 If File.Exists(gGrammarDirectory & "NearAirport.xml") = True Then
@@ -164,7 +163,6 @@ Partial Public Class frmGrammarHelper
                     'Compile it
                     Using cmps As New FileStream(gGrammarDirectory & "NearAirport.cfg", FileMode.Create)
                         SrgsGrammarCompiler.Compile(SML, cmps)
-                        cmps.Close()
                     End Using
                 End If
 
