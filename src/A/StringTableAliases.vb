@@ -78,7 +78,7 @@ Friend Module SettingsKeyLookup
 End Module
 
 ' Holders of hidden constants: the obfuscator replaced these named texts (settings keys, messages,
-' menu texts) with entries of its hidden string table, and the first commit declares none of them.
+' menu texts) with entries of its hidden string table, and the program's sources declare none of them.
 ' They are not recovered: like acab("guid"), each stands as its own name in braces, so a setting
 ' saved under one is read back under the same name, and a message shows the name, not the hidden text.
 ' Only the files whose members a job needs read them (README, "Hidden strings").

@@ -2,8 +2,8 @@ Imports P2A2021
 Namespace Global.A
 
 ''' <summary>
-''' Stands in the place of the obfuscator's decoder for the string table, which is not part of the
-''' first commit. It decodes nothing: the table's embedded resource is absent and no decoder is
+''' Stands in the place of the obfuscator's decoder for the string table, which is not among the
+''' program's sources. It decodes nothing: the table's embedded resource is absent and no decoder is
 ''' written, so there is no table and StringTable.Lookup gives each entry as its own number in braces
 ''' ("{264968}"), the way acab names settings keys; the strings stay unavailable at run time.
 ''' </summary>
