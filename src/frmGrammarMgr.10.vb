@@ -1,4 +1,4 @@
-' Members moved out of the class's other pieces because they call routines, or read names,
+' Members that call routines, or read names,
 ' that are declared nowhere and whose meaning the code does not give; this piece stays out
 ' of the build until they are written.
 Imports System.ComponentModel

@@ -1,6 +1,5 @@
-' Moved from frmP2AMain.8.vb, which stays out of the build (it reads hidden constants): the
-' members and handlers there that read none - the airport information window (LaunchInfoWindow),
-' the COM swap, the docked speech assistant, Clear and Recent.
+' The airport information window (LaunchInfoWindow), the COM swap, the docked speech assistant,
+' Clear and Recent.
 Partial Public Class frmP2AMain
     Inherits System.Windows.Forms.Form
 

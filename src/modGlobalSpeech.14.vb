@@ -1,4 +1,4 @@
-' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.52 for the core).
+' Constants and helpers that the controllers' code calls (see ATCFlt, Controller.52 for the core).
 Partial Public Module modGlobalSpeech
 
     Public Const BaseID As String = "Chatter_"

@@ -5,8 +5,7 @@ Imports GMap.NET.MapProviders
 Imports GMap.NET.WindowsForms
 Imports GMap.NET.WindowsForms.Markers
 
-' Moved from ucMap.7.vb, which stays out of the build (it reads a holder of hidden constants):
-' the map's fields and the members the rest of the control calls.
+' The map's fields and the members the rest of the control calls.
 Partial Public Class ucMap
     Inherits System.Windows.Forms.UserControl
 
