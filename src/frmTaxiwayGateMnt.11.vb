@@ -119,7 +119,7 @@ Partial Public Class frmTaxiwayGateMnt
 
             If gClearTaxiways = False Then
 
-                Airports = (From apt In c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Include("Gates") Where apt.UserModified = True Select apt).ToList
+                Airports = (From apt In mBaseDb.Airports.Include("Gates") Where apt.UserModified = True Select apt).ToList
             End If
 
             GateTotal = File.ReadAllLines(jsonPackagesFile).Count
@@ -216,13 +216,13 @@ Partial Public Class frmTaxiwayGateMnt
             ' 95% marks the end of parsing; the database delete and bulk insert follow.
             bkgWorker.ReportProgress(95)
             Try
-                If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+                If mBaseDb.Database.Connection.State <> ConnectionState.Open Then mBaseDb.Database.Connection.Open()
 
-                Dim rowsAffected = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gate', RESEED, 0)")
+                Dim rowsAffected = mBaseDb.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gate', RESEED, 0)")
 
                 ' Every gate row is removed; newGates is the complete replacement set.
-                c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DELETE FROM Gate")
-                Dim connectionString = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                mBaseDb.Database.ExecuteSqlCommand("DELETE FROM Gate")
+                Dim connectionString = mBaseDb.Database.Connection.ConnectionString
 
                 BulkInsertWithAutoIncrementId(connectionString, "Gates", newGates)
 

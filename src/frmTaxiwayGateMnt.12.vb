@@ -165,14 +165,14 @@ Partial Public Class frmTaxiwayGateMnt
 
                 ' The removal and the additions are only tracked by the context. Nothing in this
                 ' method saves them.
-                Dim gatesForCurrentAirport = (From g In c66196d167ec480b5a0ee30c3b1a39dc1.Gates
+                Dim gatesForCurrentAirport = (From g In mBaseDb.Gates
                                               Where g.Airport.ICAO_Code = curICAOCode
                                               Select g).ToList
 
-                c66196d167ec480b5a0ee30c3b1a39dc1.Gates.RemoveRange(gatesForCurrentAirport)
+                mBaseDb.Gates.RemoveRange(gatesForCurrentAirport)
 
                 For Each thisGate In lstGates
-                    c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Add(thisGate)
+                    mBaseDb.Gates.Add(thisGate)
                 Next
                 mNumGatesProcessed = lstGates.Count
                 worker.ReportProgress(100)

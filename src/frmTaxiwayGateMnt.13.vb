@@ -25,16 +25,16 @@ Partial Public Class frmTaxiwayGateMnt
             Dim highestControllerId As Integer = 0
             ' New airspaces and boundary points continue from the highest stored Ids, as the
             ' controllers do below: the bulk insert keeps the Ids it is given.
-            Dim highestAirspaceId As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.Airspaces.Select(Function(a) a.Id).OrderByDescending(Function(i) i).FirstOrDefault
-            Dim highestBoundaryPointId As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.BoundaryPoints.Select(Function(b) b.Id).OrderByDescending(Function(i) i).FirstOrDefault
+            Dim highestAirspaceId As Integer = mBaseDb.Airspaces.Select(Function(a) a.Id).OrderByDescending(Function(i) i).FirstOrDefault
+            Dim highestBoundaryPointId As Integer = mBaseDb.BoundaryPoints.Select(Function(b) b.Id).OrderByDescending(Function(i) i).FirstOrDefault
             ' Controllers linked to any airspace are removed and committed first, so the
             ' highest-Id lookup below only sees the controllers that remain. New controller Ids
             ' continue from there.
-            Dim deleteControllers = (From c In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Airspaces.Count > 0).ToList
-            c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.RemoveRange(deleteControllers)
-            Dim iRet As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges
-            Dim userControllers = (From c In Me.c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
-            Dim lastRecord = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
+            Dim deleteControllers = (From c In mBaseDb.ATCControllers Where c.Airspaces.Count > 0).ToList
+            mBaseDb.ATCControllers.RemoveRange(deleteControllers)
+            Dim iRet As Integer = mBaseDb.SaveChanges
+            Dim userControllers = (From c In Me.mBaseDb.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
+            Dim lastRecord = mBaseDb.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
             If lastRecord IsNot Nothing Then
                 highestControllerId = lastRecord.Id
             End If
@@ -141,18 +141,18 @@ Partial Public Class frmTaxiwayGateMnt
                 End With
                 Try
                     worker.ReportProgress(99)
-                    If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
-                        c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+                    If mBaseDb.Database.Connection.State <> ConnectionState.Open Then
+                        mBaseDb.Database.Connection.Open()
                     End If
                     ' The order is: links first, then Type 13 airspaces with no boundary points,
                     ' then boundary points whose airspace no longer exists.
                     Dim commandText As String = "DELETE FROM AirspaceATCController;"
-                    Dim r1 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+                    Dim r1 = mBaseDb.Database.ExecuteSqlCommand(commandText)
                     commandText = "Delete From Airspaces where Airspaces.Type = 13 AND (SELECT count(*) from BoundaryPoints where BoundaryPoints.AirspaceId = Airspaces.Id) = 0"
-                    Dim r2 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+                    Dim r2 = mBaseDb.Database.ExecuteSqlCommand(commandText)
                     commandText = "delete From dbo.BoundaryPoints where AirspaceId NOT in (select Id from Airspaces)"
-                    Dim r3 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
-                    Dim cs = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                    Dim r3 = mBaseDb.Database.ExecuteSqlCommand(commandText)
+                    Dim cs = mBaseDb.Database.Connection.ConnectionString
                     ' Controllers and airspaces are inserted before the boundary points and links
                     ' that carry their Ids.
                     Me.BulkInsert(Of ATCController)(cs, "ATCControllers", controllerList)

@@ -42,7 +42,7 @@ Partial Public Class frmTaxiwayGateMnt
                     chunkSize = _totalRecordsInFile
                 End If
 
-                Dim importConnectionString As String = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                Dim importConnectionString As String = mBaseDb.Database.Connection.ConnectionString
 
                 ' Create a VB.Net TextFieldParser from the sample file
                 Dim TextReader As New FileIO.TextFieldParser(fileName)
@@ -61,8 +61,8 @@ Partial Public Class frmTaxiwayGateMnt
                 ' counter is zero, so later imports on this form keep counting from where the last
                 ' one stopped.
                 If _intTaxiwayNextId = 0 Then
-                    _intTaxiwayNextId = (From p In c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths Order By p.Id Select p.Id).FirstOrDefault
-                    _intTaxiPointNextId = (From p In c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints Order By p.Id Select p.Id).FirstOrDefault
+                    _intTaxiwayNextId = (From p In mBaseDb.TaxiPaths Order By p.Id Select p.Id).FirstOrDefault
+                    _intTaxiPointNextId = (From p In mBaseDb.TaxiPoints Order By p.Id Select p.Id).FirstOrDefault
                 End If
                 _intTaxiwayNextId += 1
                 _intTaxiPointNextId += 1

@@ -13,7 +13,7 @@ Partial Public Class frmTaxiwayGateMnt
         Dim lTPath As New List(Of TaxiPath)
         Dim lTPoint As New List(Of TaxiPoint)
         Dim lTPoints As New List(Of TaxiPathTaxiPoint)
-        Dim currAptList As List(Of Airport) = c66196d167ec480b5a0ee30c3b1a39dc1.Airports.OrderBy(Function(s) s.Id).ToList
+        Dim currAptList As List(Of Airport) = mBaseDb.Airports.OrderBy(Function(s) s.Id).ToList
         Dim filterAptList As New List(Of Airport)
         Dim conString As String = gFileDir & "\Airports.xml"
         Dim AptRWList As New List(Of Runway)
@@ -31,16 +31,16 @@ Partial Public Class frmTaxiwayGateMnt
             If reader Is Nothing Then
                 reader = XmlReader.Create(gFileDir & "\Airports.xml")
                 reader.ReadToDescendant("Airport")
-                connection_string = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                connection_string = mBaseDb.Database.Connection.ConnectionString
                 recCntr = 0
                 worker.ReportProgress(0)
                 If reader.Name <> "Airport" Then reader.ReadToDescendant("Airport")
                 'Get the next Db sequence id
-                Dim rwList As List(Of Runway) = (From rn In c66196d167ec480b5a0ee30c3b1a39dc1.Runways Order By rn.Id Select rn).ToList()
+                Dim rwList As List(Of Runway) = (From rn In mBaseDb.Runways Order By rn.Id Select rn).ToList()
                 ' Runway and ILS ids continue the same way from their tables' highest Id.
                 currRWIDPtr = If(rwList.Count = 0, 0, rwList.Last.Id) + 1
                 rwList.Clear()
-                Dim ilsList As List(Of ILS) = (From l In c66196d167ec480b5a0ee30c3b1a39dc1.ILSs Order By l.Id Select l).ToList()
+                Dim ilsList As List(Of ILS) = (From l In mBaseDb.ILSs Order By l.Id Select l).ToList()
                 currILSIDPtr = If(ilsList.Count = 0, 0, ilsList.Last.Id) + 1
                 ilsList.Clear()
             End If

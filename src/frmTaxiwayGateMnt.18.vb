@@ -29,7 +29,7 @@ Partial Public Class frmTaxiwayGateMnt
         Dim lstTaxiPoints As New List(Of TaxiPoint)
         Dim lstPathPoints As New List(Of TaxiPathTaxiPoint)
         ' The list is sorted by Id so that Last gives the highest existing id.
-        Dim lstAirports As List(Of Airport) = c66196d167ec480b5a0ee30c3b1a39dc1.Airports.OrderBy(Function(ap) ap.Id).ToList()
+        Dim lstAirports As List(Of Airport) = mBaseDb.Airports.OrderBy(Function(ap) ap.Id).ToList()
 
         Dim lstNewAirports As New List(Of Airport)
         Dim lstNewRunways As New List(Of Runway)
@@ -64,7 +64,7 @@ Partial Public Class frmTaxiwayGateMnt
                     iStep = ce791439f2931faf3e0184817fb84c039
                 End If
 
-                Dim strConnection = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                Dim strConnection = mBaseDb.Database.Connection.ConnectionString
 
                 c8e17e7d602d88266333b8f4caa9f5bad = 0
                 worker.ReportProgress(0)
@@ -122,11 +122,11 @@ Partial Public Class frmTaxiwayGateMnt
 
                                     xAirports = XElement.Load(c48f86cd34ef9657596191939111b6f4d & A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(160357))
 
-                                    Dim lstRunways As List(Of Runway) = c66196d167ec480b5a0ee30c3b1a39dc1.Runways.OrderBy(Function(r) r.Id).ToList()
+                                    Dim lstRunways As List(Of Runway) = mBaseDb.Runways.OrderBy(Function(r) r.Id).ToList()
                                     iNextRunway = lstRunways.Last.Id + 1
                                     lstRunways.Clear()
 
-                                    Dim lstILSs As List(Of ILS) = c66196d167ec480b5a0ee30c3b1a39dc1.ILSs.OrderBy(Function(il) il.Id).ToList()
+                                    Dim lstILSs As List(Of ILS) = mBaseDb.ILSs.OrderBy(Function(il) il.Id).ToList()
                                     iNextILS = lstILSs.Last.Id + 1
                                     lstILSs.Clear()
 

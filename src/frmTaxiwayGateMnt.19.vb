@@ -31,7 +31,7 @@ Partial Public Class frmTaxiwayGateMnt
                 ' reports.
                 Dim reportInterval As Integer = CInt(ce791439f2931faf3e0184817fb84c039 / 100R)
                 If reportInterval = 0 Then reportInterval = ce791439f2931faf3e0184817fb84c039
-                Dim connectionString = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection _
+                Dim connectionString = mBaseDb.Database.Connection _
         .ConnectionString
                 Dim newLinks As New List(Of TaxiPathTaxiPoint)
                 ' Ids are set here in memory, not by the database, so link rows can name them
@@ -39,9 +39,9 @@ Partial Public Class frmTaxiwayGateMnt
                 ' above their highest Id avoids collisions.
                 If (c0a119b8acaa1027b8ede985f4508b7b1 = 0) Then
                     c0a119b8acaa1027b8ede985f4508b7b1 =
-            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
+            mBaseDb.TaxiPaths.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
                     c305cefd8fe77633ded7c67c7b65da3c8 =
-            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
+            mBaseDb.TaxiPoints.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
                 End If
                 ' With an empty table LastOrDefault gives 0, and this step plus the one before
                 ' each use makes the first new path Id 2.
@@ -201,8 +201,8 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
         ' A failed read was shown to the user by the worker; it is not reported as completed.
         If e.Error IsNot Nothing Then Exit Sub
-        c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
-        Dim savedCount As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+        mBaseDb.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
+        Dim savedCount As Integer = mBaseDb.SaveChanges()
         Dim result As MsgBoxResult = MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
         HideGates()
         If CurAirport IsNot Nothing Then

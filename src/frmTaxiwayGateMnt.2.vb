@@ -24,8 +24,8 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Each context tracks only the entities it loaded, so base and dynamic records must be saved
     ''' through their own context.
     ''' </summary>
-    Friend c66196d167ec480b5a0ee30c3b1a39dc1 As P2ADataModelContainer = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
-    Private c3aabf4c203b7d61c897eab45139300c5 As P2ADataModelContainer = New P2ADataModelContainer(FlightData.DynoDB_Connectionstring)
+    Friend mBaseDb As P2ADataModelContainer = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+    Private mDynoDb As P2ADataModelContainer = New P2ADataModelContainer(FlightData.DynoDB_Connectionstring)
 
     Private c2124a88a5b9ac1eb74af90f7d2e22b84() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Brown, Drawing.Color.Red, Drawing.Color.Green, Drawing.Color.Gold, Drawing.Color.Purple,
         Drawing.Color.Coral, Drawing.Color.Cyan}

@@ -87,14 +87,14 @@ Partial Public Class frmTaxiwayGateMnt
             If tabsMain.SelectedTab Is tabImportScenery Then
                 ' Before the import tab is used, pending changes are either saved or rolled back,
                 ' so the context holds no changes.
-                If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
+                If mBaseDb.ChangeTracker.HasChanges() Then
                     SetCursor(Cursors.WaitCursor, Me)
                     If MsgBox("There are unsaved changes. Save them before importing scenery?", MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground + CType(&H40000, MsgBoxStyle), "Taxiway and Gate Maintenance") = MsgBoxResult.Yes Then
                         ' If SaveChanges throws, the cursor reset below is skipped and the wait
                         ' cursor stays.
-                        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                        mBaseDb.SaveChanges()
                     Else
-                        FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
+                        FlightData.RollBackChanges(mBaseDb)
                     End If
                     SetCursor(Cursors.Default, Me)
                 End If

@@ -76,7 +76,7 @@ Partial Public Class frmTaxiwayGateMnt
             Dim lCurrentAirport As Airport
             ' The code is upper-cased for the lookup. Paths and their points are loaded with the
             ' airport so new points can be matched against existing ones.
-            lCurrentAirport = (From c As Airport In c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Include("TaxiPaths").Include("TaxiPaths.TaxiPoints") Where c.ICAO_Code = sIcao.ToUpper Select c).FirstOrDefault
+            lCurrentAirport = (From c As Airport In mBaseDb.Airports.Include("TaxiPaths").Include("TaxiPaths.TaxiPoints") Where c.ICAO_Code = sIcao.ToUpper Select c).FirstOrDefault
 
             If lCurrentAirport Is Nothing Then
                 Dim lImportAirportButtonClicked As MsgBoxResult = MsgBox("Airport record could not be found in the database." & vbCrLf & vbCrLf & "Unable to IMPORT saved Airport File " & ImportFile, MsgBoxStyle.MsgBoxSetForeground)
@@ -184,7 +184,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         Try
 
-            lGates = (From g As Gate In c66196d167ec480b5a0ee30c3b1a39dc1.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
+            lGates = (From g As Gate In mBaseDb.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
 
             ' False means an existing file is truncated, not appended to.
             lGateDataFile = New StreamWriter(ImportFile, False)
@@ -272,7 +272,7 @@ Partial Public Class frmTaxiwayGateMnt
         Try
             Dim lCurrentAirport As Airport
             ' Gates are loaded with the airport so that new gates join the existing collection.
-            lCurrentAirport = (From c As Airport In c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Include("Gates") Where c.ICAO_Code = sIcao.ToUpper Select c).FirstOrDefault
+            lCurrentAirport = (From c As Airport In mBaseDb.Airports.Include("Gates") Where c.ICAO_Code = sIcao.ToUpper Select c).FirstOrDefault
 
             If lCurrentAirport Is Nothing Then
                 MsgBox("Airport record could not be found in the database." & vbCrLf & vbCrLf & "Unable to IMPORT saved Airport File " & ImportFile, MsgBoxStyle.MsgBoxSetForeground)

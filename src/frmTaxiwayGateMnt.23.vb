@@ -43,9 +43,9 @@ Partial Public Class frmTaxiwayGateMnt
             gTaxiMntImportInProgress = False
 
             'Changes are not saved at this point!
-            Dim rowsaffected = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand("DELETE FROM Gate WHERE AircraftType IS NULL AND Id IN (Select Min(Id) FROM Gate GROUP BY Position, AirportID, Name, Type, SignCode, SignName, PushBack, PlashedSnowDepth, FloodDepth, Width, Radius, Height, AircraftType, SpecificPlane, PltFullName, PltTitle, PltNbr)")
+            Dim rowsaffected = mBaseDb.Database.ExecuteSqlCommand("DELETE FROM Gate WHERE AircraftType IS NULL AND Id IN (Select Min(Id) FROM Gate GROUP BY Position, AirportID, Name, Type, SignCode, SignName, PushBack, PlashedSnowDepth, FloodDepth, Width, Radius, Height, AircraftType, SpecificPlane, PltFullName, PltTitle, PltNbr)")
             ' This writes all pending context changes, including the gates added in DoWork.
-            Dim shitload = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+            Dim shitload = mBaseDb.SaveChanges()
             Dim p = MsgBox("Gate Processing Completed." & vbCr & "Switching to map for verification.", 0 + 65536 + 262144, vbNullString)
             Call RefreshGMap()
             If Not CurAirport Is Nothing Then

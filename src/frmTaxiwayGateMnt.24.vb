@@ -120,14 +120,14 @@ Partial Public Class frmTaxiwayGateMnt
                     If tpt.TaxiPaths.Count < 2 Then
                         bsTaxiPoints.Remove(tpt)
                         CurAirport.TaxiPoints.Remove(tpt)
-                        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Remove(tpt)
+                        mBaseDb.TaxiPoints.Remove(tpt)
                     Else
                         tpt.TaxiPaths.Remove(path)
                     End If
                 Next
                 bsTaxiPaths.Remove(path)
                 CurAirport.TaxiPaths.Remove(path)
-                c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Remove(path)
+                mBaseDb.TaxiPaths.Remove(path)
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.EndEdit()
                 MouseHasEnteredARoute = Nothing
@@ -169,11 +169,11 @@ Partial Public Class frmTaxiwayGateMnt
                         Next
                         bsTaxiPaths.Remove(firstPath)
                         CurAirport.TaxiPaths.Remove(firstPath)
-                        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Remove(firstPath)
+                        mBaseDb.TaxiPaths.Remove(firstPath)
                     End If
                     bsTaxiPoints.Remove(tpt)
                     CurAirport.TaxiPoints.Remove(tpt)
-                    c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Remove(tpt)
+                    mBaseDb.TaxiPoints.Remove(tpt)
                     ' Drops the stored point when it is the one just deleted, matched by Id rather
                     ' than by reference.
                     If c759f841ca1ec7163929a01c530af9a74 IsNot Nothing Then
@@ -184,7 +184,7 @@ Partial Public Class frmTaxiwayGateMnt
                 End If
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.EndEdit()
-                c66196d167ec480b5a0ee30c3b1a39dc1.SaveChangesAsync()
+                mBaseDb.SaveChangesAsync()
                 MouseHasEnteredAMarker = Nothing
                 StartTaxiPath = False
                 ce70a851d766b9a9ef6a80468c56c05b6 = False

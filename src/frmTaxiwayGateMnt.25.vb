@@ -139,7 +139,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub btnAddCtlr_Click(sender As Object, e As EventArgs) Handles btnAddCtlr.Click
         If CurAirport IsNot Nothing Then
             ' Created by the context, as the controllers listed from the database are.
-            Dim newCtlr As ATCController = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.Create()
+            Dim newCtlr As ATCController = mBaseDb.ATCControllers.Create()
             With newCtlr
                 .Airport = CurAirport
                 ' The user-defined controllers are kept and found by the airport's code.

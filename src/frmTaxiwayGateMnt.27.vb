@@ -142,8 +142,8 @@ Partial Public Class frmTaxiwayGateMnt
     ''' the new ones. Nothing is written until SaveChanges.
     ''' </summary>
     Private Sub RemoveExistingAircraftGroundPoints(sIcao As String)
-        Dim oldGates = (From g In c66196d167ec480b5a0ee30c3b1a39dc1.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
-        c66196d167ec480b5a0ee30c3b1a39dc1.Gates.RemoveRange(oldGates)
+        Dim oldGates = (From g In mBaseDb.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
+        mBaseDb.Gates.RemoveRange(oldGates)
     End Sub
 
 #End Region
@@ -158,8 +158,8 @@ Partial Public Class frmTaxiwayGateMnt
     ''' </summary>
     Private Sub SetUndoPoint(sIcao As String)
         mUndoAirportIcao = sIcao
-        If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+        If mBaseDb.ChangeTracker.HasChanges() Then
+            mBaseDb.SaveChanges()
         End If
     End Sub
 
@@ -171,7 +171,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Discards every change not yet saved and shows the airport as stored.
     ''' </summary>
     Private Sub UndoChanges()
-        FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
+        FlightData.RollBackChanges(mBaseDb)
         Dim sIcao As String = mUndoAirportIcao
         If String.IsNullOrEmpty(sIcao) AndAlso CurAirport IsNot Nothing Then sIcao = CurAirport.ICAO_Code
         If Not String.IsNullOrEmpty(sIcao) Then
@@ -194,7 +194,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Function SaveTaxiwayPaths(sIcao As String, ImportFile As String) As Boolean
         If String.IsNullOrEmpty(ImportFile) Then Return False
         Try
-            Dim lPaths As List(Of TaxiPath) = (From p As TaxiPath In c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Include("TaxiPoints")
+            Dim lPaths As List(Of TaxiPath) = (From p As TaxiPath In mBaseDb.TaxiPaths.Include("TaxiPoints")
                                                Where p.Airport.ICAO_Code = sIcao Select p).ToList
             Dim lSerializablePaths As New List(Of SerializablePath)
             For Each lPath As TaxiPath In lPaths
@@ -219,7 +219,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Function ExportAllGatesCSV(sIcao As String, ExportFile As String) As Boolean
         If String.IsNullOrEmpty(ExportFile) Then Return False
         Try
-            Dim lGates As List(Of Gate) = (From g As Gate In c66196d167ec480b5a0ee30c3b1a39dc1.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
+            Dim lGates As List(Of Gate) = (From g As Gate In mBaseDb.Gates Where g.Airport.ICAO_Code = sIcao Select g).ToList
             Dim lLines As New List(Of String)
             For Each lGate As Gate In lGates
                 Dim fields As New List(Of String) From {

@@ -250,28 +250,28 @@ Partial Public Class frmTaxiwayGateMnt
         Dim bDbOpenedLocal As Boolean = False
         ' The connection is opened here so the deletes share it, and it is closed only if it was
         ' opened here.
-        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+        If mBaseDb.Database.Connection.State <> ConnectionState.Open Then
+            mBaseDb.Database.Connection.Open()
             bDbOpenedLocal = True
         End If
         ' User-modified airports are read into memory before the Airports table is emptied below.
         If Not cd644e3483e9c491eb520d1c4c9186a79 Then
-            c943fa7e689eb2f967f32db4cad961e73 = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports Where a.UserModified = True).ToList
+            c943fa7e689eb2f967f32db4cad961e73 = (From a In mBaseDb.Airports Where a.UserModified = True).ToList
         End If
 
         Try
             ' The timeout is 180 seconds, for deletes over whole tables.
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.CommandTimeout = 180
+            mBaseDb.Database.CommandTimeout = 180
             ' Boundary points and taxiways are deleted before airports. This also removes every
             ' center airspace boundary point.
             Dim commandText As String = "DELETE FROM dbo.BoundaryPoints;"
-            Dim r1 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            Dim r1 = mBaseDb.Database.ExecuteSqlCommand(commandText)
             commandText = "delete from dbo.Taxiways"
-            Dim r2 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            Dim r2 = mBaseDb.Database.ExecuteSqlCommand(commandText)
             commandText = "DELETE FROM dbo.Airports"
-            Dim r3 = c66196d167ec480b5a0ee30c3b1a39dc1.Database.ExecuteSqlCommand(commandText)
+            Dim r3 = mBaseDb.Database.ExecuteSqlCommand(commandText)
             If bDbOpenedLocal Then
-                c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
+                mBaseDb.Database.Connection.Close()
             End If
         Catch ex As Exception
             ' On a failed delete the import stops here and the load below is skipped.

@@ -84,8 +84,8 @@ Partial Public Class frmTaxiwayGateMnt
             If CurAirport IsNot Nothing Then
                 cur_icao = CurAirport.ICAO_Code
             End If
-            c66196d167ec480b5a0ee30c3b1a39dc1.Dispose()
-            c66196d167ec480b5a0ee30c3b1a39dc1 = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+            mBaseDb.Dispose()
+            mBaseDb = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
 
             If Not String.IsNullOrEmpty(cur_icao) Then
                 CurAirport = FetchAptFromSQL(cur_icao)
@@ -220,7 +220,7 @@ Partial Public Class frmTaxiwayGateMnt
 
 
             ' The save-or-discard prompt is skipped when the form is being reopened.
-            If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges AndAlso
+            If mBaseDb.ChangeTracker.HasChanges AndAlso
                     Not gTaxiMntReopen Then
                 ' The dialog result is OK whenever there were changes, whether the user saves or
                 ' discards them.
@@ -230,9 +230,9 @@ Partial Public Class frmTaxiwayGateMnt
                 If MsgBox(My.Resources.frmMainYourModifyTaxiDB,
                           MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground + CType(&H40000, MsgBoxStyle),
                           My.Resources.MsgBoxCaptionUserInput) = MsgBoxResult.Yes Then
-                    c66196d167ec480b5a0ee30c3b1a39dc1.SaveChangesAsync()
+                    mBaseDb.SaveChangesAsync()
                 Else
-                    FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
+                    FlightData.RollBackChanges(mBaseDb)
                 End If
                 SetCursor(Cursors.Default, Me)
             End If
@@ -296,7 +296,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' ToList takes a snapshot, so airports marked modified later do not appear until the form
         ' loads again.
-        bsModifiedAirports.DataSource = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
+        bsModifiedAirports.DataSource = (From a In mBaseDb.Airports
                                  Order By a.ICAO_Code
                                  Where a.UserModified = True
                                  Select a).ToList
@@ -363,7 +363,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' Returns Nothing when no airport has this code. Assigning that to CurAirport resets the
         ' form.
-        FetchAptFromSQL = (From a In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
+        FetchAptFromSQL = (From a In mBaseDb.Airports
                            Where a.ICAO_Code = ICAO
                            Select a).FirstOrDefault
 

@@ -69,7 +69,7 @@ Partial Public Class frmTaxiwayGateMnt
         bsARTCCtlrs.EndEdit()
         Cursor = Cursors.WaitCursor
         Try
-            c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+            mBaseDb.SaveChanges()
         Finally
             Cursor = Cursors.Default
         End Try
@@ -91,7 +91,7 @@ Partial Public Class frmTaxiwayGateMnt
         If cur IsNot Nothing Then
             ctlrs = New List(Of ATCController) From {cur}
         Else
-            ctlrs = c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.Where(Function(c) c.Type = ATCControllerType.Center AndAlso c.Airspaces.Count > 0).ToList
+            ctlrs = mBaseDb.ATCControllers.Where(Function(c) c.Type = ATCControllerType.Center AndAlso c.Airspaces.Count > 0).ToList
         End If
         ShowControllerAirspaces(ctlrs)
     End Sub

@@ -37,7 +37,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If RestoreTaxiwayGates(selectedAirportFolder, importPath) Then
                     ' Changes are committed only after the import reports success. The grids and
                     ' map are refreshed after the save, so they show the saved data.
-                    Dim count As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                    Dim count As Integer = mBaseDb.SaveChanges()
                     Dim msg As MsgBoxResult = MsgBox(My.Resources.msgGatesImportCompleteFrom & selectedAirportFolder, MsgBoxTopMost)
                     RefreshCurAirport()
                     RefreshMap()
@@ -55,7 +55,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Exit Sub
                 End If
                 If RestoreTaxiwayPaths(selectedAirportFolder, importPath) Then
-                    Dim count As Integer = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                    Dim count As Integer = mBaseDb.SaveChanges()
                     Dim msg As MsgBoxResult = MsgBox(My.Resources.msgTaxiwaysImportCompleteFrom & selectedAirportFolder, MsgBoxTopMost)
                     RefreshCurAirport()
                     RefreshMap()

@@ -63,7 +63,7 @@ Partial Public Class frmTaxiwayGateMnt
                 iModulo = miRecsScanned / 100
                 If iModulo = 0 Then iModulo = miRecsScanned
 
-                Dim connectionString As String = c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.ConnectionString
+                Dim connectionString As String = mBaseDb.Database.Connection.ConnectionString
 
                 miRecsProcessed = 0
                 bw.ReportProgress(0)
@@ -305,7 +305,7 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
         ' This deletes the old rows. Errors in the import are only traced, so this still runs and
         ' removes them even when no new rows were inserted.
-        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+        mBaseDb.SaveChanges()
         MsgBox("TaxiWay Import Complete.  You will need to review the data.  Specifically, zooming in or out within the MAP tab will reposition the taxiways.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
         MakeAllPaths()
         cba97596e57f25e06bc0b1db54d5b544d()
@@ -328,8 +328,8 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub c446123eec3733e7aa8eae29af83c9ee5(sender As Object, e As DoWorkEventArgs) Handles bkgwkrReadAptTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim connectionOpened As Boolean = False
-        If c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.State <> ConnectionState.Open Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Open()
+        If mBaseDb.Database.Connection.State <> ConnectionState.Open Then
+            mBaseDb.Database.Connection.Open()
             connectionOpened = True
         End If
 
@@ -364,23 +364,23 @@ Partial Public Class frmTaxiwayGateMnt
         ' deleted when SaveChanges runs in the completed handler, after the new rows are already
         ' bulk inserted.
         Dim oldPoints As IQueryable(Of TaxiPoint) = From pointRow In _
-        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints
+        mBaseDb.TaxiPoints
                                                                            Where (pointRow.Airport.ICAO_Code _
         = CurAirport.ICAO_Code)
                                                                            Select pointRow
-        Dim removedPoints = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.RemoveRange(oldPoints)
+        Dim removedPoints = mBaseDb.TaxiPoints.RemoveRange(oldPoints)
 
         Dim oldPaths As IQueryable(Of TaxiPath) = From pathRow In _
-        c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths
+        mBaseDb.TaxiPaths
                                                                            Where (pathRow.Airport.ICAO_Code _
         = CurAirport.ICAO_Code)
                                                                            Select pathRow
-        Dim removedPaths = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.RemoveRange(oldPaths)
+        Dim removedPaths = mBaseDb.TaxiPaths.RemoveRange(oldPaths)
 
         ' The connection is closed only if it was opened above. BulkInsert receives just the
         ' connection string.
         If connectionOpened Then
-            c66196d167ec480b5a0ee30c3b1a39dc1.Database.Connection.Close()
+            mBaseDb.Database.Connection.Close()
         End If
         Dim worker =
             DirectCast(sender, BackgroundWorker)
@@ -493,7 +493,7 @@ Partial Public Class frmTaxiwayGateMnt
                     ' until RunWorkerCompleted saves.
                     RemoveExistingAircraftGroundPoints(actv_sICAO)
                     For Each tmpGate As Gate In lstGates
-                        c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Add(tmpGate)
+                        mBaseDb.Gates.Add(tmpGate)
                     Next
                     mnGatesProcessed = lstGates.Count
                     actv_BWObj.ReportProgress(100)
@@ -534,7 +534,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' 3, 5, 8 and 10. With a step below 1 every remainder is 0, so it fires on every
             ' entry.
             If (mnGatesProcessed Mod taxiwayProgress) < 1 Then
-                Dim gtsSaved = c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                Dim gtsSaved = mBaseDb.SaveChanges()
                 ' The Double is rounded to Integer on the way in. With a step of 2.5, entry 3
                 ' reports 1 and entry 250 reports 100.
                 actv_bwLayout.ReportProgress(mnGatesProcessed / taxiwayProgress)

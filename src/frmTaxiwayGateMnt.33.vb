@@ -58,7 +58,7 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
         If mXPImportDb IsNot Nothing Then
             mXPImportDb.SaveChanges()
-            c66196d167ec480b5a0ee30c3b1a39dc1 = mXPImportDb
+            mBaseDb = mXPImportDb
             mXPImportDb = Nothing
         End If
         MsgBox("X-Plane import completed: " & mXPAirportsProcessed & " airports." & vbCr & "Switching to map for verification.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "X-Plane Import")

@@ -162,12 +162,12 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Pending edits are saved or rolled back before another airport is loaded, so they
                 ' are not left in the context. A failure here is only traced, and the new airport
                 ' still loads.
-                If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
+                If mBaseDb.ChangeTracker.HasChanges() Then
                     SetCursor(Cursors.WaitCursor, Me)
                     If MsgBox("Have changes - save first?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Unsaved Changes") = vbYes Then
-                        c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                        mBaseDb.SaveChanges()
                     Else
-                        FlightData.RollBackChanges(c66196d167ec480b5a0ee30c3b1a39dc1)
+                        FlightData.RollBackChanges(mBaseDb)
                     End If
                     SetCursor(Cursors.Default, Me)
                 End If
@@ -285,8 +285,8 @@ Partial Public Class frmTaxiwayGateMnt
                         newAp.Gates.Add(newGt)
                     Next
 
-                    Me.c66196d167ec480b5a0ee30c3b1a39dc1.Airports.Add(newAp)
-                    c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+                    Me.mBaseDb.Airports.Add(newAp)
+                    mBaseDb.SaveChanges()
                     Me.CurAirport = FetchAptFromSQL(Me.txtICAO.Text)
                 End If
 
@@ -354,10 +354,10 @@ Partial Public Class frmTaxiwayGateMnt
             End If
         End If
 
-        If c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges() Then
+        If mBaseDb.ChangeTracker.HasChanges() Then
             ' The airport is marked modified in the same save, so it is listed below.
             If CurAirport IsNot Nothing Then CurAirport.UserModified = True
-            c66196d167ec480b5a0ee30c3b1a39dc1.SaveChanges()
+            mBaseDb.SaveChanges()
 
             If CurAirport IsNot Nothing Then
                 Dim a = FlightData.GetAirport(CurAirport.ICAO_Code)
@@ -378,7 +378,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' Clearing the DataSource first forces the list box to rebind to the new query result.
             Me.bsModifiedAirports.DataSource = Nothing
             Me.bsModifiedAirports.DataSource =
-                (From ap In c66196d167ec480b5a0ee30c3b1a39dc1.Airports
+                (From ap In mBaseDb.Airports
                  Order By ap.ICAO_Code
                  Where ap.UserModified = True
                  Select ap).ToList

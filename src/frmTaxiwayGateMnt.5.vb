@@ -211,7 +211,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
     Private Function AddMyGate(gP As GeoPoint) As Gate
         ' Created by the context, as its gates in bsGates are.
-        Dim newGate As Gate = c66196d167ec480b5a0ee30c3b1a39dc1.Gates.Create()
+        Dim newGate As Gate = mBaseDb.Gates.Create()
         With newGate
             .GateName = "New Gate"
             .Position = gP

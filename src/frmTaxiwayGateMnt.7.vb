@@ -352,7 +352,7 @@ Partial Public Class frmTaxiwayGateMnt
             tp.TaxiPaths.Add(mcurrentTaxiPath)
         Else
             ' create a new taxiPoint
-            Dim tp As TaxiPoint = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Create()
+            Dim tp As TaxiPoint = mBaseDb.TaxiPoints.Create()
             With tp
                 .Airport = CurAirport
                 .Position = New GeoPoint() With {.GMapPoint = GMap1PosPrev}

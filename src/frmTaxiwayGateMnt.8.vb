@@ -28,7 +28,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' </summary>
     Private Function AddNewTaxiPoint(ByVal curPath As TaxiPath, ByVal gPos As GeoPoint, ByVal _TaxiPointType As TaxiPointType) As TaxiPoint
         ' Creating a new point in the middle of selected path
-        Dim newPoint As TaxiPoint = c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Create()
+        Dim newPoint As TaxiPoint = mBaseDb.TaxiPoints.Create()
         newPoint.Airport = CurAirport
         newPoint.Position = gPos
         newPoint.Reverse = False
@@ -108,7 +108,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If tp.TaxiPaths.Count < 2 Then
                     bsTaxiPoints.Remove(tp)
                     CurAirport.TaxiPoints.Remove(tp)
-                    c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPoints.Remove(tp)
+                    mBaseDb.TaxiPoints.Remove(tp)
                 Else
                     tp.TaxiPaths.Remove(SelPath)
                 End If
@@ -116,7 +116,7 @@ Partial Public Class frmTaxiwayGateMnt
 
             bsTaxiPaths.Remove(SelPath)
             CurAirport.TaxiPaths.Remove(SelPath)
-            c66196d167ec480b5a0ee30c3b1a39dc1.TaxiPaths.Remove(SelPath)
+            mBaseDb.TaxiPaths.Remove(SelPath)
 
             bsTaxiPoints.EndEdit()
             bsTaxiPaths.EndEdit()

@@ -102,7 +102,7 @@ Public Class TaxiwayEditTests
                     Using f = OpenTyped("KOAK")
                         f.AddGateToolStripMenuItem.PerformClick()
                         f.btnSaveTaxiway.PerformClick()
-                        Assert.False(f.c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges())
+                        Assert.False(f.mBaseDb.ChangeTracker.HasChanges())
                     End Using
                 Finally
                     SetOaklandControllersAirport(2)
@@ -128,7 +128,7 @@ Public Class TaxiwayEditTests
                         f.btnAddCtlr.PerformClick()
                         Assert.Equal(7, f.bsAptCtlrs.Count)
                         f.btnSaveCtlrs.PerformClick()
-                        Assert.False(f.c66196d167ec480b5a0ee30c3b1a39dc1.ChangeTracker.HasChanges())
+                        Assert.False(f.mBaseDb.ChangeTracker.HasChanges())
                     End Using
                     Dim lines = IO.File.ReadAllLines(file)
                     Assert.Equal(7, lines.Count(Function(l) l.StartsWith("KOAK,")))

@@ -193,7 +193,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Dim asp = a.Airspaces(0)
                 ' ToList loads all controllers, and the Where then runs in memory against the first
                 ' airspace.
-                bsARTCCtlrs.DataSource = (From b In c66196d167ec480b5a0ee30c3b1a39dc1.ATCControllers.ToList
+                bsARTCCtlrs.DataSource = (From b In mBaseDb.ATCControllers.ToList
                                          Where b.Airspaces.Contains(asp)).Select(Function(f) f).ToList
                 dgvARTCCCtlrs.DataSource = bsARTCCtlrs
                 bsARTCCtlrs.ResetBindings(False)
