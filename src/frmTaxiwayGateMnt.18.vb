@@ -107,7 +107,7 @@ Partial Public Class frmTaxiwayGateMnt
                             lstAirportPoints = (From tp In lstAllPoints Where tp.Airport_Id = currentAirport.Id Select tp).ToList()
                         Else
 
-                            If c188a83f9a7a3bc6e475c5163dadf2324 Then
+                            If mImportMkRWNewAirports Then
 
                                 ' A new airport id is the highest existing id plus the new
                                 ' airports so far plus one. For example, with highest id 500 and
@@ -195,9 +195,9 @@ Partial Public Class frmTaxiwayGateMnt
 
 
                             ' Airports flagged UserModified are skipped unless the flag in
-                            ' cd644e3483e9c491eb520d1c4c9186a79 is set. A null UserModified counts
+                            ' mOverwriteTaxiwaysAtModifiedAirports is set. A null UserModified counts
                             ' as not modified.
-                            If Not currentAirport.UserModified.HasValue OrElse Not currentAirport.UserModified OrElse cd644e3483e9c491eb520d1c4c9186a79 Then
+                            If Not currentAirport.UserModified.HasValue OrElse Not currentAirport.UserModified OrElse mOverwriteTaxiwaysAtModifiedAirports Then
 
                                 Dim strRunway As String = fields(1)
 

@@ -10,10 +10,10 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private c3f24f64882024f9932bc3e585ffb5fae As New GeoPoint
 
-    Private c9c908feb411aeaf92c4fa60ad4373dd5 As Boolean = False
-    Private cd644e3483e9c491eb520d1c4c9186a79 As Boolean = False
-    Private ca4869448479313116f9031731479578e As Boolean = False
-    Private c188a83f9a7a3bc6e475c5163dadf2324 As Boolean = False
+    Private mOverwriteGatesAtModifiedAirports As Boolean = False
+    Private mOverwriteTaxiwaysAtModifiedAirports As Boolean = False
+    Private mMarkAirportsAsUnmodified As Boolean = False
+    Private mImportMkRWNewAirports As Boolean = False
     ''' <summary>
     ''' One instance per form, because Random objects created in quick succession on .NET Framework
     ''' share a time-based seed and repeat values.

@@ -47,7 +47,7 @@ Partial Public Class frmTaxiwayGateMnt
         c8e17e7d602d88266333b8f4caa9f5bad = 0
         worker.ReportProgress(0)
         Dim xmlFile As String = MaxFolder & MakeRwysXMLFileName
-        If Not c188a83f9a7a3bc6e475c5163dadf2324 OrElse Not File.Exists(xmlFile) Then Exit Sub
+        If Not mImportMkRWNewAirports OrElse Not File.Exists(xmlFile) Then Exit Sub
         ' A context of its own, as the X-Plane imports have (frmTaxiwayGateMnt.33.vb).
         Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
             Dim known As New HashSet(Of String)(db.Airports.Select(Function(a) a.ICAO_Code).ToList)
@@ -255,7 +255,7 @@ Partial Public Class frmTaxiwayGateMnt
             bDbOpenedLocal = True
         End If
         ' User-modified airports are read into memory before the Airports table is emptied below.
-        If Not cd644e3483e9c491eb520d1c4c9186a79 Then
+        If Not mOverwriteTaxiwaysAtModifiedAirports Then
             c943fa7e689eb2f967f32db4cad961e73 = (From a In mBaseDb.Airports Where a.UserModified = True).ToList
         End If
 
@@ -281,7 +281,7 @@ Partial Public Class frmTaxiwayGateMnt
         End Try
 
         loadTaxiDatabase(worker)
-        If cd644e3483e9c491eb520d1c4c9186a79 Then
+        If mOverwriteTaxiwaysAtModifiedAirports Then
             loadAirportsInDatabase(worker)
         End If
 

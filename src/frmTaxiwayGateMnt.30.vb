@@ -119,22 +119,22 @@ Partial Public Class frmTaxiwayGateMnt
     ' Kept under the keys the form's Load reads them with, and set in the flags the importers read.
 
     Private Sub chkOverwriteGatesAtModifiedAirports_CheckedChanged(sender As Object, e As EventArgs) Handles chkOverwriteGatesAtModifiedAirports.CheckedChanged
-        c9c908feb411aeaf92c4fa60ad4373dd5 = chkOverwriteGatesAtModifiedAirports.Checked
+        mOverwriteGatesAtModifiedAirports = chkOverwriteGatesAtModifiedAirports.Checked
         gAppDataMgr.SetBooleanValue(gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "OverwriteGatesAtModifiedAirports", chkOverwriteGatesAtModifiedAirports.Checked, True)
     End Sub
 
     Private Sub chkOverwriteTaxiwaysAtModifiedAirports_CheckedChanged(sender As Object, e As EventArgs) Handles chkOverwriteTaxiwaysAtModifiedAirports.CheckedChanged
-        cd644e3483e9c491eb520d1c4c9186a79 = chkOverwriteTaxiwaysAtModifiedAirports.Checked
+        mOverwriteTaxiwaysAtModifiedAirports = chkOverwriteTaxiwaysAtModifiedAirports.Checked
         gAppDataMgr.SetBooleanValue(gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "OverwriteTaxiwaysAtModifiedAirports", chkOverwriteTaxiwaysAtModifiedAirports.Checked, True)
     End Sub
 
     Private Sub chkMarkAirportsAsUnmodified_CheckedChanged(sender As Object, e As EventArgs) Handles chkMarkAirportsAsUnmodified.CheckedChanged
-        ca4869448479313116f9031731479578e = chkMarkAirportsAsUnmodified.Checked
+        mMarkAirportsAsUnmodified = chkMarkAirportsAsUnmodified.Checked
         gAppDataMgr.SetBooleanValue(gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "MarkAirportsAsUnmodified", chkMarkAirportsAsUnmodified.Checked, True)
     End Sub
 
     Private Sub chkImportMkRWNewAirports_CheckedChanged(sender As Object, e As EventArgs) Handles chkImportMkRWNewAirports.CheckedChanged
-        c188a83f9a7a3bc6e475c5163dadf2324 = chkImportMkRWNewAirports.Checked
+        mImportMkRWNewAirports = chkImportMkRWNewAirports.Checked
         gAppDataMgr.SetBooleanValue(gAppDataMgrSubKeyApp & gQSep & "TaxiwayGateMnt" & gQSep & "ImportMkRWNewAirports", chkImportMkRWNewAirports.Checked, True)
     End Sub
 

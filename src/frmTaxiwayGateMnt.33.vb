@@ -134,7 +134,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' </summary>
     Private Sub ImportXPAirport(db As P2ADataModelContainer, apt As Airport, rows As List(Of String()), taxiways As Boolean)
         Dim modified As Boolean = apt.UserModified.GetValueOrDefault
-        If taxiways AndAlso (Not modified OrElse cd644e3483e9c491eb520d1c4c9186a79) Then
+        If taxiways AndAlso (Not modified OrElse mOverwriteTaxiwaysAtModifiedAirports) Then
             ' The paths come with their points, so that their links are deleted with them.
             db.TaxiPaths.RemoveRange(db.TaxiPaths.Include("TaxiPoints").Where(Function(p) p.Airport_Id = apt.Id).ToList)
             db.TaxiPoints.RemoveRange(db.TaxiPoints.Where(Function(p) p.Airport_Id = apt.Id).ToList)
@@ -154,7 +154,7 @@ Partial Public Class frmTaxiwayGateMnt
                 db.TaxiPaths.Add(path)
             Next
         End If
-        If Not modified OrElse c9c908feb411aeaf92c4fa60ad4373dd5 Then
+        If Not modified OrElse mOverwriteGatesAtModifiedAirports Then
             db.Gates.RemoveRange(db.Gates.Where(Function(g) g.Airport_Id = apt.Id).ToList)
             ' 1300 lat lon heading kind aircraft name, or 15 lat lon heading name: a startup location.
             For Each f In rows.Where(Function(r) (r(0) = "1300" AndAlso r.Length > 5) OrElse (r(0) = "15" AndAlso r.Length > 3))
@@ -163,7 +163,7 @@ Partial Public Class frmTaxiwayGateMnt
                     .Name = String.Join(" ", f.Skip(If(startup, 6, 4))), .Type = If(startup, XPGateType(f(4), f(5)), ParkingAreaType.Ramp_GA)})
             Next
         End If
-        If ca4869448479313116f9031731479578e Then apt.UserModified = False
+        If mMarkAirportsAsUnmodified Then apt.UserModified = False
     End Sub
 
     Private Shared Function XPPosition(f As String()) As GeoPoint
