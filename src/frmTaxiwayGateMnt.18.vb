@@ -306,10 +306,10 @@ Partial Public Class frmTaxiwayGateMnt
                                 ' Ids are assigned here by counters, not by the database. The link
                                 ' rows reference these ids directly, so they must exist before the
                                 ' bulk insert.
-                                c0a119b8acaa1027b8ede985f4508b7b1 += 1
+                                mLastTaxiPathId += 1
 
                                 Dim newPath As New TaxiPath With {
-                                    .Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                                    .Id = mLastTaxiPathId,
                                     .Airport_Id = iAirportId,
                                     .Name = strRunway,
                                     .Type = TaxiPathType.Runway
@@ -335,10 +335,10 @@ Partial Public Class frmTaxiwayGateMnt
 
                                 Dim geoPosition As New GeoPoint(sngLatitude, sngLongitude)
 
-                                c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                                mLastTaxiPointId += 1
 
                                 Dim startPoint As New TaxiPoint With {
-                                    .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                                    .Id = mLastTaxiPointId,
                                     .Airport_Id = iAirportId,
                                     .Position = geoPosition,
                                     .Name = strRunway,
@@ -351,7 +351,7 @@ Partial Public Class frmTaxiwayGateMnt
                                 lstAirportPoints.Add(startPoint)
 
                                 Dim startLink As New TaxiPathTaxiPoint With {
-                                    .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                                    .TaxiPaths_Id = mLastTaxiPathId,
                                     .TaxiPoints_Id = startPoint.Id
                         }
 
@@ -376,10 +376,10 @@ Partial Public Class frmTaxiwayGateMnt
                                 If foundPoint IsNot Nothing Then
                                     endPoint = foundPoint
                                 Else
-                                    c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                                    mLastTaxiPointId += 1
 
                                     endPoint = New TaxiPoint With {
-                                    .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                                    .Id = mLastTaxiPointId,
                                     .Airport_Id = iAirportId,
                                     .Position = geoPosition,
                                     .Name = strRunway,
@@ -398,7 +398,7 @@ Partial Public Class frmTaxiwayGateMnt
                                 ' --------------------------------------------------
                                 If startPoint.Id <> endPoint.Id Then
                                     Dim endLink As New TaxiPathTaxiPoint With {
-                                    .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                                    .TaxiPaths_Id = mLastTaxiPathId,
                                     .TaxiPoints_Id = endPoint.Id
                                 }
 

@@ -37,16 +37,16 @@ Partial Public Class frmTaxiwayGateMnt
                 ' Ids are set here in memory, not by the database, so link rows can name them
                 ' before anything is inserted. The old rows still exist at this point, so starting
                 ' above their highest Id avoids collisions.
-                If (c0a119b8acaa1027b8ede985f4508b7b1 = 0) Then
-                    c0a119b8acaa1027b8ede985f4508b7b1 =
+                If (mLastTaxiPathId = 0) Then
+                    mLastTaxiPathId =
             mBaseDb.TaxiPaths.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
-                    c305cefd8fe77633ded7c67c7b65da3c8 =
+                    mLastTaxiPointId =
             mBaseDb.TaxiPoints.OrderBy(Function(x) x.Id).Select(Function(x) x.Id).ToList().LastOrDefault
                 End If
                 ' With an empty table LastOrDefault gives 0, and this step plus the one before
                 ' each use makes the first new path Id 2.
-                c0a119b8acaa1027b8ede985f4508b7b1 += 1 'dont want 0 (zero) value in DB
-                c305cefd8fe77633ded7c67c7b65da3c8 += 1 'dont want 0 (zero) value in DB
+                mLastTaxiPathId += 1 'dont want 0 (zero) value in DB
+                mLastTaxiPointId += 1 'dont want 0 (zero) value in DB
                 Dim addedPoints As New List(Of TaxiPoint)
                 Dim knownPoints As New List(Of TaxiPoint)
                 For lineIndex As Integer = 0 To lines.Count - 1
@@ -69,9 +69,9 @@ Partial Public Class frmTaxiwayGateMnt
                         Dim segmentStart = fieldIndex
                         ' Every segment becomes its own path row, and all rows from one line share
                         ' pathName.
-                        c0a119b8acaa1027b8ede985f4508b7b1 += 1
+                        mLastTaxiPathId += 1
                         newPath =
-                    New TaxiPath With {.Id = c0a119b8acaa1027b8ede985f4508b7b1, .Airport_Id = CurAirport.Id, .Name = pathName, .Type = TaxiPathType.Taxi}
+                    New TaxiPath With {.Id = mLastTaxiPathId, .Airport_Id = CurAirport.Id, .Name = pathName, .Type = TaxiPathType.Taxi}
                         If IsNumeric(fields(fieldIndex)) Then
                             newPath.Width = Single.Parse(fields(fieldIndex))
                         Else
@@ -96,13 +96,13 @@ Partial Public Class frmTaxiwayGateMnt
                         If (existingStart IsNot Nothing) Then
                             startPoint = existingStart
                         Else
-                            c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                            mLastTaxiPointId += 1
                             ' Integer.Parse throws on a non-numeric type. The Catch then ends the
                             ' whole import, and because inserting starts only after the loop, no
                             ' rows from any line are written.
                             startPoint = New TaxiPoint With
                         {
-                            .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                            .Id = mLastTaxiPointId,
                             .Airport_Id = CurAirport.Id,
                             .Position = startPosition,
                             .Name = pathName,
@@ -114,7 +114,7 @@ Partial Public Class frmTaxiwayGateMnt
                         End If
                         Dim startLink As New TaxiPathTaxiPoint With
                     {
-                        .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                        .TaxiPaths_Id = mLastTaxiPathId,
                         .TaxiPoints_Id = startPoint.Id
                     }
                         newLinks.Add(startLink)
@@ -128,10 +128,10 @@ Partial Public Class frmTaxiwayGateMnt
                         If (existingEnd IsNot Nothing) Then
                             endPoint = existingEnd
                         Else
-                            c305cefd8fe77633ded7c67c7b65da3c8 += 1
+                            mLastTaxiPointId += 1
                             endPoint = New TaxiPoint With
                         {
-                            .Id = c305cefd8fe77633ded7c67c7b65da3c8,
+                            .Id = mLastTaxiPointId,
                             .Airport_Id = CurAirport.Id,
                             .Position = endPosition,
                             .Name = pathName,
@@ -146,7 +146,7 @@ Partial Public Class frmTaxiwayGateMnt
                         If (endPoint.Id <> startPoint.Id) Then
                             Dim endLink As New TaxiPathTaxiPoint With
                         {
-                            .TaxiPaths_Id = c0a119b8acaa1027b8ede985f4508b7b1,
+                            .TaxiPaths_Id = mLastTaxiPathId,
                             .TaxiPoints_Id = endPoint.Id
                         }
                             newLinks.Add(endLink)

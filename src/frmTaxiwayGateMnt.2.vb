@@ -42,8 +42,8 @@ Partial Public Class frmTaxiwayGateMnt
         End Get
     End Property
 
-    Private c0a119b8acaa1027b8ede985f4508b7b1 As Integer = 0
-    Private c305cefd8fe77633ded7c67c7b65da3c8 As Integer = 0
+    Private mLastTaxiPathId As Integer = 0
+    Private mLastTaxiPointId As Integer = 0
 
     Private c6a5b7c120413199a7a3ba457f7618ca9 As List(Of ParkingAreaType) = New List(Of ParkingAreaType)
 
