@@ -54,9 +54,9 @@ Partial Public Class frmTaxiwayGateMnt
     ''' GMap.NET providers are shared singletons; holding all three lets the map switch between
     ''' street and satellite imagery.
     ''' </summary>
-    Dim c9048ab0b0e54f6c3b5a37d310ddeadda = OpenStreetMapProvider.Instance
-    Dim c8568cfe132a0dc251f5ba3b358385027 = BingSatelliteMapProvider.Instance
-    Dim c493c5f54c3ee641c62584d091c01eff9 = GoogleSatelliteMapProvider.Instance
+    Dim mOsmProvider = OpenStreetMapProvider.Instance
+    Dim mBingSatelliteProvider = BingSatelliteMapProvider.Instance
+    Dim mGoogleSatelliteProvider = GoogleSatelliteMapProvider.Instance
 
     Public Sub New()
         InitializeComponent()
