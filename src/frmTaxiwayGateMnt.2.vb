@@ -27,12 +27,12 @@ Partial Public Class frmTaxiwayGateMnt
     Friend mBaseDb As P2ADataModelContainer = New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
     Private mDynoDb As P2ADataModelContainer = New P2ADataModelContainer(FlightData.DynoDB_Connectionstring)
 
-    Private c2124a88a5b9ac1eb74af90f7d2e22b84() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Brown, Drawing.Color.Red, Drawing.Color.Green, Drawing.Color.Gold, Drawing.Color.Purple,
+    Private mColors() As Drawing.Color = {Drawing.Color.Blue, Drawing.Color.Brown, Drawing.Color.Red, Drawing.Color.Green, Drawing.Color.Gold, Drawing.Color.Purple,
         Drawing.Color.Coral, Drawing.Color.Cyan}
 
-    Private c5de9c90700a2618eff5b800befdbb5f5 As New List(Of TaxiPoint)
-    Private cee6de107c8f03008d147e470502569c6 As New List(Of TaxiPath)
-    Private c27b0e5ce187856eae275085f44ac6f1a As New List(Of Gate)
+    Private mTaxiPoints As New List(Of TaxiPoint)
+    Private mTaxiPaths As New List(Of TaxiPath)
+    Private mGates As New List(Of Gate)
 
     Private ca7d75ab45d02a0de40960ec91d9328a5 As Gate = Nothing
     ' Looked up when read, not when the window is created (the hidden string table is not in this build).
@@ -45,7 +45,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private mLastTaxiPathId As Integer = 0
     Private mLastTaxiPointId As Integer = 0
 
-    Private c6a5b7c120413199a7a3ba457f7618ca9 As List(Of ParkingAreaType) = New List(Of ParkingAreaType)
+    Private mParkingAreaTypes As List(Of ParkingAreaType) = New List(Of ParkingAreaType)
 
     Private c0c8ca9eaa3f0922034caf872ef464790 As String = ""
     Private c8a2a960c9b8ec47236e9e2fc2de46689 As String = ""
