@@ -6,9 +6,9 @@ Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
     Dim airportFileName As String
-    Dim c8e17e7d602d88266333b8f4caa9f5bad As Integer
-    Dim c156923944c5b917a56d6f9638a45ced8 As Integer
-    Dim c943fa7e689eb2f967f32db4cad961e73 As List(Of Airport)
+    Dim taxiwaysProcessed As Integer
+    Dim centersLoaded As Integer
+    Dim userModifiedAirports As List(Of Airport)
 
     Private Sub bkgwkrReadCenters_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadCenters.DoWork
         gTaxiMntImportInProgress = True
@@ -18,7 +18,7 @@ Partial Public Class frmTaxiwayGateMnt
         If Not IO.File.Exists(airportFileName) Then Exit Sub
         Try
             worker.ReportProgress(0)
-            c156923944c5b917a56d6f9638a45ced8 = 0
+            centersLoaded = 0
             Dim airspaceList As New List(Of Airspace)
             Dim boundaryPointList As New List(Of BoundaryPoint)
             Dim airspaceControllerList As New List(Of AirspaceATCController)
@@ -113,7 +113,7 @@ Partial Public Class frmTaxiwayGateMnt
                         ' Until the final update below, the loaded count only moves on chunk
                         ' boundaries.
                         If airspacesProcessed Mod chunk = 0 Then
-                            c156923944c5b917a56d6f9638a45ced8 = airspacesProcessed
+                            centersLoaded = airspacesProcessed
                             worker.ReportProgress(CInt(airspacesProcessed / chunk))
                         End If
                         ' The controller position is the center of this airspace's boundary
@@ -137,7 +137,7 @@ Partial Public Class frmTaxiwayGateMnt
                         End If
 
                     Next
-                    c156923944c5b917a56d6f9638a45ced8 = airspacesProcessed
+                    centersLoaded = airspacesProcessed
                 End With
                 Try
                     worker.ReportProgress(99)
@@ -177,14 +177,14 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub Me_bkgwkrReadCentersProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadCenters.ProgressChanged
         ' 0 with nothing loaded is the start of a run, so only the bare captions are shown.
         If e.ProgressPercentage = 0 Then
-            If c156923944c5b917a56d6f9638a45ced8 = 0 Then
+            If centersLoaded = 0 Then
                 SetText("Taxiways: ", lblCentersPercentDone)
                 SetText("Loaded: ", lblCentersDone)
                 Exit Sub
             End If
         End If
         SetText("Taxiways: " & e.ProgressPercentage, lblCentersPercentDone)
-        SetText("Loaded: " & c156923944c5b917a56d6f9638a45ced8, lblCentersDone)
+        SetText("Loaded: " & centersLoaded, lblCentersDone)
     End Sub
 
     Private Sub bkgwkrReadCenters_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadCenters.RunWorkerCompleted
@@ -196,7 +196,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub bkgwkrReadMakeRwysXMLAirports_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.ProgressChanged
         ' The percentage is not shown here, only the processed count.
         SetText("Taxiways: ", lblTaxiwayPercentDone)
-        SetText("Processed: " & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+        SetText("Processed: " & taxiwaysProcessed, lblTaxiwaysProcessed)
     End Sub
     Private Sub bkgwkrReadMakeRwysXMLAirports_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.RunWorkerCompleted
         gTaxiMntImportInProgress = False

@@ -21,7 +21,7 @@ Partial Public Class frmTaxiwayGateMnt
         ' This flag chooses the processed-count label text in the progress handler.
         c71f634978447462856a7238ac2a526f4 = True
 
-        c8e17e7d602d88266333b8f4caa9f5bad = 0
+        taxiwaysProcessed = 0
 
         worker.ReportProgress(0)
 
@@ -49,7 +49,7 @@ Partial Public Class frmTaxiwayGateMnt
                     Exit Sub
                 End If
 
-                c8e17e7d602d88266333b8f4caa9f5bad = 0
+                taxiwaysProcessed = 0
                 ' The whole file is read once just to count its lines. The total drives the
                 ' percent steps and the final count.
                 ce791439f2931faf3e0184817fb84c039 = File.ReadAllLines(strFile).Count
@@ -66,7 +66,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                 Dim strConnection = mBaseDb.Database.Connection.ConnectionString
 
-                c8e17e7d602d88266333b8f4caa9f5bad = 0
+                taxiwaysProcessed = 0
                 worker.ReportProgress(0)
 
                 Using parser As New TextFieldParser(strFile)
@@ -177,7 +177,7 @@ Partial Public Class frmTaxiwayGateMnt
                     ' Reports stop once 99 is reached, so 99 and 100 are only sent from the save
                     ' block after the loop.
                     If iPercent < 99 Then
-                        c8e17e7d602d88266333b8f4caa9f5bad = parser.LineNumber
+                        taxiwaysProcessed = parser.LineNumber
                         worker.ReportProgress(iPercent)
                     End If
 
@@ -462,7 +462,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                     ' The processed count is set to the full line count so the label shows the
                     ' total at 99%.
-                    c8e17e7d602d88266333b8f4caa9f5bad = ce791439f2931faf3e0184817fb84c039
+                    taxiwaysProcessed = ce791439f2931faf3e0184817fb84c039
                     worker.ReportProgress(99)
 
                     If lstNewAirports.Count > 0 Then
@@ -520,9 +520,9 @@ Partial Public Class frmTaxiwayGateMnt
 
         ' The label prefix depends on the flag set at the start of the import routine.
         If c71f634978447462856a7238ac2a526f4 Then
-            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170023) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170023) & taxiwaysProcessed, lblTaxiwaysProcessed)
         Else
-            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170042) & c8e17e7d602d88266333b8f4caa9f5bad, lblTaxiwaysProcessed)
+            SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170042) & taxiwaysProcessed, lblTaxiwaysProcessed)
         End If
 
     End Sub

@@ -21,7 +21,7 @@ Partial Public Class frmTaxiwayGateMnt
                 worker.Invoke(0)
                 c71f634978447462856a7238ac2a526f4 = False
 
-                c8e17e7d602d88266333b8f4caa9f5bad = 0
+                taxiwaysProcessed = 0
                 ' Any line containing "Taxiway" anywhere is dropped, data lines included.
                 Dim lines As List(Of String) = File.ReadAllLines(fileName) _
         .Where(Function(line) Not line.Contains("Taxiway")).Select(Function(line) line).ToList()
@@ -51,7 +51,7 @@ Partial Public Class frmTaxiwayGateMnt
                 Dim knownPoints As New List(Of TaxiPoint)
                 For lineIndex As Integer = 0 To lines.Count - 1
                     If lineIndex Mod reportInterval = 0 Then
-                        c8e17e7d602d88266333b8f4caa9f5bad = lineIndex
+                        taxiwaysProcessed = lineIndex
                         worker.Invoke((CInt(lineIndex) / CInt(
                 ce791439f2931faf3e0184817fb84c039)))
                     End If
@@ -158,7 +158,7 @@ Partial Public Class frmTaxiwayGateMnt
                     End While
                 Next
                 ' This makes the label show the full line count, not the last reported index.
-                c8e17e7d602d88266333b8f4caa9f5bad = ce791439f2931faf3e0184817fb84c039
+                taxiwaysProcessed = ce791439f2931faf3e0184817fb84c039
                 ' 99 is sent before the inserts, so 100 is only reported once all three have
                 ' finished.
                 worker.Invoke(99)
@@ -183,7 +183,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     Private Sub c6c9bba1e804e64a8b9f445fb51692826(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
         SetText("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
-        SetText("Taxiways processed:" & CInt(c8e17e7d602d88266333b8f4caa9f5bad), lblTaxiwaysProcessed)
+        SetText("Taxiways processed:" & CInt(taxiwaysProcessed), lblTaxiwaysProcessed)
     End Sub
 
     Private Sub bkgwkrReadAllTaxiways_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAllTaxiways.RunWorkerCompleted

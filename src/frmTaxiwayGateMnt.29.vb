@@ -44,7 +44,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' Longitude, Altitude, MagVar, and its Runway elements (id), Len, Hdg, Lat, Lon.
     ''' </summary>
     Private Sub loadTaxiDatabase(worker As BackgroundWorker)
-        c8e17e7d602d88266333b8f4caa9f5bad = 0
+        taxiwaysProcessed = 0
         worker.ReportProgress(0)
         Dim xmlFile As String = MaxFolder & MakeRwysXMLFileName
         If Not mImportMkRWNewAirports OrElse Not File.Exists(xmlFile) Then Exit Sub
@@ -67,7 +67,7 @@ Partial Public Class frmTaxiwayGateMnt
                 db.Airports.Add(apt)
                 known.Add(icao)
                 newAirports.Add(icao)
-                c8e17e7d602d88266333b8f4caa9f5bad = newAirports.Count
+                taxiwaysProcessed = newAirports.Count
                 worker.ReportProgress(50)
             Next
             db.SaveChanges()
@@ -245,7 +245,7 @@ Partial Public Class frmTaxiwayGateMnt
     Private Sub bkgwkrReadAllTaxiways_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadAllTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        c8e17e7d602d88266333b8f4caa9f5bad = 0
+        taxiwaysProcessed = 0
         worker.ReportProgress(0)
         Dim bDbOpenedLocal As Boolean = False
         ' The connection is opened here so the deletes share it, and it is closed only if it was
@@ -256,7 +256,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
         ' User-modified airports are read into memory before the Airports table is emptied below.
         If Not mOverwriteTaxiwaysAtModifiedAirports Then
-            c943fa7e689eb2f967f32db4cad961e73 = (From a In mBaseDb.Airports Where a.UserModified = True).ToList
+            userModifiedAirports = (From a In mBaseDb.Airports Where a.UserModified = True).ToList
         End If
 
         Try
