@@ -5,21 +5,21 @@ Imports Microsoft.VisualBasic.FileIO
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Dim c48f86cd34ef9657596191939111b6f4d As String
+    Dim mImportFolder As String
 
-    Dim ce791439f2931faf3e0184817fb84c039 As Integer
+    Dim mTotalLines As Integer
 
-    Dim c71f634978447462856a7238ac2a526f4 As Boolean
+    Dim mImportingRunways As Boolean
 
     ''' <summary>
     ''' This runs on the background worker and reads one runway per line into paths, points and
     ''' links, saving everything at the end. Errors outside single rows are written to the
     ''' trace, and a failed save is also shown to the user.
     ''' </summary>
-    Private Sub cadf29238ed0c2df46989a602a08a1baa(ByVal worker As BackgroundWorker)
+    Private Sub ImportRunwayPaths(ByVal worker As BackgroundWorker)
 
         ' This flag chooses the processed-count label text in the progress handler.
-        c71f634978447462856a7238ac2a526f4 = True
+        mImportingRunways = True
 
         taxiwaysProcessed = 0
 
@@ -38,7 +38,7 @@ Partial Public Class frmTaxiwayGateMnt
         Dim xAirports As XElement = Nothing
 
         Try
-            Dim strFile As String = c48f86cd34ef9657596191939111b6f4d & A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(159957)
+            Dim strFile As String = mImportFolder & A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(159957)
 
             If File.Exists(strFile) Then
 
@@ -52,16 +52,16 @@ Partial Public Class frmTaxiwayGateMnt
                 taxiwaysProcessed = 0
                 ' The whole file is read once just to count its lines. The total drives the
                 ' percent steps and the final count.
-                ce791439f2931faf3e0184817fb84c039 = File.ReadAllLines(strFile).Count
+                mTotalLines = File.ReadAllLines(strFile).Count
 
                 ' VB "/" divides as floating point and assigning to Integer rounds to even. For
                 ' example, 250 lines gives 2.5, so iStep is 2, and 149 lines gives 1. Under 50
                 ' lines rounds to 0, and the fallback below makes the step the whole line count so
                 ' the Mod further down never divides by zero.
-                Dim iStep As Integer = ce791439f2931faf3e0184817fb84c039 / 100
+                Dim iStep As Integer = mTotalLines / 100
 
                 If iStep = 0 Then
-                    iStep = ce791439f2931faf3e0184817fb84c039
+                    iStep = mTotalLines
                 End If
 
                 Dim strConnection = mBaseDb.Database.Connection.ConnectionString
@@ -120,7 +120,7 @@ Partial Public Class frmTaxiwayGateMnt
                                 ' at the same time, and Last needs at least one row in each table.
                                 If xAirports Is Nothing Then
 
-                                    xAirports = XElement.Load(c48f86cd34ef9657596191939111b6f4d & A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(160357))
+                                    xAirports = XElement.Load(mImportFolder & A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(160357))
 
                                     Dim lstRunways As List(Of Runway) = mBaseDb.Runways.OrderBy(Function(r) r.Id).ToList()
                                     iNextRunway = lstRunways.Last.Id + 1
@@ -462,7 +462,7 @@ Partial Public Class frmTaxiwayGateMnt
 
                     ' The processed count is set to the full line count so the label shows the
                     ' total at 99%.
-                    taxiwaysProcessed = ce791439f2931faf3e0184817fb84c039
+                    taxiwaysProcessed = mTotalLines
                     worker.ReportProgress(99)
 
                     If lstNewAirports.Count > 0 Then
@@ -519,7 +519,7 @@ Partial Public Class frmTaxiwayGateMnt
         SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(164021) & e.ProgressPercentage, lblTaxiwayPercentDone)
 
         ' The label prefix depends on the flag set at the start of the import routine.
-        If c71f634978447462856a7238ac2a526f4 Then
+        If mImportingRunways Then
             SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170023) & taxiwaysProcessed, lblTaxiwaysProcessed)
         Else
             SetText(A.c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(170042) & taxiwaysProcessed, lblTaxiwaysProcessed)

@@ -16,21 +16,21 @@ Partial Public Class frmTaxiwayGateMnt
         Dim pathPointLinks As New List(Of TaxiPathTaxiPoint)
         Try
             ' The directory prefix is joined without a separator, so it must end with one.
-            Dim fileName As String = c48f86cd34ef9657596191939111b6f4d + "TaxiwayGates.txt"
+            Dim fileName As String = mImportFolder + "TaxiwayGates.txt"
             If File.Exists(fileName) Then
                 worker.Invoke(0)
-                c71f634978447462856a7238ac2a526f4 = False
+                mImportingRunways = False
 
                 taxiwaysProcessed = 0
                 ' Any line containing "Taxiway" anywhere is dropped, data lines included.
                 Dim lines As List(Of String) = File.ReadAllLines(fileName) _
         .Where(Function(line) Not line.Contains("Taxiway")).Select(Function(line) line).ToList()
-                ce791439f2931faf3e0184817fb84c039 = lines.Count
+                mTotalLines = lines.Count
                 ' This is a report step of about one percent. For 250 lines CInt(2.5) rounds to
                 ' even, giving 2. For 30 lines it gives 0 and is set to 30, so only the first line
                 ' reports.
-                Dim reportInterval As Integer = CInt(ce791439f2931faf3e0184817fb84c039 / 100R)
-                If reportInterval = 0 Then reportInterval = ce791439f2931faf3e0184817fb84c039
+                Dim reportInterval As Integer = CInt(mTotalLines / 100R)
+                If reportInterval = 0 Then reportInterval = mTotalLines
                 Dim connectionString = mBaseDb.Database.Connection _
         .ConnectionString
                 Dim newLinks As New List(Of TaxiPathTaxiPoint)
@@ -53,7 +53,7 @@ Partial Public Class frmTaxiwayGateMnt
                     If lineIndex Mod reportInterval = 0 Then
                         taxiwaysProcessed = lineIndex
                         worker.Invoke((CInt(lineIndex) / CInt(
-                ce791439f2931faf3e0184817fb84c039)))
+                mTotalLines)))
                     End If
                     Dim fields() As String =
                 lines.Item(lineIndex).
@@ -158,7 +158,7 @@ Partial Public Class frmTaxiwayGateMnt
                     End While
                 Next
                 ' This makes the label show the full line count, not the last reported index.
-                taxiwaysProcessed = ce791439f2931faf3e0184817fb84c039
+                taxiwaysProcessed = mTotalLines
                 ' 99 is sent before the inserts, so 100 is only reported once all three have
                 ' finished.
                 worker.Invoke(99)
