@@ -9,7 +9,7 @@ Imports BeatlesBlog.SimConnect.Helpers
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form
 
-    Private Sub c4505d51a6006772f7f2dbc07c8c9fd75(worker As Object)
+    Private Sub ProcessTaxiwayFile(worker As Object)
         Dim icaoCode = CurAirport.ICAO_Code
         Dim newPaths As New List(Of TaxiPath)
         Dim newPoints As New List(Of TaxiPoint)
@@ -181,7 +181,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
 
-    Private Sub c6c9bba1e804e64a8b9f445fb51692826(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
+    Private Sub bkgwkrReadAptTaxiways_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles bkgwkrReadAptTaxiways.ProgressChanged
         SetText("ProcessedPercent:" & CInt(e.ProgressPercentage), lblTaxiwayPercentDone)
         SetText("Taxiways processed:" & CInt(taxiwaysProcessed), lblTaxiwaysProcessed)
     End Sub
@@ -197,7 +197,7 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
 
 
-    Private Sub cf4ba54c18bd9a5a60db0b91d29165f89(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
+    Private Sub bkgwkrReadAptGates_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptGates.RunWorkerCompleted
         gTaxiMntImportInProgress = False
         ' A failed read was shown to the user by the worker; it is not reported as completed.
         If e.Error IsNot Nothing Then Exit Sub
@@ -216,7 +216,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    Private Function caac01a38b3f90df22a0b9434d6363d62(lines As List(Of String)) _
+    Private Function SplitNameLines(lines As List(Of String)) _
         As List(Of String())
         Dim lineList As List(Of String) = lines
         Return (From line In lineList

@@ -123,7 +123,7 @@ Partial Public Class frmTaxiwayGateMnt
         Dim gateLines As New List(Of String())
         Dim taxiwayLines As New List(Of String())
 
-        Dim nameArrays As List(Of String()) = caac01a38b3f90df22a0b9434d6363d62(allLines)
+        Dim nameArrays As List(Of String()) = SplitNameLines(allLines)
 
         Dim parkingNames As New List(Of String())
         Dim taxiwayNames As New List(Of String())

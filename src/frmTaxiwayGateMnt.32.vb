@@ -384,7 +384,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
         Dim worker =
             DirectCast(sender, BackgroundWorker)
-        c4505d51a6006772f7f2dbc07c8c9fd75(worker)
+        ProcessTaxiwayFile(worker)
         BackGroundTaxiways(worker, CurAirport)
         gTaxiMntImportInProgress = False
     End Sub
