@@ -89,15 +89,15 @@ Partial Public Class frmTaxiwayGateMnt
     Private StartTaxiPath As Boolean
     Private mcurrentTaxiPath As TaxiPath
     Private c759f841ca1ec7163929a01c530af9a74 As TaxiPoint
-    Private c07d3c0ba9162627ceb598253c1b7d193 As TaxiPath
+    Private mSelectedTaxiPath As TaxiPath
 
     Private Sub tsmiAddNewTaxiPoint_Click(sender As Object, e As EventArgs) Handles tsmiAddNewTaxiPoint.Click
         If MouseHasEnteredARoute IsNot Nothing Then
             ' The new point's path is made current in bsTaxiPaths before it is created. The point
             ' has type Normal and sits at the position stored in
             ' GMap1PosPrev.
-            c07d3c0ba9162627ceb598253c1b7d193 = CType(MouseHasEnteredARoute.Tag, TaxiPath)
-            bsTaxiPaths.Position = bsTaxiPaths.IndexOf(c07d3c0ba9162627ceb598253c1b7d193)
+            mSelectedTaxiPath = CType(MouseHasEnteredARoute.Tag, TaxiPath)
+            bsTaxiPaths.Position = bsTaxiPaths.IndexOf(mSelectedTaxiPath)
             Dim gpt As New GeoPoint With {.GMapPoint = GMap1PosPrev}
             Dim newPoint As TaxiPoint = AddNewTaxiPoint(CType(MouseHasEnteredARoute.Tag, TaxiPath), gpt, TaxiPointType.Normal)
         End If
@@ -275,7 +275,7 @@ Partial Public Class frmTaxiwayGateMnt
             If basePath Is Nothing Then
                 basePath = tpt.TaxiPaths.ElementAtOrDefault(0)
             End If
-            c07d3c0ba9162627ceb598253c1b7d193 = basePath
+            mSelectedTaxiPath = basePath
             bsTaxiPaths.Position = bsTaxiPaths.IndexOf(basePath)
             ' AddNew keeps the path pending in bsTaxiPaths until EndEdit runs in the second-point
             ' step.
