@@ -116,10 +116,10 @@ Partial Public Class frmTaxiwayGateMnt
                     ' 50 after scaling by 10000, i.e. within 0.005 units. Example: an existing X
                     ' of 1.2345 gives 12345, so new X values from 1.2295 to 1.2395 match. The
                     ' first match found is used.
-                    Dim lTaxiPointToReplaceWith As TaxiPoint = lCurrentAirport.TaxiPoints.ToList.Find(Function(ap) (CDbl(CDbl(CDbl(ap.X) * 10000) - CDbl(50)) <= CDbl(CDbl(lNewTaxiPoint.X) * 10000) AndAlso
-                                                                                            CDbl(CDbl(lNewTaxiPoint.X) * 10000) <= CDbl((CDbl(ap.X) * 10000) + CDbl(50))) AndAlso
-                                                                                  (CDbl((CDbl(ap.Y) * 10000) - CDbl(50)) <= CDbl((CDbl(lNewTaxiPoint.Y) * 10000)) AndAlso
-                                                                                  CDbl((CDbl(lNewTaxiPoint.Y) * 10000)) <= CDbl((CDbl(ap.Y) * 10000) + CDbl(50))))
+                    Dim lTaxiPointToReplaceWith As TaxiPoint = lCurrentAirport.TaxiPoints.ToList.Find(Function(ap) (ap.X * 10000 - 50 <= lNewTaxiPoint.X * 10000 AndAlso
+                                                                                            lNewTaxiPoint.X * 10000 <= ap.X * 10000 + 50) AndAlso
+                                                                                  (ap.Y * 10000 - 50 <= lNewTaxiPoint.Y * 10000 AndAlso
+                                                                                  lNewTaxiPoint.Y * 10000 <= ap.Y * 10000 + 50))
                     If lTaxiPointToReplaceWith Is Nothing Then
 
                         'Matching Taxipoint does not exist, so add it to the Airport
