@@ -40,10 +40,10 @@ Partial Public Module modGlobalSpeech
 
 #Region "Private Declarations"
 
-    Private c03a038a2c428feedb95564774a2215a1 As WaveStream
-    Private cbda2934e95f26a903d1aeb2259ab6030 As nAudioLoopStream
-    Private c15dcbc17f778a049f1ab938b4e7c9197 As Wave.WaveChannel32
-    Private ce8ea35e4ff66abc5475fd5997c7e3417 As Wave.WaveOutEvent
+    Private mChatterReader As WaveStream
+    Private mChatterLoopStream As nAudioLoopStream
+    Private mChatterChannel As Wave.WaveChannel32
+    Private mChatterWaveOut As Wave.WaveOutEvent
 
     'Chatter Specific Regions
     Private cc27efbc8d44155fae51d56b8d5fcad37 As Boolean
@@ -159,32 +159,32 @@ Partial Public Module modGlobalSpeech
                     StopPlayChatter()
 
                     If System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".WAV" Then
-                        c03a038a2c428feedb95564774a2215a1 = New WaveFileReader(AudioFilePath)
+                        mChatterReader = New WaveFileReader(AudioFilePath)
 
                     ElseIf System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".MP3" Then
-                        c03a038a2c428feedb95564774a2215a1 = New Wave.Mp3FileReader(AudioFilePath)
+                        mChatterReader = New Wave.Mp3FileReader(AudioFilePath)
                     End If
 
-                    cbda2934e95f26a903d1aeb2259ab6030 = New nAudioLoopStream(c03a038a2c428feedb95564774a2215a1)
+                    mChatterLoopStream = New nAudioLoopStream(mChatterReader)
                     ' Chatter level is the master volume scaled by the 0 to 100 chatter setting.
                     ' Example: 0.8 * 50 / 100 = 0.4.
-                    cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
+                    mChatterLoopStream.Volume = gVolume * gChatterVolume / 100
 
                     cc27efbc8d44155fae51d56b8d5fcad37 = True
                     c48906df77df1be3cd2ed9bc48368300d = False
 
                     'naudio loop adjustment
-                    If ce8ea35e4ff66abc5475fd5997c7e3417 Is Nothing Then
-                        ce8ea35e4ff66abc5475fd5997c7e3417 = New Wave.WaveOutEvent()
+                    If mChatterWaveOut Is Nothing Then
+                        mChatterWaveOut = New Wave.WaveOutEvent()
                     End If
 
                     If gSpeechOutputDeviceIndex < DirectSoundOut.Devices.Count Then
                         ' Index 0 maps to device -1, the default wave mapper; index 1 maps to wave
                         ' device 0. An index at or past the count leaves DeviceNumber as it was.
-                        ce8ea35e4ff66abc5475fd5997c7e3417.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
+                        mChatterWaveOut.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
                     End If
 
-                    ce8ea35e4ff66abc5475fd5997c7e3417.Init(cbda2934e95f26a903d1aeb2259ab6030)
+                    mChatterWaveOut.Init(mChatterLoopStream)
 
                     c63f48c72d4d15c15d9bc80fefe529ed8 = True
 
@@ -243,37 +243,37 @@ Partial Public Module modGlobalSpeech
                 Try
                     StopNAudioWaveChannel32PlayChatter()
                     If System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".WAV" Then
-                        c03a038a2c428feedb95564774a2215a1 = New WaveFileReader(AudioFilePath)
+                        mChatterReader = New WaveFileReader(AudioFilePath)
 
                     ElseIf System.IO.Path.GetExtension(AudioFilePath).ToUpper() = ".MP3" Then
-                        c03a038a2c428feedb95564774a2215a1 = New Wave.Mp3FileReader(AudioFilePath)
+                        mChatterReader = New Wave.Mp3FileReader(AudioFilePath)
                     Else
                         Exit Sub
                     End If
 
-                    c15dcbc17f778a049f1ab938b4e7c9197 = New WaveChannel32(c03a038a2c428feedb95564774a2215a1)
+                    mChatterChannel = New WaveChannel32(mChatterReader)
                     ' Without zero padding the stream ends at the end of the file, so
                     ' PlaybackStopped is raised and the next chatter file can follow; with padding
                     ' it would return silence forever.
-                    c15dcbc17f778a049f1ab938b4e7c9197.PadWithZeroes = False
-                    c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+                    mChatterChannel.PadWithZeroes = False
+                    mChatterChannel.Volume = gVolume * gChatterVolume / 100
 
                     c48906df77df1be3cd2ed9bc48368300d = True
                     cc27efbc8d44155fae51d56b8d5fcad37 = False
 
-                    If ce8ea35e4ff66abc5475fd5997c7e3417 Is Nothing Then
-                        ce8ea35e4ff66abc5475fd5997c7e3417 = New Wave.WaveOutEvent()
+                    If mChatterWaveOut Is Nothing Then
+                        mChatterWaveOut = New Wave.WaveOutEvent()
                     End If
 
                     If gSpeechOutputDeviceIndex < DirectSoundOut.Devices.Count Then
-                        ce8ea35e4ff66abc5475fd5997c7e3417.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
+                        mChatterWaveOut.DeviceNumber = Math.Max(gSpeechOutputDeviceIndex - 1, -1)
                     End If
 
                     ' Removing before adding keeps the handler attached at most once to this
                     ' output.
-                    RemoveHandler ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
-                    AddHandler ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
-                    ce8ea35e4ff66abc5475fd5997c7e3417.Init(c15dcbc17f778a049f1ab938b4e7c9197)
+                    RemoveHandler mChatterWaveOut.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
+                    AddHandler mChatterWaveOut.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
+                    mChatterWaveOut.Init(mChatterChannel)
 
                     c63f48c72d4d15c15d9bc80fefe529ed8 = True
 
@@ -287,7 +287,7 @@ Partial Public Module modGlobalSpeech
                 ' While an interrupt is pending the output stays initialised but silent;
                 ' UnInterruptAudio starts it once the count drops back to zero.
                 If gAudioInterruptCount < 1 AndAlso Not gAudioIsMuted Then
-                    ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+                    mChatterWaveOut.Play()
                 End If
             End If
         Catch ex As Exception
@@ -383,8 +383,8 @@ Partial Public Module modGlobalSpeech
 
         gAudioIsMuted = True
 
-        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Pause()
+        If mChatterWaveOut IsNot Nothing Then
+            mChatterWaveOut.Pause()
         End If
 
     End Sub
@@ -393,11 +393,11 @@ Partial Public Module modGlobalSpeech
 
         gAudioIsMuted = False
 
-        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
+        If mChatterWaveOut IsNot Nothing Then
             ' Unmuting does not override a pending interrupt.
-            If {PlaybackState.Paused, PlaybackState.Stopped}.Contains(ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackState) Then
+            If {PlaybackState.Paused, PlaybackState.Stopped}.Contains(mChatterWaveOut.PlaybackState) Then
                 If gAudioInterruptCount < 1 Then
-                    ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+                    mChatterWaveOut.Play()
                 End If
             End If
         End If
@@ -410,8 +410,8 @@ Partial Public Module modGlobalSpeech
         gAudioInterruptCount += 1
         Trace.WriteLine("gAudioInterruptCount = " & CStr(gAudioInterruptCount) & " InterruptAudio at " & Now.ToLongTimeString())
 
-        If ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Pause()
+        If mChatterWaveOut IsNot Nothing Then
+            mChatterWaveOut.Pause()
             Trace.WriteLine("Audio paused at " & Now.ToLongTimeString())
         End If
 
@@ -429,8 +429,8 @@ Partial Public Module modGlobalSpeech
 
         ' Playback resumes only when every interrupt is released, audio is not muted and the
         ' output is not already playing.
-        If gAudioInterruptCount < 1 AndAlso Not gAudioIsMuted AndAlso ce8ea35e4ff66abc5475fd5997c7e3417 IsNot Nothing AndAlso ce8ea35e4ff66abc5475fd5997c7e3417.PlaybackState <> PlaybackState.Playing Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Play()
+        If gAudioInterruptCount < 1 AndAlso Not gAudioIsMuted AndAlso mChatterWaveOut IsNot Nothing AndAlso mChatterWaveOut.PlaybackState <> PlaybackState.Playing Then
+            mChatterWaveOut.Play()
             Trace.WriteLine("Audio resumed at " & Now.ToLongTimeString())
         End If
 
@@ -442,23 +442,23 @@ Partial Public Module modGlobalSpeech
 
         ' The output is stopped before the reader it pulls from is disposed, and is then disposed
         ' and cleared, so the next play creates a fresh output.
-        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Stop()
+        If Not IsNothing(mChatterWaveOut) Then
+            mChatterWaveOut.Stop()
         End If
 
-        If c03a038a2c428feedb95564774a2215a1 IsNot Nothing Then
-            c03a038a2c428feedb95564774a2215a1.Dispose()
-            c03a038a2c428feedb95564774a2215a1 = Nothing
+        If mChatterReader IsNot Nothing Then
+            mChatterReader.Dispose()
+            mChatterReader = Nothing
         End If
 
-        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
-            cbda2934e95f26a903d1aeb2259ab6030.Dispose()
-            cbda2934e95f26a903d1aeb2259ab6030 = Nothing
+        If mChatterLoopStream IsNot Nothing Then
+            mChatterLoopStream.Dispose()
+            mChatterLoopStream = Nothing
         End If
 
-        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Dispose()
-            ce8ea35e4ff66abc5475fd5997c7e3417 = Nothing
+        If Not IsNothing(mChatterWaveOut) Then
+            mChatterWaveOut.Dispose()
+            mChatterWaveOut = Nothing
         End If
 
     End Sub
@@ -472,10 +472,10 @@ Partial Public Module modGlobalSpeech
         ' Steps of 0.05, capped near 1.0: 0.95 becomes 1.0 and then stops rising.
         If gVolume <= 0.95 Then gVolume += 0.05
 
-        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
-            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
-        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
-            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        If mChatterLoopStream IsNot Nothing Then
+            mChatterLoopStream.Volume = gVolume * gChatterVolume / 100
+        ElseIf mChatterChannel IsNot Nothing Then
+            mChatterChannel.Volume = gVolume * gChatterVolume / 100
         End If
 
         modP2ADataGlobal.gAppDataMgr.SetValue("MFSVolumeScale", CStr(gVolume), True)
@@ -484,10 +484,10 @@ Partial Public Module modGlobalSpeech
 
     Public Sub RefreshChatterVolume()
 
-        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
-            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
-        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
-            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        If mChatterLoopStream IsNot Nothing Then
+            mChatterLoopStream.Volume = gVolume * gChatterVolume / 100
+        ElseIf mChatterChannel IsNot Nothing Then
+            mChatterChannel.Volume = gVolume * gChatterVolume / 100
         End If
 
     End Sub
@@ -497,10 +497,10 @@ Partial Public Module modGlobalSpeech
         ' Steps of 0.05, floored near 0: 0.05 becomes 0 and then stops falling.
         If gVolume >= 0.05 Then gVolume -= 0.05
 
-        If cbda2934e95f26a903d1aeb2259ab6030 IsNot Nothing Then
-            cbda2934e95f26a903d1aeb2259ab6030.Volume = gVolume * gChatterVolume / 100
-        ElseIf c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
-            c15dcbc17f778a049f1ab938b4e7c9197.Volume = gVolume * gChatterVolume / 100
+        If mChatterLoopStream IsNot Nothing Then
+            mChatterLoopStream.Volume = gVolume * gChatterVolume / 100
+        ElseIf mChatterChannel IsNot Nothing Then
+            mChatterChannel.Volume = gVolume * gChatterVolume / 100
         End If
 
         modP2ADataGlobal.gAppDataMgr.SetValue("MFSVolumeScale", CStr(gVolume), True)
@@ -521,23 +521,23 @@ Partial Public Module modGlobalSpeech
 
         ' The output is stopped before the reader it pulls from is disposed, and is then disposed
         ' and cleared, so the next play creates a fresh output.
-        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Stop()
+        If Not IsNothing(mChatterWaveOut) Then
+            mChatterWaveOut.Stop()
         End If
 
-        If c03a038a2c428feedb95564774a2215a1 IsNot Nothing Then
-            c03a038a2c428feedb95564774a2215a1.Dispose()
-            c03a038a2c428feedb95564774a2215a1 = Nothing
+        If mChatterReader IsNot Nothing Then
+            mChatterReader.Dispose()
+            mChatterReader = Nothing
         End If
 
-        If c15dcbc17f778a049f1ab938b4e7c9197 IsNot Nothing Then
-            c15dcbc17f778a049f1ab938b4e7c9197.Dispose()
-            c15dcbc17f778a049f1ab938b4e7c9197 = Nothing
+        If mChatterChannel IsNot Nothing Then
+            mChatterChannel.Dispose()
+            mChatterChannel = Nothing
         End If
 
-        If Not IsNothing(ce8ea35e4ff66abc5475fd5997c7e3417) Then
-            ce8ea35e4ff66abc5475fd5997c7e3417.Dispose()
-            ce8ea35e4ff66abc5475fd5997c7e3417 = Nothing
+        If Not IsNothing(mChatterWaveOut) Then
+            mChatterWaveOut.Dispose()
+            mChatterWaveOut = Nothing
         End If
 
     End Sub
