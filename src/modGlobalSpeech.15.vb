@@ -35,11 +35,11 @@ Partial Public Module modGlobalSpeech
 
     ''' <summary>
     ''' A chatter file ended: after a pause between the minimum and maximum chatter pause (seconds)
-    ''' the next file plays, while chatter is on. A stop on request (the stop routines set ce99…) plays
+    ''' the next file plays, while chatter is on. A stop on request (the stop routines set mChatterStopRequested) plays
     ''' nothing more.
     ''' </summary>
     Private Sub ccb570bf587200f0efe0cd0f922ab6a2d(sender As Object, e As NAudio.Wave.StoppedEventArgs)
-        If ce99b1b856003367a5f099906a14e4482 Then Return
+        If mChatterStopRequested Then Return
         If Not gPlayChatter OrElse gAudioIsMuted Then Return
         Dim pause As Integer = New Random().Next(Math.Max(0, gMinChatterPause), Math.Max(gMinChatterPause, gMaxChatterPause) + 1)
         Task.Delay(pause * 1000).ContinueWith(Sub(t)

@@ -46,13 +46,13 @@ Partial Public Module modGlobalSpeech
     Private mChatterWaveOut As Wave.WaveOutEvent
 
     'Chatter Specific Regions
-    Private cc27efbc8d44155fae51d56b8d5fcad37 As Boolean
-    Private c48906df77df1be3cd2ed9bc48368300d As Boolean
+    Private mChatterUsesLoopStream As Boolean
+    Private mChatterUsesWaveChannel As Boolean
 
-    Private c0fe273a5ed7c084500bfa856775e0603 As Boolean
-    Private c63f48c72d4d15c15d9bc80fefe529ed8 As Boolean
+    Private mChatterLoading As Boolean
+    Private mChatterOutputInitialized As Boolean
 
-    Private ce99b1b856003367a5f099906a14e4482 As Boolean
+    Private mChatterStopRequested As Boolean
 
     Private c87a094c079ecc79dc4c621e9508200b4 As String
     Private cb8d6324420ab39d2894f54eeb6e83628 As List(Of String)
@@ -152,8 +152,8 @@ Partial Public Module modGlobalSpeech
 
             ' The flag stays True while a file is loading, so a call that arrives during the load
             ' does nothing.
-            If Not c0fe273a5ed7c084500bfa856775e0603 Then
-                c0fe273a5ed7c084500bfa856775e0603 = True
+            If Not mChatterLoading Then
+                mChatterLoading = True
 
                 Try
                     StopPlayChatter()
@@ -170,8 +170,8 @@ Partial Public Module modGlobalSpeech
                     ' Example: 0.8 * 50 / 100 = 0.4.
                     mChatterLoopStream.Volume = gVolume * gChatterVolume / 100
 
-                    cc27efbc8d44155fae51d56b8d5fcad37 = True
-                    c48906df77df1be3cd2ed9bc48368300d = False
+                    mChatterUsesLoopStream = True
+                    mChatterUsesWaveChannel = False
 
                     'naudio loop adjustment
                     If mChatterWaveOut Is Nothing Then
@@ -186,15 +186,15 @@ Partial Public Module modGlobalSpeech
 
                     mChatterWaveOut.Init(mChatterLoopStream)
 
-                    c63f48c72d4d15c15d9bc80fefe529ed8 = True
+                    mChatterOutputInitialized = True
 
-                    ce99b1b856003367a5f099906a14e4482 = False
+                    mChatterStopRequested = False
                 Catch ex As Exception
                     Trace.WriteLine("Error w/PlayChatterOnceNAudioLoopStream-Method")
                     Trace.WriteLine(ex.ToString)
                 End Try
 
-                c0fe273a5ed7c084500bfa856775e0603 = False
+                mChatterLoading = False
             End If
         Catch ex As Exception
             Trace.WriteLine("Error w/PlayChatterNAudioLoopOnceStrean-Method")
@@ -237,8 +237,8 @@ Partial Public Module modGlobalSpeech
 
             ' The flag stays True while a file is loading, so a call that arrives during the load
             ' does nothing.
-            If Not c0fe273a5ed7c084500bfa856775e0603 Then
-                c0fe273a5ed7c084500bfa856775e0603 = True
+            If Not mChatterLoading Then
+                mChatterLoading = True
 
                 Try
                     StopNAudioWaveChannel32PlayChatter()
@@ -258,8 +258,8 @@ Partial Public Module modGlobalSpeech
                     mChatterChannel.PadWithZeroes = False
                     mChatterChannel.Volume = gVolume * gChatterVolume / 100
 
-                    c48906df77df1be3cd2ed9bc48368300d = True
-                    cc27efbc8d44155fae51d56b8d5fcad37 = False
+                    mChatterUsesWaveChannel = True
+                    mChatterUsesLoopStream = False
 
                     If mChatterWaveOut Is Nothing Then
                         mChatterWaveOut = New Wave.WaveOutEvent()
@@ -275,14 +275,14 @@ Partial Public Module modGlobalSpeech
                     AddHandler mChatterWaveOut.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
                     mChatterWaveOut.Init(mChatterChannel)
 
-                    c63f48c72d4d15c15d9bc80fefe529ed8 = True
+                    mChatterOutputInitialized = True
 
-                    ce99b1b856003367a5f099906a14e4482 = False
+                    mChatterStopRequested = False
                 Catch ex As Exception
                     Trace.WriteLine("Error w/PlayChatterNAudioWaveChannel23-Method" & ex.ToString)
                 End Try
 
-                c0fe273a5ed7c084500bfa856775e0603 = False
+                mChatterLoading = False
 
                 ' While an interrupt is pending the output stays initialised but silent;
                 ' UnInterruptAudio starts it once the count drops back to zero.
@@ -367,9 +367,9 @@ Partial Public Module modGlobalSpeech
         Try
             ' Only one of these two flags is True at a time; each play method sets its own and
             ' clears the other.
-            If cc27efbc8d44155fae51d56b8d5fcad37 Then
+            If mChatterUsesLoopStream Then
                 StopNAudioLoopStreamPlayChatter()
-            ElseIf c48906df77df1be3cd2ed9bc48368300d Then
+            ElseIf mChatterUsesWaveChannel Then
                 StopNAudioWaveChannel32PlayChatter()
             End If
         Catch ex As Exception
@@ -438,7 +438,7 @@ Partial Public Module modGlobalSpeech
 
     Private Sub StopNAudioLoopStreamPlayChatter()
 
-        ce99b1b856003367a5f099906a14e4482 = True
+        mChatterStopRequested = True
 
         ' The output is stopped before the reader it pulls from is disposed, and is then disposed
         ' and cleared, so the next play creates a fresh output.
@@ -517,7 +517,7 @@ Partial Public Module modGlobalSpeech
 
     Private Sub StopNAudioWaveChannel32PlayChatter()
 
-        ce99b1b856003367a5f099906a14e4482 = True
+        mChatterStopRequested = True
 
         ' The output is stopped before the reader it pulls from is disposed, and is then disposed
         ' and cleared, so the next play creates a fresh output.
