@@ -4,30 +4,30 @@ Partial Public Module modGlobalSpeech
 
     ''' <summary>Fills the chatter list with the .wav and .mp3 files of the chatter folder and its sub-folders.</summary>
     Private Sub cc0e4b1adf55c61698b4fcb23d79944cb()
-        If cb8d6324420ab39d2894f54eeb6e83628 Is Nothing Then cb8d6324420ab39d2894f54eeb6e83628 = New List(Of String)
-        If String.IsNullOrEmpty(c87a094c079ecc79dc4c621e9508200b4) OrElse Not IO.Directory.Exists(c87a094c079ecc79dc4c621e9508200b4) Then Return
-        For Each f As String In IO.Directory.GetFiles(c87a094c079ecc79dc4c621e9508200b4, "*.*", IO.SearchOption.AllDirectories)
+        If mChatterFiles Is Nothing Then mChatterFiles = New List(Of String)
+        If String.IsNullOrEmpty(mChatterFolder) OrElse Not IO.Directory.Exists(mChatterFolder) Then Return
+        For Each f As String In IO.Directory.GetFiles(mChatterFolder, "*.*", IO.SearchOption.AllDirectories)
             Dim ext As String = IO.Path.GetExtension(f).ToLower
-            If ext = ".wav" OrElse ext = ".mp3" Then cb8d6324420ab39d2894f54eeb6e83628.Add(f)
+            If ext = ".wav" OrElse ext = ".mp3" Then mChatterFiles.Add(f)
         Next
         If gRandomizeChatterOrder Then
             Dim rnd As New Random
-            cb8d6324420ab39d2894f54eeb6e83628 = cb8d6324420ab39d2894f54eeb6e83628.OrderBy(Function(x) rnd.Next).ToList
+            mChatterFiles = mChatterFiles.OrderBy(Function(x) rnd.Next).ToList
         End If
     End Sub
 
     ''' <summary>Plays the chatter file at the current index of the list.</summary>
     Private Sub ca7f22c9239ea4b514b59443700170819()
-        If cb8d6324420ab39d2894f54eeb6e83628 Is Nothing OrElse cb8d6324420ab39d2894f54eeb6e83628.Count = 0 Then Return
-        Dim i As Integer = CInt(c02a14076d1460276a3bf3d4b396e7bf7)
-        If i < 0 OrElse i >= cb8d6324420ab39d2894f54eeb6e83628.Count Then i = 0
-        PlayChatterOnceNAudioWaveChannel32(cb8d6324420ab39d2894f54eeb6e83628(i))
+        If mChatterFiles Is Nothing OrElse mChatterFiles.Count = 0 Then Return
+        Dim i As Integer = CInt(mChatterIndex)
+        If i < 0 OrElse i >= mChatterFiles.Count Then i = 0
+        PlayChatterOnceNAudioWaveChannel32(mChatterFiles(i))
     End Sub
 
     ''' <summary>A random chatter file of the chatter folder, or "" when it holds none.</summary>
     Private Function cc2d290355732db1c50a5b841f5a425bb() As String
-        If String.IsNullOrEmpty(c87a094c079ecc79dc4c621e9508200b4) OrElse Not IO.Directory.Exists(c87a094c079ecc79dc4c621e9508200b4) Then Return ""
-        Dim files = IO.Directory.GetFiles(c87a094c079ecc79dc4c621e9508200b4, "*.*", IO.SearchOption.AllDirectories).
+        If String.IsNullOrEmpty(mChatterFolder) OrElse Not IO.Directory.Exists(mChatterFolder) Then Return ""
+        Dim files = IO.Directory.GetFiles(mChatterFolder, "*.*", IO.SearchOption.AllDirectories).
                         Where(Function(f) {".wav", ".mp3"}.Contains(IO.Path.GetExtension(f).ToLower)).ToList
         If files.Count = 0 Then Return ""
         Return files(New Random().Next(0, files.Count))

@@ -1,7 +1,7 @@
 Partial Public Module modGlobalSpeech
 
     ' The chatter engine as LoadControllerAudio drives it: the chatter player of modGlobalSpeech.5
-    ' (its folder c87a…, file list cb8d… and index c02a…) loaded from the folder LoadControllerAudio
+    ' (its folder mChatterFolder, file list mChatterFiles and index mChatterIndex) loaded from the folder LoadControllerAudio
     ' chose (sPath), or left without recorded chatter.
 
     ''' <summary>
@@ -11,9 +11,9 @@ Partial Public Module modGlobalSpeech
     ''' </summary>
     Private Sub InitializeChatterData()
         StopPlayChatter()
-        If cb8d6324420ab39d2894f54eeb6e83628 IsNot Nothing Then cb8d6324420ab39d2894f54eeb6e83628.Clear()
-        c87a094c079ecc79dc4c621e9508200b4 = ""
-        c02a14076d1460276a3bf3d4b396e7bf7 = 0
+        If mChatterFiles IsNot Nothing Then mChatterFiles.Clear()
+        mChatterFolder = ""
+        mChatterIndex = 0
     End Sub
 
     ''' <summary>
@@ -40,8 +40,8 @@ Partial Public Module modGlobalSpeech
     ''' files follow when each one ends.
     ''' </summary>
     Private Sub PopulateFilesList()
-        If cb8d6324420ab39d2894f54eeb6e83628 Is Nothing Then cb8d6324420ab39d2894f54eeb6e83628 = New List(Of String)
-        c87a094c079ecc79dc4c621e9508200b4 = sPath
+        If mChatterFiles Is Nothing Then mChatterFiles = New List(Of String)
+        mChatterFolder = sPath
         RandomChatterFromCirDirOnce()
     End Sub
 

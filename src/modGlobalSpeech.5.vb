@@ -54,9 +54,9 @@ Partial Public Module modGlobalSpeech
 
     Private mChatterStopRequested As Boolean
 
-    Private c87a094c079ecc79dc4c621e9508200b4 As String
-    Private cb8d6324420ab39d2894f54eeb6e83628 As List(Of String)
-    Private c02a14076d1460276a3bf3d4b396e7bf7 As Object
+    Private mChatterFolder As String
+    Private mChatterFiles As List(Of String)
+    Private mChatterIndex As Object
 #End Region
 
 #Region "BackGround Chatter Play Routines"
@@ -71,9 +71,9 @@ Partial Public Module modGlobalSpeech
 
             ' An empty folder setting does nothing; a missing folder or chatter switched off exits
             ' without touching playback.
-            If Not String.IsNullOrEmpty(c87a094c079ecc79dc4c621e9508200b4) Then
+            If Not String.IsNullOrEmpty(mChatterFolder) Then
                 If gPlayChatter Then
-                    If Not IO.Directory.Exists(c87a094c079ecc79dc4c621e9508200b4) Then
+                    If Not IO.Directory.Exists(mChatterFolder) Then
                         Exit Sub
                     End If
                 Else
@@ -81,33 +81,33 @@ Partial Public Module modGlobalSpeech
                 End If
 
                 'we may try and play the same chatter file twice right at startup; therefore ...
-                cb8d6324420ab39d2894f54eeb6e83628.Clear()
+                mChatterFiles.Clear()
 
                 cc0e4b1adf55c61698b4fcb23d79944cb()
 
-                c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                mChatterIndex = 0
 
-                If cb8d6324420ab39d2894f54eeb6e83628.Count > 0 Then
+                If mChatterFiles.Count > 0 Then
 
                     ' The key is the chatter folder and the stored value is only the file name,
                     ' matching what GetNextRandomChatterFile writes.
-                    Dim lastChatterFileFullPath As String = modP2ADataGlobal.gChatterDataMgr.GetValue("LastChatterPlayed-" & c87a094c079ecc79dc4c621e9508200b4, "")
+                    Dim lastChatterFileFullPath As String = modP2ADataGlobal.gChatterDataMgr.GetValue("LastChatterPlayed-" & mChatterFolder, "")
 
                     Dim lastPTChatterFileFullPath As String
 
                     If Not String.IsNullOrEmpty(lastChatterFileFullPath) Then
-                        lastPTChatterFileFullPath = c87a094c079ecc79dc4c621e9508200b4 & "\" & lastChatterFileFullPath
+                        lastPTChatterFileFullPath = mChatterFolder & "\" & lastChatterFileFullPath
 
                         ' IndexOf gives -1 when the remembered file is no longer in the folder;
                         ' the range check below resets that to 0.
-                        Dim chatterPlayIndex As Int32 = cb8d6324420ab39d2894f54eeb6e83628.IndexOf(lastPTChatterFileFullPath)
-                        c02a14076d1460276a3bf3d4b396e7bf7 = chatterPlayIndex
+                        Dim chatterPlayIndex As Int32 = mChatterFiles.IndexOf(lastPTChatterFileFullPath)
+                        mChatterIndex = chatterPlayIndex
                     Else
-                        c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                        mChatterIndex = 0
                     End If
 
-                    If c02a14076d1460276a3bf3d4b396e7bf7 >= cb8d6324420ab39d2894f54eeb6e83628.Count OrElse c02a14076d1460276a3bf3d4b396e7bf7 < 0 Then
-                        c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                    If mChatterIndex >= mChatterFiles.Count OrElse mChatterIndex < 0 Then
+                        mChatterIndex = 0
                     End If
 
                     ca7f22c9239ea4b514b59443700170819()
@@ -313,38 +313,38 @@ Partial Public Module modGlobalSpeech
             If gRandomizeChatterOrder Then
                 ' In random order the file just played is removed, so no file repeats until the
                 ' list runs out.
-                If c02a14076d1460276a3bf3d4b396e7bf7 > -1 Then
-                    If c02a14076d1460276a3bf3d4b396e7bf7 < cb8d6324420ab39d2894f54eeb6e83628.Count Then
-                        cb8d6324420ab39d2894f54eeb6e83628.RemoveAt(CInt(c02a14076d1460276a3bf3d4b396e7bf7))
+                If mChatterIndex > -1 Then
+                    If mChatterIndex < mChatterFiles.Count Then
+                        mChatterFiles.RemoveAt(CInt(mChatterIndex))
                     End If
                 End If
 
                 ' Once every entry has been removed, the list is rebuilt the same way as at
                 ' startup after Clear.
-                If cb8d6324420ab39d2894f54eeb6e83628.Count = 0 Then cc0e4b1adf55c61698b4fcb23d79944cb()
+                If mChatterFiles.Count = 0 Then cc0e4b1adf55c61698b4fcb23d79944cb()
 
                 ' The upper bound is exclusive, so the index is always a valid position when the
                 ' list is not empty.
-                c02a14076d1460276a3bf3d4b396e7bf7 = New Random().Next(0, cb8d6324420ab39d2894f54eeb6e83628.Count)
+                mChatterIndex = New Random().Next(0, mChatterFiles.Count)
             Else
                 ' The index is held As Object, so this addition and the comparisons below are
                 ' late-bound; it holds an Int32 here.
-                c02a14076d1460276a3bf3d4b396e7bf7 += 1
+                mChatterIndex += 1
 
-                If c02a14076d1460276a3bf3d4b396e7bf7 >= cb8d6324420ab39d2894f54eeb6e83628.Count OrElse c02a14076d1460276a3bf3d4b396e7bf7 < 0 Then
-                    c02a14076d1460276a3bf3d4b396e7bf7 = 0
+                If mChatterIndex >= mChatterFiles.Count OrElse mChatterIndex < 0 Then
+                    mChatterIndex = 0
                 End If
             End If
 
-            If cb8d6324420ab39d2894f54eeb6e83628.Count > 0 Then
-                If c02a14076d1460276a3bf3d4b396e7bf7 < cb8d6324420ab39d2894f54eeb6e83628.Count Then
-                    Dim chatterDirSpec = IO.Path.GetDirectoryName(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
-                    Dim chatterFileSpec = IO.Path.GetFileName(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
+            If mChatterFiles.Count > 0 Then
+                If mChatterIndex < mChatterFiles.Count Then
+                    Dim chatterDirSpec = IO.Path.GetDirectoryName(mChatterFiles(CInt(mChatterIndex)))
+                    Dim chatterFileSpec = IO.Path.GetFileName(mChatterFiles(CInt(mChatterIndex)))
                     ' Remembers only the file name under the folder key, so the next start can
                     ' resume from it.
                     modP2ADataGlobal.gChatterDataMgr.SetValue("LastChatterPlayed-" & chatterDirSpec, chatterFileSpec, True)
 
-                    PlayChatterOnceNAudioWaveChannel32(cb8d6324420ab39d2894f54eeb6e83628(CInt(c02a14076d1460276a3bf3d4b396e7bf7)))
+                    PlayChatterOnceNAudioWaveChannel32(mChatterFiles(CInt(mChatterIndex)))
                 Else
                     PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
                 End If
