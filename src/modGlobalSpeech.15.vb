@@ -3,7 +3,7 @@ Partial Public Module modGlobalSpeech
     ' Chatter file list of the chatter folder (names as the chatter player in modGlobalSpeech.5 uses them).
 
     ''' <summary>Fills the chatter list with the .wav and .mp3 files of the chatter folder and its sub-folders.</summary>
-    Private Sub cc0e4b1adf55c61698b4fcb23d79944cb()
+    Private Sub LoadChatterFiles()
         If mChatterFiles Is Nothing Then mChatterFiles = New List(Of String)
         If String.IsNullOrEmpty(mChatterFolder) OrElse Not IO.Directory.Exists(mChatterFolder) Then Return
         For Each f As String In IO.Directory.GetFiles(mChatterFolder, "*.*", IO.SearchOption.AllDirectories)
@@ -17,7 +17,7 @@ Partial Public Module modGlobalSpeech
     End Sub
 
     ''' <summary>Plays the chatter file at the current index of the list.</summary>
-    Private Sub ca7f22c9239ea4b514b59443700170819()
+    Private Sub PlayCurrentChatterFile()
         If mChatterFiles Is Nothing OrElse mChatterFiles.Count = 0 Then Return
         Dim i As Integer = CInt(mChatterIndex)
         If i < 0 OrElse i >= mChatterFiles.Count Then i = 0
@@ -25,7 +25,7 @@ Partial Public Module modGlobalSpeech
     End Sub
 
     ''' <summary>A random chatter file of the chatter folder, or "" when it holds none.</summary>
-    Private Function cc2d290355732db1c50a5b841f5a425bb() As String
+    Private Function GetRandomChatterFile() As String
         If String.IsNullOrEmpty(mChatterFolder) OrElse Not IO.Directory.Exists(mChatterFolder) Then Return ""
         Dim files = IO.Directory.GetFiles(mChatterFolder, "*.*", IO.SearchOption.AllDirectories).
                         Where(Function(f) {".wav", ".mp3"}.Contains(IO.Path.GetExtension(f).ToLower)).ToList
@@ -38,7 +38,7 @@ Partial Public Module modGlobalSpeech
     ''' the next file plays, while chatter is on. A stop on request (the stop routines set mChatterStopRequested) plays
     ''' nothing more.
     ''' </summary>
-    Private Sub ccb570bf587200f0efe0cd0f922ab6a2d(sender As Object, e As NAudio.Wave.StoppedEventArgs)
+    Private Sub ChatterPlaybackStopped(sender As Object, e As NAudio.Wave.StoppedEventArgs)
         If mChatterStopRequested Then Return
         If Not gPlayChatter OrElse gAudioIsMuted Then Return
         Dim pause As Integer = New Random().Next(Math.Max(0, gMinChatterPause), Math.Max(gMinChatterPause, gMaxChatterPause) + 1)

@@ -83,7 +83,7 @@ Partial Public Module modGlobalSpeech
                 'we may try and play the same chatter file twice right at startup; therefore ...
                 mChatterFiles.Clear()
 
-                cc0e4b1adf55c61698b4fcb23d79944cb()
+                LoadChatterFiles()
 
                 mChatterIndex = 0
 
@@ -110,9 +110,9 @@ Partial Public Module modGlobalSpeech
                         mChatterIndex = 0
                     End If
 
-                    ca7f22c9239ea4b514b59443700170819()
+                    PlayCurrentChatterFile()
                 Else
-                    PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+                    PlayChatterOnceNAudioWaveChannel32(GetRandomChatterFile())
                 End If
             End If
         Catch ex As Exception
@@ -271,8 +271,8 @@ Partial Public Module modGlobalSpeech
 
                     ' Removing before adding keeps the handler attached at most once to this
                     ' output.
-                    RemoveHandler mChatterWaveOut.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
-                    AddHandler mChatterWaveOut.PlaybackStopped, AddressOf ccb570bf587200f0efe0cd0f922ab6a2d
+                    RemoveHandler mChatterWaveOut.PlaybackStopped, AddressOf ChatterPlaybackStopped
+                    AddHandler mChatterWaveOut.PlaybackStopped, AddressOf ChatterPlaybackStopped
                     mChatterWaveOut.Init(mChatterChannel)
 
                     mChatterOutputInitialized = True
@@ -321,7 +321,7 @@ Partial Public Module modGlobalSpeech
 
                 ' Once every entry has been removed, the list is rebuilt the same way as at
                 ' startup after Clear.
-                If mChatterFiles.Count = 0 Then cc0e4b1adf55c61698b4fcb23d79944cb()
+                If mChatterFiles.Count = 0 Then LoadChatterFiles()
 
                 ' The upper bound is exclusive, so the index is always a valid position when the
                 ' list is not empty.
@@ -346,10 +346,10 @@ Partial Public Module modGlobalSpeech
 
                     PlayChatterOnceNAudioWaveChannel32(mChatterFiles(CInt(mChatterIndex)))
                 Else
-                    PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+                    PlayChatterOnceNAudioWaveChannel32(GetRandomChatterFile())
                 End If
             Else
-                PlayChatterOnceNAudioWaveChannel32(cc2d290355732db1c50a5b841f5a425bb())
+                PlayChatterOnceNAudioWaveChannel32(GetRandomChatterFile())
             End If
         Catch ex As Exception
             Trace.WriteLine("Error w/modP2A.GetNextRandomChatterFile-Method")
