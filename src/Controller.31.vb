@@ -41,7 +41,7 @@ Partial Public Class Controller
 CheckTypeControllerNowDone:
         ' Both dictionaries are emptied on every call past the flight plan check, including when
         ' the airport choice was skipped.
-        c56db43fdc24f5ba9c0f76761693f2764.Clear()
+        _PendingReadbacks.Clear()
         c83e2a0119818ddbee8db53a7b7a114d3.Clear()
 
         ' The plan is activated before any handoff is decided, so it stays activated even if no

@@ -207,7 +207,7 @@ Partial Public Class Controller
     ''' Forgets every pending read-back, issued value and frequency correction.
     ''' </summary>
     Public Sub ClearReadbacks()
-        c56db43fdc24f5ba9c0f76761693f2764.Clear()
+        _PendingReadbacks.Clear()
         _SubjectsRead.Clear()
         _SubjectsConverted.Clear()
         lastAuthorizedFrequeqncies.Clear()
@@ -218,7 +218,7 @@ Partial Public Class Controller
     ''' <summary>The subject must be read back; Text is what ATC said for it.</summary>
     Private Sub AddNeedsReadBack(Subject As String, Text As String)
         _SubjectsRead(Subject) = Text
-        c56db43fdc24f5ba9c0f76761693f2764(Subject) = Text
+        _PendingReadbacks(Subject) = Text
         _LastReadBack = Text
     End Sub
 
@@ -228,11 +228,11 @@ Partial Public Class Controller
 
     Private Sub RemoveNeedsReadback(Subject As String)
         _SubjectsRead.Remove(Subject)
-        c56db43fdc24f5ba9c0f76761693f2764.Remove(Subject)
+        _PendingReadbacks.Remove(Subject)
     End Sub
 
     Private Sub RemoveNeedsReadbackAll()
-        If _SubjectsRead.Count = 0 Then c56db43fdc24f5ba9c0f76761693f2764.Clear()
+        If _SubjectsRead.Count = 0 Then _PendingReadbacks.Clear()
     End Sub
 
     ''' <summary>Keeps the value issued for a subject, to compare the read-back with.</summary>

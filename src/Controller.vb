@@ -10,7 +10,7 @@ Partial Public Class Controller
     ''' Subjects still waiting for a read-back; a call without an interaction type counts as a
     ''' read-back while it holds entries.
     ''' </summary>
-    Private c56db43fdc24f5ba9c0f76761693f2764 As New Dictionary(Of String, String)
+    Private _PendingReadbacks As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' Answers one recognised pilot call. It settles which controller replies, requires a simulator
@@ -123,13 +123,13 @@ Partial Public Class Controller
                                 End If
 
                                 ' A call with no recognised interaction type is treated as a
-                                ' readback when c56db43fdc24f5ba9c0f76761693f2764 holds entries.
+                                ' readback when _PendingReadbacks holds entries.
                                 ' Otherwise a valid callsign gets one of the fixed replies and an
                                 ' empty callsign gets the "no one here" reply. A non-empty but
                                 ' invalid callsign falls through with no type and is dropped by
                                 ' the later check that needs both lists to be non-empty.
                                 If SI.InteractionTypes.Count = 0 Then
-                                    If c56db43fdc24f5ba9c0f76761693f2764.Count > 0 Then
+                                    If _PendingReadbacks.Count > 0 Then
                                         SI.InteractionTypes.Add(SpeechInteractionType.Readback)
                                     ElseIf Not String.IsNullOrEmpty(SI.CallSign) Then
                                         If gATCFlt.CallSignIsValid(SI.CallSign) Then
