@@ -235,7 +235,7 @@ Partial Public Class Controller
                             End If
                         End With
 
-                        c042052e56fbfe354efe2cd432bfa1b89(Parameters.CallInSight, CStr(gATC.AssignedFreq))
+                        SetSpeechParameter(Parameters.CallInSight, CStr(gATC.AssignedFreq))
                     End If
                 End If
             End If

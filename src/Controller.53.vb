@@ -2560,7 +2560,7 @@ Partial Public Class Controller
         End Select
     End Function
 
-    Private Sub c042052e56fbfe354efe2cd432bfa1b89(Name As Object, Value As Object)
+    Private Sub SetSpeechParameter(Name As Object, Value As Object)
         SetSpeechVariable(Name, Value)
     End Sub
 

@@ -250,7 +250,7 @@ Partial Public Class Controller
 				' The tolerance here is half of gAltVar, while rOnOffEnrouteAltitude uses the full
 				' gAltVar.
 				Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendHigher, True)
-				c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+				SetSpeechParameter(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
 				' The readback is built from the same call with the same toggle value, so it
 				' matches the controller phrase. The prefix is added only when SugRes is empty.
 				If Not gATCFlt.CallSignIsValid(Rtn) Then
@@ -276,7 +276,7 @@ Partial Public Class Controller
 				End If
 
 				Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendLower, True)
-				c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+				SetSpeechParameter(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
 				If Not gATCFlt.CallSignIsValid(Rtn) Then
 					If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
 					SugRes &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar / 2, ReportAboveFL, mLastClimbDescendLower, True)
@@ -318,7 +318,7 @@ Partial Public Class Controller
 				' above 5200.
 				If gAcft.VerticalSpeedFPM <= gAltChgRate * -1 OrElse gAcft.IndicatedAltitudeMSL > LastAltitudeWpt.FirstAltitude + gAltVar Then
 					Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, LastAltitudeWpt.FirstAltitude, gAltVar / 2, ReportAboveFL, mLastSIDAltitudeRestricionHigher, True)
-					c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+					SetSpeechParameter(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
 					If Not gATCFlt.CallSignIsValid(Rtn) Then
 						Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33C9F) & GeneratePhonetic(LastAltitudeWpt.Identifier)
 						If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
@@ -350,7 +350,7 @@ Partial Public Class Controller
 			End If
 			Rtn &= SpokenAltitudeChange(gAcft.IndicatedAltitudeMSL, gATC.AssignedAltitude, gAltVar, ReportAboveFL, mLastCruiseAltitudeChangeLower, True)
 
-			c042052e56fbfe354efe2cd432bfa1b89(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
+			SetSpeechParameter(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H314F3), gATC.AssignedAltitude)
 
 			If Not gATCFlt.CallSignIsValid(Rtn) Then
 				If String.IsNullOrEmpty(SugRes) Then SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H21A2D)
