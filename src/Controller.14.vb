@@ -5,8 +5,8 @@ Partial Public Class Controller
     Private c7855e64cf17d5feaf30d7d727632f8d5 As Integer
     Private c240fccd27d1107d3bcf0ac9111b87b95 As Single
     Private c4680617d32b7439c40c7d47b0d6d5e90 As Single
-    Private c58300a2c3fcdf505ac33d624a80ecf92 As Boolean
-    Private ce39181122db5cda0dfd481d32a5da58c As Object
+    Private mTODWaypointSearchDone As Boolean
+    Private mTODWaypointIndex As Object
 
     Private Sub SITrap(ByRef inResults As String, ByRef inPilotResults As String)
         ' Until the descent-point trigger has been handled, the same-altitude report is used
@@ -34,7 +34,7 @@ Partial Public Class Controller
     End Sub
 
     Private Sub SITrapSTARSetNextTODWaypoint()
-        ce39181122db5cda0dfd481d32a5da58c = gATC.AssignedSTAR.ActiveWaypoints.FindIndex(Function(wpt) wpt.PreviousWaypoint IsNot Nothing AndAlso
+        mTODWaypointIndex = gATC.AssignedSTAR.ActiveWaypoints.FindIndex(Function(wpt) wpt.PreviousWaypoint IsNot Nothing AndAlso
                                                                (wpt.PreviousWaypoint.TargetAltitude <> wpt.TargetAltitude OrElse
                                                                 wpt.PreviousWaypoint.ASDRestriction <> wpt.ASDRestriction OrElse
                                                                 wpt.MaxSpeed <> wpt.PreviousWaypoint.MaxSpeed))
@@ -42,7 +42,7 @@ Partial Public Class Controller
         ' FindIndex gives -1 when no waypoint changes altitude, speed restriction or max speed
         ' from its predecessor. Index 0 is treated the same way and falls through to the geometric
         ' search.
-        If ce39181122db5cda0dfd481d32a5da58c <= 0 Then
+        If mTODWaypointIndex <= 0 Then
             If gATC.AssignedApproach IsNot Nothing AndAlso
                     (Math.Abs(gATC.AssignedApproach(gATCFlightPlan)) > 90 OrElse
                      gATC.AssignedApproach.Type = ApproachType.VisualStraightIn OrElse
@@ -61,18 +61,18 @@ Partial Public Class Controller
                             ' Takes the first leg, counting back, whose track intersects the
                             ' inbound radial drawn from the initial fix.
                             If Geo.GetIntersectionOfRadialsDeg(gATC.AssignedApproach.InitialFixWpt.Position, InboundTrack, gATC.AssignedSTAR.ActiveWaypoints(Indx - 1).Position, gATC.AssignedSTAR.ActiveWaypoints(Indx).Track) IsNot Nothing Then
-                                ce39181122db5cda0dfd481d32a5da58c = Indx
+                                mTODWaypointIndex = Indx
                                 Exit For
                             End If
                         End If
                     Next
                 End If
                 ' Runs only when neither FindIndex nor the intersection search picked a waypoint.
-                If ce39181122db5cda0dfd481d32a5da58c <= 0 Then
+                If mTODWaypointIndex <= 0 Then
                     'Go from last waypoint and look for a point less than 70 degrees from approach track
                     For Indx As Integer = gATC.AssignedSTAR.ActiveWaypoints.Count - 1 To 0 Step -1
                         If Math.Abs(gATC.AssignedApproach(gATC.AssignedSTAR.ActiveWaypoints(Indx).Position)) < 70 Then
-                            ce39181122db5cda0dfd481d32a5da58c = Indx
+                            mTODWaypointIndex = Indx
                             Exit For
                         End If
                     Next
@@ -81,8 +81,8 @@ Partial Public Class Controller
         End If
 
         'don't bother if already at last STAR waypoint
-        If ce39181122db5cda0dfd481d32a5da58c > -1 AndAlso ce39181122db5cda0dfd481d32a5da58c < gATC.AssignedSTAR.ActiveWaypoints.Count - 1 Then
-            Dim Wpt As FPWpt = gATC.AssignedSTAR.ActiveWaypoints(ce39181122db5cda0dfd481d32a5da58c)
+        If mTODWaypointIndex > -1 AndAlso mTODWaypointIndex < gATC.AssignedSTAR.ActiveWaypoints.Count - 1 Then
+            Dim Wpt As FPWpt = gATC.AssignedSTAR.ActiveWaypoints(mTODWaypointIndex)
             Dim FinalWaypoint As FPWpt = gATC.AssignedApproach.FinalApproachRoute.First
             If FinalWaypoint IsNot Nothing Then
                 Dim RemDist As Single = Wpt.Position(FinalWaypoint.Position)
@@ -96,25 +96,25 @@ Partial Public Class Controller
                 If DescTime <= DescRate * 1.1 Then
                     ' Drops every waypoint after the chosen one, so it becomes the last STAR
                     ' waypoint. With 8 waypoints and index 5, indices 6 and 7 are removed.
-                    gATC.AssignedSTAR.ActiveWaypoints.RemoveRange(ce39181122db5cda0dfd481d32a5da58c + 1, gATC.AssignedSTAR.ActiveWaypoints.Count - ce39181122db5cda0dfd481d32a5da58c - 1)
+                    gATC.AssignedSTAR.ActiveWaypoints.RemoveRange(mTODWaypointIndex + 1, gATC.AssignedSTAR.ActiveWaypoints.Count - mTODWaypointIndex - 1)
                 End If
             End If
         End If
         ' Set even when nothing was trimmed, so the caller runs the search at most once until this
         ' flag is cleared again.
-        c58300a2c3fcdf505ac33d624a80ecf92 = True
+        mTODWaypointSearchDone = True
     End Sub
 
     Private Sub SITrapReportedAtInitialDescentAlertPoint(ByRef inResults As String, ByRef inPilotResults As String)
         Trace.WriteLine("Descent Rate: " & Now.ToLongTimeString)
         If gATCFlightPlan IsNot Nothing Then
-            If c58300a2c3fcdf505ac33d624a80ecf92 = False Then
+            If mTODWaypointSearchDone = False Then
                 SITrapSTARSetNextTODWaypoint()
             End If
-            If ce39181122db5cda0dfd481d32a5da58c > -1 Then
+            If mTODWaypointIndex > -1 Then
                 ' IndexOf gives -1 when the next waypoint is no longer in the STAR list, and then
                 ' nothing is reported here.
-                If gATC.AssignedSTAR.ActiveWaypoints.IndexOf(gATCFlt.NextWaypoint) >= ce39181122db5cda0dfd481d32a5da58c Then
+                If gATC.AssignedSTAR.ActiveWaypoints.IndexOf(gATCFlt.NextWaypoint) >= mTODWaypointIndex Then
                     ReportedAtInitialDescentAlertPoint(inResults, inPilotResults)
                 End If
             Else
