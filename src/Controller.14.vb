@@ -3,8 +3,8 @@ Partial Public Class Controller
     Private c7d1bb009f4efce79bdd9e9c3aaa7806c As Date
     Private cb2cd2824f44347029461ae40601157ea As Integer
     Private c7855e64cf17d5feaf30d7d727632f8d5 As Integer
-    Private c240fccd27d1107d3bcf0ac9111b87b95 As Single
-    Private c4680617d32b7439c40c7d47b0d6d5e90 As Single
+    Private mApproachCourseHeading As Single
+    Private mLastApproachHeading As Single
     Private mTODWaypointSearchDone As Boolean
     Private mTODWaypointIndex As Object
 
@@ -171,8 +171,8 @@ Partial Public Class Controller
                 End If
                 ' In this branch the heading is assigned directly, without DoTurnToNewHeading.
                 gATC.AssignedHeading = gATC.NewAssignedHeading
-                c240fccd27d1107d3bcf0ac9111b87b95 = gATC.NewAssignedHeading
-                c4680617d32b7439c40c7d47b0d6d5e90 = gATC.NewAssignedHeading
+                mApproachCourseHeading = gATC.NewAssignedHeading
+                mLastApproachHeading = gATC.NewAssignedHeading
                 gATCFlt.State.TimeReportedOffCourse = Now
 
                 'AC cleared to a lower altitude than currently assigned.
@@ -198,8 +198,8 @@ Partial Public Class Controller
                 Else
                     gATC.NewAssignedHeading = RoundedHeading5Deg(gAcft.WindAdjustedHeading(gAcft.Position.BearingToMag(gATCFlt.NextWaypoint.Position, gATCFlt.NextWaypoint.MagVar)))
                 End If
-                c240fccd27d1107d3bcf0ac9111b87b95 = gATC.NewAssignedHeading
-                c4680617d32b7439c40c7d47b0d6d5e90 = gATC.NewAssignedHeading
+                mApproachCourseHeading = gATC.NewAssignedHeading
+                mLastApproachHeading = gATC.NewAssignedHeading
                 Me.DoTurnToNewHeading(inResults, inPilotResults, False, True, False, TurnDirection.ShortestTurn)
 
                 'AC cleared to a lower altitude than currently assigned.
@@ -250,8 +250,8 @@ Partial Public Class Controller
             Else
                 gATC.NewAssignedHeading = RoundedHeading5Deg(gAcft.WindAdjustedHeading(gAcft.Position.BearingToMag(gATCFlt.NextWaypoint.Position, gATCFlt.NextWaypoint.MagVar)))
             End If
-            c240fccd27d1107d3bcf0ac9111b87b95 = gATC.NewAssignedHeading
-            c4680617d32b7439c40c7d47b0d6d5e90 = gATC.NewAssignedHeading
+            mApproachCourseHeading = gATC.NewAssignedHeading
+            mLastApproachHeading = gATC.NewAssignedHeading
             Me.DoTurnToNewHeading(inResults, inPilotResults, False, True, False, TurnDirection.ShortestTurn)
             If gATCFlt.NextWaypoint.TargetAltitude < gATC.AssignedAltitude Then
                 c215f5fd218d660cbcc721af2ddce1d2e = True

@@ -56,7 +56,7 @@ Partial Public Class Controller
 							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) + Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d)
 						End If
 						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
-						c240fccd27d1107d3bcf0ac9111b87b95 = gAcft.WindAdjustedHeading(BearingDegrees)
+						mApproachCourseHeading = gAcft.WindAdjustedHeading(BearingDegrees)
 						' The intercept step grows with the offset: 0.4 gives 2, 0.8 gives 4, and
 						' 2.0 gives 10. At 3 or more, 10 × d is at least 30, so the step is always
 						' 15.
@@ -77,7 +77,7 @@ Partial Public Class Controller
 						If DistanceOffCourse > 0 Then
 							TurnDegrees *= -1
 						End If
-						NewHeading = RoundedHeading5Deg(Geo.NormalizeBearing(c240fccd27d1107d3bcf0ac9111b87b95 + TurnDegrees))
+						NewHeading = RoundedHeading5Deg(Geo.NormalizeBearing(mApproachCourseHeading + TurnDegrees))
 					Else
 						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
 					End If
@@ -93,7 +93,7 @@ Partial Public Class Controller
 						If gATC.AssignedHeading <> RoundedHeading5Deg(NewHeading) Then
 							gATC.AssignedHeading = RoundedHeading5Deg(NewHeading)
 							gATC.NewAssignedHeading = gATC.AssignedHeading
-							c4680617d32b7439c40c7d47b0d6d5e90 = gATC.AssignedHeading
+							mLastApproachHeading = gATC.AssignedHeading
 							Rtn &= SpokenTurnToFix(gAcft.MagHeading, gATC.AssignedHeading, TurnDirection.ShortestTurn)
 							SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H329AE) & GenerateHeadingPhonetic(gATC.AssignedHeading) & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H77CC)
 							' rOnReturnedToApproachCourse acts only while this flag is set.
@@ -108,12 +108,12 @@ Partial Public Class Controller
 	Public Sub rOnReturnedToApproachCourse(ByRef Rtn As String, ByRef SugRes As String)
 		If gATCFlt.State.IsOffApproachCourse Then
 			' A value of 0 means no intercept course was ever computed.
-			If c240fccd27d1107d3bcf0ac9111b87b95 <> 0 Then
+			If mApproachCourseHeading <> 0 Then
 				Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A01) & Now.ToLongTimeString)
 				' The flag clears even when the turn back is under 5 degrees and nothing is
 				' spoken.
 				gATCFlt.State.IsOffApproachCourse = False
-				Dim BearingDegrees = Geo.NormalizeBearing(c240fccd27d1107d3bcf0ac9111b87b95)
+				Dim BearingDegrees = Geo.NormalizeBearing(mApproachCourseHeading)
 				If BearingDegrees > 0 Then
 					Dim TurnToBearingDegrees = Math.Abs(Geo.TurnToBearingDegrees(gATC.AssignedHeading, RoundedHeading5Deg(BearingDegrees)))
 					If TurnToBearingDegrees >= 5 Then
