@@ -4,12 +4,12 @@ Imports A
 Partial Public Class Controller
 
 
-	Private c4d1486a6bbdbb68be7402dca4cd8c43d As Single
+	Private mLastDistanceOffCourse As Single
 	Private cdf12a09453d3cfeda2fe21cbb1d3c80a As Object
 	Private c558e57478a05d72ce085f9cc7f36b927 As Object
-	Private cf044233b12f33d8af5d0e4db81d9633b As Date
-	Private c4a08dc5ea8bce0d8a4e20f14a572a608 As Single
-	Private c0fe5ec304b8247c346c4b73b601bf564 As Single
+	Private mLastCourseCorrectionTime As Date
+	Private mLastInterceptDegrees As Single
+	Private mInterceptStepDegrees As Single
 
 
 #Region "OnTrigger proc"
@@ -24,7 +24,7 @@ Partial Public Class Controller
 		If (IsNewWaypoint) Then
 			' With the 5-second check below, no correction is made until more than 20 seconds
 			' after a new waypoint.
-			cf044233b12f33d8af5d0e4db81d9633b = Now.AddSeconds(15)
+			mLastCourseCorrectionTime = Now.AddSeconds(15)
 			IsNewWaypoint = False
 		End If
 		Do While gATCFlt.NextWaypoint.Identifier.ToLower = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H6903)
@@ -38,58 +38,58 @@ Partial Public Class Controller
 				BearingDegrees = gATCFlt.NextWaypoint.PreviousWaypoint.PreviousWaypoint.Position.BearingToMag(gATCFlt.NextWaypoint.Position, gATCFlt.NextWaypoint.MagVar)
 			End If
 		End If
-		If Now.Subtract(cf044233b12f33d8af5d0e4db81d9633b).TotalSeconds > 5 Then
+		If Now.Subtract(mLastCourseCorrectionTime).TotalSeconds > 5 Then
 			If gATCFlt.TimeToNextWaypoint > 1 / 4 Then
 				Dim DistanceOffCourse = Geo.GetDistanceOffCourseNM(gATCFlt.NextWaypoint.PreviousWaypoint.Position, gATCFlt.NextWaypoint.Position, gAcft.Position)
 				' Only act when the offset has not shrunk since the last reading. Otherwise just
 				' record it, so an aircraft already converging gets no new turn.
-				If Math.Abs(DistanceOffCourse) >= Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d) Then
+				If Math.Abs(DistanceOffCourse) >= Math.Abs(mLastDistanceOffCourse) Then
 					' Offsets of 0.2 NM or less are only recorded and never cause a turn.
 					If Math.Abs(DistanceOffCourse) > 1 / 5 Then
 						Dim NewDistanceOffCourse As Single
 						' Same side as the last reading gives how far the offset grew; opposite
 						' sides give the whole swing across the course. Last -0.3 and now 0.5
 						' gives 0.8.
-						If Math.Sign(DistanceOffCourse) = Math.Sign(c4d1486a6bbdbb68be7402dca4cd8c43d) Then
-							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) - Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d)
+						If Math.Sign(DistanceOffCourse) = Math.Sign(mLastDistanceOffCourse) Then
+							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) - Math.Abs(mLastDistanceOffCourse)
 						Else
-							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) + Math.Abs(c4d1486a6bbdbb68be7402dca4cd8c43d)
+							NewDistanceOffCourse = Math.Abs(DistanceOffCourse) + Math.Abs(mLastDistanceOffCourse)
 						End If
-						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+						mLastDistanceOffCourse = DistanceOffCourse
 						mApproachCourseHeading = gAcft.WindAdjustedHeading(BearingDegrees)
 						' The intercept step grows with the offset: 0.4 gives 2, 0.8 gives 4, and
 						' 2.0 gives 10. At 3 or more, 10 × d is at least 30, so the step is always
 						' 15.
 						If NewDistanceOffCourse < 1 Then
-							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(5, Math.Abs(5 * NewDistanceOffCourse))
+							mInterceptStepDegrees = Math.Min(5, Math.Abs(5 * NewDistanceOffCourse))
 						ElseIf NewDistanceOffCourse < 3 Then
-							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(10, Math.Abs(10 * NewDistanceOffCourse))
+							mInterceptStepDegrees = Math.Min(10, Math.Abs(10 * NewDistanceOffCourse))
 						Else
-							c0fe5ec304b8247c346c4b73b601bf564 = Math.Min(15, Math.Abs(10 * NewDistanceOffCourse))
+							mInterceptStepDegrees = Math.Min(15, Math.Abs(10 * NewDistanceOffCourse))
 						End If
 						' The turn adds onto the previous intercept and is capped at 20. It is
 						' reset only when the aircraft returns to course, so repeated growth
 						' steepens the intercept. A previous 10 plus a new 10 gives 20, and it
 						' stays at 20.
-						Dim TurnDegrees = Math.Min(c0fe5ec304b8247c346c4b73b601bf564 + c4a08dc5ea8bce0d8a4e20f14a572a608, 20)
-						c4a08dc5ea8bce0d8a4e20f14a572a608 = TurnDegrees
+						Dim TurnDegrees = Math.Min(mInterceptStepDegrees + mLastInterceptDegrees, 20)
+						mLastInterceptDegrees = TurnDegrees
 						' A positive offset gives a negative turn.
 						If DistanceOffCourse > 0 Then
 							TurnDegrees *= -1
 						End If
 						NewHeading = RoundedHeading5Deg(Geo.NormalizeBearing(mApproachCourseHeading + TurnDegrees))
 					Else
-						c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+						mLastDistanceOffCourse = DistanceOffCourse
 					End If
 				Else
-					c4d1486a6bbdbb68be7402dca4cd8c43d = DistanceOffCourse
+					mLastDistanceOffCourse = DistanceOffCourse
 				End If
 				' NewHeading stays 0 unless a correction was computed in this call.
 				If NewHeading > 0 Then
 					If Math.Abs(Geo.TurnToBearingDegrees(gATC.AssignedHeading, NewHeading)) >= 5 Then
 						' Restarting the timer means the next correction comes at least 5 seconds
 						' after this one.
-						cf044233b12f33d8af5d0e4db81d9633b = Now
+						mLastCourseCorrectionTime = Now
 						If gATC.AssignedHeading <> RoundedHeading5Deg(NewHeading) Then
 							gATC.AssignedHeading = RoundedHeading5Deg(NewHeading)
 							gATC.NewAssignedHeading = gATC.AssignedHeading
@@ -117,9 +117,9 @@ Partial Public Class Controller
 				If BearingDegrees > 0 Then
 					Dim TurnToBearingDegrees = Math.Abs(Geo.TurnToBearingDegrees(gATC.AssignedHeading, RoundedHeading5Deg(BearingDegrees)))
 					If TurnToBearingDegrees >= 5 Then
-						cf044233b12f33d8af5d0e4db81d9633b = Now
+						mLastCourseCorrectionTime = Now
 						' The next departure from course starts its intercept from 0 again.
-						c4a08dc5ea8bce0d8a4e20f14a572a608 = 0
+						mLastInterceptDegrees = 0
 						gATC.AssignedHeading = RoundedHeading5Deg(BearingDegrees)
 						gATC.NewAssignedHeading = gATC.AssignedHeading
 						Rtn &= SpokenTurnToFix(gAcft.MagHeading, gATC.AssignedHeading, TurnDirection.ShortestTurn)
