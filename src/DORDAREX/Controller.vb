@@ -5,8 +5,8 @@ Partial Public Class Controller
 
 
 	Private mLastDistanceOffCourse As Single
-	Private cdf12a09453d3cfeda2fe21cbb1d3c80a As Object
-	Private c558e57478a05d72ce085f9cc7f36b927 As Object
+	Private mRestrictionLastIAS As Object
+	Private mAltitudeSpeedLastIAS As Object
 	Private mLastCourseCorrectionTime As Date
 	Private mLastInterceptDegrees As Single
 	Private mInterceptStepDegrees As Single
@@ -145,17 +145,17 @@ Partial Public Class Controller
 			If (gAcft.IsHeavy) Then LeadSpeed = Math.Max(gATCFlt.ActiveSpeedRestriction, 290)
 			' A stored 0 means no instruction is pending, so the first call records the IAS and
 			' gives the instruction.
-			If (cdf12a09453d3cfeda2fe21cbb1d3c80a = 0) Then
-				cdf12a09453d3cfeda2fe21cbb1d3c80a = gAcft.IASKts
+			If (mRestrictionLastIAS = 0) Then
+				mRestrictionLastIAS = gAcft.IASKts
 				Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A3A) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A4D)
 				SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 			Else
 				If gAcft.IASKts < LeadSpeed Then
-					cdf12a09453d3cfeda2fe21cbb1d3c80a = 0
+					mRestrictionLastIAS = 0
 				Else
 					' Repeat when IAS fell less than 20 kt since the last call, for example from
 					' 300 to 285. Also repeat after more than 3 repeats, which resets the count.
-					If cdf12a09453d3cfeda2fe21cbb1d3c80a - gAcft.IASKts < 20 OrElse mRestrictionRepeat > 3 Then
+					If mRestrictionLastIAS - gAcft.IASKts < 20 OrElse mRestrictionRepeat > 3 Then
 						Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A6E) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33AA9)
 						SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 						If (mRestrictionRepeat > 3) Then
@@ -166,7 +166,7 @@ Partial Public Class Controller
 					End If
 					' The stored speed updates on every call, so the 20 kt drop is measured
 					' between calls.
-					cdf12a09453d3cfeda2fe21cbb1d3c80a = gAcft.IASKts
+					mRestrictionLastIAS = gAcft.IASKts
 				End If
 			End If
 		End If
@@ -181,16 +181,16 @@ Partial Public Class Controller
 		Dim LeadSpeed = 260
 		If (gAcft.IsHeavy) Then LeadSpeed = 290
 
-		If (c558e57478a05d72ce085f9cc7f36b927 = 0) Then
-			c558e57478a05d72ce085f9cc7f36b927 = gAcft.IASKts
+		If (mAltitudeSpeedLastIAS = 0) Then
+			mAltitudeSpeedLastIAS = gAcft.IASKts
 			Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A3A) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A4D)
 			SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 		Else
 			' Falling below the lead speed clears the stored speed, so the next call starts over.
 			If gAcft.IASKts < LeadSpeed Then
-				c558e57478a05d72ce085f9cc7f36b927 = 0
+				mAltitudeSpeedLastIAS = 0
 			Else
-				If c558e57478a05d72ce085f9cc7f36b927 - gAcft.IASKts < 20 OrElse mAltitudeSpeedRestrrictionRepeat > 3 Then
+				If mAltitudeSpeedLastIAS - gAcft.IASKts < 20 OrElse mAltitudeSpeedRestrrictionRepeat > 3 Then
 					Rtn &= c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33A6E) & LeadSpeed - 10 & c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33AA9)
 					SugRes = c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H32D8D)
 					If (mAltitudeSpeedRestrrictionRepeat > 3) Then
@@ -199,7 +199,7 @@ Partial Public Class Controller
 						mAltitudeSpeedRestrrictionRepeat += 1
 					End If
 				End If
-				c558e57478a05d72ce085f9cc7f36b927 = gAcft.IASKts
+				mAltitudeSpeedLastIAS = gAcft.IASKts
 			End If
 		End If
 
