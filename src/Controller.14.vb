@@ -1,6 +1,6 @@
 Partial Public Class Controller
-    Private c215f5fd218d660cbcc721af2ddce1d2e As Boolean
-    Private c7d1bb009f4efce79bdd9e9c3aaa7806c As Date
+    Private mAssigningWaypointAltitude As Boolean
+    Private mClearedForApproachTime As Date
     Private cb2cd2824f44347029461ae40601157ea As Integer
     Private c7855e64cf17d5feaf30d7d727632f8d5 As Integer
     Private mApproachCourseHeading As Single
@@ -141,10 +141,10 @@ Partial Public Class Controller
     Private Sub SITrapSetNextVectorToFinalPoint(ByRef inResults As String, ByRef inPilotResults As String)
         Trace.WriteLine("Arrive at alert altitude: " & Now.ToLongTimeString)
         ' The field is True only for the duration of the CheckAssignedAltitude call below.
-        c215f5fd218d660cbcc721af2ddce1d2e = True
+        mAssigningWaypointAltitude = True
         gATC.NewAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
         Me.CheckAssignedAltitude(inResults, inPilotResults, True, True, False)
-        c215f5fd218d660cbcc721af2ddce1d2e = False
+        mAssigningWaypointAltitude = False
     End Sub
 
     Private Sub SITrapArriveAtVector(ByRef inResults As String, ByRef inPilotResults As String)
@@ -160,7 +160,7 @@ Partial Public Class Controller
 
         If gATCFlt.NextWaypoint.Identifier = VORTACWptID Then
             If gATCFlt.State.State = FlightState.IFRVectoredArrival Then
-                c7d1bb009f4efce79bdd9e9c3aaa7806c = Now
+                mClearedForApproachTime = Now
                 If gATCFlt.NextWaypoint.PreviousWaypoint IsNot Nothing Then
                     ' The heading follows the leg from the previous waypoint, corrected for wind
                     ' and rounded to 5 degrees. Without a previous waypoint, the bearing from the
@@ -204,14 +204,14 @@ Partial Public Class Controller
 
                 'AC cleared to a lower altitude than currently assigned.
                 If gATCFlt.NextWaypoint.TargetAltitude < gATC.AssignedAltitude Then
-                    c215f5fd218d660cbcc721af2ddce1d2e = True
+                    mAssigningWaypointAltitude = True
                     gATC.NewAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
                     ' Altitudes above the transition altitude are assigned as flight levels.
                     If gATC.NewAssignedAltitude > TransitionAltitude Then
                         gATC.NewAssignedAltitude = CInt(ConvertToFlightLevelAltitude(gATC.NewAssignedAltitude, True))
                     End If
                     CheckAssignedAltitude(inResults, inPilotResults, True, True, False)
-                    c215f5fd218d660cbcc721af2ddce1d2e = False
+                    mAssigningWaypointAltitude = False
                 End If
 
                 inResults &= " cleared to the " & gATC.AssignedApproach.Runway.SpokenName
@@ -254,13 +254,13 @@ Partial Public Class Controller
             mLastApproachHeading = gATC.NewAssignedHeading
             Me.DoTurnToNewHeading(inResults, inPilotResults, False, True, False, TurnDirection.ShortestTurn)
             If gATCFlt.NextWaypoint.TargetAltitude < gATC.AssignedAltitude Then
-                c215f5fd218d660cbcc721af2ddce1d2e = True
+                mAssigningWaypointAltitude = True
                 gATC.NewAssignedAltitude = gATCFlt.NextWaypoint.TargetAltitude
                 If gATC.NewAssignedAltitude > TransitionAltitude Then
                     gATC.NewAssignedAltitude = CInt(ConvertToFlightLevelAltitude(gATC.NewAssignedAltitude, True))
                 End If
                 CheckAssignedAltitude(inResults, inPilotResults, True, True, False)
-                c215f5fd218d660cbcc721af2ddce1d2e = False
+                mAssigningWaypointAltitude = False
             End If
         End If
     End Sub

@@ -337,7 +337,7 @@ Partial Public Class Controller
 	Public Sub rOnOffEnrouteAltitude(ByRef Rtn As String, ByRef SugRes As String)
 		Static mLastCruiseAltitudeChangeLower As Boolean
 		Trace.WriteLine(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33CF5) & Now.ToLongTimeString)
-		If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385)) OrElse c215f5fd218d660cbcc721af2ddce1d2e Then
+		If Not gATCFlt.State.LongHandledTriggers.Contains(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385)) OrElse mAssigningWaypointAltitude Then
 			If gAcft.IndicatedAltitudeMSL >= gATCFlightPlan.CruiseAltitude Then
 				gATCFlt.State.LongHandledTriggers.Add(c4505d28677d81a80ebe93044d4d901f7.cddec01bc22d789e32dafc8f71135f511(&H33385))
 			End If
