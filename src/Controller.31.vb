@@ -6,7 +6,7 @@ Imports P2A2021.modGlobalSpeech
 Imports P2A2021.modSimGlobal
 
 Partial Public Class Controller
-    Private c608bf6b6bffd692c14528905ec20edd5 As Airport
+    Private mHandoffAirport As Airport
     Private c83e2a0119818ddbee8db53a7b7a114d3 As New Dictionary(Of String, String)
 
 
@@ -37,7 +37,7 @@ Partial Public Class Controller
         Else
             Apt = gAcft.NearestLandAirport
         End If
-        c608bf6b6bffd692c14528905ec20edd5 = Apt
+        mHandoffAirport = Apt
 CheckTypeControllerNowDone:
         ' Both dictionaries are emptied on every call past the flight plan check, including when
         ' the airport choice was skipped.
