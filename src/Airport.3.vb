@@ -1,6 +1,6 @@
 Partial Public Class Airport
-    Friend c431b2755f1272888eae946347cb9afd7 As String
-    Private c1e92f85477a267473ab2148ce5cbdb54 As SIDPlan
+    Friend mRequestedApprType As String
+    Private mDepartureSIDPlan As SIDPlan
 
     ''' <summary>
     ''' Order of choice: a forced requested runway, then the pilot's runway when a force flag is
@@ -190,7 +190,7 @@ Partial Public Class Airport
         If FP IsNot Nothing Then
             ' Name throws if no arrival runway could be chosen.
             SetPreferredApprType(IFRArrivalRunway.Name)
-            Call AssignRunwayApproachAndSTAR(FP, c431b2755f1272888eae946347cb9afd7, True, gATCAssignsSTARs, IFRArrivalRunway, ForceRequest)
+            Call AssignRunwayApproachAndSTAR(FP, mRequestedApprType, True, gATCAssignsSTARs, IFRArrivalRunway, ForceRequest)
             Me.AirportOperationsType = FlightPlanType.IFR
             Me.AirportIFRArrivalOperationsSetupComplete = True
         End If
@@ -238,7 +238,7 @@ Partial Public Class Airport
 
     Public Sub SetUpForIFRDeparture(FP As FltPlan, Optional UpdateFPL As Boolean = False, Optional RequestedRwy As Runway = Nothing, Optional ForceRequest As Boolean = False)
         ' Cleared so a SID from an earlier runway never carries over.
-        c1e92f85477a267473ab2148ce5cbdb54 = Nothing
+        mDepartureSIDPlan = Nothing
         If RequestedRwy IsNot Nothing AndAlso ForceRequest Then
             SetIFRDepartureRunway(RequestedRwy, True)
         Else
@@ -257,9 +257,9 @@ Partial Public Class Airport
                 ' For a SID on another runway, the same enroute transition is looked up for the
                 ' new runway; the result may be Nothing.
                 If FP.ActiveSIDPlan.RunwayName <> Me.ActiveDepartureRunway.Name Then
-                    c1e92f85477a267473ab2148ce5cbdb54 = GetSIDPlan(ActiveDepartureRunway.Name, FP.ActiveSIDPlan.EnrouteTransitionName)
+                    mDepartureSIDPlan = GetSIDPlan(ActiveDepartureRunway.Name, FP.ActiveSIDPlan.EnrouteTransitionName)
                 Else
-                    c1e92f85477a267473ab2148ce5cbdb54 = FP.ActiveSIDPlan
+                    mDepartureSIDPlan = FP.ActiveSIDPlan
                 End If
             End If
             ' A SID is planned only when none is recommended yet and ATC assigns SIDs.
