@@ -131,7 +131,7 @@ Partial Class frmP2AMain
     Me.PanelTop.Dock = System.Windows.Forms.DockStyle.Top
     Me.PanelTop.Location = New System.Drawing.Point(0, 0)
     Me.PanelTop.Margin = New System.Windows.Forms.Padding(2)
-    Me.PanelTop.Name = "cddec01bc22d789e32dafc8f71135f511"
+    Me.PanelTop.Name = "PanelTop"
     Me.PanelTop.Size = New System.Drawing.Size(1119, 61)
     Me.PanelTop.TabIndex = 1
     '
@@ -169,7 +169,7 @@ Partial Class frmP2AMain
     Me.layoutPanelTop.Dock = System.Windows.Forms.DockStyle.Fill
     Me.layoutPanelTop.Location = New System.Drawing.Point(0, 0)
     Me.layoutPanelTop.Margin = New System.Windows.Forms.Padding(2)
-    Me.layoutPanelTop.Name = "a3041c9dd5765efae638eae323f9aae54"
+    Me.layoutPanelTop.Name = "layoutPanelTop"
     Me.layoutPanelTop.RowCount = 1
     Me.layoutPanelTop.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
     Me.layoutPanelTop.Size = New System.Drawing.Size(1119, 61)
@@ -186,7 +186,7 @@ Partial Class frmP2AMain
     Me.dispXPDRMode.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispXPDRMode.Location = New System.Drawing.Point(962, 2)
     Me.dispXPDRMode.Margin = New System.Windows.Forms.Padding(2)
-    Me.dispXPDRMode.Name = "a1287111767942f00d13fbaec93442b6d"
+    Me.dispXPDRMode.Name = "dispXPDRMode"
     Me.dispXPDRMode.Size = New System.Drawing.Size(74, 57)
     Me.dispXPDRMode.TabIndex = 15
     Me.dispXPDRMode.ToolTipHint = ""
@@ -207,7 +207,7 @@ Partial Class frmP2AMain
     Me.dispAltitude.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispAltitude.Location = New System.Drawing.Point(806, 2)
     Me.dispAltitude.Margin = New System.Windows.Forms.Padding(2)
-    Me.dispAltitude.Name = "a39aee40965c69f49e7b87f2497b82d6c"
+    Me.dispAltitude.Name = "dispAltitude"
     Me.dispAltitude.Size = New System.Drawing.Size(74, 57)
     Me.dispAltitude.TabIndex = 13
     Me.dispAltitude.TabStop = False
@@ -229,7 +229,7 @@ Partial Class frmP2AMain
     Me.dispAirspeed.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispAirspeed.Location = New System.Drawing.Point(728, 2)
     Me.dispAirspeed.Margin = New System.Windows.Forms.Padding(2)
-    Me.dispAirspeed.Name = "a10cc43f30cf6ca665e8937a04b17c21b"
+    Me.dispAirspeed.Name = "dispAirspeed"
     Me.dispAirspeed.Size = New System.Drawing.Size(74, 57)
     Me.dispAirspeed.TabIndex = 12
     Me.dispAirspeed.TabStop = False
@@ -251,7 +251,7 @@ Partial Class frmP2AMain
     Me.btnDestETE.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnDestETE.Location = New System.Drawing.Point(494, 2)
     Me.btnDestETE.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnDestETE.Name = "aeb60bed5a2798fc9f4163369d90715fe"
+    Me.btnDestETE.Name = "btnDestETE"
     Me.btnDestETE.Size = New System.Drawing.Size(74, 57)
     Me.btnDestETE.TabIndex = 9
     Me.btnDestETE.TabStop = False
@@ -277,7 +277,7 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay2.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay2.Location = New System.Drawing.Point(338, 2)
     Me.Btn2LineDisplay2.Margin = New System.Windows.Forms.Padding(2)
-    Me.Btn2LineDisplay2.Name = "a609cdca4a98ce77da0e65c738fa4b63b"
+    Me.Btn2LineDisplay2.Name = "Btn2LineDisplay2"
     Me.Btn2LineDisplay2.Size = New System.Drawing.Size(74, 57)
     Me.Btn2LineDisplay2.TabIndex = 7
     Me.Btn2LineDisplay2.TabStop = False
@@ -299,7 +299,7 @@ Partial Class frmP2AMain
     Me.btnTRK.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnTRK.Location = New System.Drawing.Point(260, 2)
     Me.btnTRK.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnTRK.Name = "accf61c47f48cc7e9a0fa555470ed7e4e"
+    Me.btnTRK.Name = "btnTRK"
     Me.btnTRK.Size = New System.Drawing.Size(74, 57)
     Me.btnTRK.TabIndex = 6
     Me.btnTRK.TabStop = False
@@ -321,7 +321,7 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay4.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay4.Location = New System.Drawing.Point(182, 2)
     Me.Btn2LineDisplay4.Margin = New System.Windows.Forms.Padding(2)
-    Me.Btn2LineDisplay4.Name = "a54336f2aaf5e61d08a1d4efddf306054"
+    Me.Btn2LineDisplay4.Name = "Btn2LineDisplay4"
     Me.Btn2LineDisplay4.Size = New System.Drawing.Size(74, 57)
     Me.Btn2LineDisplay4.TabIndex = 5
     Me.Btn2LineDisplay4.TabStop = False
@@ -343,7 +343,7 @@ Partial Class frmP2AMain
     Me.btnWPT.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnWPT.Location = New System.Drawing.Point(104, 2)
     Me.btnWPT.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnWPT.Name = "a3d4879e7b61dc02975f1c07110870098"
+    Me.btnWPT.Name = "btnWPT"
     Me.btnWPT.Size = New System.Drawing.Size(74, 57)
     Me.btnWPT.TabIndex = 4
     Me.btnWPT.TabStop = False
@@ -365,7 +365,7 @@ Partial Class frmP2AMain
     Me.dispXPDR.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispXPDR.Location = New System.Drawing.Point(1040, 2)
     Me.dispXPDR.Margin = New System.Windows.Forms.Padding(2)
-    Me.dispXPDR.Name = "ab902325c06aa30173ca18d543668248a"
+    Me.dispXPDR.Name = "dispXPDR"
     Me.dispXPDR.Size = New System.Drawing.Size(77, 57)
     Me.dispXPDR.TabIndex = 16
     Me.dispXPDR.ToolTipHint = ""
@@ -390,7 +390,7 @@ Partial Class frmP2AMain
     Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Fill
     Me.TableLayoutPanel5.Location = New System.Drawing.Point(2, 2)
     Me.TableLayoutPanel5.Margin = New System.Windows.Forms.Padding(2)
-    Me.TableLayoutPanel5.Name = "a309dce2af8d7f61ff8813f87a1ffb8c9"
+    Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
     Me.TableLayoutPanel5.RowCount = 1
     Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
     Me.TableLayoutPanel5.Size = New System.Drawing.Size(98, 57)
@@ -407,7 +407,7 @@ Partial Class frmP2AMain
     Me.btnFLT.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnFLT.Location = New System.Drawing.Point(3, 3)
     Me.btnFLT.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnFLT.Name = "a7ddb139e217b10ad0f738196826a9ba0"
+    Me.btnFLT.Name = "btnFLT"
     Me.btnFLT.Size = New System.Drawing.Size(64, 51)
     Me.btnFLT.TabIndex = 2
     Me.btnFLT.TabStop = False
@@ -427,7 +427,7 @@ Partial Class frmP2AMain
     Me.btnFltTimer.Image = My.Resources.Resources.btnUndo
     Me.btnFltTimer.Location = New System.Drawing.Point(72, 3)
     Me.btnFltTimer.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnFltTimer.Name = "a010120d0e9dc999f4ce079946852394a"
+    Me.btnFltTimer.Name = "btnFltTimer"
     Me.btnFltTimer.Size = New System.Drawing.Size(23, 51)
     Me.btnFltTimer.TabIndex = 3
     Me.btnFltTimer.UseVisualStyleBackColor = False
@@ -443,7 +443,7 @@ Partial Class frmP2AMain
     Me.btnAltimeter.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnAltimeter.Location = New System.Drawing.Point(884, 2)
     Me.btnAltimeter.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnAltimeter.Name = "a095403f75df2ba603549163000ca6206"
+    Me.btnAltimeter.Name = "btnAltimeter"
     Me.btnAltimeter.Size = New System.Drawing.Size(74, 57)
     Me.btnAltimeter.TabIndex = 14
     Me.btnAltimeter.ToolTipHint = ""
@@ -468,7 +468,7 @@ Partial Class frmP2AMain
     Me.btnDestDist.Dock = System.Windows.Forms.DockStyle.Fill
     Me.btnDestDist.Location = New System.Drawing.Point(416, 2)
     Me.btnDestDist.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnDestDist.Name = "a1d69ea257052b990d57179bdd263b331"
+    Me.btnDestDist.Name = "btnDestDist"
     Me.btnDestDist.Size = New System.Drawing.Size(74, 57)
     Me.btnDestDist.TabIndex = 8
     Me.btnDestDist.TabStop = False
@@ -490,7 +490,7 @@ Partial Class frmP2AMain
     Me.dispTimeToTOD.Dock = System.Windows.Forms.DockStyle.Fill
     Me.dispTimeToTOD.Location = New System.Drawing.Point(650, 2)
     Me.dispTimeToTOD.Margin = New System.Windows.Forms.Padding(2)
-    Me.dispTimeToTOD.Name = "a1a1138a72d26df1e2680488852d69b52"
+    Me.dispTimeToTOD.Name = "dispTimeToTOD"
     Me.dispTimeToTOD.Size = New System.Drawing.Size(74, 57)
     Me.dispTimeToTOD.TabIndex = 11
     Me.dispTimeToTOD.TabStop = False
@@ -512,7 +512,7 @@ Partial Class frmP2AMain
     Me.Btn2LineDisplay6.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Btn2LineDisplay6.Location = New System.Drawing.Point(572, 2)
     Me.Btn2LineDisplay6.Margin = New System.Windows.Forms.Padding(2)
-    Me.Btn2LineDisplay6.Name = "a87497445effed81e05fff392c772cffd"
+    Me.Btn2LineDisplay6.Name = "Btn2LineDisplay6"
     Me.Btn2LineDisplay6.Size = New System.Drawing.Size(74, 57)
     Me.Btn2LineDisplay6.TabIndex = 10
     Me.Btn2LineDisplay6.TabStop = False
@@ -530,7 +530,7 @@ Partial Class frmP2AMain
     Me.panelBtm.Dock = System.Windows.Forms.DockStyle.Bottom
     Me.panelBtm.Location = New System.Drawing.Point(0, 489)
     Me.panelBtm.Margin = New System.Windows.Forms.Padding(2)
-    Me.panelBtm.Name = "a0e0990cbe2c5d7ee9caeb6e7e7aed5f1"
+    Me.panelBtm.Name = "panelBtm"
     Me.panelBtm.Size = New System.Drawing.Size(1119, 121)
     Me.panelBtm.TabIndex = 2
     '
@@ -540,7 +540,7 @@ Partial Class frmP2AMain
     Me.splitBottom.Dock = System.Windows.Forms.DockStyle.Fill
     Me.splitBottom.Location = New System.Drawing.Point(0, 0)
     Me.splitBottom.Margin = New System.Windows.Forms.Padding(2)
-    Me.splitBottom.Name = "aa41edddd741b781d733d814da64bc5d9"
+    Me.splitBottom.Name = "splitBottom"
     '
     'splitBottom.Panel1
     '
@@ -611,7 +611,7 @@ Partial Class frmP2AMain
     Me.trackBarBrightness.Margin = New System.Windows.Forms.Padding(2)
     Me.trackBarBrightness.Maximum = 0
     Me.trackBarBrightness.Minimum = -75
-    Me.trackBarBrightness.Name = "a7c953688b4da6a718fbfc25447ed3437"
+    Me.trackBarBrightness.Name = "trackBarBrightness"
     Me.trackBarBrightness.Orientation = System.Windows.Forms.Orientation.Vertical
     Me.TableLayoutPanel2.SetRowSpan(Me.trackBarBrightness, 3)
     Me.trackBarBrightness.Size = New System.Drawing.Size(18, 113)
@@ -629,7 +629,7 @@ Partial Class frmP2AMain
     Me.btnBatteryPwr.ForeColor = System.Drawing.Color.White
     Me.btnBatteryPwr.Location = New System.Drawing.Point(24, 48)
     Me.btnBatteryPwr.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnBatteryPwr.Name = "a0d25645ed591555d4274a7cddd06fa6a"
+    Me.btnBatteryPwr.Name = "btnBatteryPwr"
     Me.TableLayoutPanel2.SetRowSpan(Me.btnBatteryPwr, 2)
     Me.btnBatteryPwr.Size = New System.Drawing.Size(18, 67)
     Me.btnBatteryPwr.TabIndex = 29
@@ -646,7 +646,7 @@ Partial Class frmP2AMain
     Me.btnNav1Channel.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
     Me.btnNav1Channel.Location = New System.Drawing.Point(412, 2)
     Me.btnNav1Channel.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnNav1Channel.Name = "acfeb9c2d0b38ad53646933031cee6b1a"
+    Me.btnNav1Channel.Name = "btnNav1Channel"
     Me.btnNav1Channel.Size = New System.Drawing.Size(34, 42)
     Me.btnNav1Channel.TabIndex = 38
     Me.btnNav1Channel.Text = "CH"
@@ -665,7 +665,7 @@ Partial Class frmP2AMain
     Me.btnCom1Channel.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
     Me.btnCom1Channel.Location = New System.Drawing.Point(210, 2)
     Me.btnCom1Channel.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnCom1Channel.Name = "ad29ba3a520b457a143e8236a2372e991"
+    Me.btnCom1Channel.Name = "btnCom1Channel"
     Me.btnCom1Channel.Size = New System.Drawing.Size(34, 42)
     Me.btnCom1Channel.TabIndex = 32
     Me.btnCom1Channel.Text = "CH"
@@ -681,7 +681,7 @@ Partial Class frmP2AMain
     Me.gbCallSign.ForeColor = System.Drawing.Color.Lime
     Me.gbCallSign.Location = New System.Drawing.Point(450, 2)
     Me.gbCallSign.Margin = New System.Windows.Forms.Padding(2)
-    Me.gbCallSign.Name = "a536d3f4e31cb5e6961a34e933f0382ff"
+    Me.gbCallSign.Name = "gbCallSign"
     Me.gbCallSign.Padding = New System.Windows.Forms.Padding(2)
     Me.gbCallSign.Size = New System.Drawing.Size(193, 42)
     Me.gbCallSign.TabIndex = 21
@@ -698,7 +698,7 @@ Partial Class frmP2AMain
     Me.txtCallSign.Location = New System.Drawing.Point(2, 15)
     Me.txtCallSign.Margin = New System.Windows.Forms.Padding(2)
     Me.txtCallSign.Multiline = True
-    Me.txtCallSign.Name = "a4d3c8ae32c3d3fe29472bbfa83be6756"
+    Me.txtCallSign.Name = "txtCallSign"
     Me.txtCallSign.ReadOnly = True
     Me.txtCallSign.Size = New System.Drawing.Size(189, 25)
     Me.txtCallSign.TabIndex = 42
@@ -718,7 +718,7 @@ Partial Class frmP2AMain
     Me.freqDisplaySTBYNav.HeightPercentTitle = 30
     Me.freqDisplaySTBYNav.Location = New System.Drawing.Point(330, 2)
     Me.freqDisplaySTBYNav.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
-    Me.freqDisplaySTBYNav.Name = "a3d95b1d32a0e5e48d98281c5b41928f9"
+    Me.freqDisplaySTBYNav.Name = "freqDisplaySTBYNav"
     Me.TableLayoutPanel2.SetRowSpan(Me.freqDisplaySTBYNav, 2)
     Me.freqDisplaySTBYNav.Size = New System.Drawing.Size(78, 88)
     Me.freqDisplaySTBYNav.TabIndex = 37
@@ -749,7 +749,7 @@ Partial Class frmP2AMain
     Me.freqDisplayActiveNav.HeightPercentTitle = 30
     Me.freqDisplayActiveNav.Location = New System.Drawing.Point(248, 2)
     Me.freqDisplayActiveNav.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
-    Me.freqDisplayActiveNav.Name = "ae27c8ec231f94a049be776a0551c9fae"
+    Me.freqDisplayActiveNav.Name = "freqDisplayActiveNav"
     Me.TableLayoutPanel2.SetRowSpan(Me.freqDisplayActiveNav, 2)
     Me.freqDisplayActiveNav.Size = New System.Drawing.Size(78, 88)
     Me.freqDisplayActiveNav.TabIndex = 36
@@ -776,7 +776,7 @@ Partial Class frmP2AMain
     Me.freqDispComSTBY.HeightPercentTitle = 30
     Me.freqDispComSTBY.Location = New System.Drawing.Point(128, 2)
     Me.freqDispComSTBY.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
-    Me.freqDispComSTBY.Name = "a8ecf8bdbd9a9ce1bc4ddd3374f45dd51"
+    Me.freqDispComSTBY.Name = "freqDispComSTBY"
     Me.TableLayoutPanel2.SetRowSpan(Me.freqDispComSTBY, 2)
     Me.freqDispComSTBY.Size = New System.Drawing.Size(78, 88)
     Me.freqDispComSTBY.TabIndex = 31
@@ -803,7 +803,7 @@ Partial Class frmP2AMain
     Me.freqDispComActive.HeightPercentTitle = 30
     Me.freqDispComActive.Location = New System.Drawing.Point(46, 2)
     Me.freqDispComActive.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
-    Me.freqDispComActive.Name = "add0694b3bbf76e1e1373c90d5f425c63"
+    Me.freqDispComActive.Name = "freqDispComActive"
     Me.TableLayoutPanel2.SetRowSpan(Me.freqDispComActive, 2)
     Me.freqDispComActive.Size = New System.Drawing.Size(78, 88)
     Me.freqDispComActive.TabIndex = 30
@@ -826,7 +826,7 @@ Partial Class frmP2AMain
     Me.btnConnect.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnConnect.Location = New System.Drawing.Point(450, 48)
     Me.btnConnect.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnConnect.Name = "add8cdef0c2e9d6ea9bd42ab621fbb11d"
+    Me.btnConnect.Name = "btnConnect"
     Me.btnConnect.Size = New System.Drawing.Size(81, 42)
     Me.btnConnect.TabIndex = 43
     Me.btnConnect.Text = "CONNECT"
@@ -843,7 +843,7 @@ Partial Class frmP2AMain
     Me.btnOnTop.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnOnTop.Location = New System.Drawing.Point(535, 48)
     Me.btnOnTop.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnOnTop.Name = "a17c43b8bb4e35d70d141ad279b79d51a"
+    Me.btnOnTop.Name = "btnOnTop"
     Me.btnOnTop.Size = New System.Drawing.Size(52, 42)
     Me.btnOnTop.TabIndex = 44
     Me.btnOnTop.Text = "On TOP"
@@ -861,7 +861,7 @@ Partial Class frmP2AMain
     Me.btnMini.Image = My.Resources.Resources.DownArrow16TransLtBlue
     Me.btnMini.Location = New System.Drawing.Point(24, 2)
     Me.btnMini.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnMini.Name = "a4468fea785f6c742299ee2bf838dfe63"
+    Me.btnMini.Name = "btnMini"
     Me.btnMini.Size = New System.Drawing.Size(18, 42)
     Me.btnMini.TabIndex = 28
     Me.btnMini.UseVisualStyleBackColor = True
@@ -877,7 +877,7 @@ Partial Class frmP2AMain
     Me.btnCom2Channel.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
     Me.btnCom2Channel.Location = New System.Drawing.Point(210, 48)
     Me.btnCom2Channel.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnCom2Channel.Name = "a0518aff776ce71ca64a90603f8c74b46"
+    Me.btnCom2Channel.Name = "btnCom2Channel"
     Me.btnCom2Channel.Size = New System.Drawing.Size(34, 42)
     Me.btnCom2Channel.TabIndex = 33
     Me.btnCom2Channel.Text = "CH"
@@ -896,7 +896,7 @@ Partial Class frmP2AMain
     Me.btnNav2Channel.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
     Me.btnNav2Channel.Location = New System.Drawing.Point(412, 48)
     Me.btnNav2Channel.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnNav2Channel.Name = "ad864dae048d4c1986cc1f9fa02567032"
+    Me.btnNav2Channel.Name = "btnNav2Channel"
     Me.btnNav2Channel.Size = New System.Drawing.Size(34, 42)
     Me.btnNav2Channel.TabIndex = 39
     Me.btnNav2Channel.Text = "CH"
@@ -915,7 +915,7 @@ Partial Class frmP2AMain
     Me.lblAssignedFreqTitle.ForeColor = System.Drawing.Color.White
     Me.lblAssignedFreqTitle.Location = New System.Drawing.Point(46, 92)
     Me.lblAssignedFreqTitle.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssignedFreqTitle.Name = "aa55a16cdfa8c678b32c1fd4e6f154b83"
+    Me.lblAssignedFreqTitle.Name = "lblAssignedFreqTitle"
     Me.lblAssignedFreqTitle.Size = New System.Drawing.Size(78, 25)
     Me.lblAssignedFreqTitle.TabIndex = 34
     Me.lblAssignedFreqTitle.Text = "ASSIGNED"
@@ -928,7 +928,7 @@ Partial Class frmP2AMain
     Me.lblAssignedFreq.ForeColor = System.Drawing.Color.White
     Me.lblAssignedFreq.Location = New System.Drawing.Point(128, 92)
     Me.lblAssignedFreq.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssignedFreq.Name = "aa8c9a9bb2648adc9d41adb37ea0fa797"
+    Me.lblAssignedFreq.Name = "lblAssignedFreq"
     Me.lblAssignedFreq.Size = New System.Drawing.Size(78, 25)
     Me.lblAssignedFreq.TabIndex = 35
     Me.lblAssignedFreq.Text = "0.0"
@@ -940,7 +940,7 @@ Partial Class frmP2AMain
     Me.lblAssgnSTAR.ForeColor = System.Drawing.Color.White
     Me.lblAssgnSTAR.Location = New System.Drawing.Point(330, 92)
     Me.lblAssgnSTAR.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssgnSTAR.Name = "a254eeb7f5c8685db13c386c64e565d60"
+    Me.lblAssgnSTAR.Name = "lblAssgnSTAR"
     Me.lblAssgnSTAR.Size = New System.Drawing.Size(78, 25)
     Me.lblAssgnSTAR.TabIndex = 41
     Me.lblAssgnSTAR.Text = "0.0"
@@ -952,7 +952,7 @@ Partial Class frmP2AMain
     Me.lblAssgnSTARTitle.ForeColor = System.Drawing.Color.White
     Me.lblAssgnSTARTitle.Location = New System.Drawing.Point(248, 92)
     Me.lblAssgnSTARTitle.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssgnSTARTitle.Name = "ad24740cd3ecd27084ec5daa55020fe74"
+    Me.lblAssgnSTARTitle.Name = "lblAssgnSTARTitle"
     Me.lblAssgnSTARTitle.Size = New System.Drawing.Size(78, 25)
     Me.lblAssgnSTARTitle.TabIndex = 40
     Me.lblAssgnSTARTitle.Text = "STAR"
@@ -964,7 +964,7 @@ Partial Class frmP2AMain
     Me.lblAssgnAPPRTitle.ForeColor = System.Drawing.Color.White
     Me.lblAssgnAPPRTitle.Location = New System.Drawing.Point(450, 92)
     Me.lblAssgnAPPRTitle.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssgnAPPRTitle.Name = "a8163218a62ae233daa352697b89efb8d"
+    Me.lblAssgnAPPRTitle.Name = "lblAssgnAPPRTitle"
     Me.lblAssgnAPPRTitle.Size = New System.Drawing.Size(81, 25)
     Me.lblAssgnAPPRTitle.TabIndex = 46
     Me.lblAssgnAPPRTitle.Text = "APPR"
@@ -977,7 +977,7 @@ Partial Class frmP2AMain
     Me.lblAssgnAPPR.ForeColor = System.Drawing.Color.White
     Me.lblAssgnAPPR.Location = New System.Drawing.Point(535, 92)
     Me.lblAssgnAPPR.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-    Me.lblAssgnAPPR.Name = "ada4e51d246866ce2824996ba3f56f7bc"
+    Me.lblAssgnAPPR.Name = "lblAssgnAPPR"
     Me.lblAssgnAPPR.Size = New System.Drawing.Size(108, 25)
     Me.lblAssgnAPPR.TabIndex = 47
     Me.lblAssgnAPPR.Text = "0.0"
@@ -991,7 +991,7 @@ Partial Class frmP2AMain
     Me.btnPause.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnPause.Location = New System.Drawing.Point(591, 48)
     Me.btnPause.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnPause.Name = "adba961ed8e4c95b8b7ab6d0f30241374"
+    Me.btnPause.Name = "btnPause"
     Me.btnPause.Size = New System.Drawing.Size(52, 42)
     Me.btnPause.TabIndex = 45
     Me.btnPause.Text = "PLAY"
@@ -1007,7 +1007,7 @@ Partial Class frmP2AMain
     Me.btnPlayChatter.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
     Me.btnPlayChatter.ForeColor = System.Drawing.Color.White
     Me.btnPlayChatter.Location = New System.Drawing.Point(648, 3)
-    Me.btnPlayChatter.Name = "a2fe80d18ae11cae0ae7199166c7be842"
+    Me.btnPlayChatter.Name = "btnPlayChatter"
     Me.TableLayoutPanel2.SetRowSpan(Me.btnPlayChatter, 3)
     Me.btnPlayChatter.Size = New System.Drawing.Size(19, 111)
     Me.btnPlayChatter.TabIndex = 48
@@ -1031,7 +1031,7 @@ Partial Class frmP2AMain
     Me.TableLayoutPanel4.GrowStyle = System.Windows.Forms.TableLayoutPanelGrowStyle.FixedSize
     Me.TableLayoutPanel4.Location = New System.Drawing.Point(0, 0)
     Me.TableLayoutPanel4.Margin = New System.Windows.Forms.Padding(2)
-    Me.TableLayoutPanel4.Name = "afa9214d720caf06f318261235ba6c69a"
+    Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
     Me.TableLayoutPanel4.RowCount = 2
     Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
     Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
@@ -1047,7 +1047,7 @@ Partial Class frmP2AMain
     Me.btnPTT.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnPTT.Location = New System.Drawing.Point(2, 60)
     Me.btnPTT.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnPTT.Name = "a7ce37951623351d2b6b93389d63c58f4"
+    Me.btnPTT.Name = "btnPTT"
     Me.btnPTT.Size = New System.Drawing.Size(41, 55)
     Me.btnPTT.TabIndex = 50
     Me.btnPTT.Text = "PTT"
@@ -1061,7 +1061,7 @@ Partial Class frmP2AMain
     Me.Panel1.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Panel1.Location = New System.Drawing.Point(102, 2)
     Me.Panel1.Margin = New System.Windows.Forms.Padding(2)
-    Me.Panel1.Name = "a13a0f43f068ff1a414af91bb4e353d50"
+    Me.Panel1.Name = "Panel1"
     Me.TableLayoutPanel4.SetRowSpan(Me.Panel1, 2)
     Me.Panel1.Size = New System.Drawing.Size(329, 113)
     Me.Panel1.TabIndex = 31
@@ -1072,7 +1072,7 @@ Partial Class frmP2AMain
     Me.splitSpeechAssistant.Dock = System.Windows.Forms.DockStyle.Fill
     Me.splitSpeechAssistant.Location = New System.Drawing.Point(0, 0)
     Me.splitSpeechAssistant.Margin = New System.Windows.Forms.Padding(2)
-    Me.splitSpeechAssistant.Name = "a8f8f1558a985c6f3a0d997a2dd9574de"
+    Me.splitSpeechAssistant.Name = "splitSpeechAssistant"
     '
     'splitSpeechAssistant.Panel1
     '
@@ -1094,7 +1094,7 @@ Partial Class frmP2AMain
     Me.gbSpeechAssistant.ForeColor = System.Drawing.Color.White
     Me.gbSpeechAssistant.Location = New System.Drawing.Point(0, 0)
     Me.gbSpeechAssistant.Margin = New System.Windows.Forms.Padding(2)
-    Me.gbSpeechAssistant.Name = "af6c68483762dfd6881d29b45be1e0688"
+    Me.gbSpeechAssistant.Name = "gbSpeechAssistant"
     Me.gbSpeechAssistant.Padding = New System.Windows.Forms.Padding(2)
     Me.gbSpeechAssistant.Size = New System.Drawing.Size(214, 109)
     Me.gbSpeechAssistant.TabIndex = 0
@@ -1114,7 +1114,7 @@ Partial Class frmP2AMain
     Me.lbPhrases.ItemHeight = 15
     Me.lbPhrases.Location = New System.Drawing.Point(2, 41)
     Me.lbPhrases.Margin = New System.Windows.Forms.Padding(2)
-    Me.lbPhrases.Name = "ad0a60719bd01dbd0c25bbaf8a9569837"
+    Me.lbPhrases.Name = "lbPhrases"
     Me.lbPhrases.Size = New System.Drawing.Size(210, 66)
     Me.lbPhrases.TabIndex = 57
     '
@@ -1129,7 +1129,7 @@ Partial Class frmP2AMain
     Me.Panel2.Dock = System.Windows.Forms.DockStyle.Top
     Me.Panel2.Location = New System.Drawing.Point(2, 15)
     Me.Panel2.Margin = New System.Windows.Forms.Padding(2)
-    Me.Panel2.Name = "a39f46c41daa44d68bf8e45c0c506cf1a"
+    Me.Panel2.Name = "Panel2"
     Me.Panel2.Size = New System.Drawing.Size(210, 26)
     Me.Panel2.TabIndex = 4
     '
@@ -1143,7 +1143,7 @@ Partial Class frmP2AMain
     Me.cbPhraseNames.FormattingEnabled = True
     Me.cbPhraseNames.Location = New System.Drawing.Point(132, 0)
     Me.cbPhraseNames.Margin = New System.Windows.Forms.Padding(2)
-    Me.cbPhraseNames.Name = "a5b812ecad57eb8e20e209d5dde1b248c"
+    Me.cbPhraseNames.Name = "cbPhraseNames"
     Me.cbPhraseNames.Size = New System.Drawing.Size(78, 23)
     Me.cbPhraseNames.TabIndex = 56
     '
@@ -1157,7 +1157,7 @@ Partial Class frmP2AMain
     Me.cbPhraseTypes.FormattingEnabled = True
     Me.cbPhraseTypes.Location = New System.Drawing.Point(0, 0)
     Me.cbPhraseTypes.Margin = New System.Windows.Forms.Padding(2)
-    Me.cbPhraseTypes.Name = "a269a7b6c2d62b0872b35a7a82dac8edd"
+    Me.cbPhraseTypes.Name = "cbPhraseTypes"
     Me.cbPhraseTypes.Size = New System.Drawing.Size(132, 23)
     Me.cbPhraseTypes.TabIndex = 55
     '
@@ -1167,7 +1167,7 @@ Partial Class frmP2AMain
     Me.txtConversation.Dock = System.Windows.Forms.DockStyle.Fill
     Me.txtConversation.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
     Me.txtConversation.Location = New System.Drawing.Point(0, 0)
-    Me.txtConversation.Name = "af6050d016e86d1cbd4f18607d2f955ae"
+    Me.txtConversation.Name = "txtConversation"
     Me.txtConversation.Size = New System.Drawing.Size(104, 109)
     Me.txtConversation.TabIndex = 58
     Me.txtConversation.Text = ""
@@ -1181,7 +1181,7 @@ Partial Class frmP2AMain
     Me.btnSayIt.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnSayIt.Location = New System.Drawing.Point(2, 2)
     Me.btnSayIt.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnSayIt.Name = "aced3cbe49aff2c7ff8507bf4f6e79341"
+    Me.btnSayIt.Name = "btnSayIt"
     Me.btnSayIt.Size = New System.Drawing.Size(41, 54)
     Me.btnSayIt.TabIndex = 49
     Me.btnSayIt.Text = "Say It"
@@ -1196,7 +1196,7 @@ Partial Class frmP2AMain
     Me.Panel3.Dock = System.Windows.Forms.DockStyle.Fill
     Me.Panel3.Location = New System.Drawing.Point(47, 60)
     Me.Panel3.Margin = New System.Windows.Forms.Padding(2)
-    Me.Panel3.Name = "a6488a1bdd4afde5eac92d026c65d6dd8"
+    Me.Panel3.Name = "Panel3"
     Me.Panel3.Size = New System.Drawing.Size(51, 55)
     Me.Panel3.TabIndex = 32
     '
@@ -1210,7 +1210,7 @@ Partial Class frmP2AMain
     Me.btnSayItShowPlus.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnSayItShowPlus.Location = New System.Drawing.Point(0, 26)
     Me.btnSayItShowPlus.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnSayItShowPlus.Name = "a5a3bc1a8a9ec7b4ab0162c45eb3bc58c"
+    Me.btnSayItShowPlus.Name = "btnSayItShowPlus"
     Me.btnSayItShowPlus.Size = New System.Drawing.Size(51, 29)
     Me.btnSayItShowPlus.TabIndex = 54
     Me.btnSayItShowPlus.Text = "+"
@@ -1228,7 +1228,7 @@ Partial Class frmP2AMain
     Me.btnSayItShow.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnSayItShow.Location = New System.Drawing.Point(0, 0)
     Me.btnSayItShow.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnSayItShow.Name = "acd0745d08076a32e94befa1cd407694c"
+    Me.btnSayItShow.Name = "btnSayItShow"
     Me.btnSayItShow.Size = New System.Drawing.Size(51, 26)
     Me.btnSayItShow.TabIndex = 53
     Me.btnSayItShow.Text = "↓"
@@ -1245,7 +1245,7 @@ Partial Class frmP2AMain
     Me.TableLayoutPanel6.Dock = System.Windows.Forms.DockStyle.Fill
     Me.TableLayoutPanel6.Location = New System.Drawing.Point(47, 2)
     Me.TableLayoutPanel6.Margin = New System.Windows.Forms.Padding(2)
-    Me.TableLayoutPanel6.Name = "ab78bb591d4514dca8960bca57ef38079"
+    Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
     Me.TableLayoutPanel6.RowCount = 2
     Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
     Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
@@ -1261,7 +1261,7 @@ Partial Class frmP2AMain
     Me.btnClearSpeechText.ImageAlign = System.Drawing.ContentAlignment.TopCenter
     Me.btnClearSpeechText.Location = New System.Drawing.Point(2, 2)
     Me.btnClearSpeechText.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnClearSpeechText.Name = "a9c6664e0c7b04d828dc0d352f5a90687"
+    Me.btnClearSpeechText.Name = "btnClearSpeechText"
     Me.btnClearSpeechText.Size = New System.Drawing.Size(47, 23)
     Me.btnClearSpeechText.TabIndex = 51
     Me.btnClearSpeechText.Text = "Clear"
@@ -1278,7 +1278,7 @@ Partial Class frmP2AMain
     Me.btnRecentPhrases.ForeColor = System.Drawing.Color.White
     Me.btnRecentPhrases.Location = New System.Drawing.Point(2, 29)
     Me.btnRecentPhrases.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnRecentPhrases.Name = "acb6dc0c72ecc2151b9c41043550c40ba"
+    Me.btnRecentPhrases.Name = "btnRecentPhrases"
     Me.btnRecentPhrases.Size = New System.Drawing.Size(47, 23)
     Me.btnRecentPhrases.TabIndex = 52
     Me.btnRecentPhrases.Text = "Recent"
@@ -1291,7 +1291,7 @@ Partial Class frmP2AMain
     Me.panelRight.Dock = System.Windows.Forms.DockStyle.Right
     Me.panelRight.Location = New System.Drawing.Point(1061, 61)
     Me.panelRight.Margin = New System.Windows.Forms.Padding(2)
-    Me.panelRight.Name = "ae70958918fac2605c0e12917fd6c216a"
+    Me.panelRight.Name = "panelRight"
     Me.panelRight.Size = New System.Drawing.Size(58, 428)
     Me.panelRight.TabIndex = 3
     '
@@ -1313,7 +1313,7 @@ Partial Class frmP2AMain
     Me.layoutPanelRigh.Dock = System.Windows.Forms.DockStyle.Fill
     Me.layoutPanelRigh.Location = New System.Drawing.Point(0, 0)
     Me.layoutPanelRigh.Margin = New System.Windows.Forms.Padding(2)
-    Me.layoutPanelRigh.Name = "ade45bff4f7ce8e9aa99fa60d57bab7d9"
+    Me.layoutPanelRigh.Name = "layoutPanelRigh"
     Me.layoutPanelRigh.RowCount = 19
     Me.layoutPanelRigh.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 16.0!))
     Me.layoutPanelRigh.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 28.0!))
@@ -1347,7 +1347,7 @@ Partial Class frmP2AMain
     Me.btnDirect.Image = My.Resources.Resources.DirectToWhite321
     Me.btnDirect.Location = New System.Drawing.Point(2, 74)
     Me.btnDirect.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnDirect.Name = "aaa2a7294ba8e7b58a2cc30b5eccc7ac6"
+    Me.btnDirect.Name = "btnDirect"
     Me.btnDirect.Size = New System.Drawing.Size(54, 24)
     Me.btnDirect.TabIndex = 19
     Me.btnDirect.UseVisualStyleBackColor = True
@@ -1360,7 +1360,7 @@ Partial Class frmP2AMain
     Me.btnFPL.ForeColor = System.Drawing.Color.White
     Me.btnFPL.Location = New System.Drawing.Point(2, 18)
     Me.btnFPL.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnFPL.Name = "aa786d84f3288edd5bc8287e59a85d12b"
+    Me.btnFPL.Name = "btnFPL"
     Me.btnFPL.Size = New System.Drawing.Size(54, 24)
     Me.btnFPL.TabIndex = 17
     Me.btnFPL.Text = "FPL"
@@ -1374,7 +1374,7 @@ Partial Class frmP2AMain
     Me.btnInfo.ForeColor = System.Drawing.Color.White
     Me.btnInfo.Location = New System.Drawing.Point(2, 146)
     Me.btnInfo.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnInfo.Name = "a16107ec68bf3cd5ff6c6a22679d07219"
+    Me.btnInfo.Name = "btnInfo"
     Me.btnInfo.Size = New System.Drawing.Size(54, 24)
     Me.btnInfo.TabIndex = 21
     Me.btnInfo.Text = "Info"
@@ -1388,7 +1388,7 @@ Partial Class frmP2AMain
     Me.btnTERPs.ForeColor = System.Drawing.Color.White
     Me.btnTERPs.Location = New System.Drawing.Point(2, 182)
     Me.btnTERPs.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnTERPs.Name = "aa039d6758ccdc775bdec45ecc7a4d940"
+    Me.btnTERPs.Name = "btnTERPs"
     Me.btnTERPs.Size = New System.Drawing.Size(54, 24)
     Me.btnTERPs.TabIndex = 22
     Me.btnTERPs.Text = "CRAY"
@@ -1402,7 +1402,7 @@ Partial Class frmP2AMain
     Me.btnFPLImporter.ForeColor = System.Drawing.Color.White
     Me.btnFPLImporter.Location = New System.Drawing.Point(2, 46)
     Me.btnFPLImporter.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnFPLImporter.Name = "a5f3066889bb41ba33dfd6368178348e4"
+    Me.btnFPLImporter.Name = "btnFPLImporter"
     Me.btnFPLImporter.Size = New System.Drawing.Size(54, 24)
     Me.btnFPLImporter.TabIndex = 18
     Me.btnFPLImporter.Text = "Import FPL"
@@ -1416,7 +1416,7 @@ Partial Class frmP2AMain
     Me.btnTaxiMnt.ForeColor = System.Drawing.Color.White
     Me.btnTaxiMnt.Location = New System.Drawing.Point(2, 309)
     Me.btnTaxiMnt.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnTaxiMnt.Name = "a2738ac3f97829e0953882ae944ad9062"
+    Me.btnTaxiMnt.Name = "btnTaxiMnt"
     Me.btnTaxiMnt.Size = New System.Drawing.Size(54, 24)
     Me.btnTaxiMnt.TabIndex = 25
     Me.btnTaxiMnt.Text = "Taxiway Maint"
@@ -1430,7 +1430,7 @@ Partial Class frmP2AMain
     Me.btnSayItHelp.ForeColor = System.Drawing.Color.White
     Me.btnSayItHelp.Location = New System.Drawing.Point(2, 264)
     Me.btnSayItHelp.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnSayItHelp.Name = "a2af3e7d86c354c670f433231f127d75c"
+    Me.btnSayItHelp.Name = "btnSayItHelp"
     Me.btnSayItHelp.Size = New System.Drawing.Size(54, 33)
     Me.btnSayItHelp.TabIndex = 24
     Me.btnSayItHelp.Text = "Say It Help"
@@ -1444,7 +1444,7 @@ Partial Class frmP2AMain
     Me.btnConfig.ForeColor = System.Drawing.Color.White
     Me.btnConfig.Location = New System.Drawing.Point(2, 365)
     Me.btnConfig.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnConfig.Name = "ad6eaefd4315cf70e037f42cb00960a25"
+    Me.btnConfig.Name = "btnConfig"
     Me.btnConfig.Size = New System.Drawing.Size(54, 24)
     Me.btnConfig.TabIndex = 26
     Me.btnConfig.Text = "Config"
@@ -1458,7 +1458,7 @@ Partial Class frmP2AMain
     Me.btnCtlrMnt.ForeColor = System.Drawing.Color.White
     Me.btnCtlrMnt.Location = New System.Drawing.Point(2, 393)
     Me.btnCtlrMnt.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnCtlrMnt.Name = "a576e1716fa6c2b28f7700a3f6ebf3d24"
+    Me.btnCtlrMnt.Name = "btnCtlrMnt"
     Me.btnCtlrMnt.Size = New System.Drawing.Size(54, 12)
     Me.btnCtlrMnt.TabIndex = 27
     Me.btnCtlrMnt.TabStop = False
@@ -1474,7 +1474,7 @@ Partial Class frmP2AMain
     Me.btnDBMnt.ForeColor = System.Drawing.Color.White
     Me.btnDBMnt.Location = New System.Drawing.Point(2, 110)
     Me.btnDBMnt.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnDBMnt.Name = "a4c314fd0af6fc94dada4628f47da9e92"
+    Me.btnDBMnt.Name = "btnDBMnt"
     Me.btnDBMnt.Size = New System.Drawing.Size(54, 24)
     Me.btnDBMnt.TabIndex = 20
     Me.btnDBMnt.TabStop = False
@@ -1490,7 +1490,7 @@ Partial Class frmP2AMain
     Me.btnAutoPilot.ForeColor = System.Drawing.Color.White
     Me.btnAutoPilot.Location = New System.Drawing.Point(2, 218)
     Me.btnAutoPilot.Margin = New System.Windows.Forms.Padding(2)
-    Me.btnAutoPilot.Name = "a2f439a649ed9ea2e37bf2e2b1005e7ad"
+    Me.btnAutoPilot.Name = "btnAutoPilot"
     Me.btnAutoPilot.Size = New System.Drawing.Size(54, 33)
     Me.btnAutoPilot.TabIndex = 23
     Me.btnAutoPilot.Text = "Auto Pilot"
@@ -1501,7 +1501,7 @@ Partial Class frmP2AMain
     Me.PanelLeft.Dock = System.Windows.Forms.DockStyle.Left
     Me.PanelLeft.Location = New System.Drawing.Point(0, 61)
     Me.PanelLeft.Margin = New System.Windows.Forms.Padding(2)
-    Me.PanelLeft.Name = "afc7306bc0475826ffd84b729f49c0454"
+    Me.PanelLeft.Name = "PanelLeft"
     Me.PanelLeft.Size = New System.Drawing.Size(94, 428)
     Me.PanelLeft.TabIndex = 4
     Me.PanelLeft.Visible = False
@@ -1512,7 +1512,7 @@ Partial Class frmP2AMain
     Me.splitMain.Dock = System.Windows.Forms.DockStyle.Fill
     Me.splitMain.Location = New System.Drawing.Point(94, 61)
     Me.splitMain.Margin = New System.Windows.Forms.Padding(2)
-    Me.splitMain.Name = "a013b0bcc891a37998f8d48d522c2d44a"
+    Me.splitMain.Name = "splitMain"
     '
     'splitMain.Panel1
     '
@@ -1541,7 +1541,7 @@ Partial Class frmP2AMain
     Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
     Me.KeyPreview = True
     Me.Margin = New System.Windows.Forms.Padding(2)
-    Me.Name = "a8d8336ee756c714783bb145f8f9b8262"
+    Me.Name = "frmP2AMain"
     Me.Text = "a8d8336ee756c714783bb145f8f9b8262"
     Me.PanelTop.ResumeLayout(False)
     Me.layoutPanelTop.ResumeLayout(False)
