@@ -1,5 +1,5 @@
 ' The airport's STAR look-ups and checks. The two members that read a holder of hidden constants
-' (A.ATCInstructionsText) are in Airport.23.vb, which stays out of the build.
+' (A.ATCInstructionsText) are in Airport.AvailableApproaches.vb, which stays out of the build.
 Imports P2A2021.extensions
 
 Partial Public Class Airport

@@ -41,8 +41,8 @@ Partial Public Class Controller
             ControllerIsCallingPilot(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjTakeoff) IsNot Nothing Then
             ClearReadbacks()
-            ' The tower sequences the flight at its runway (Controller.39) and clears it through
-            ' AtpHandler once runway and final are clear; TakeoffRequestIFRHandler (Controller.32)
+            ' The tower sequences the flight at its runway (Controller.ClearedDepartureWhenReady) and clears it through
+            ' AtpHandler once runway and final are clear; TakeoffRequestIFRHandler (Controller.IFRTakeoffRequest)
             ' reads its words from the hidden string table, which this build does not have.
             ATCClearedForDepartureWhenReady(phrase, SI, irid)
         ElseIf SI.GetSubject(SubjFlightFollowing) IsNot Nothing Then
@@ -108,7 +108,7 @@ Partial Public Class Controller
     Private Sub cReport(ByRef phrase As String, SI As SpeechInteraction, ByRef irid As String)
         If SI.GetSubject(SubjCheckIn) IsNot Nothing OrElse
            (SI.GetSubject(PhraseSubject.Altitude) IsNot Nothing AndAlso Not gAcft.OnGround) Then
-            ' The tuned controller takes the check-in (Controller.24.vb): a center the en-route one,
+            ' The tuned controller takes the check-in (Controller.ATCFacilityChange.vb): a center the en-route one,
             ' the departure airport's departure and radar controllers the departure one (it sets
             ' DepartureIFR, so not an arrival's approach controller); others as any call.
             If ATC.IsCenter Then

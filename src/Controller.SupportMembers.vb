@@ -1,4 +1,4 @@
-' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.52 for the core).
+' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.PilotCallDispatch for the core).
 Partial Public Class Controller
 
     Private Function AFSSControllers() As String
@@ -112,7 +112,7 @@ Partial Public Class Controller
         Public Const NumberOneForDeparture As String = "NumberOneForDeparture"
     End Class
 
-    ''' <summary>Records a read-back error for the named item of a clearance (Controller.30).</summary>
+    ''' <summary>Records a read-back error for the named item of a clearance (Controller.ExportAndFinalReadback).</summary>
     Private Sub AddReadbackError(Name As String, Value As String)
         IFR_ReadbackErrors(Name) = Value
     End Sub

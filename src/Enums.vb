@@ -908,7 +908,7 @@ Public Enum TaxiPointType As Integer
     RUNWAY_DESTINATION = 13
     TAXI_PARKING_AREA_BEGIN = 14
     BOARDING_RAMP_GA_SMALL = 15
-    ' Hold points the taxi route keeps over a neighbouring duplicate (Controller.36).
+    ' Hold points the taxi route keeps over a neighbouring duplicate (Controller.TaxiRequest).
     TakeOff = 16
     HoldingPoint = 17
 End Enum

@@ -1,9 +1,9 @@
 Partial Public Class frmConfig
 
-    ' Settings keys frmP2AMain.7 reads at start-up only through acab("guid"): the handlers save
+    ' Settings keys frmP2AMain.GetDBSettings reads at start-up only through acab("guid"): the handlers save
     ' under the same look-up, so that what is saved here is what is read there.
 
-#Region "Settings keys frmP2AMain.7 reads through acab"
+#Region "Settings keys frmP2AMain.GetDBSettings reads through acab"
     Private ReadOnly Property KEY_TERP_FOLDER As String
         Get
             Return acab("e6142c83-9ec4-4af9-ba5b-d36881f52ebb")

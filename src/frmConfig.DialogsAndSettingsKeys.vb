@@ -1,10 +1,10 @@
 Partial Public Class frmConfig
 
-    ' Names frmConfig.4, .6 and .12 use that no piece declares.
+    ' Names frmConfig.PTTHotKeys, .6 and .12 use that no piece declares.
 
 #Region "Set-up dialogs"
     ''' <summary>
-    ''' The hot key setter of the transponder and mini panel keys: the one frmConfig.5 keeps for
+    ''' The hot key setter of the transponder and mini panel keys: the one frmConfig.SpeechHotKeys keeps for
     ''' the other keys (created once and reused).
     ''' </summary>
     Private Property myFrmHK As frmHotKeySet
@@ -17,7 +17,7 @@ Partial Public Class frmConfig
     End Property
 
     ''' <summary>
-    ''' The joystick button setter of the transponder and mini panel buttons: the one frmConfig.5
+    ''' The joystick button setter of the transponder and mini panel buttons: the one frmConfig.SpeechHotKeys
     ''' keeps (disposed after each use and made again on the next click).
     ''' </summary>
     Private Property myFrmBtn As frmJoystickButtonSet
@@ -41,7 +41,7 @@ Partial Public Class frmConfig
 
     ''' <summary>
     ''' The program settings the deactivate button reads the licence key from: the licence
-    ''' settings frmConfig_Load loads (frmConfig.16).
+    ''' settings frmConfig_Load loads (frmConfig.StoredOptionValues).
     ''' </summary>
     Private ReadOnly Property mAppSettings As AppSettings
         Get
@@ -52,20 +52,20 @@ Partial Public Class frmConfig
 
 #Region "Labels of the PTT and copilot assignments"
     ' What the labels show (and the cleared modifier settings hold) for no assignment: the texts
-    ' frmConfig.5 shows for the same state of the mini panel button.
+    ' frmConfig.SpeechHotKeys shows for the same state of the mini panel button.
     Private Const NONE_SELECTED As String = gcNone
     Private Const NOT_DEFINED_CODE As String = gcNotAvail
     ' The copilot button number when none is stored: the global's own start value.
     Private Const CopilotRespondToRadioBtnDefault As String = "0"
 #End Region
 
-#Region "Settings keys and files of frmConfig.12"
-    ' Saved under their globals' names, the keys frmP2AMain.14's cph* names read back at start-up.
+#Region "Settings keys and files of frmConfig.XP115PluginAndDeactivate"
+    ' Saved under their globals' names, the keys frmP2AMain.StartUpAndEvents's cph* names read back at start-up.
     Private Const KEY_USE_XP115_TFC As String = NameOf(gUseXP115Traffic)
     Private Const mXPlaneRoot As String = NameOf(gXP115RootDir)
     Private Const SET_TFC_FINAL_SEP_SECS As String = NameOf(AITrafficFinalSeparationSeconds)
 
-    ''' <summary>The key GetDBSettings (frmP2AMain.7) reads gATCAssignsSquawkCodes with.</summary>
+    ''' <summary>The key GetDBSettings (frmP2AMain.GetDBSettings) reads gATCAssignsSquawkCodes with.</summary>
     Private ReadOnly Property ATC_ASSIGNS_SQUAWKS As String
         Get
             Return acab("2e216e66-4bcb-4027-9e67-5e018dbb9b9b")

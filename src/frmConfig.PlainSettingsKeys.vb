@@ -1,12 +1,12 @@
 Partial Public Class frmConfig
 
     ' Settings keys the option handlers save under. Each is the key the program reads the same
-    ' setting back with: a plain key where the reading code names one (frmConfig.10, frmFPExport,
-    ' modGlobalSpeech, frmP2AMain.5's NameOf keys); the keys frmP2AMain.7 reads through acab are
-    ' in frmConfig.18.vb.
+    ' setting back with: a plain key where the reading code names one (frmConfig.LoadVoiceSettings, frmFPExport,
+    ' modGlobalSpeech, frmP2AMain.P2AMainLoad's NameOf keys); the keys frmP2AMain.GetDBSettings reads through acab are
+    ' in frmConfig.AcabSettingsKeys.vb.
 
 #Region "Settings keys read with a plain key"
-    ' ATC voices (frmConfig.10 LoadVoiceSettings)
+    ' ATC voices (frmConfig.LoadVoiceSettings LoadVoiceSettings)
     Private Const APP_DATA_PARM_NAME_GROUND_VOICE_NAME As String = "GroundVoice"
     Private Const APP_DATA_PARM_NAME_CLR_DEL_VOICE_NAME As String = "ClearanceDeliveryVoice"
     Private Const APP_DATA_PARM_NAME_APPR_VOICE_NAME As String = "ApproachVoice"
@@ -30,14 +30,14 @@ Partial Public Class frmConfig
     Private Const eRadioBackgroundNoiseFileName As String = KEY_RADIO_BACKGROUND_FILENAME
     ' The folder the tone files are listed from, under the system drive's root
     Private Const cRadioToneFilePath As String = SpeechRecogOptionsForm.gToneFileDir
-    ' The inline grammar help switch, saved by chkShowGrammarHelp (frmConfig.2) under this key
+    ' The inline grammar help switch, saved by chkShowGrammarHelp (frmConfig.ATCSettings) under this key
     Private Const eoInlineGrammarShow As String = "SHOWINLINEGRAMMARHELP"
 
     ' Flight plan export folders (frmFPExport reads them)
     Private Const KEY_FSXFLTPLNPATH As String = "FSXFltPlanPath"
     Private Const KEY_P3DFLTPLNPATH As String = "P3DFltPlanPath"
 
-    ' Aircraft limits and options frmP2AMain.5 reads under their globals' names
+    ' Aircraft limits and options frmP2AMain.P2AMainLoad reads under their globals' names
     Private Const KEY_ACFT_CROSSWIND As String = NameOf(gAcftMaxCrosswind)
     Private Const KEY_ACFT_TAILWIND As String = NameOf(gAcftMaxTailwind)
     Private Const KEY_ACFT_MIN_TAKEOFF_RWY As String = NameOf(gAcftMinTakeoffRwyLength)
@@ -49,8 +49,8 @@ Partial Public Class frmConfig
     Private Const KEY_CONVERSATION_TEXT_FILE_PATH As String = NameOf(gConversationTextFilePath)
 #End Region
 
-#Region "Settings keys frmP2AMain.6 reads through its cph* names"
-    ' Saved under their globals' names, as frmP2AMain.5 does for its options.
+#Region "Settings keys frmP2AMain.InitApplicationParameters reads through its cph* names"
+    ' Saved under their globals' names, as frmP2AMain.P2AMainLoad does for its options.
     Private Const KEY_XPLANE_IP_ADDRESS As String = NameOf(gXPIPAddress)
     Private Const APP_DATA_PARAM_TRAFFIC_NOJOY_INTEVAL_SECONDS As String = NameOf(gTrafficNoJoyAlertIntervalSeconds)
     Private Const APP_DATA_PARAM_TRAFFIC_NOJOY_INTEVAL_DISTANCE_NM As String = NameOf(gTrafficNoJoyAlertDistanceInterval)
@@ -60,7 +60,7 @@ Partial Public Class frmConfig
     Private Const APP_DATA_PARAM_TRAFFIC_ALERTS_AIRBORNE_ENABLED As String = NameOf(gAirborneTrafficAlertsEnabled)
 #End Region
 
-#Region "Settings keys only frmConfig.3 reads back"
+#Region "Settings keys only frmConfig.ChatterAudioFiles reads back"
     ' The designated audio file of each controller and the chatter root folder: written by the
     ' browse/clear buttons and read back by SetUpVoicePaths.
     Private Const eVoicePath2CD As String = "VoicePath2CD"

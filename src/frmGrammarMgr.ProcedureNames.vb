@@ -10,7 +10,7 @@ Imports System.Text
 
 Partial Public Class frmGrammarMgr
 
-    ' from frmGrammarMgr.4.vb
+    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     ''' <summary>
     ''' Replaces the Military_Types rule with the three aircraft-type alternatives.
     ''' </summary>
@@ -24,7 +24,7 @@ Partial Public Class frmGrammarMgr
         GramDoc.Rules.Add(CVTypes)
     End Sub
 
-    ' from frmGrammarMgr.4.vb
+    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     Private Sub SetDeparturenameBACKUP(RecoEng As SpeechRecognitionEngine)
         ' All grammars are unloaded before the try. If GetBaseGrammar returns Nothing or any step
         ' throws, the engine is left with no grammar loaded.
@@ -148,7 +148,7 @@ Partial Public Class frmGrammarMgr
 
     End Sub
 
-    ' from frmGrammarMgr.4.vb
+    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     ''' <summary>
     ''' Unlike the routine above, this compiles the in-memory document directly, with no XML round
     ''' trip. It writes to gGrammarDirectory, not gGrammarPath.

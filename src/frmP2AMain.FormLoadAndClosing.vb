@@ -26,7 +26,7 @@ Partial Public Class frmP2AMain
         gAppDataMgr.SetValue(NameOf(splitMain), IIf(splitMain.Visible, "1", "0"), True)
 
         ' Saved sizes are floored at 100 pixels, so a saved height of 80 is written as "100".
-        ' The keys are those LoadFormSettings (frmP2AMain.3) reads back: the width under
+        ' The keys are those LoadFormSettings (frmP2AMain.ConversationAndFormSetup) reads back: the width under
         ' ParentFormLeft and the height under ParentFormTop.
         If mSavedHeight > 0 Then
             gAppDataMgr.SetValue(My.Resources.ParmData_ParentFormTop, CStr(Max(100, mSavedHeight)), True)
@@ -94,7 +94,7 @@ Partial Public Class frmP2AMain
                 End Select
             End If
 
-            ' Settings, navigation data and the window's own start (frmP2AMain.14.vb) come first:
+            ' Settings, navigation data and the window's own start (frmP2AMain.StartUpAndEvents.vb) come first:
             ' SetupSimConnect reads the X-Plane options they load.
             StartUp()
 
@@ -153,7 +153,7 @@ Partial Public Class frmP2AMain
     ''' <summary>
     ''' The copilot-respond-to-radio key or joystick button switches the copilot's answering to the
     ''' radio, kept under the key the start-up reads it with (GetDBSettings); an open settings window's
-    ''' box follows it (frmConfig.19).
+    ''' box follows it (frmConfig.CopilotRespondToRadioBtn).
     ''' </summary>
     Private Sub OnCopilotRespondToRadioButtonPressed(sender As Object, e As EventArgs)
         gCopilotRespondsToRadio = Not gCopilotRespondsToRadio

@@ -223,7 +223,7 @@ Partial Public Class frmP2AMain
         If Airlines.Count = 0 Then FlightData.ReadAirlineCodes()
     End Sub
 
-    ''' <summary>The saved preferences frmP2AMain.7.vb reads.</summary>
+    ''' <summary>The saved preferences frmP2AMain.GetDBSettings.vb reads.</summary>
     Partial Private Sub GetDBSettings()
     End Sub
 

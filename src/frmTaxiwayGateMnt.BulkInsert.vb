@@ -1,4 +1,4 @@
-' Moved from frmTaxiwayGateMnt.10.vb, which stays out of the build (it reads a holder of hidden
+' Moved from frmTaxiwayGateMnt.GateAirlinesAndFolders.vb, which stays out of the build (it reads a holder of hidden
 ' constants): the bulk inserts the importers call.
 Imports System.Data.Entity
 Imports System.Data.Entity.Validation

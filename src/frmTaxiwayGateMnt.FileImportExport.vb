@@ -1,9 +1,9 @@
 Imports System.IO
 
 ''' <summary>
-''' DoImportFromFile and DoExportTaxiways (the Save-Load tab, declared in frmTaxiwayGateMnt.30.vb)
+''' DoImportFromFile and DoExportTaxiways (the Save-Load tab, declared in frmTaxiwayGateMnt.SaveLoadTab.vb)
 ''' read and write the airport's gates and taxi paths through the form's backup files
-''' (frmTaxiwayGateMnt.22.vb): they were written calling ImportGatesFromFile, ImportTaxiwaysFromFile,
+''' (frmTaxiwayGateMnt.TaxiwayGateFiles.vb): they were written calling ImportGatesFromFile, ImportTaxiwaysFromFile,
 ''' CheckForXMLAndZZZ, ExportXPlaneAptDat, RefreshGates, RefreshTaxiways and RefreshAirportView,
 ''' names of RestoreTaxiwayGates, RestoreTaxiwayPaths, SaveTaxiwayGates, SaveTaxiwayPaths,
 ''' RefreshCurAirport and RefreshMap.

@@ -3,8 +3,8 @@ Imports GMap.NET
 ''' <summary>
 ''' Handlers of the Save-Load tab, the airspace tab and the import options. The file import and
 ''' export routines they call (DoImportFromFile, DoExportTaxiways) are declared here as partial
-''' methods and stand in frmTaxiwayGateMnt.31.vb. The files have no extension: the backup routines
-''' they use (frmTaxiwayGateMnt.22.vb) refuse any other.
+''' methods and stand in frmTaxiwayGateMnt.FileImportExport.vb. The files have no extension: the backup routines
+''' they use (frmTaxiwayGateMnt.TaxiwayGateFiles.vb) refuse any other.
 ''' </summary>
 Partial Public Class frmTaxiwayGateMnt
     Inherits System.Windows.Forms.Form

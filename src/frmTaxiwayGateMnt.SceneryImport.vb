@@ -1,6 +1,6 @@
 ' The scenery and MakeRwys imports of the taxiway window: their buttons and workers (moved here
 ' from the class's other pieces) and the routines they call. The X-Plane workers are in
-' frmTaxiwayGateMnt.33.vb; members that stay out of the build are in frmTaxiwayGateMnt.32.vb.
+' frmTaxiwayGateMnt.XPlaneImport.vb; members that stay out of the build are in frmTaxiwayGateMnt.SceneryWorkers.vb.
 Imports System.ComponentModel
 Imports GMap.NET.WindowsForms
 Imports Microsoft.Win32
@@ -48,7 +48,7 @@ Partial Public Class frmTaxiwayGateMnt
         worker.ReportProgress(0)
         Dim xmlFile As String = MaxFolder & MakeRwysXMLFileName
         If Not mImportMkRWNewAirports OrElse Not File.Exists(xmlFile) Then Exit Sub
-        ' A context of its own, as the X-Plane imports have (frmTaxiwayGateMnt.33.vb).
+        ' A context of its own, as the X-Plane imports have (frmTaxiwayGateMnt.XPlaneImport.vb).
         Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
             Dim known As New HashSet(Of String)(db.Airports.Select(Function(a) a.ICAO_Code).ToList)
             Dim newAirports As New List(Of String)
@@ -88,7 +88,7 @@ Partial Public Class frmTaxiwayGateMnt
         ImportGMDFile(worker)
     End Sub
 
-    ' from frmTaxiwayGateMnt.8.vb
+    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportAptGates_Click(sender As Object, e As EventArgs) Handles btnImportAptGates.Click
         If CurAirport Is Nothing Then
             Dim msgRet As MsgBoxResult = MsgBox("No airport selected. Irrelevant to update any taxiways from a XML file", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No airport")
@@ -123,7 +123,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.8.vb
+    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportTaxiwaysFromAllAirports_Click(sender As Object, e As EventArgs) Handles btnImportTaxiwaysFromAllAirports.Click
         ' ICAO_Folder is cleared here, unlike the single-airport imports, which set it to the
         ' current ICAO code.
@@ -166,7 +166,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    ' from frmTaxiwayGateMnt.8.vb
+    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportNewMakeRwysAirports_Click(sender As Object, e As EventArgs) Handles btnImportNewMakeRwysAirports.Click
 
         MaxFolder = SelectMaxFolder()
@@ -188,7 +188,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    ' from frmTaxiwayGateMnt.8.vb
+    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportSingleAptTaxiways_Click(sender As Object, e As EventArgs) Handles btnImportSingleAptTaxiways.Click
         ' Without a current airport, the ICAO text is looked up upper-cased, and a match becomes
         ' the current airport.
@@ -241,7 +241,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.13.vb
+    ' from frmTaxiwayGateMnt.ReadCenters.vb
     Private Sub bkgwkrReadAllTaxiways_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadAllTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
@@ -289,7 +289,7 @@ Partial Public Class frmTaxiwayGateMnt
         SetCursor(Cursors.Default, Me)
     End Sub
 
-    ' from frmTaxiwayGateMnt.13.vb
+    ' from frmTaxiwayGateMnt.ReadCenters.vb
     Private Sub bkgwkrReadMakeRwysXMLAirports_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.DoWork
         gTaxiMntImportInProgress = True
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)

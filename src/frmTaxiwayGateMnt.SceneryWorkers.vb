@@ -20,7 +20,7 @@ Imports System.IO
 
 Partial Public Class frmTaxiwayGateMnt
 
-    ' from frmTaxiwayGateMnt.14.vb
+    ' from frmTaxiwayGateMnt.ImportState.vb
     ''' <summary>
     ''' Import the lines corresponding to the taxiway
     ''' </summary>
@@ -300,7 +300,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.19.vb
+    ' from frmTaxiwayGateMnt.TaxiwayGatesFileImport.vb
     Private Sub c9a240472a174f4de7f5fd4411c896902(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptTaxiways.RunWorkerCompleted
         gTaxiMntImportInProgress = False
         ' This deletes the old rows. Errors in the import are only traced, so this still runs and
@@ -324,7 +324,7 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.19.vb
+    ' from frmTaxiwayGateMnt.TaxiwayGatesFileImport.vb
     Private Sub c446123eec3733e7aa8eae29af83c9ee5(sender As Object, e As DoWorkEventArgs) Handles bkgwkrReadAptTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim connectionOpened As Boolean = False
@@ -389,7 +389,7 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
     End Sub
 
-    ' from frmTaxiwayGateMnt.21.vb
+    ' from frmTaxiwayGateMnt.GateFilters.vb
     ''' <summary>
     ''' Returns "" when the list file is missing, nothing matches, or no candidate file exists;
     ''' otherwise the first existing candidate in list order wins.
@@ -423,7 +423,7 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Function
 
-    ' from frmTaxiwayGateMnt.23.vb
+    ' from frmTaxiwayGateMnt.RunwayNamesAndPrefs.vb
     Private Sub bkgwkrReadXPAptGates_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadXPAptGates.DoWork
         ' Every exit path must clear this flag again; inside the Try the Finally does it.
         gTaxiMntImportInProgress = True
@@ -512,7 +512,7 @@ Partial Public Class frmTaxiwayGateMnt
         End With
     End Sub
 
-    ' from frmTaxiwayGateMnt.23.vb
+    ' from frmTaxiwayGateMnt.RunwayNamesAndPrefs.vb
     Private Function GetActiveGatesForAirport(actv_cApt As Airport, actv_sLayoutPath As String, actv_bwLayout As System.ComponentModel.BackgroundWorker) As List(Of Gate)
         Dim actv_curGate As Gate
         Dim lstRetGates As New List(Of Gate)

@@ -1,6 +1,6 @@
 Partial Public Module modGlobalSpeech
 
-    ' The chatter engine as LoadControllerAudio drives it: the chatter player of modGlobalSpeech.5
+    ' The chatter engine as LoadControllerAudio drives it: the chatter player of modGlobalSpeech.ChatterPlayer
     ' (its folder mChatterFolder, file list mChatterFiles and index mChatterIndex) loaded from the folder LoadControllerAudio
     ' chose (sPath), or left without recorded chatter.
 

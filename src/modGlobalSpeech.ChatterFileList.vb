@@ -1,6 +1,6 @@
 Partial Public Module modGlobalSpeech
 
-    ' Chatter file list of the chatter folder (names as the chatter player in modGlobalSpeech.5 uses them).
+    ' Chatter file list of the chatter folder (names as the chatter player in modGlobalSpeech.ChatterPlayer uses them).
 
     ''' <summary>Fills the chatter list with the .wav and .mp3 files of the chatter folder and its sub-folders.</summary>
     Private Sub LoadChatterFiles()

@@ -1,4 +1,4 @@
-' Constants and helpers that the controllers' code calls (see ATCFlt, Controller.52 for the core).
+' Constants and helpers that the controllers' code calls (see ATCFlt, Controller.PilotCallDispatch for the core).
 Partial Public Module modGlobalSpeech
 
     Public Const BaseID As String = "Chatter_"

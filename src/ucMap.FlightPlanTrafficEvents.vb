@@ -3,7 +3,7 @@ Imports GMap.NET.WindowsForms
 
 ''' <summary>
 ''' Handlers of the map control that pass global events on to the flight plan and AI traffic
-''' display (ucMap.7 and ucMap.8).
+''' display (ucMap.ContextMenuAndFlightPlan and ucMap.MapTypeAndInfoPanel).
 ''' </summary>
 Partial Public Class ucMap
     Inherits UserControl

@@ -124,7 +124,7 @@ Partial Public Class ucMap
     End Sub
 
     ''' <summary>
-    ''' Creates the flight plan overlays (written in ucMap.12.vb); ucMap.7.vb draws the plan into them.
+    ''' Creates the flight plan overlays (written in ucMap.FlightPlanTrafficEvents.vb); ucMap.ContextMenuAndFlightPlan.vb draws the plan into them.
     ''' </summary>
     Partial Private Sub DefineFlightPlanOverlays()
     End Sub

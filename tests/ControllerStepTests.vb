@@ -221,7 +221,7 @@ Public Class ControllerStepTests
                 AddHandler gMainSecondTimerFired, AddressOf gATCFlt.onSecondTimerFired
                 Try
                     Dim cs = getPhoneticCallSign(False)
-                    ' the altitude tolerance and level-off rate the start-up loads (frmP2AMain.7, defaults)
+                    ' the altitude tolerance and level-off rate the start-up loads (frmP2AMain.GetDBSettings, defaults)
                     gAltVar = 150
                     gAltChgRate = 400
                     gRadioStack.Com1Freq = 118.2F

@@ -21,7 +21,7 @@ Public Class SqlStandInTests
         End Using
     End Sub
 
-    ' The import's clean-up SQL names its table with SQL Server's schema (frmTaxiwayGateMnt.13.vb)
+    ' The import's clean-up SQL names its table with SQL Server's schema (frmTaxiwayGateMnt.ReadCenters.vb)
     ' and runs through Entity Framework on the navigation database.
     <Fact>
     Public Sub DboQualifiedDeleteRunsThroughEntityFramework()

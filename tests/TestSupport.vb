@@ -114,10 +114,10 @@ Friend Module SessionSupport
         FSUIPC.SimulatedSim.Latitude = 37.6155
         FSUIPC.SimulatedSim.Longitude = -122.3892
         FSUIPC.SimulatedSim.Com1MHz = 118.2
-        ' the aircraft's wind limits the start-up loads (frmP2AMain.5, their defaults)
+        ' the aircraft's wind limits the start-up loads (frmP2AMain.P2AMainLoad, their defaults)
         P2A2021.gAcftMaxCrosswind = 18
         P2A2021.gAcftMaxTailwind = 10
-        ' the pilot's voice the start-up sets up (frmP2AMain.5): Say It phrases are played in it
+        ' the pilot's voice the start-up sets up (frmP2AMain.P2AMainLoad): Say It phrases are played in it
         P2A2021.gPilotVoiceChanged()
         P2A2021.gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(P2A2021.gGrammarDirectory)

@@ -42,7 +42,7 @@ Partial Public Module modGlobalSpeech
 End Module
 
 ' P2ATxtCode("key"): a string-keyed look-up into the same hidden strings, used once, inside
-' Airport.AssignRunwayApproachAndSTAR, which the arrival set-up (Airport.3.vb) needs. Nothing is
+' Airport.AssignRunwayApproachAndSTAR, which the arrival set-up (Airport.ArrivalDepartureSetup.vb) needs. Nothing is
 ' decoded: like StringTableDecoder it fails at run time, and the strings stay unavailable.
 Partial Public Class Airport
     Private Shared Function P2ATxtCode(key As String) As String
@@ -50,14 +50,14 @@ Partial Public Class Airport
     End Function
 End Class
 
-' T.TPhrase(n): one more name for the table's look-up, used by FltPlan.8.vb.
+' T.TPhrase(n): one more name for the table's look-up, used by FltPlan.RatesAndPlanStatus.vb.
 Friend NotInheritable Class T
     Friend Shared Function TPhrase(index As Int32) As String
         Return Global.A.StringTable.Lookup(index)
     End Function
 End Class
 
-' mHStr("key"): the string-keyed look-up the X-Plane 11 export (FltPlan.21.vb) reads its record
+' mHStr("key"): the string-keyed look-up the X-Plane 11 export (FltPlan.XPlane11FMSExport.vb) reads its record
 ' texts through. Nothing is decoded: it fails at run time, and the strings stay unavailable.
 Partial Public Class FltPlan
     Private Shared Function mHStr(key As String) As String
@@ -65,7 +65,7 @@ Partial Public Class FltPlan
     End Function
 End Class
 
-' acab("guid"): the look-up through which the start-up's settings (frmP2AMain.7.vb) and the
+' acab("guid"): the look-up through which the start-up's settings (frmP2AMain.GetDBSettings.vb) and the
 ' settings window name their settings keys, and a few of their defaults. The texts behind the GUIDs
 ' are hidden and are not recovered: each setting is kept under its GUID in braces, so what the
 ' settings window saves is what the start-up reads, while settings saved under the hidden names are
@@ -201,7 +201,7 @@ Friend NotInheritable Class ApplicationData
 End Class
 
 Friend NotInheritable Class P2ASettingNames
-    ' These two are the plain names the start-up reads them under (frmP2AMain.5.vb).
+    ' These two are the plain names the start-up reads them under (frmP2AMain.P2AMainLoad.vb).
     Friend Const CONVER_FILE_NEW_EACH_FLT As String = NameOf(gConversationFileNewOnStartup)
     Friend Const DEFAULT_GO_AROUND_DISTANCE As String = NameOf(gGoAroundDistance)
     Friend Const VECTOR_DISTANCE As String = "{P2ASettingNames.VECTOR_DISTANCE}"
