@@ -1,4 +1,4 @@
-' Missing pieces of the controllers' code, written from their callers (see ATCFlt, Controller.PilotCallDispatch for the core).
+' Members the controllers' code calls (see ATCFlt, Controller.PilotCallDispatch for the core).
 Partial Public Class Controller
 
     Private Function AFSSControllers() As String

@@ -1,6 +1,6 @@
 Partial Public Class frmConfig
 
-    ' Names frmConfig.PTTHotKeys, .6 and .12 use that no piece declares.
+    ' Names frmConfig.PTTHotKeys, frmConfig.XPDRMiniHotKeys and frmConfig.XP115PluginAndDeactivate use that no piece declares.
 
 #Region "Set-up dialogs"
     ''' <summary>

@@ -1,6 +1,6 @@
 ' Members that call routines, or read names,
 ' that are declared nowhere and whose meaning the code does not give; this piece stays out
-' of the build until they are written.
+' of the build.
 Imports System.ComponentModel
 Imports System.Speech
 Imports System.Speech.Recognition
@@ -10,7 +10,6 @@ Imports System.Text
 
 Partial Public Class frmGrammarMgr
 
-    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     ''' <summary>
     ''' Replaces the Military_Types rule with the three aircraft-type alternatives.
     ''' </summary>
@@ -24,7 +23,6 @@ Partial Public Class frmGrammarMgr
         GramDoc.Rules.Add(CVTypes)
     End Sub
 
-    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     Private Sub SetDeparturenameBACKUP(RecoEng As SpeechRecognitionEngine)
         ' All grammars are unloaded before the try. If GetBaseGrammar returns Nothing or any step
         ' throws, the engine is left with no grammar loaded.
@@ -148,7 +146,6 @@ Partial Public Class frmGrammarMgr
 
     End Sub
 
-    ' from frmGrammarMgr.ArrivalGrammarNames.vb
     ''' <summary>
     ''' Unlike the routine above, this compiles the in-memory document directly, with no XML round
     ''' trip. It writes to gGrammarDirectory, not gGrammarPath.

@@ -1,5 +1,4 @@
-' Moved from frmTaxiwayGateMnt.GateAirlinesAndFolders.vb, which stays out of the build (it reads a holder of hidden
-' constants): the bulk inserts the importers call.
+' The bulk inserts the importers call.
 Imports System.Data.Entity
 Imports System.Data.Entity.Validation
 Imports System.Data.SqlClient

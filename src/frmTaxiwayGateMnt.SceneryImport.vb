@@ -1,5 +1,5 @@
-' The scenery and MakeRwys imports of the taxiway window: their buttons and workers (moved here
-' from the class's other pieces) and the routines they call. The X-Plane workers are in
+' The scenery and MakeRwys imports of the taxiway window: their buttons and workers
+' and the routines they call. The X-Plane workers are in
 ' frmTaxiwayGateMnt.XPlaneImport.vb; members that stay out of the build are in frmTaxiwayGateMnt.SceneryWorkers.vb.
 Imports System.ComponentModel
 Imports GMap.NET.WindowsForms
@@ -88,7 +88,6 @@ Partial Public Class frmTaxiwayGateMnt
         ImportGMDFile(worker)
     End Sub
 
-    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportAptGates_Click(sender As Object, e As EventArgs) Handles btnImportAptGates.Click
         If CurAirport Is Nothing Then
             Dim msgRet As MsgBoxResult = MsgBox("No airport selected. Irrelevant to update any taxiways from a XML file", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "No airport")
@@ -123,7 +122,6 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportTaxiwaysFromAllAirports_Click(sender As Object, e As EventArgs) Handles btnImportTaxiwaysFromAllAirports.Click
         ' ICAO_Folder is cleared here, unlike the single-airport imports, which set it to the
         ' current ICAO code.
@@ -166,7 +164,6 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportNewMakeRwysAirports_Click(sender As Object, e As EventArgs) Handles btnImportNewMakeRwysAirports.Click
 
         MaxFolder = SelectMaxFolder()
@@ -188,7 +185,6 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Sub
 
-    ' from frmTaxiwayGateMnt.DisplayRoutes.vb
     Private Sub btnImportSingleAptTaxiways_Click(sender As Object, e As EventArgs) Handles btnImportSingleAptTaxiways.Click
         ' Without a current airport, the ICAO text is looked up upper-cased, and a match becomes
         ' the current airport.
@@ -241,7 +237,6 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.ReadCenters.vb
     Private Sub bkgwkrReadAllTaxiways_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadAllTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
@@ -289,7 +284,6 @@ Partial Public Class frmTaxiwayGateMnt
         SetCursor(Cursors.Default, Me)
     End Sub
 
-    ' from frmTaxiwayGateMnt.ReadCenters.vb
     Private Sub bkgwkrReadMakeRwysXMLAirports_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadMakeRwysXMLAirports.DoWork
         gTaxiMntImportInProgress = True
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)

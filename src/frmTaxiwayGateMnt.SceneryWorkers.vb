@@ -1,13 +1,12 @@
-' Members of the scenery imports moved out of the class's other pieces; this piece stays out of
-' the build:
-' - bkgwkrReadAptTaxiways' DoWork and RunWorkerCompleted (from .19) call cb8b6cbe…(icao, file) and
+' Members of the scenery imports; this piece stays out of the build:
+' - bkgwkrReadAptTaxiways' DoWork and RunWorkerCompleted call cb8b6cbe…(icao, file) and
 '   cba97596…(), obfuscated names declared nowhere that map to no declared member with certainty.
-'   BackGroundTaxiways (from .14), called only by that DoWork, reads msCurrentAirport &
+'   BackGroundTaxiways, called only by that DoWork, reads msCurrentAirport &
 '   P2ACsvCompleteName, names set and declared nowhere.
-' - FindMatchingFilePath (from .21) is called by nothing. It calls IsEntryLine, GetEntryText,
+' - FindMatchingFilePath is called by nothing. It calls IsEntryLine, GetEntryText,
 '   EntryMatchesName and CleanEntry, declared nowhere, on a list file and entries whose names are
 '   empty strings, so what they read can't be told.
-' - bkgwkrReadXPAptGates' DoWork and GetActiveGatesForAirport (from .23) read an MSFS layout
+' - bkgwkrReadXPAptGates' DoWork and GetActiveGatesForAirport read an MSFS layout
 '   through GetMSFSLayoutPath, GetGatesFromMSFSLayout, GenerateXODRFileMSFS, P2A_MSDATA_DEFLT_PATH,
 '   P2A_MSDATA_DEFLT_PATH2/3 and XODR_FILE_EXT, declared nowhere: where the layout lies
 '   (msMSFSLayoutPath is set nowhere), what its files are named and how the simulator makes one,
@@ -20,7 +19,6 @@ Imports System.IO
 
 Partial Public Class frmTaxiwayGateMnt
 
-    ' from frmTaxiwayGateMnt.ImportState.vb
     ''' <summary>
     ''' Import the lines corresponding to the taxiway
     ''' </summary>
@@ -300,7 +298,6 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.TaxiwayGatesFileImport.vb
     Private Sub c9a240472a174f4de7f5fd4411c896902(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptTaxiways.RunWorkerCompleted
         gTaxiMntImportInProgress = False
         ' This deletes the old rows. Errors in the import are only traced, so this still runs and
@@ -324,7 +321,6 @@ Partial Public Class frmTaxiwayGateMnt
 
     End Sub
 
-    ' from frmTaxiwayGateMnt.TaxiwayGatesFileImport.vb
     Private Sub c446123eec3733e7aa8eae29af83c9ee5(sender As Object, e As DoWorkEventArgs) Handles bkgwkrReadAptTaxiways.DoWork
         gTaxiMntImportInProgress = True
         Dim connectionOpened As Boolean = False
@@ -389,7 +385,6 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
     End Sub
 
-    ' from frmTaxiwayGateMnt.GateFilters.vb
     ''' <summary>
     ''' Returns "" when the list file is missing, nothing matches, or no candidate file exists;
     ''' otherwise the first existing candidate in list order wins.
@@ -423,7 +418,6 @@ Partial Public Class frmTaxiwayGateMnt
         End If
     End Function
 
-    ' from frmTaxiwayGateMnt.RunwayNamesAndPrefs.vb
     Private Sub bkgwkrReadXPAptGates_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bkgwkrReadXPAptGates.DoWork
         ' Every exit path must clear this flag again; inside the Try the Finally does it.
         gTaxiMntImportInProgress = True
@@ -512,7 +506,6 @@ Partial Public Class frmTaxiwayGateMnt
         End With
     End Sub
 
-    ' from frmTaxiwayGateMnt.RunwayNamesAndPrefs.vb
     Private Function GetActiveGatesForAirport(actv_cApt As Airport, actv_sLayoutPath As String, actv_bwLayout As System.ComponentModel.BackgroundWorker) As List(Of Gate)
         Dim actv_curGate As Gate
         Dim lstRetGates As New List(Of Gate)

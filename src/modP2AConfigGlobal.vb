@@ -1,6 +1,6 @@
 Public Module modP2AConfigGlobal
 
-    ' Globals the settings window (frmConfig.XPDRMiniHotKeys, .12) uses that no module declares.
+    ' Globals the settings window (frmConfig.XPDRMiniHotKeys, frmConfig.XP115PluginAndDeactivate) uses that no module declares.
 
     ''' <summary>The caption of the settings window's message boxes: the program's name.</summary>
     Public gAppName As String = Application.ProductName
