@@ -135,7 +135,7 @@ Partial Public Class frmGrammarMgr
             Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
                 .Name = gGrammarName
             }
-            RecoEng.LoadGrammarAsync(FileGram)
+            RecoEng.LoadGrammar(FileGram)
 
             File.Delete(gGrammarPath & gGrammarCompiled)
 
@@ -217,7 +217,7 @@ Partial Public Class frmGrammarMgr
             Dim FileGram = New Grammar(gGrammarDirectory & gGrammarCompiled) With {
                     .Name = gGrammarName
                     }
-            RecoEng.LoadGrammarAsync(FileGram)
+            RecoEng.LoadGrammar(FileGram)
 
             File.Delete(gGrammarDirectory & gGrammarCompiled)
         Catch ee As Exception
