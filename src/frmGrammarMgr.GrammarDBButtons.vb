@@ -32,14 +32,6 @@ Partial Public Class frmGrammarMgr
                 ' Open a connection to the database. 
                 Dim sqlConn As New SqlConnection(sqlConnStr)
 
-                Dim cmdsc As SqlCommand = sqlConn.CreateCommand
-                ' The table is emptied first so it holds only the row written below;
-                ' GetGrammarFromDB reads just the first row.
-                cmdsc.CommandText = "DELETE FROM dbo.GrammarData"
-                sqlConn.Open()
-                cmdsc.ExecuteNonQuery()
-
-
                 Dim sqlBulkC As New SqlBulkCopy(sqlConn)
                 sqlBulkC.BatchSize = 1
                 sqlBulkC.DestinationTableName = "GrammarData"
@@ -80,6 +72,13 @@ Partial Public Class frmGrammarMgr
                 ' The whole grammar is stored as one XML string in a single row with ID 1, stamped
                 ' with the local time.
                 Dim drRel = grammarDT.Rows.Add(1, grammarDefn, Now)
+
+                Dim cmdsc As SqlCommand = sqlConn.CreateCommand
+                ' The table is emptied, once the grammar is read, so it holds only the row written
+                ' below; GetGrammarFromDB reads just the first row.
+                cmdsc.CommandText = "DELETE FROM dbo.GrammarData"
+                sqlConn.Open()
+                cmdsc.ExecuteNonQuery()
 
                 ' No ColumnMappings are set, so SqlBulkCopy matches columns by position: ID,
                 ' Grammar, DateChanged must follow the table's column order.

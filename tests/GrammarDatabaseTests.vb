@@ -59,4 +59,27 @@ Public Class GrammarDatabaseTests
                 End Using
             End Sub)
     End Sub
+
+    ' Saving the grammar to the database while the grammar folder holds no Pilot2ATC.grxml is
+    ' refused with a message, and the grammar stored there stays.
+    <Fact>
+    Public Sub GrammarSaveWithoutTheGrammarFileKeepsTheStoredGrammar()
+        RunWithin(60,
+            Sub()
+                Using f As New frmGrammarMgr, t As New Timer With {.Interval = 200}
+                    f.Show()
+                    AddHandler t.Tick, Sub()
+                                           Dim box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(b) b.GetType.Name.Contains("MessageBox"))
+                                           If box IsNot Nothing Then box.BeginInvoke(New Action(Sub() box.Close()))
+                                       End Sub
+                    t.Start()
+                    f.btnSaveGrammar.PerformClick()
+                    Using cn As New SqlClient.SqlConnection(f.CreateLocalDBGrmrConnStr("\Pilot2ATC.mdf")), cmd = cn.CreateCommand
+                        cn.Open()
+                        cmd.CommandText = "SELECT COUNT(*) FROM GrammarData"
+                        Assert.Equal(1, CInt(cmd.ExecuteScalar()))
+                    End Using
+                End Using
+            End Sub)
+    End Sub
 End Class
