@@ -58,7 +58,7 @@ Partial Public Class frmTaxiwayGateMnt
                                     If prop.PropertyType.Name <> "Type" Then
                                         Dim tblPropColName = prop.Name & "_Id"
 
-                                        If FlightData.DB_Base.Database.SqlQuery(Of DataColumn)("SELECT TOP 1 * FROM INFORMATION_SCHEMA.COLUMNS", New SqlParameter("table", CObj(tableName)), New SqlParameter("column", CObj(tblPropColName))).Count > 0 Then
+                                        If FlightData.DB_Base.Database.SqlQuery(Of String)("SELECT TOP 1 COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @table AND COLUMN_NAME = @column", New SqlParameter("table", CObj(tableName)), New SqlParameter("column", CObj(tblPropColName))).Count > 0 Then
                                             If table.Columns.Contains(prop.Name & "_Id") = False Then
                                                 Dim tblPropIds = bulkCopy.ColumnMappings.Add(prop.Name & "_Id", prop.Name & "_Id")
                                                 Dim newColumn = table.Columns.Add(prop.Name & "_Id", GetType(Integer))
