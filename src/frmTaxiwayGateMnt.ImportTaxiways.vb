@@ -61,8 +61,8 @@ Partial Public Class frmTaxiwayGateMnt
                 ' counter is zero, so later imports on this form keep counting from where the last
                 ' one stopped.
                 If _intTaxiwayNextId = 0 Then
-                    _intTaxiwayNextId = (From p In mBaseDb.TaxiPaths Order By p.Id Select p.Id).FirstOrDefault
-                    _intTaxiPointNextId = (From p In mBaseDb.TaxiPoints Order By p.Id Select p.Id).FirstOrDefault
+                    _intTaxiwayNextId = (From p In mBaseDb.TaxiPaths Order By p.Id Descending Select p.Id).FirstOrDefault
+                    _intTaxiPointNextId = (From p In mBaseDb.TaxiPoints Order By p.Id Descending Select p.Id).FirstOrDefault
                 End If
                 _intTaxiwayNextId += 1
                 _intTaxiPointNextId += 1
