@@ -184,7 +184,7 @@ Partial Public Class frmTaxiwayGateMnt
                 End If
                 bsTaxiPoints.EndEdit()
                 bsTaxiPaths.EndEdit()
-                mBaseDb.SaveChangesAsync()
+                mBaseDb.SaveChanges()
                 MouseHasEnteredAMarker = Nothing
                 StartTaxiPath = False
                 ce70a851d766b9a9ef6a80468c56c05b6 = False
@@ -294,12 +294,12 @@ Partial Public Class frmTaxiwayGateMnt
             tpt.TaxiPaths.Add(mcurrentTaxiPath)
             ' Clearing the marker means the second point needs a fresh selection.
             MouseHasEnteredAMarker = Nothing
+            ' The menu items switch to the second-point step only when a point was taken above.
+            tsmiAddPathFirstTaxiPt.Enabled = False
+            tsmiAddTaxiPathSecondTaxiPt.Enabled = True
+            AddTaxiPath_SelectFirstPoint.Enabled = False
+            AddTaxiPath_SelectSecondPoint.Enabled = True
         End If
-        ' The menu items switch to the second-point step even when no point was taken above.
-        tsmiAddPathFirstTaxiPt.Enabled = False
-        tsmiAddTaxiPathSecondTaxiPt.Enabled = True
-        AddTaxiPath_SelectFirstPoint.Enabled = False
-        AddTaxiPath_SelectSecondPoint.Enabled = True
     End Sub
 
     Private Sub tsmiAddTaxiPathSecondTaxiPt_Click(sender As Object, e As EventArgs) Handles tsmiAddTaxiPathSecondTaxiPt.Click

@@ -105,4 +105,26 @@ Public Class TaxiwayWindowTests
                 End Using
             End Sub)
     End Sub
+
+    ' The first-point step of a taxi path, taken from the point menu with the mouse on no point,
+    ' starts no path, so a second point chosen after it adds none.
+    <Fact>
+    Public Sub FirstPointStepWithNoPointSelectedStartsNoPath()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gTaxiMntAptCode = "KSFO"
+                Using f As New frmTaxiwayGateMnt()
+                    f.Show()
+                    Application.DoEvents()
+                    f.tabsMain.SelectedTab = f.tabMap
+                    Dim paths = f.CurAirport.TaxiPaths.Count
+                    f.tsmiAddPathFirstTaxiPt.PerformClick()
+                    Dim pt = f.GMap1.Overlays.Single(Function(o) o.Id = "Taxiways").Markers.First(Function(m) TypeOf m.Tag Is TaxiPoint)
+                    Raise(f.GMap1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, pt.LocalPosition.X + pt.Offset.X + pt.Size.Width \ 2, pt.LocalPosition.Y + pt.Offset.Y + pt.Size.Height \ 2, 0))
+                    f.tsmiAddTaxiPathSecondTaxiPt.PerformClick()
+                    Assert.Equal(paths, f.CurAirport.TaxiPaths.Count)
+                End Using
+            End Sub)
+    End Sub
 End Class
