@@ -230,7 +230,7 @@ Partial Public Class frmTaxiwayGateMnt
                 If MsgBox(My.Resources.frmMainYourModifyTaxiDB,
                           MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground + CType(&H40000, MsgBoxStyle),
                           My.Resources.MsgBoxCaptionUserInput) = MsgBoxResult.Yes Then
-                    mBaseDb.SaveChangesAsync()
+                    mBaseDb.SaveChanges()
                 Else
                     FlightData.RollBackChanges(mBaseDb)
                 End If
