@@ -123,7 +123,7 @@ Partial Public Class frmGrammarMgr
                 Dim FileGram = New Grammar(gGrammarPath & gGrammarCompiled) With {
                     .Name = gGrammarName
             }
-                ' Loads synchronously, unlike the async loads in the full rebuilds.
+                ' Loads synchronously, as the full rebuilds do.
                 RecoEng.LoadGrammar(FileGram)
             Catch ee As Exception
                 MsgBox(gStrGrammarError & ee.ToString, CType(262144, MsgBoxStyle), Nothing)
