@@ -179,7 +179,7 @@ Partial Public Class FlightData
                                 Dim sqlstring = "SELECT Column_Name 
                                     FROM INFORMATION_SCHEMA.COLUMNS
                                     WHERE TABLE_NAME = @p0 AND COLUMN_NAME = @p1"
-                                Dim dt = DB_Base.Database.SqlQuery(Of DataColumn)(sqlstring, New SqlClient.SqlParameter("@p0", tableName), New SqlClient.SqlParameter("@p1", FKPropertyName))
+                                Dim dt = DB_Base.Database.SqlQuery(Of String)(sqlstring, New SqlClient.SqlParameter("@p0", tableName), New SqlClient.SqlParameter("@p1", FKPropertyName))
 
                                 If dt.Count > 0 Then
                                     ' If a scalar property with the same _Id name was already
