@@ -7,9 +7,8 @@ Partial Public Module modP2ADataGlobal
     ''' <summary>
     ''' Builds the flight-plan waypoints for every leg of the transition. All legs but the last are
     ''' handled in the loop. The last leg is handled after it, using the final approach where
-    ''' needed. An empty leg list returns an empty route. A list with one leg also returns an empty
-    ''' route, because the loop stops before the last leg and the final block needs more than one
-    ''' leg.
+    ''' needed. An empty leg list returns an empty route. A list with one leg gives that leg alone,
+    ''' from the final block.
     ''' </summary>
     Public Function CreateTransitionFPRoute(ApprTran As APPRTransition) As List(Of FPWpt)
         Dim Fp As New List(Of FPWpt)
@@ -119,7 +118,7 @@ Partial Public Module modP2ADataGlobal
                 Next
                 ' The last leg is done outside the loop because its predecessor is at Count - 2,
                 ' and a hold on it exits toward the final approach.
-                If .Count > 1 Then
+                If .Count > 0 Then
                     Select Case .Last.Type
                         Case WaypointType.AF_ArcToFix_DMEArc
                             Dim navObj = FlightData.GetNavFixByID(.Last.NavaidNavFix_Id) '//or if the Represented navaid type is the arc center then the Navaid_NavFix_ID is the arc center AND the arc start radial and end radials are with respect to the arc center navaid

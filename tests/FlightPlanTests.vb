@@ -198,6 +198,14 @@ Public Class FlightPlanTests
         RunWithin(60, Sub() Assert.Equal({"KSFO", "OSI", "KSJC"}, PastedRoute("FltPlanGo", "KSFO" & vbCrLf & "OSI" & vbCrLf & "KSJC")))
     End Sub
 
+    ' An approach transition of a single fix gives that fix as its route.
+    <Fact>
+    Public Sub OneLegTransitionGivesItsFix()
+        Dim tran As New APPRTransition With {.Airport = New Airport With {.MagVar = 14}}
+        tran.TERP_Legs.Add(New TERP_Leg With {.Identifier = "MENLO", .Type = WaypointType.IF_InitialFix, .Latitude = 37.46, .Longitude = -122.15})
+        Assert.Equal({"MENLO"}, CreateTransitionFPRoute(tran).Select(Function(w) w.Identifier))
+    End Sub
+
     ''' <summary>The route of the plan that the paste window imports from the text pasted in the format.</summary>
     Private Shared Function PastedRoute(format As String, text As String) As String()
         Assert.True(FlightData.Init())
