@@ -137,8 +137,9 @@ Partial Public Class FltPlan
         tNewSer.VectorStartWpt = Me.VectorStartWpt
         tNewSer.ApprHeadingWpt = Me.ApprStartWpt
 
-        tNewSer.ActiveRouteWpts = Me.ActiveRouteWpts
-        ' Waypoints whose identifier contains "Start" are left out of the saved route.
+        tNewSer.ActiveRouteWpts = Me.ActiveRouteWpts.ToList
+        ' Waypoints whose identifier contains "Start" are left out of the saved route (a copy, so
+        ' the plan's own active waypoints keep them).
         tNewSer.ActiveRouteWpts.RemoveAll(Function(f) f.Identifier.Contains("Start"))
 
         Try

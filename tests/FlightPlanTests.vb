@@ -206,6 +206,18 @@ Public Class FlightPlanTests
         Assert.Equal({"MENLO"}, CreateTransitionFPRoute(tran).Select(Function(w) w.Identifier))
     End Sub
 
+    ' Copying a plan whose route holds a Start point leaves that point in the plan itself.
+    <Fact>
+    Public Sub CloneKeepsTheStartPointInThePlan()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                plan.ActiveRouteWpts.Add(New FPWpt With {.Identifier = "Start", .Position = New GeoPoint(37.3F, -122.1F)})
+                Assert.NotNull(plan.Clone(False))
+                Assert.Contains(plan.ActiveRouteWpts, Function(w) w.Identifier = "Start")
+            End Sub)
+    End Sub
+
     ''' <summary>The route of the plan that the paste window imports from the text pasted in the format.</summary>
     Private Shared Function PastedRoute(format As String, text As String) As String()
         Assert.True(FlightData.Init())
