@@ -81,7 +81,7 @@ Partial Public Class FltPlan
                     ' by prefix.
                     Select Case True
                         Case parts(0).StartsWith("RTEPT")
-                            If parts(0).Contains("") Then
+                            If parts(0).Contains("baroWay1Name") Then
                                 fromWpName = parts(1)
                             ElseIf parts(0).Contains("baroWay2Name") Then
                                 Dim toWpName As String = parts(1)
@@ -188,11 +188,11 @@ Partial Public Class FltPlan
                 'check if it is an XPlane11 FMS file
                 Dim XP11Fields = From c In fields Where c.Length > 0
                 ' Blank fields are dropped because runs of spaces yield empty fields. A second
-                ' line of exactly "1100" and "cycle" (any case) marks the X-Plane 11 format, and
+                ' line of exactly "1100" and "version" (any case) marks the X-Plane 11 format, and
                 ' anything else is read as X-Plane 10.
                 If XP11Fields.Count = 2 Then
                     If XP11Fields(0) = "1100" Then
-                        If XP11Fields(1).ToLower = "cycle" Then
+                        If XP11Fields(1).ToLower = "version" Then
                             ' The reader is closed before the file is handed on, because the
                             ' chosen importer opens the same file again.
                             reader.Close()
@@ -277,7 +277,7 @@ Partial Public Class FltPlan
                                     ApproachRW = pairs(1)
                                 Case "STAR"
                                     STARName = pairs(1)
-                                Case "APPTRANS", "STARTRANS"
+                                Case "STARTRANS"
                                     STAREntry = pairs(1)
                                 Case "APPROACH", "APP"
                                     ApproachName = pairs(1)

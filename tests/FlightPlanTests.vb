@@ -218,6 +218,70 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' An Aerosoft FLP plan's route leg (from fix, airway, to fix) imports as its two fixes between
+    ' the airports.
+    <Fact>
+    Public Sub AerosoftPlanImportsItsRouteLeg()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
+                Try
+                    IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
+                                                 "RTEPT0.baroWay1Name" & vbTab & "SAU", "RTEPT0.airwayName" & vbTab & "DCT", "RTEPT0.baroWay2Name" & vbTab & "OSI"})
+                    Dim imported As New FltPlan
+                    imported.ImportFromAerosoft_FLP(file)
+                    Assert.Equal({"KSFO", "SAU", "OSI", "KSJC"}, imported.Route.Select(Function(w) w.Identifier))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
+    ' An X-Plane 11 plan's STAR keeps its own transition (STARTRANS), not the approach's (APPTRANS).
+    <Fact>
+    Public Sub XPlane11PlanKeepsTheStarTransition()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+                IO.File.WriteAllLines(file, {"I", "1100 Version", "CYCLE 2012", "ADEP KSJC", "ADES KSFO", "DESRWY RW28R",
+                    "STAR SERFR4", "STARTRANS SERFR", "APP I28R", "APPTRANS MENLO", "NUMENR 2",
+                    "1 KSJC ADEP 62.000000 37.362600 -121.929100",
+                    "1 KSFO ADES 13.000000 37.618972 -122.374889"})
+                Try
+                    Dim plan As New FltPlan
+                    plan.ImportFromXPlane11FMSFile(file)
+                    Assert.Equal("SERFR", plan.ActiveSTARPlan.EnrouteTransitionName)
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
+    ' An X-Plane 11 plan (its second line "1100 Version") is read by the X-Plane 11 reader: its
+    ' fixes come in order between the airports.
+    <Fact>
+    Public Sub XPlaneFmsFileOfVersion1100IsReadAsXPlane11()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+                IO.File.WriteAllLines(file, {"I", "1100 Version", "CYCLE 2012", "ADEP KSFO", "ADES KSJC", "NUMENR 4",
+                    "1 KSFO ADEP 13.000000 37.618972 -122.374889",
+                    "3 OSI DRCT 0.000000 37.392500 -122.281300",
+                    "11 MENLO DRCT 0.000000 37.463900 -122.153300",
+                    "1 KSJC ADES 62.000000 37.362600 -121.929100"})
+                Try
+                    Dim plan As New FltPlan
+                    plan.ImportFromXPlaneFMSFile(file)
+                    Assert.Equal({"KSFO", "OSI", "MENLO", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
     ''' <summary>The route of the plan that the paste window imports from the text pasted in the format.</summary>
     Private Shared Function PastedRoute(format As String, text As String) As String()
         Assert.True(FlightData.Init())
