@@ -991,7 +991,7 @@ Public Class Geo
     Shared Function GetShortDistance(ByVal Lat1R As Double, ByVal Lon1R As Double, ByVal Lat2R As Double,
                                      ByVal Lon2R As Double) As Double
         Dim dlon As Double = Math.Max(Lon1R, Lon2R) - Math.Min(Lon1R, Lon2R)
-        Return 2 * Math.Asin(Math.Sqrt((Math.Sin(dlon / 2) ^ 2) + (Math.Cos(Lat1R) * Math.Cos(Lat2R) *
+        Return 2 * Math.Asin(Math.Sqrt((Math.Sin((Lat2R - Lat1R) / 2) ^ 2) + (Math.Cos(Lat1R) * Math.Cos(Lat2R) *
                                                                    (Math.Sin(dlon / 2) ^ 2))))
     End Function
     ''' <summary>

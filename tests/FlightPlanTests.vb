@@ -238,6 +238,12 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' The short (haversine) distance between two points one degree of latitude apart is 60 NM.
+    <Fact>
+    Public Sub ShortDistanceAlongAMeridianIsSixtyMilesADegree()
+        Assert.Equal(60, Geo.GetShortDistanceNM(37, -122, 38, -122), 1)
+    End Sub
+
     ' An X-Plane 11 plan's STAR keeps its own transition (STARTRANS), not the approach's (APPTRANS).
     <Fact>
     Public Sub XPlane11PlanKeepsTheStarTransition()
