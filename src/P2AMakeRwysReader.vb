@@ -151,7 +151,7 @@ Public Class P2AMakeRwysReader
                                         Dim propDescName As String = propDesc.Name + "Id"
 
                                         ' Avoid to Map a Virtual Columns.
-                                        Dim q = FlightData.DB_Base.Database.SqlQuery(Of DataColumn)("SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @p0 AND COLUMN_NAME = @p1",
+                                        Dim q = FlightData.DB_Base.Database.SqlQuery(Of String)("SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @p0 AND COLUMN_NAME = @p1",
                                                                                               New Data.SqlClient.SqlParameter("p0", tableName),
                                                                                               New Data.SqlClient.SqlParameter("p1", propDescName))
 

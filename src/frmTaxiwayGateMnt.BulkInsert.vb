@@ -175,7 +175,7 @@ Select(Function(a) CType(a, Attribute)).FirstOrDefault
                                             ' A related object is mapped to a "<Name>_Id" column
                                             ' only when this query returns at least one row for
                                             ' tableName and that column name.
-                                            Dim tabCol = FlightData.DB_Base.Database.SqlQuery(Of DataColumn)("select " + " MC.NAME As ColumnName
+                                            Dim tabCol = FlightData.DB_Base.Database.SqlQuery(Of String)("select " + " MC.NAME As ColumnName
 from [INFORMATION_SCHEMA].[COLUMNS] As IC
 Left Outer Join SYS.COLUMNS As SC ON IC.TABLE_NAME = SC.[OBJECT_ID]
 
