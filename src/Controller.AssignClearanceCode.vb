@@ -318,10 +318,9 @@ Partial Public Class Controller
                     telerx &= " Climb and maintain " & SpokenAssignedAltitude & "."
                     telemsg &= " Climb and maintain " & SpokenAssignedAltitude & "."
                 Else
-                    ' The cruise figure is the climb above field elevation divided by 1500 and
-                    ' truncated, not the cruise altitude itself. For example, with 10000 assigned
-                    ' and a 1000 ft field, 9000 / 1500 = 6, so "six" is spoken.
-                    Dim msgAssignedAltitude As String = GenerateNumberPhonetic(Fix(CSng((gATC.AssignedAltitude - gATCFlightPlan.DepartureAirport.Elevation) / 1500)))
+                    ' The cruise figure is the filed cruise altitude in thousands, truncated. For
+                    ' example, a cruise of 7000 speaks "seven".
+                    Dim msgAssignedAltitude As String = GenerateNumberPhonetic(Fix(CSng(gATCFlightPlan.CruiseAltitude / 1000)))
                     If gATC.AssignedSID IsNot Nothing Then
                         telerx &= " Climb and maintain initially " & SpokenAssignedAltitude & "."
                         telemsg &= " Climb and maintain initially " & SpokenAssignedAltitude & "."

@@ -231,4 +231,24 @@ Public Class VoiceATCTests
                 Assert.Equal("TRAVIS AIRFORCE BASE", FixName("Travis AFB"))
             End Sub)
     End Sub
+
+    ' Filed to cruise at 7000 ft, the clearance says the cruise altitude to expect as filed.
+    <Fact>
+    Public Sub ClearanceSaysTheFiledCruiseAltitudeToExpect()
+        RunWithin(120,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=True)
+                    gATCFlightPlan = gGPSFlightPlan
+                    gATCFlightPlan.CruiseAltitude = 7000
+                    gATCFlightPlan.FileFltPlan()
+                    gRadioStack.Com1Freq = 118.2F
+                    Dim clearance = Say("Clearance Delivery " & getPhoneticCallSign(False) & " request IFR clearance")
+                    Assert.Contains("Expect cruise altitude of Seven thousand feet", clearance)
+                Finally
+                    gATCFlightPlan = Nothing
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
 End Class
