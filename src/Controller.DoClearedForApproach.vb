@@ -45,7 +45,7 @@ Partial Public Class Controller
                         Case SpeechInteractionItem.landing.ToString
                             msg &= $"{gATCFlt.SpokenWinds(Airport)}{gChar}{gATC.SpokenAssignedRunway}"
                             cMsg = $"Cleared to land {gATC.SpokenAssignedRunway}."
-                            gATCFlt.State.State = FlightState.ClearedTouchAndGo
+                            gATCFlt.State.State = FlightState.ClearedToLand
                         Case Else
                             msg &= $"{gATCFlt.SpokenWinds(Airport)}{gChar}{gATC.SpokenAssignedRunway}"
                             cMsg = $"Cleared to land {gATC.SpokenAssignedRunway}."
