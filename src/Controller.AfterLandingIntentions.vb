@@ -287,7 +287,7 @@ Partial Public Class Controller
                     End If
                 Else
                     gATCFlt.State.State = FlightState.LandingPattern
-                    speechText = "" & speechText & ClearedLandingMsg(False, Airport, False) & ", Runway " & gATC.AssignedRunway.SpokenName
+                    speechText = "" & speechText & ", Runway " & gATC.AssignedRunway.SpokenName & ", continue"
                 End If
             End If
         End If
