@@ -5,7 +5,7 @@ Imports GMap.NET.WindowsForms
 Imports GMap.NET.WindowsForms.Markers
 
 Partial Public Class Controller
-    Private subsForCorrectionNeeded As Dictionary(Of String, String)
+    Private subsForCorrectionNeeded As New Dictionary(Of String, String)
     ''' <summary>
     ''' Set by HandleGoIntention to the gate, the ground-traffic centroid, the taxi-point centroid
     ''' or the airport position, in that order of preference.
@@ -263,8 +263,7 @@ Partial Public Class Controller
             End If
         End If
 
-        ' Clearance is withheld while subsForCorrectionNeeded holds any entry, so this field must
-        ' exist before this method runs.
+        ' Clearance is withheld while subsForCorrectionNeeded holds any entry.
         If subsForCorrectionNeeded.Count = 0 Then
             'what is the landing intention? none/touch and go//full stop
             Dim intention As String = intRec.GetSubjectValue("landing intention")
