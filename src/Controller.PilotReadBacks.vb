@@ -110,7 +110,7 @@ Partial Public Class Controller
             Dim StarSubject = interaction.GetSubject(GetIFRArrivalProcedures)
 
             If SidSubject Is Nothing OrElse String.IsNullOrEmpty(SidSubject.Value()) Then
-                RequestSubject(GetIFRDepartureProcedures, "Can you provide the correct SID please. " & gATCFlightPlan.ActiveSTARName & ".")
+                RequestSubject(GetIFRDepartureProcedures, "Can you provide the correct SID please. " & gATCFlightPlan.ActiveSIDName & ".")
             End If
 
             If Not StarSubject Is Nothing Then
