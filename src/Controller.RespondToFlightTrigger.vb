@@ -296,9 +296,8 @@ ExitOnError:
             TwrRwy = TwrRwy.OppositeRunway
         End If
 
-        ' The hold point is consumed here before the traffic checks, so it is gone even when the
-        ' result is hold short.
-        gAcft.RemoveNextHoldPoint()
+        ' The hold point is consumed once the flight may cross: below, or by the crossing
+        ' clearance (rOnClearedToCrossRunway) after a hold short.
 
         'we now have two possible designations of the same runway and since
         'Ground only gets one, but we have to cross both, we sort and pick 

@@ -256,6 +256,50 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' The IFR clearance read back without a departure procedure: Clearance Delivery asks for the
+    ' plan's SID, naming it.
+    <Fact>
+    Public Sub ClearanceReadBackWithoutTheSIDIsAskedForIt()
+        InSession(
+            Sub()
+                gATCFlightPlan.ActiveSIDPlan = FlightData.GetAirport("KSFO").CreateSIDPlan("28R", "SSTIK4", "SSTIK")
+                gRadioStack.Com1Freq = 118.2F
+                Dim cs = getPhoneticCallSign(False)
+                Say("Clearance Delivery " & cs & " request IFR clearance")
+                Say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs)
+                Assert.Contains("correct SID please. SSTIK4", gATCListener.ATCController.SpeechVariables("Request_GetIFRDepartureProcedures"))
+            End Sub)
+    End Sub
+
+    ' Taxiing with Ground, the flight reaches the holding point of a runway its route crosses: with
+    ' nothing on that runway or its final it is told to cross; with an aircraft landing on it, to
+    ' hold short and, once it has gone, to go on across. Either way the holding point of its
+    ' departure runway stays ahead on the route.
+    <Fact>
+    Public Sub CrossingARunwayKeepsTheNextHoldingPoint()
+        InSession(
+            Sub()
+                gRadioStack.Com1Freq = 121.8F
+                Say("Ground " & getPhoneticCallSign(False) & " ready to taxi")
+                Assert.Equal(FlightState.TaxiOut, gATCFlt.State.State)
+                Dim departureHold = gAcft.NextHoldPoint
+                Dim crossed = FlightData.GetAirport("KSFO").GetRunway(If(gATC.AssignedRunway.Name.StartsWith("01") OrElse gATC.AssignedRunway.Name.StartsWith("19"), "28R", "01R"))
+                Dim reachHold = Sub() gAcft.ComingHoldPoints.Insert(0, New TaxiHoldPoint With {.Position = gAcft.Position, .Runway = crossed, .RunwayName = crossed.Name})
+
+                reachHold()
+                Assert.Contains("cross runway", Tower())
+                Assert.Same(departureHold, gAcft.NextHoldPoint)
+
+                Dim overRunway = Geo.GetLatLonOfRadialDistanceNM(crossed.Position, Geo.GetTrueCourseDegrees(crossed.Position, crossed.OppositeRunway.Position), 0.5F)
+                FSUIPC.SimulatedSim.AITraffic.Add(New FSUIPC.SimulatedAIPlane With {.ID = 78, .Latitude = overRunway.Latitude, .Longitude = overRunway.Longitude, .AltitudeFeet = 300, .HeadingTrue = CSng(crossed.Heading.Value), .GroundSpeedKnots = 140})
+                reachHold()
+                Assert.Contains("hold short", Tower())
+                FSUIPC.SimulatedSim.AITraffic.Clear()
+                Assert.Contains("across runway", Tower())
+                Assert.Same(departureHold, gAcft.NextHoldPoint)
+            End Sub)
+    End Sub
+
     ' A call that only names a facility: the ground controller answers for itself with "standby" and
     ' says an approach controller is not on its frequency.
     <Fact>
