@@ -15,12 +15,12 @@ Partial Public Class Controller
 		' (false = straight in, true = overhead or alt code), then use pRunway and change the Tower to match
 		If pRunway IsNot Nothing AndAlso gForcePilotRunwaySelect Then
 			gATC.AssignedRunway = pRunway
-			mAirport = pRunway.Airport
+			m_Airport = pRunway.Airport
 		Else
-			' When no airport is set yet, pRunway must be supplied because its airport becomes the
-			' working airport. This branch is also reached when pRunway is Nothing.
+			' When no airport is set yet, the runway's airport becomes the working airport, or the
+			' nearest one when no runway was asked for.
 			If Airport Is Nothing Then
-				mAirport = pRunway.Airport
+				m_Airport = If(pRunway Is Nothing, gAcft.NearestLandAirport, pRunway.Airport)
 			End If
 
 			' Arrival setup runs only when the airport is not already in VFR operations. Otherwise
@@ -200,14 +200,14 @@ Partial Public Class Controller
 		gATC.AssignedApproachType = ApproachType.VFROverheadPattern
 
 		If Airport Is Nothing Then
-			mAirport = pRunway.Airport
+			m_Airport = If(pRunway Is Nothing, gAcft.NearestLandAirport, pRunway.Airport)
 		End If
 
 		'If gForcePilotRunwaySelect is true and pRunway is provided from the SimConnectMediator 
 		' (false = straight in, true = overhead or alt code), then use pRunway and change the Tower to match
 		If pRunway IsNot Nothing AndAlso gForcePilotRunwaySelect Then
 			gATC.AssignedRunway = pRunway
-			mAirport = pRunway.Airport
+			m_Airport = pRunway.Airport
 		Else
 
 			If Airport.AirportOperationsType <> FlightPlanType.VFR Then
