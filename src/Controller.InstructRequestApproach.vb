@@ -103,7 +103,7 @@ Partial Public Class Controller
 
                 ' The controller takes the resolved airport only when it has none of its own.
                 If arrivalAirport IsNot Nothing AndAlso Me.Airport Is Nothing Then
-                    mAirport = arrivalAirport
+                    m_Airport = arrivalAirport
                 End If
 
             End If
@@ -403,7 +403,7 @@ Partial Public Class Controller
                     Else
 
                         If arrivalAirport IsNot Nothing Then
-                            mAirport = arrivalAirport
+                            m_Airport = arrivalAirport
                         Else
                             arrivalAirport = Me.Airport
                         End If

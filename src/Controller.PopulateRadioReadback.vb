@@ -107,7 +107,7 @@ Partial Public Class Controller
                             ' neither departs from nor arrives at ATC's airport. With no flight
                             ' plan, an existing ATC airport is kept.
                             If ATC.Airport Is Nothing OrElse (aAirport.ICAO_Code <> ATC.Airport.ICAO_Code AndAlso gATCFlightPlan IsNot Nothing AndAlso gATCFlightPlan.DepartureAirportICAOCode <> ATC.Airport.ICAO_Code AndAlso gATCFlightPlan.DestinationAirportICAOCode <> ATC.Airport.ICAO_Code) Then
-                                mAirport = aAirport
+                                m_Airport = aAirport
                             End If
 
                             Dim aController As ATCController = Nothing
