@@ -2,9 +2,9 @@ Imports P2A2021
 Namespace Global.A
 Friend NotInheritable Class Logger
     Private Shared Function getLogHead(ByVal Msg2log As String) As String
-        ' The file name includes the current time as formatted by the culture, so a new file
-        ' starts whenever that formatted text changes.
-        Return (String.Format("[{0}]--- ({1}) ", Msg2log, DateTime.Now))
+        ' The file name includes the current date and time, with dashes in place of the slashes
+        ' and colons that are not allowed in a file name, so a new file starts each second.
+        Return (String.Format("[{0}]--- ({1:yyyy-MM-dd HH-mm-ss}) ", Msg2log, DateTime.Now))
     End Function
     ''' <summary>
     ''' Skriv en ny post til en log-fil
