@@ -160,7 +160,7 @@ ProcessTransitions:
             If Me.ActiveDepartureRunway Is Nothing Then SetIFRDepartureRunway(Nothing, False)
             RWYName = Me.ActiveDepartureRunway.Name
         End If
-        SetUpForIFRDeparture(FP, False, Nothing, False)
+        SetUpForIFRDeparture(FP, False, GetRunway(RWYName), True)
         ' Returns whatever the field holds after the IFR departure setup call.
         Return c_RecommendedSIDPlan
     End Function

@@ -44,6 +44,19 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' The SID recommended for a runway asked for is worked out for that runway, not the one the
+    ' wind would choose.
+    <Fact>
+    Public Sub RecommendedSIDIsForTheRunwayAskedFor()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                Dim sid = plan.RecommendedSIDPlan("28L")
+                Assert.Equal("28L", plan.DepartureAirport.ActiveDepartureRunway.Name)
+                plan.DepartureAirport.SetIFRDepartureRunway()
+            End Sub)
+    End Sub
+
     ' A saved plan with a SID loads back with the same airports, cruise altitude and waypoints.
     <Fact>
     Public Sub SavedPlanLoadsBackWithTheSameRoute()
