@@ -1976,8 +1976,8 @@ SkipCheckOffEnRouteAltitude:
         If Not LongHandledTriggers.Contains("ReachedFirstVectoredApprWpt") Then Exit Sub
         ' A placeholder "App" waypoint is skipped by advancing gATCFlt's next waypoint. This
         ' changes shared route state, not only local values.
-        If gATCFlt.NextWaypoint IsNot Nothing AndAlso gATCFlt.NextWaypoint.Identifier = "App" _
-        OrElse (gATCFlt.NextWaypoint.Identifier.ToLower = "app") Then
+        If gATCFlt.NextWaypoint IsNot Nothing AndAlso (gATCFlt.NextWaypoint.Identifier = "App" _
+        OrElse gATCFlt.NextWaypoint.Identifier.ToLower = "app") Then
             gATCFlt.SetNextWaypoint(gATCFlt.NextWaypoint.NextWaypoint)
         End If
         ' Each vectored approach waypoint is reported only once. mptReachedNextVectoredApconAlt

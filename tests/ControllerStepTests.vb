@@ -83,6 +83,24 @@ Public Class ControllerStepTests
             End Sub)
     End Sub
 
+    ' On a vectored approach with no next waypoint (the route's end passed) the check for the
+    ' next vectored approach waypoint finds nothing to report.
+    <Fact>
+    Public Sub VectoredApproachCheckWithoutANextWaypointReportsNothing()
+        Dim flt = gATCFlt
+        RunWithin(30,
+            Sub()
+                Try
+                    gATCFlt = New ATCFlt
+                    gATCFlt.State.LongHandledTriggers.Add("ReachedFirstVectoredApprWpt")
+                    gATCFlt.State.CheckReachedNextVectoredApproachWaypoint()
+                    Assert.Empty(gATCFlt.State.HandledTriggers)
+                Finally
+                    gATCFlt = flt
+                End Try
+            End Sub)
+    End Sub
+
     ' Ready at the runway's holding point: with another aircraft holding short there the flight is
     ' number two; with one on a 5 NM final (three minutes' separation set) it holds short for it,
     ' and the state machine gives no take-off clearance while the traffic is on final.
