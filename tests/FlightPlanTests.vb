@@ -44,13 +44,14 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
-    ' The SID recommended for a runway asked for is worked out for that runway, not the one the
-    ' wind would choose.
+    ' The SID recommended for a runway asked for (no arrival runway chosen there) is worked out for
+    ' that runway, not the one the wind would choose.
     <Fact>
     Public Sub RecommendedSIDIsForTheRunwayAskedFor()
         RunWithin(30,
             Sub()
                 Dim plan = BayPlan()
+                plan.DepartureAirport.ActiveArrivalRunway = Nothing
                 Dim sid = plan.RecommendedSIDPlan("28L")
                 Assert.Equal("28L", plan.DepartureAirport.ActiveDepartureRunway.Name)
                 plan.DepartureAirport.SetIFRDepartureRunway()
