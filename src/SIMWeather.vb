@@ -672,8 +672,9 @@ Public Class SIMWeather
 
     ''' <summary>
     ''' Asks the simulator for the active runways of ICAOCode through the offset block at
-    ''' &amp;HD000. Returns an empty list when not connected or when the reply is for another
-    ''' airport. Otherwise it returns four entries: two takeoff runways, then two landing runways.
+    ''' &amp;HD000. Returns an empty list when not connected, when no reply comes within two
+    ''' seconds or when the reply is for another airport. Otherwise it returns four entries: two
+    ''' takeoff runways, then two landing runways.
     ''' </summary>
     Public Shared Function GetActiveRunways(ICAOCode As String) As List(Of String)
         If Not IsConnectedToSim Then
@@ -684,23 +685,26 @@ Public Class SIMWeather
         gRunwayRequestICAO.Value = ICAOCode
         gRunwayRequest.Value = CInt(mRunwayRequestCode)
         FSUIPCConnection.Process("")
-        ' The stamp read right after the request is sent is the baseline. The loop only ends when
-        ' the stamp changes, so this call waits for as long as no new reply arrives.
+        ' The stamp read right after the request is sent is the baseline. The loop ends when the
+        ' stamp changes, or after two seconds without a new reply.
         Dim iStamp As UInteger = gRunwayReplyStamp.Value
         Dim iNewStamp As UInteger = iStamp
-        While iNewStamp = iStamp
+        Dim dtGiveUp As Date = Now.AddSeconds(2)
+        While iNewStamp = iStamp AndAlso Now < dtGiveUp
             FSUIPCConnection.Process("")
             iNewStamp = gRunwayReplyStamp.Value
             sReplyICAO = gRunwayReplyICAO.Value
             Dim bTakeoff() As Byte = gRunwaysTakeoff.Value
             Dim bLanding() As Byte = gRunwaysLanding.Value
+            If iNewStamp = iStamp Then Threading.Thread.Sleep(10)
         End While
-        ' Clears the request word once a reply has come in. The reset goes out in its own Process
-        ' call.
+        ' Clears the request word once a reply has come in or the wait is given up. The reset goes
+        ' out in its own Process call.
         gRunwayRequest.Value = 0
         FSUIPCConnection.Process("")
-        ' A reply for a different airport gives an empty list, even though the stamp changed.
-        If sReplyICAO = ICAOCode Then
+        ' A reply for a different airport gives an empty list, even though the stamp changed. So
+        ' does no reply, since the airport read back is then the one the request wrote.
+        If iNewStamp <> iStamp AndAlso sReplyICAO = ICAOCode Then
             ' Each byte pair is a runway number followed by a designator code. A number of 0 makes
             ' GetRunwayName return Nothing, so entries in this list can be Nothing.
             lstRunways.Add(GetRunwayName(gRunwaysTakeoff.Value(0), gRunwaysTakeoff.Value(1)))
