@@ -262,8 +262,8 @@ Partial Public Class Airport
                     mDepartureSIDPlan = FP.ActiveSIDPlan
                 End If
             End If
-            ' A SID is planned only when none is recommended yet and ATC assigns SIDs.
-            If Me.RecommendedSIDPlan Is Nothing AndAlso gATCAssignSIDs Then
+            ' A SID is planned when none is recommended yet for this runway and ATC assigns SIDs.
+            If (Me.RecommendedSIDPlan Is Nothing OrElse Me.RecommendedSIDPlan.RunwayName <> Me.ActiveDepartureRunway.Name) AndAlso gATCAssignSIDs Then
                 SetPlannedSID(Me.ActiveDepartureRunway.Name, FP)
             End If
         End If
