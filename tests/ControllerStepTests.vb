@@ -285,7 +285,7 @@ Public Class ControllerStepTests
                 Dim cs = getPhoneticCallSign(False)
                 Say("Clearance Delivery " & cs & " request IFR clearance")
                 Say("cleared as filed squawk " & gATCFlt.SpokenSquawkCode & " " & cs)
-                Assert.Contains("correct SID please. SSTIK4", gATCListener.ATCController.SpeechVariables("Request_GetIFRDepartureProcedures"))
+                Assert.Contains("correct SID please. " & gATCFlightPlan.ActiveSIDName & ".", gATCListener.ATCController.SpeechVariables("Request_GetIFRDepartureProcedures"))
             End Sub)
     End Sub
 
