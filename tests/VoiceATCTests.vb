@@ -2,11 +2,11 @@ Imports P2A2021
 
 Public Class VoiceATCTests
 
-    ' The typed (Say It) path at San Francisco with an IFR plan to San Jose filed: a request the
-    ' controller cannot make out gets "say again"; the clearance request gets the clearance and the
-    ' plan is delivered; a read-back with another squawk is corrected with the assigned one; the
-    ' read-back, the taxi request to Ground and the take-off request to Tower get their
-    ' controllers' replies.
+    ' The typed (Say It) path at San Francisco with an IFR plan to San Jose filed at 7000 ft: a
+    ' request the controller cannot make out gets "say again"; the clearance request gets the
+    ' clearance, with the filed cruise to expect, and the plan is delivered; a read-back with
+    ' another squawk is corrected with the assigned one; the read-back, the taxi request to
+    ' Ground and the take-off request to Tower get their controllers' replies.
     <Fact>
     Public Sub ClearanceReadbackTaxiAndTakeoffAreAnswered()
         RunWithin(240,
@@ -14,6 +14,7 @@ Public Class VoiceATCTests
                 Try
                     StartSessionAtSanFrancisco(withPlan:=True)
                     gATCFlightPlan = gGPSFlightPlan
+                    gATCFlightPlan.CruiseAltitude = 7000
                     gATCFlightPlan.FileFltPlan()
                     Dim replies As New List(Of String)
                     AddHandler gATCListener.PilotInteractionStarted, Sub(phrase, suggested, pilotTalking)
@@ -28,6 +29,7 @@ Public Class VoiceATCTests
                     Assert.Contains("Cleared to", clearance)
                     Assert.Contains("Runway " & gATC.AssignedRunway.SpokenName, clearance)
                     Assert.Contains("Contact Departure", clearance)
+                    Assert.Contains("Expect cruise altitude of Seven thousand feet", clearance)
                     Assert.Contains("Squawk " & gATCFlt.SpokenSquawkCode, clearance)
                     Assert.Equal(FlightPlanStatus.Delivered, gATCFlightPlan.Status)
 
@@ -229,26 +231,6 @@ Public Class VoiceATCTests
             Sub()
                 Assert.Equal("SAINT AUGUSTINE", FixName("St Augustine"))
                 Assert.Equal("TRAVIS AIRFORCE BASE", FixName("Travis AFB"))
-            End Sub)
-    End Sub
-
-    ' Filed to cruise at 7000 ft, the clearance says the cruise altitude to expect as filed.
-    <Fact>
-    Public Sub ClearanceSaysTheFiledCruiseAltitudeToExpect()
-        RunWithin(120,
-            Sub()
-                Try
-                    StartSessionAtSanFrancisco(withPlan:=True)
-                    gATCFlightPlan = gGPSFlightPlan
-                    gATCFlightPlan.CruiseAltitude = 7000
-                    gATCFlightPlan.FileFltPlan()
-                    gRadioStack.Com1Freq = 118.2F
-                    Dim clearance = Say("Clearance Delivery " & getPhoneticCallSign(False) & " request IFR clearance")
-                    Assert.Contains("Expect cruise altitude of Seven thousand feet", clearance)
-                Finally
-                    gATCFlightPlan = Nothing
-                    EndSession()
-                End Try
             End Sub)
     End Sub
 End Class
