@@ -1,8 +1,6 @@
 Imports Protection
 
 Partial Public Class Controller
-	Private mAirport As Airport
-
 	'this function sets up all of the metrics that are needed for an VFR straight-in approach for an aircraft not in the pattern.
 	' NOTE subsequent calls check will see if the flight is a vectored arrival and the "I" and "TFC" code won't be spoken if 
 	' it is a vectored flight.. UNLESS the pattern altitude was entered.
