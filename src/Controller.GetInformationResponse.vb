@@ -39,14 +39,15 @@ Partial Public Class Controller
 
         Select Case RequestType
             Case "Freq"
-                ' This discards any text the caller passed in Rtn. Execution still continues into
-                ' the Try block.
+                ' This discards any text the caller passed in Rtn. With no subjects there is no
+                ' code to search for, so the reply is the one for a position not known below.
                 If subjects Is Nothing Then
                     Rtn = ""
+                    subjects = New List(Of PhraseSubject)
                 End If
 
-                ' Any exception inside this block is caught and dropped. Rtn keeps only what was
-                ' appended before the failure, and nothing about the error is spoken.
+                ' Any exception inside this block is caught and written to the trace. Rtn keeps
+                ' only what was appended before the failure, and nothing about the error is spoken.
                 Try
                     ' Subjects are matched by token. Find returns only the first match, so a
                     ' second subject with the same token is ignored.
@@ -146,7 +147,7 @@ Partial Public Class Controller
                     ' already in Rtn.
                     Rtn = Rtn & rstr & " frequency " & spk
                 Catch ex As Exception
-
+                    Trace.WriteLine("GetInformationResponse Freq failed @ " & Now.ToString & " " & ex.ToString)
                 End Try
 
 

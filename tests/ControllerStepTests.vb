@@ -330,4 +330,16 @@ Public Class ControllerStepTests
                 Assert.Contains("San Francisco Ground, standby", Say("Ground " & cs))
             End Sub)
     End Sub
+
+    ' A frequency request that names no navaid at all (no subjects): the controller says it does
+    ' not know where the flight is.
+    <Fact>
+    Public Sub FrequencyAskedForWithoutSubjectsIsAnswered()
+        InSession(
+            Sub()
+                Dim reply = ""
+                gATCListener.ATCController.GetInformationResponse(reply, Nothing, "Freq", "", Nothing)
+                Assert.Equal(" I do not know where you are.", reply)
+            End Sub)
+    End Sub
 End Class
