@@ -8,9 +8,12 @@ Partial Public Class Controller
 
 #Region "Private Methods"
     Private Sub ClearedForTakeoff(ByRef sMsg As String, ByRef sAtcSemMsg As String)
-        ' The state is NumberOneForDeparture from here on, so the state list test below always
-        ' passes and only the tower check decides.
-        gATCFlt.State.State = FlightState.NumberOneForDeparture
+        ' A flight already cleared for take-off or lined up keeps its state, so the state list
+        ' test below sees it and nothing is issued again. Any other flight is
+        ' NumberOneForDeparture from here on.
+        If Not {FlightState.ClearedForTakeoff, FlightState.TakeoffIFR, FlightState.TakeoffVFR, FlightState.ClearedToLineUpAndWait}.Contains(gATCFlt.State.State) Then
+            gATCFlt.State.State = FlightState.NumberOneForDeparture
+        End If
 
         If Not gATCFlt.State.IsFinalClear(gATC.AssignedRunway, 1D) Then
             ' This trigger records that hold short was issued. ClearedForTakeoffVFR tests it so
@@ -18,6 +21,7 @@ Partial Public Class Controller
             gATCFlt.State.LongHandledTriggers.Add("NumberOneForTakeoffHold")
             sMsg &= " Hold short at runway " & gATC.AssignedRunway.SpokenName
             sAtcSemMsg = "HOLD SHORT"
+            gATCFlt.State.State = FlightState.NumberOneForDeparture
             ReadbackSound()
             Exit Sub
         End If

@@ -342,4 +342,23 @@ Public Class ControllerStepTests
                 Assert.Equal(" I do not know where you are.", reply)
             End Sub)
     End Sub
+
+    ' The tower's take-off request handling for a flight it has already cleared for take-off, with
+    ' the runway and its final clear: the clearance stands and no line-up is issued again.
+    <Fact>
+    Public Sub TakeoffRequestOnceClearedKeepsTheClearance()
+        InSession(
+            Sub()
+                Dim ksfo = FlightData.GetAirport("KSFO")
+                ksfo.SetUpForDeparture(gATCFlightPlan, "", False)
+                Dim rwy = gATC.AssignedRunway
+                MoveTo(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, CSng(rwy.Heading.Value + ksfo.MagVar.Value) + 90, 0.05F))
+                gRadioStack.Com1Freq = 120.5F
+                gATCFlt.State.State = FlightState.ClearedForTakeoff
+                Dim args As Object() = {"", ""}
+                GetType(Controller).GetMethod("ClearedForTakeoff", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {GetType(String).MakeByRefType, GetType(String).MakeByRefType}, Nothing).Invoke(gATCListener.ATCController, args)
+                Assert.Equal(FlightState.ClearedForTakeoff, gATCFlt.State.State)
+                Assert.Equal("", CStr(args(0)))
+            End Sub)
+    End Sub
 End Class
