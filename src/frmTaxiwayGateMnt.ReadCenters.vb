@@ -27,12 +27,11 @@ Partial Public Class frmTaxiwayGateMnt
             ' controllers do below: the bulk insert keeps the Ids it is given.
             Dim highestAirspaceId As Integer = mBaseDb.Airspaces.Select(Function(a) a.Id).OrderByDescending(Function(i) i).FirstOrDefault
             Dim highestBoundaryPointId As Integer = mBaseDb.BoundaryPoints.Select(Function(b) b.Id).OrderByDescending(Function(i) i).FirstOrDefault
-            ' Controllers linked to any airspace are removed and committed first, so the
-            ' highest-Id lookup below only sees the controllers that remain. New controller Ids
-            ' continue from there.
+            ' Controllers linked to any airspace are removed here but committed only once the file
+            ' is read, so a file that fails to read leaves them stored. The highest-Id lookup below
+            ' still sees them, and new controller Ids continue from there.
             Dim deleteControllers = (From c In mBaseDb.ATCControllers Where c.Airspaces.Count > 0).ToList
             mBaseDb.ATCControllers.RemoveRange(deleteControllers)
-            Dim iRet As Integer = mBaseDb.SaveChanges
             Dim userControllers = (From c In Me.mBaseDb.ATCControllers Where c.Type = ATCControllerType.Center AndAlso c.UserModified = True).ToList
             Dim lastRecord = mBaseDb.ATCControllers.OrderBy(Function(c) c.Id).ToList.LastOrDefault
             If lastRecord IsNot Nothing Then
@@ -43,8 +42,8 @@ Partial Public Class frmTaxiwayGateMnt
             xmlDoc.Load(airportFileName)
             If xmlDoc IsNot Nothing Then
                 ' Only children of the first PolygonParent element with more than one attribute
-                ' become airspaces. Without a PolygonParent this throws, and the outer Catch skips
-                ' the completion message.
+                ' become airspaces. Without a PolygonParent this throws, and the outer Catch shows
+                ' the error instead of the completion message.
                 Dim airspaces = (From a As XmlNode In xmlDoc.GetElementsByTagName("PolygonParent")(0).ChildNodes Where a.Attributes.Count > 1).ToList
                 With airspaces
                     ' Progress is reported about once per percent. For example, 1000 airspaces
@@ -141,6 +140,7 @@ Partial Public Class frmTaxiwayGateMnt
                 End With
                 Try
                     worker.ReportProgress(99)
+                    Dim iRet As Integer = mBaseDb.SaveChanges
                     If mBaseDb.Database.Connection.State <> ConnectionState.Open Then
                         mBaseDb.Database.Connection.Open()
                     End If
@@ -163,6 +163,7 @@ Partial Public Class frmTaxiwayGateMnt
                     bkgwkrReadAllTaxiways_RunWorkerCompleted()
                 Catch ex As Exception
                     Trace.WriteLine("frmAirspaceMaintenance.bkgwkrReadAirspaces_DoWork: " & ex.ToString)
+                    Throw
                 End Try
 
             End If
@@ -172,6 +173,8 @@ Partial Public Class frmTaxiwayGateMnt
             gTaxiMntImportInProgress = False
             MsgBox("Center import completed.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Center Import")
         Catch ex As Exception
+            Trace.WriteLine("frmTaxiwayGateMnt.bkgwkrReadCenters_DoWork: " & ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Center Import")
         End Try
     End Sub
     Private Sub Me_bkgwkrReadCentersProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bkgwkrReadCenters.ProgressChanged

@@ -226,6 +226,29 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' An earth-centres XML without its PolygonParent element is not read: the import says so (no
+    ' completion message) and the centre controllers stored before it stay.
+    <Fact>
+    Public Sub ArtccImportOfAFileWithoutPolygonParentKeepsTheCentres()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim centres = Path.Combine(folder, "test_earthcenters.xml")
+        File.WriteAllText(centres, "<EarthCenters>" & Centre("ZLA", "132.15", "Los Angeles Center", "35.5 -119.0", "37.0 -121.0", "37.0 -117.5", "34.0 -117.5") & "</EarthCenters>")
+        WithWindow("KSFO", centres,
+            Sub(f)
+                Dim before As List(Of String)
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    before = db.ATCControllers.Where(Function(c) c.Airspaces.Count > 0).Select(Function(c) c.Name).ToList
+                End Using
+                Assert.NotEmpty(before)
+                f.tabsFunctionSelect.SelectedTab = f.tabAirspace
+                f.btnImportARTCCs.PerformClick()
+                WaitFor(f.bkgwkrReadCenters, "Center Import")
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Assert.Equal(before, db.ATCControllers.Where(Function(c) c.Airspaces.Count > 0).Select(Function(c) c.Name).ToList)
+                End Using
+            End Sub)
+    End Sub
+
     Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
         Dim xy = Function(p As String) p.Split(" "c)
         Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
