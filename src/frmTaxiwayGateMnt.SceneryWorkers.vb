@@ -291,17 +291,24 @@ Partial Public Class frmTaxiwayGateMnt
             End If
 
         Catch ex As Exception
-            ' Errors are only written to the trace output. Parsing failures happen before any
-            ' insert, so they add no rows.
+            ' Errors are traced, shown to the user and passed on to the worker's completion.
+            ' Parsing failures happen before any insert, so they add no rows.
             Trace.WriteLine("CSV - import aiport with taxiways/gates: " + ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
+            Throw
         End Try
 
     End Sub
 
     Private Sub c9a240472a174f4de7f5fd4411c896902(sender As Object, e As RunWorkerCompletedEventArgs) Handles bkgwkrReadAptTaxiways.RunWorkerCompleted
         gTaxiMntImportInProgress = False
-        ' This deletes the old rows. Errors in the import are only traced, so this still runs and
-        ' removes them even when no new rows were inserted.
+        ' A failed import was shown to the user by the worker; the removal of the old rows is not
+        ' committed.
+        If e.Error IsNot Nothing Then
+            SetCursor(Cursors.Default, Me)
+            Exit Sub
+        End If
+        ' This deletes the old rows, now that the new ones are inserted.
         mBaseDb.SaveChanges()
         MsgBox("TaxiWay Import Complete.  You will need to review the data.  Specifically, zooming in or out within the MAP tab will reposition the taxiways.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
         MakeAllPaths()

@@ -18,7 +18,7 @@ Partial Public Class frmTaxiwayGateMnt
             ' The directory prefix is joined without a separator, so it must end with one.
             Dim fileName As String = mImportFolder + "TaxiwayGates.txt"
             If File.Exists(fileName) Then
-                worker.Invoke(0)
+                worker.ReportProgress(0)
                 mImportingRunways = False
 
                 taxiwaysProcessed = 0
@@ -52,7 +52,7 @@ Partial Public Class frmTaxiwayGateMnt
                 For lineIndex As Integer = 0 To lines.Count - 1
                     If lineIndex Mod reportInterval = 0 Then
                         taxiwaysProcessed = lineIndex
-                        worker.Invoke((CInt(lineIndex) / CInt(
+                        worker.ReportProgress((CInt(lineIndex) / CInt(
                 mTotalLines)))
                     End If
                     Dim fields() As String =
@@ -161,11 +161,11 @@ Partial Public Class frmTaxiwayGateMnt
                 taxiwaysProcessed = mTotalLines
                 ' 99 is sent before the inserts, so 100 is only reported once all three have
                 ' finished.
-                worker.Invoke(99)
+                worker.ReportProgress(99)
                 ' Link rows refer to the Ids of both paths and points, so they are inserted last.
                 Me.BulkInsert(Of TaxiPath)(connectionString, "TaxiPaths", newPaths)
                 Me.BulkInsert(Of TaxiPoint)(connectionString, "TaxiPoints", newPoints)
-                BulkInsertManyToManyTable(connectionString, "TaxiPathTaxiPoints", "TaxiPaths_Id",
+                BulkInsertManyToManyTable(connectionString, "TaxiPathTaxiPoint", "TaxiPaths_Id",
                                           "TaxiPoints_Id", newLinks)
                 newPaths.Clear()
                 newPaths = Nothing
@@ -173,10 +173,14 @@ Partial Public Class frmTaxiwayGateMnt
                 newPoints = Nothing
                 newLinks.Clear()
                 newLinks = Nothing
-                worker.Invoke(100)
+                worker.ReportProgress(100)
             End If
         Catch ex As Exception
+            ' Errors are traced, shown to the user and passed on to the worker's completion, which
+            ' then does not commit the removal of the old paths and points.
             Trace.WriteLine("Process Taxiway file error: " + ex.ToString())
+            MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Taxiway Import")
+            Throw
         End Try
     End Sub
 

@@ -249,6 +249,31 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' The import folder's TaxiwayGates.txt gives the airport its paths and points; a file whose
+    ' point type is not a number fails the import (its worker's completion then commits no removal
+    ' of the old rows) and adds nothing.
+    <Fact>
+    Public Sub TaxiwayGatesFileImportAddsItsPathsAndFailsOnAPointTypeThatIsNoNumber()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName & Path.DirectorySeparatorChar
+        Dim gatesFile = Path.Combine(folder, "TaxiwayGates.txt")
+        WithWindow("KSFO", folder,
+            Sub(f)
+                Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                GetType(frmTaxiwayGateMnt).GetField("mImportFolder", flags).SetValue(f, folder)
+                Dim import = GetType(frmTaxiwayGateMnt).GetMethod("ProcessTaxiwayFile", flags)
+                Dim worker As New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+                File.WriteAllText(gatesFile, "KSFO,Q,50,37.6100,-122.3900,1,50,37.6100,-122.3800,1" & vbLf)
+                import.Invoke(f, {worker})
+                File.WriteAllText(gatesFile, "KSFO,R,50,37.6200,-122.3900,X,50,37.6200,-122.3800,1" & vbLf)
+                Assert.Throws(Of Reflection.TargetInvocationException)(Sub() import.Invoke(f, {worker}))
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim sfo = db.Airports.Single(Function(a) a.ICAO_Code = "KSFO")
+                    Assert.Equal({"Q"}, sfo.TaxiPaths.Where(Function(p) p.Name = "Q" OrElse p.Name = "R").Select(Function(p) p.Name))
+                    Assert.Equal(2, sfo.TaxiPaths.Single(Function(p) p.Name = "Q").TaxiPoints.Count)
+                End Using
+            End Sub)
+    End Sub
+
     Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
         Dim xy = Function(p As String) p.Split(" "c)
         Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
