@@ -26,12 +26,12 @@ Partial Public Module modP2ADataGlobal
         If Min > 0 Then
 
             Dim h As Double = Math.Truncate(Min / 60)
-            Dim m As Double = Math.Round(Min Mod 60, 0)
+            Dim m As Double = Math.Truncate(Min Mod 60)
             Dim s As Single = (Min Mod 1) * 60
 
             Dim TS As TimeSpan = New TimeSpan(h, m, s)
 
-            Return TS.ToString("hh:mm:ss")
+            Return TS.ToString("hh\:mm\:ss")
 
         Else
 

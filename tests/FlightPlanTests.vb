@@ -315,4 +315,10 @@ Public Class FlightPlanTests
         gGPSFlightPlan = Nothing
         Return route
     End Function
+
+    ' A time in minutes is shown as hours, minutes and seconds: 90.75 minutes is 1 h 30 min 45 s.
+    <Fact>
+    Public Sub MinutesAreShownAsHoursMinutesAndSeconds()
+        Assert.Equal("01:30:45", FormatMinutesToHrsMin(90.75))
+    End Sub
 End Class
