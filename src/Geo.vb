@@ -799,7 +799,10 @@ Public Class Geo
         Return TAS / (RateOfTurn * 20 * Math.PI)
     End Function
     Shared Function GetTurnRadiusForBankAngle(ByVal TAS As Single, ByVal bankAngle As Single) As Double
-        Return TAS / 11.29 * Math.Tan(bankAngle)
+        ' Gives the radius in NM, as GetTurnRadius does, for TAS in knots and a bank in degrees:
+        ' TAS² / (11.29 × tan(bank)) is feet, and 6076.12 ft make a NM. Example: 120 kt at 25° gives
+        ' 14400 / (11.29 × 0.466), about 2735 ft or 0.45 NM.
+        Return TAS ^ 2 / (11.29 * Math.Tan(Deg2Rad(bankAngle))) / 6076.12
     End Function
     ''' <summary>
     ''' returns the rate of turn in deg/sec given the bank angle and true airspeed

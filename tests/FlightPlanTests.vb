@@ -321,4 +321,10 @@ Public Class FlightPlanTests
     Public Sub MinutesAreShownAsHoursMinutesAndSeconds()
         Assert.Equal("01:30:45", FormatMinutesToHrsMin(90.75))
     End Sub
+
+    ' The turn radius at 120 kt in a 25 degree bank is about 0.45 NM (2735 ft).
+    <Fact>
+    Public Sub TurnRadiusAt120KnotsAnd25DegreesOfBankIsAboutHalfAMile()
+        Assert.Equal(0.45, Geo.GetTurnRadiusForBankAngle(120, 25), 2)
+    End Sub
 End Class
