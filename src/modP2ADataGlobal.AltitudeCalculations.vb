@@ -225,7 +225,7 @@ Partial Public Module modP2ADataGlobal
         removed = new_appr_plan.ActiveWaypoints.RemoveAll(Function(pr) pr.Identifier = gBODIdent)
         removed = new_appr_plan.ActiveWaypoints.RemoveAll(Function(pr) pr.Identifier = If(new_appr_plan.ArrivalAirport Is Nothing, "", new_appr_plan.ArrivalAirport.Identifier))
 
-        If new_appr_plan.ActiveWaypoints Is Nothing OrElse new_appr_plan.ActiveWaypoints.Count = 0 Then Return Nothing
+        If new_appr_plan.ActiveWaypoints Is Nothing OrElse new_appr_plan.ActiveWaypoints.Count < 2 Then Return Nothing
 
         ' Tracks are rebuilt from each previous waypoint when the second has none; the first keeps
         ' its own track.

@@ -327,4 +327,13 @@ Public Class FlightPlanTests
     Public Sub TurnRadiusAt120KnotsAnd25DegreesOfBankIsAboutHalfAMile()
         Assert.Equal(0.45, Geo.GetTurnRadiusForBankAngle(120, 25), 2)
     End Sub
+
+    ' An arrival plan with one en-route fix left has no inbound leg to vector onto: no vectored plan.
+    <Fact>
+    Public Sub ArrivalPlanWithOneFixGivesNoVectoredPlan()
+        Dim plan As New ApproachPlan With {.Airport = New Airport With {.MagVar = 14}}
+        plan.ActiveWaypoints.Add(New FPWpt With {.Identifier = "MENLO", .Via = gGPSEnroute, .Position = New GeoPoint(37.46F, -122.15F)})
+        Dim insert = GetType(modP2ADataGlobal).GetMethod("InsertSIDPatternVectorIntoArrivalPlan", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Assert.Null(insert.Invoke(Nothing, {plan, New GeoPoint(37.6F, -122.4F), 5}))
+    End Sub
 End Class
