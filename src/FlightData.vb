@@ -25,12 +25,13 @@ Partial Public Class FlightData
                     sr = New StringReader(readBy)
                     s = sr.ReadLine
 
-                    ' The file must hold a line starting with "***Cycle". The cycle is its
-                    ' last space-separated word, so "***Cycle A B" gives "B".
-                    Do Until s.StartsWith("***Cycle")
+                    ' The cycle is the last space-separated word of the first line starting
+                    ' with "***Cycle", so "***Cycle A B" gives "B". With no such line the
+                    ' cycle is left as it was.
+                    Do Until s Is Nothing OrElse s.StartsWith("***Cycle")
                         s = sr.ReadLine
                     Loop
-                    If s.StartsWith("***Cycle") Then
+                    If s IsNot Nothing AndAlso s.StartsWith("***Cycle") Then
                         gAIRACCycle = s.Split({" "}, StringSplitOptions.RemoveEmptyEntries).Last.Trim
                     End If
                 End If

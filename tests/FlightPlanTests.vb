@@ -336,4 +336,21 @@ Public Class FlightPlanTests
         Dim insert = GetType(modP2ADataGlobal).GetMethod("InsertSIDPatternVectorIntoArrivalPlan", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
         Assert.Null(insert.Invoke(Nothing, {plan, New GeoPoint(37.6F, -122.4F), 5}))
     End Sub
+
+    ' A navigation-data note (_NonAIRAC.txt) with no "***Cycle" line loads; the cycle is left unset.
+    <Fact>
+    Public Sub NavDataNoteWithoutACycleLineLoads()
+        RunWithin(30,
+            Sub()
+                Dim note = Path.GetDirectoryName(Application.ExecutablePath) & "\_NonAIRAC.txt"
+                Try
+                    IO.File.WriteAllText(note, "eAIP" & vbCrLf & "no cycle here")
+                    gAIRACCycle = Nothing
+                    Assert.True(FlightData.Init())
+                    Assert.Null(gAIRACCycle)
+                Finally
+                    IO.File.Delete(note)
+                End Try
+            End Sub)
+    End Sub
 End Class
