@@ -114,7 +114,9 @@ Partial Public Class FltPlan
                                 AirwayName = parts(1)
                             End If
                         Case parts(0).StartsWith("USERWPT")
-                            If parts(0).Contains("USERWPT") Then
+                            ' The name line (its key holds "Name", as the route-point keys'
+                            ' fix names do) comes before the coordinates line.
+                            If Not parts(0).ToUpper.Contains("NAME") Then
                                 flds = parts(1).Split(","c)
                                 Dim FLPWpt As GeoPoint = New GeoPoint(Single.Parse(flds(0), System.Globalization.CultureInfo.InvariantCulture), Single.Parse(flds(1), System.Globalization.CultureInfo.InvariantCulture))
                                 thisWp = FlightData.GetNearestNavFix(userWptName, FLPWpt)

@@ -252,6 +252,26 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' An Aerosoft FLP plan's user waypoint (its name line, then its coordinates line) imports as
+    ' the fix of that name nearest the coordinates, between the airports.
+    <Fact>
+    Public Sub AerosoftPlanImportsItsUserWaypoint()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
+                Try
+                    IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
+                                                 "USERWPT0.name" & vbTab & "OSI", "USERWPT0.latlon" & vbTab & "37.3925,-122.2813"})
+                    Dim imported As New FltPlan
+                    imported.ImportFromAerosoft_FLP(file)
+                    Assert.Equal({"KSFO", "OSI", "KSJC"}, imported.Route.Select(Function(w) w.Identifier))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
     ' The short (haversine) distance between two points one degree of latitude apart is 60 NM.
     <Fact>
     Public Sub ShortDistanceAlongAMeridianIsSixtyMilesADegree()
