@@ -120,6 +120,12 @@ Partial Public Class FltPlan
                                 flds = parts(1).Split(","c)
                                 Dim FLPWpt As GeoPoint = New GeoPoint(Single.Parse(flds(0), System.Globalization.CultureInfo.InvariantCulture), Single.Parse(flds(1), System.Globalization.CultureInfo.InvariantCulture))
                                 thisWp = FlightData.GetNearestNavFix(userWptName, FLPWpt)
+                                ' A user waypoint that is no fix of the navigation data (or only a
+                                ' distant one) is kept as a named point at its coordinates, as the
+                                ' X-Plane 11 import does.
+                                If thisWp Is Nothing OrElse GetDistanceNM(FLPWpt, thisWp.Position) > 0.5 Then
+                                    thisWp = New NavFix With {.Identifier = userWptName, .Type = NavFixType.Named, .Position = FLPWpt, .MagVar = 0}
+                                End If
                                 newFPW = New FPWpt(thisWp)
                                 ActiveRouteWpts.Add(newFPW)
                             Else

@@ -272,6 +272,27 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' An Aerosoft FLP plan's user waypoint that is no fix of the navigation data imports as a
+    ' point of its name at its coordinates.
+    <Fact>
+    Public Sub AerosoftPlanKeepsAUserWaypointOfItsOwn()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
+                Try
+                    IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
+                                                 "USERWPT0.name" & vbTab & "MYWPT", "USERWPT0.latlon" & vbTab & "37.3,-122.1"})
+                    Dim imported As New FltPlan
+                    imported.ImportFromAerosoft_FLP(file)
+                    Assert.Equal({"KSFO", "MYWPT", "KSJC"}, imported.Route.Select(Function(w) w.Identifier))
+                    Assert.Equal(37.3, imported.Route(1).Position.Latitude.Value, 3)
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
     ' The short (haversine) distance between two points one degree of latitude apart is 60 NM.
     <Fact>
     Public Sub ShortDistanceAlongAMeridianIsSixtyMilesADegree()
