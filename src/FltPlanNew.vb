@@ -20,11 +20,12 @@ Partial Public Class FltPlan
         Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         Try
 
-        ' These header lines are fixed text and are written the same for every route.
+        ' These header lines are fixed text and are written the same for every route, but for
+        ' the departure airport, which is the plan's own.
         sb.AppendLine("I")
         sb.AppendLine("1100 Version")
         sb.AppendLine("CYCLE 1910")
-        sb.AppendLine("ADEP LSZH")
+        sb.AppendLine("ADEP " & Me.DepartureAirportICAOCode)
 
         Dim _waypoints As List(Of FPWpt)
 

@@ -293,6 +293,22 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' A plan exported to X-Plane's file names its own departure airport on the ADEP line.
+    <Fact>
+    Public Sub XPlaneExportNamesThePlansDepartureAirport()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+                Try
+                    plan.ExportToXPlaneFMSFile(file)
+                    Assert.Contains("ADEP KSFO", IO.File.ReadAllLines(file))
+                Finally
+                    IO.File.Delete(file)
+                End Try
+            End Sub)
+    End Sub
+
     ' The short (haversine) distance between two points one degree of latitude apart is 60 NM.
     <Fact>
     Public Sub ShortDistanceAlongAMeridianIsSixtyMilesADegree()
