@@ -257,6 +257,9 @@ Partial Public Class ucMap
                         '*get point lead-seconds distance (at most 220kts) before appr start point
                         center = gGPSFlightPlan.GetPointBeforeWpt(gGPSFlightPlan.ApprStartWpt, _
                              Math.Min(220, gGPSFlightPlan.PlanGrndSpeed) * gGPSFlightPlan.ApprStartLeadSeconds / 3600) 'calc centerpoint that is xx seconds away 
+                        ' The clone shares its lists with the live approach plan, so the lead-in
+                        ' point goes into copies that only the drawing sees.
+                        plan.ActiveWaypoints = New List(Of FPWpt)(plan.ActiveWaypoints)
                         ' When the approach starts at a STAR waypoint or at the first approach
                         ' waypoint, the lead-in point goes in front of the whole approach list so
                         ' drawing begins there.
@@ -270,16 +273,17 @@ Partial Public Class ucMap
                             ' before the start waypoint.
                             If plan.FinalApproachRoute.Contains(gGPSFlightPlan.ApprStartWpt) AndAlso
                                         gGPSFlightPlan.ActiveApproachPlan.ApproachTransition Is Nothing Then
-                                Dim idx = plan.FinalApproachRoute.IndexOf(gGPSFlightPlan.ApprStartWpt)
-                                plan.FinalApproachRoute.Insert(idx, New FPWpt With {.Position = center, .Identifier = APPRWAYPOINTCENTEREDID, .Via = ""})
-                                DrawGMapNETApproach(plan.FinalApproachRoute, Me.gAirportFAFOverlay, stdpen, goldpen, 6, FPbrush)
+                                Dim finalRoute As New List(Of FPWpt)(plan.FinalApproachRoute)
+                                Dim idx = finalRoute.IndexOf(gGPSFlightPlan.ApprStartWpt)
+                                finalRoute.Insert(idx, New FPWpt With {.Position = center, .Identifier = APPRWAYPOINTCENTEREDID, .Via = ""})
+                                DrawGMapNETApproach(finalRoute, Me.gAirportFAFOverlay, stdpen, goldpen, 6, FPbrush)
                                 Return
                             Else
-                                ' ApprStartWpt must be in Route here, since IndexOf returns -1
-                                ' otherwise and Insert(-1) throws. This insert changes the live
-                                ' flight plan, not the plan being drawn.
-                                Dim idx = gGPSFlightPlan.Route.IndexOf(gGPSFlightPlan.ApprStartWpt)
-                                gGPSFlightPlan.Route.Insert(idx, New FPWpt With {.Position = center, .Identifier = APPRWAYPOINTCENTEREDID, .Via = ""})
+                                ' The lead-in point goes just before the start waypoint in the
+                                ' drawn approach list, or in front of the list when the start
+                                ' waypoint (an en-route one) is not in it.
+                                Dim idx = Math.Max(0, plan.ActiveWaypoints.IndexOf(gGPSFlightPlan.ApprStartWpt))
+                                plan.ActiveWaypoints.Insert(idx, New FPWpt With {.Position = center, .Identifier = APPRWAYPOINTCENTEREDID, .Via = ""})
                             End If
                         End If
                         '*then used to fall into plotting the vector to lead in point

@@ -117,6 +117,50 @@ Public Class MapTests
             End Sub)
     End Sub
 
+    ' Showing the approach on the airport diagram draws a lead-in point before the approach's start
+    ' waypoint, the en-route MENLO, the approach's first fix DUMBA or the final fix AXMUL, and leaves
+    ' the flight plan, its approach and the airport's final approach as they were.
+    <Fact>
+    Public Sub ApproachLeadInIsDrawnAndLeavesThePlanAlone()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGPSFlightPlan = Nothing
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
+                    f.Controls.Add(map)
+                    f.Show()
+                    Dim until = Now.AddSeconds(20)
+                    While Not map.GMap1.Overlays.Any(Function(o) o.Id = "airportfaf") AndAlso Now < until
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                    End While
+                    Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
+                                                  .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
+                    plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+                    plan.ActiveApproachPlan = plan.DestinationAirport.GetPreferredApproachPlan("28L", plan.Route.Last)
+                    plan.BuildFPRoute(True)
+                    gGPSFlightPlan = plan
+                    Dim route = plan.Route.Select(Function(w) w.Identifier).ToList
+                    Dim approach = plan.ActiveApproachPlan.ActiveWaypoints.Select(Function(w) w.Identifier).ToList
+                    Dim final = plan.ActiveApproachPlan.FinalApproachRoute.Select(Function(w) w.Identifier).ToList
+                    Dim faf = map.GMap1.Overlays.Single(Function(o) o.Id = "airportfaf")
+                    For Each start In {"MENLO", "DUMBA", "AXMUL"}
+                        plan.VectorStartWpt = Nothing
+                        plan.ApprStartWpt = plan.Route.First(Function(w) w.Identifier = start)
+                        plan.ApprStartLeadSeconds = 60
+                        map.GetType.GetMethod("DisplayAirportDiagram", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, Type.EmptyTypes, Nothing).Invoke(map, Nothing)
+                        Dim drawn = If(start = "AXMUL", final, approach)
+                        Assert.Equal(drawn.Count + 1, faf.Routes.Single.Points.Count)
+                        Assert.Equal(route, plan.Route.Select(Function(w) w.Identifier))
+                        Assert.Equal(approach, plan.ActiveApproachPlan.ActiveWaypoints.Select(Function(w) w.Identifier))
+                        Assert.Equal(final, plan.ActiveApproachPlan.FinalApproachRoute.Select(Function(w) w.Identifier))
+                    Next
+                    gGPSFlightPlan = Nothing
+                End Using
+            End Sub)
+    End Sub
+
     ' The map's info panel for an airport with no runways says so.
     <Fact>
     Public Sub InfoPanelShowsAnAirportWithoutRunways()
