@@ -264,9 +264,13 @@ Partial Public Class ucMap
 
     End Sub
 
+    ' The route as the list last showed it: ItemDeleted comes after the removal, so the deleted
+    ' waypoint is read from here.
+    Private shownRouteItems As New List(Of Object)
+
     Private Sub bsFltPlanRoute_ListChanged(sender As Object, e As ListChangedEventArgs) Handles bsFltPlanRoute.ListChanged
         If e.ListChangedType = ListChangedType.ItemDeleted Then
-            Dim deletedWaypoint As FPWpt = DirectCast(bsFltPlanRoute.Item(e.NewIndex), FPWpt)
+            Dim deletedWaypoint As FPWpt = DirectCast(shownRouteItems(e.NewIndex), FPWpt)
             If deletedWaypoint.Type = FPWaypointType.Airport Then
                 ' The airport object and its ICAO code are cleared together so the plan does not
                 ' keep a code without an airport.
@@ -285,6 +289,7 @@ Partial Public Class ucMap
             bsFltPlanRoute.ResetBindings(False)
             DisplayFlightPlanOverlays()
         End If
+        shownRouteItems = bsFltPlanRoute.List.Cast(Of Object).ToList
     End Sub
 
 

@@ -161,6 +161,41 @@ Public Class MapTests
             End Sub)
     End Sub
 
+    ' A waypoint deleted from the map's route list is the one cleared from the plan: deleting the
+    ' fix OSI keeps the destination, deleting the last waypoint, the destination KSJC, clears it.
+    <Fact>
+    Public Sub DeletedRouteWaypointIsTheOneCleared()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGPSFlightPlan = Nothing
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
+                    f.Controls.Add(map)
+                    f.Show()
+                    Dim until = Now.AddSeconds(20)
+                    While map.GMap1.Overlays.Count = 0 AndAlso Now < until
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                    End While
+                    Threading.Thread.Sleep(500)
+                    Application.DoEvents()
+                    ' The route list shows the plan's route.
+                    map.bsFltPlanRoute.DataMember = "Route"
+                    Dim plan = FlightPlanTests.BayPlan()
+                    gOnGPSFlightPlanChanged(plan)
+                    Assert.Equal({"KSFO", "OSI", "KSJC"}, map.bsFltPlanRoute.List.Cast(Of FPWpt).Select(Function(w) w.Identifier))
+
+                    map.bsFltPlanRoute.RemoveAt(1)
+                    Assert.Equal("KSJC", plan.DestinationAirport?.ICAO_Code)
+                    map.bsFltPlanRoute.RemoveAt(1)
+                    Assert.Null(plan.DestinationAirport)
+                    Assert.Equal("KSFO", plan.DepartureAirport.ICAO_Code)
+                    gGPSFlightPlan = Nothing
+                End Using
+            End Sub)
+    End Sub
+
     ' The map's info panel for an airport with no runways says so.
     <Fact>
     Public Sub InfoPanelShowsAnAirportWithoutRunways()
