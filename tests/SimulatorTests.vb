@@ -83,6 +83,26 @@ Public Class SimulatorTests
             End Sub)
     End Sub
 
+    ' The aircraft's flight level is its altitude corrected to the standard 1013 mb: at 5000 ft with
+    ' the simulator's altimeter at 1003 mb it reads 5300.
+    <Fact>
+    Public Sub FlightLevelCorrectsTheAltitudeForTheAltimeter()
+        RunWithin(30,
+            Sub()
+                SimulatedSim.Reset()
+                SimulatedSim.AltitudeFeet = 5000 : SimulatedSim.QNHMillibars = 1003
+                gSim = New P2ASimulatorFSUIPC
+                Try
+                    gSim.Init()
+                    Assert.Equal(5300, New simAcft().ActualFlightLevel)
+                Finally
+                    gSim.ShutDown()
+                    gSim = Nothing
+                    SimulatedSim.Reset()
+                End Try
+            End Sub)
+    End Sub
+
     ' Without a simulator the link stays down instead of failing.
     <Fact>
     Public Sub NoSimulatorLeavesTheLinkDisconnected()
