@@ -32,8 +32,8 @@ Partial Public Class frmP2AMain
     ''' Normal phrases can make use of tokens (or variables) to replace parts of the phrase with prompt context.
     ''' </remarks>
     Private Function GeneratePhrase(ts As String) As String
-        ' Any exception lands in the Catch, after which the function returns Nothing rather than a
-        ' partly filled phrase.
+        ' Any exception lands in the Catch, which traces it, after which the function returns
+        ' Nothing rather than a partly filled phrase.
         Try
 
             'Replace phrase placeholders with actual terms for prompting.
@@ -348,7 +348,8 @@ Partial Public Class frmP2AMain
 
         Catch ex As Exception
 
-            Dim msg As String = ex.ToString
+            Trace.WriteLine(NameOf(GeneratePhrase))
+            Trace.WriteLine(ex.ToString)
 
         End Try
 

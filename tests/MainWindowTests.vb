@@ -44,4 +44,30 @@ Public Class MainWindowTests
                 End Try
             End Sub)
     End Sub
+
+    ' A Say It phrase whose placeholder cannot be filled (its controller's position, with no
+    ' controller assigned and no radios once the session has ended) gives no phrase, and the
+    ' failure is in the trace.
+    <Fact>
+    Public Sub PhraseThatCannotBeFilledIsReportedInTheTrace()
+        RunWithin(60,
+            Sub()
+                Dim trace As New TraceLines
+                Dim keptATC = gATC, keptRadios = gRadioStack
+                Diagnostics.Trace.Listeners.Add(trace)
+                Try
+                    gATC = New ATC
+                    gRadioStack = Nothing
+                    Using main As New frmP2AMain
+                        Dim generate = GetType(frmP2AMain).GetMethod("GeneratePhrase", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                        Assert.Null(generate.Invoke(main, {"contact {UserPosition} {ActiveFreq} ****"}))
+                        Assert.Contains(trace.Lines, Function(l) l.Contains("NullReferenceException"))
+                    End Using
+                Finally
+                    Diagnostics.Trace.Listeners.Remove(trace)
+                    gATC = keptATC
+                    gRadioStack = keptRadios
+                End Try
+            End Sub)
+    End Sub
 End Class
