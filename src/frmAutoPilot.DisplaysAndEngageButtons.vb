@@ -265,6 +265,7 @@ Partial Public Class frmAutoPilot
 
 
     Private Sub btnAutopilotEngaged_Click(sender As Object, e As EventArgs) Handles btnAutopilotEngaged.Click
+        If gRadioStack Is Nothing Then Return
 
         ' The button toggles the local mirror, not the simulator's current value. The mirror holds
         ' the last state set by OnPropertyChanged or by a previous click, and the click writes its
@@ -275,6 +276,7 @@ Partial Public Class frmAutoPilot
     End Sub
 
     Private Sub btnHeadingEngaged_Click(sender As Object, e As EventArgs) Handles btnHeadingEngaged.Click
+        If gRadioStack Is Nothing Then Return
 
         Me.HeadingHoldEngaged = Not Me.HeadingHoldEngaged
         gRadioStack.AutopilotHeadingEngaged = Me.HeadingHoldEngaged
@@ -282,6 +284,7 @@ Partial Public Class frmAutoPilot
 
 
     Private Sub btnIASEngaged_Click(sender As Object, e As EventArgs) Handles btnIASEngaged.Click
+        If gRadioStack Is Nothing Then Return
         Me.IASEngaged = Not Me.IASEngaged
         ' When airspeed hold is available, auto-throttle is armed before the IAS write. This
         ' happens on every click, whether IAS is being switched on or off.
@@ -293,22 +296,26 @@ Partial Public Class frmAutoPilot
     End Sub
 
     Private Sub btnVSEngaged_Click(sender As Object, e As EventArgs) Handles btnVSEngaged.Click
+        If gRadioStack Is Nothing Then Return
         Me.VSEngaged = Not Me.VSEngaged
         gRadioStack.AutopilotVSEngaged = Me.VSEngaged
     End Sub
 
     Private Sub btnAltitudeEngaged_Click(sender As Object, e As EventArgs) Handles btnAltitudeEngaged.Click
+        If gRadioStack Is Nothing Then Return
         Me.AltitudeEngaged = Not Me.AltitudeEngaged
         gRadioStack.AutopilotAltitudeEngaged = Me.AltitudeEngaged
     End Sub
 
     Private Sub btnApproachEngaged_Click(sender As Object, e As EventArgs) Handles btnApproachEngaged.Click
+        If gRadioStack Is Nothing Then Return
         Me.APEngaged = Not Me.APEngaged
         gRadioStack.AutopilotApproachEngaged = Me.APEngaged
     End Sub
 
 
     Private Sub btnNavEngaged_Click(sender As Object, e As EventArgs) Handles btnNavEngaged.Click
+        If gRadioStack Is Nothing Then Return
         Me.NavEngaged = Not Me.NavEngaged
         gRadioStack.AutopilotNavEngaged = Me.NavEngaged
     End Sub

@@ -334,11 +334,13 @@ Partial Public Class frmAutoPilot
     ''' SynchButtons runs again.
     ''' </summary>
     Private Sub btnLevel_Click(sender As Object, e As EventArgs) Handles btnLevel.Click
+        If gRadioStack Is Nothing Then Return
         LevelEngaged = Not LevelEngaged
         gRadioStack.AutoPilotWingLevelerEngaged = LevelEngaged
     End Sub
 
     Private Sub btnFltDir_Click(sender As Object, e As EventArgs) Handles btnFltDir.Click
+        If gRadioStack Is Nothing Then Return
         FlightDirector = Not FlightDirector
         gRadioStack.AutoPilotFltDirectorEngaged = FlightDirector
 

@@ -58,6 +58,27 @@ Public Class RadioStackTests
             End Sub)
     End Sub
 
+    ' The autopilot window opened before the simulator is connected: its engage buttons, clicked
+    ' while there is no radio stack yet, do nothing (as its displays do).
+    <Fact>
+    Public Sub AutopilotEngageButtonsBeforeConnectDoNothing()
+        RunWithin(30,
+            Sub()
+                Dim kept = gRadioStack
+                gRadioStack = Nothing
+                Try
+                    Using frm As New frmAutoPilot
+                        frm.Show()
+                        For Each b In {frm.btnAutopilotEngaged, frm.btnHeadingEngaged, frm.btnIASEngaged, frm.btnVSEngaged, frm.btnAltitudeEngaged, frm.btnApproachEngaged, frm.btnNavEngaged, frm.btnLevel, frm.btnFltDir}
+                            Press(b)
+                        Next
+                    End Using
+                Finally
+                    gRadioStack = kept
+                End Try
+            End Sub)
+    End Sub
+
     ' The NAV window: the nearest VOR chosen from its list is tuned on the selected channel's
     ' standby at the VOR's frequency, and the window's displays follow that channel.
     <Fact>
