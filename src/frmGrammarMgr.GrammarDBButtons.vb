@@ -46,7 +46,7 @@ Partial Public Class frmGrammarMgr
                         gramr = New SrgsDocument(grammarFileName)
                     Catch ex As Exception
                         Dim msgresult As MsgBoxResult = MsgBox("Excpetion reading Grammar file = " & ex.ToString, MsgBoxStyle.MsgBoxSetForeground, "File Read Error")
-                        Exit Try
+                        Exit Sub
                     End Try
                 Else
                     Dim msgresult As MsgBoxResult = MsgBox("Error: Pilot2ATC Grammar file does not exist, please select the file before performing a save to the database.", MsgBoxStyle.MsgBoxSetForeground)
@@ -90,7 +90,7 @@ Partial Public Class frmGrammarMgr
             End If
 
         Catch ex As Exception
-            ex.ToString()
+            MsgBox("Exception when saving the grammar to the database: " & ex.ToString)
 
 
         Finally

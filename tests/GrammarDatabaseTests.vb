@@ -82,4 +82,45 @@ Public Class GrammarDatabaseTests
                 End Using
             End Sub)
     End Sub
+
+    ' Saving the grammar to the database from a Pilot2ATC.grxml that is not a grammar is refused
+    ' with the read error alone, and the grammar stored there stays as it was.
+    <Fact>
+    Public Sub GrammarSaveFromAnUnreadableGrammarFileKeepsTheStoredGrammar()
+        RunWithin(60,
+            Sub()
+                Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "Pilot2ATC.grxml")
+                IO.File.WriteAllText(file, "<grammar")
+                Dim boxes As New List(Of String)
+                Using f As New frmGrammarMgr, t As New Timer With {.Interval = 200}
+                    f.Show()
+                    AddHandler t.Tick, Sub()
+                                           For Each dlg In Application.OpenForms.Cast(Of Form).Where(Function(d) d.Visible AndAlso (d.Text = "Open" OrElse d.GetType.Name.Contains("MessageBox"))).ToList
+                                               Dim d = dlg
+                                               If d.Text = "Open" Then
+                                                   d.BeginInvoke(New Action(Sub() ChooseFile(d, file)))
+                                               ElseIf Not boxes.Contains(d.Text) Then
+                                                   boxes.Add(d.Text)
+                                                   d.BeginInvoke(New Action(Sub() d.Close()))
+                                               End If
+                                           Next
+                                       End Sub
+                    t.Start()
+                    Using cn As New SqlClient.SqlConnection(f.CreateLocalDBGrmrConnStr("\Pilot2ATC.mdf")), cmd = cn.CreateCommand
+                        cn.Open()
+                        cmd.CommandText = "SELECT Grammar FROM GrammarData"
+                        Dim stored = CStr(cmd.ExecuteScalar())
+                        Try
+                            f.btnGRXMLFileBrwse.PerformClick()
+                            f.btnSaveGrammar.PerformClick()
+                        Finally
+                            f.btnClearGRXMLFileLocation.PerformClick()
+                            IO.File.Delete(file)
+                        End Try
+                        Assert.Equal({"File Read Error"}, boxes)
+                        Assert.Equal(stored, CStr(cmd.ExecuteScalar()))
+                    End Using
+                End Using
+            End Sub)
+    End Sub
 End Class
