@@ -360,6 +360,7 @@ Partial Public Class frmAutoPilot
     End Sub
 
     Private Sub btnVNAV_Click(sender As Object, e As EventArgs) Handles btnVNAV.Click
+        If gRadioStack Is Nothing Then Return
 
         ' This toggles the GPS VNAV flag, not the AutoThrottleArmed state that SynchButtons shows.
         gGPS.VNAV_Engaged = Not (gGPS.VNAV_Engaged)

@@ -69,7 +69,7 @@ Public Class RadioStackTests
                 Try
                     Using frm As New frmAutoPilot
                         frm.Show()
-                        For Each b In {frm.btnAutopilotEngaged, frm.btnHeadingEngaged, frm.btnIASEngaged, frm.btnVSEngaged, frm.btnAltitudeEngaged, frm.btnApproachEngaged, frm.btnNavEngaged, frm.btnLevel, frm.btnFltDir}
+                        For Each b In {frm.btnAutopilotEngaged, frm.btnHeadingEngaged, frm.btnIASEngaged, frm.btnVSEngaged, frm.btnAltitudeEngaged, frm.btnApproachEngaged, frm.btnNavEngaged, frm.btnLevel, frm.btnFltDir, frm.btnVNAV}
                             Press(b)
                         Next
                     End Using
