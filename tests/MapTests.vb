@@ -138,6 +138,12 @@ Public Class MapTests
                     Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
                                                   .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
                     plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+                    ' The airport's approaches are shared: a transition an earlier test made active (ILS 28L
+                    ' via MENLO) would be kept, so the approach is set up without one, and AXMUL, in its
+                    ' final approach, draws the final approach only.
+                    For Each appr In plan.DestinationAirport.FINALApproaches
+                        appr.ActiveAPPRTransition = Nothing
+                    Next
                     plan.ActiveApproachPlan = plan.DestinationAirport.GetPreferredApproachPlan("28L", plan.Route.Last)
                     plan.BuildFPRoute(True)
                     gGPSFlightPlan = plan
