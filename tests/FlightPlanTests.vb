@@ -253,43 +253,29 @@ Public Class FlightPlanTests
     End Sub
 
     ' An Aerosoft FLP plan's user waypoint (its name line, then its coordinates line) imports as
-    ' the fix of that name nearest the coordinates, between the airports.
+    ' the fix of that name nearest the coordinates, between the airports; one that is no fix of the
+    ' navigation data imports as a point of its name at its coordinates.
     <Fact>
-    Public Sub AerosoftPlanImportsItsUserWaypoint()
+    Public Sub AerosoftPlanImportsItsUserWaypoints()
         RunWithin(30,
             Sub()
                 Assert.True(FlightData.Init())
-                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
-                Try
-                    IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
-                                                 "USERWPT0.name" & vbTab & "OSI", "USERWPT0.latlon" & vbTab & "37.3925,-122.2813"})
-                    Dim imported As New FltPlan
-                    imported.ImportFromAerosoft_FLP(file)
-                    Assert.Equal({"KSFO", "OSI", "KSJC"}, imported.Route.Select(Function(w) w.Identifier))
-                Finally
-                    IO.File.Delete(file)
-                End Try
-            End Sub)
-    End Sub
-
-    ' An Aerosoft FLP plan's user waypoint that is no fix of the navigation data imports as a
-    ' point of its name at its coordinates.
-    <Fact>
-    Public Sub AerosoftPlanKeepsAUserWaypointOfItsOwn()
-        RunWithin(30,
-            Sub()
-                Assert.True(FlightData.Init())
-                Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
-                Try
-                    IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
-                                                 "USERWPT0.name" & vbTab & "MYWPT", "USERWPT0.latlon" & vbTab & "37.3,-122.1"})
-                    Dim imported As New FltPlan
-                    imported.ImportFromAerosoft_FLP(file)
-                    Assert.Equal({"KSFO", "MYWPT", "KSJC"}, imported.Route.Select(Function(w) w.Identifier))
-                    Assert.Equal(37.3, imported.Route(1).Position.Latitude.Value, 3)
-                Finally
-                    IO.File.Delete(file)
-                End Try
+                Dim import = Function(name As String, latLon As String) As FltPlan
+                                 Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".flp")
+                                 Try
+                                     IO.File.WriteAllLines(file, {"DEPARTURE_ADI" & vbTab & "KSFO", "ARRIVAL_ADI" & vbTab & "KSJC",
+                                                                  "USERWPT0.name" & vbTab & name, "USERWPT0.latlon" & vbTab & latLon})
+                                     Dim imported As New FltPlan
+                                     imported.ImportFromAerosoft_FLP(file)
+                                     Return imported
+                                 Finally
+                                     IO.File.Delete(file)
+                                 End Try
+                             End Function
+                Assert.Equal({"KSFO", "OSI", "KSJC"}, import("OSI", "37.3925,-122.2813").Route.Select(Function(w) w.Identifier))
+                Dim own = import("MYWPT", "37.3,-122.1")
+                Assert.Equal({"KSFO", "MYWPT", "KSJC"}, own.Route.Select(Function(w) w.Identifier))
+                Assert.Equal(37.3, own.Route(1).Position.Latitude.Value, 3)
             End Sub)
     End Sub
 

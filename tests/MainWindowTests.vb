@@ -70,43 +70,4 @@ Public Class MainWindowTests
                 End Try
             End Sub)
     End Sub
-
-    ' The altimeter setting typed on the number pad in inches: 2992 sets 29.92; a single digit or
-    ' nothing does not read as a setting and leaves it as it was.
-    <Fact>
-    Public Sub AltimeterTypedOnThePadIsSetOrRefused()
-        RunWithin(60,
-            Sub()
-                Dim units = gUnitsOfMeasure
-                Try
-                    StartSessionAtSanFrancisco(withPlan:=False)
-                    Using main As New frmP2AMain
-                        main.Show()
-                        Application.DoEvents()
-                        gUnitsOfMeasure = InternationalUnitValue.US
-                        Dim enter = Sub(keys As String)
-                                        Dim t As New Timer With {.Interval = 200}
-                                        AddHandler t.Tick, Sub()
-                                                               t.Stop()
-                                                               For Each k In keys
-                                                                   Raise(dlgNumericPad.Controls("btnNum" & k), "OnClick", EventArgs.Empty)
-                                                               Next
-                                                               Raise(dlgNumericPad.btnEnter, "OnClick", EventArgs.Empty)
-                                                           End Sub
-                                        t.Start()
-                                        Raise(main.btnAltimeter, "OnClick", EventArgs.Empty)
-                                    End Sub
-                        enter("2992")
-                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
-                        enter("3")
-                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
-                        enter("")
-                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
-                    End Using
-                Finally
-                    gUnitsOfMeasure = units
-                    EndSession()
-                End Try
-            End Sub)
-    End Sub
 End Class

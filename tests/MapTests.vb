@@ -14,6 +14,22 @@ Public Class MapTests
         Return map
     End Function
 
+    ''' <summary>Shows the map pane in the form and waits until its load worker has defined its overlays
+    ''' (the one named, when a name is given); it then joins the plan-changed event.</summary>
+    Private Shared Function ShowMap(f As Form, Optional overlayId As String = Nothing) As ucMap
+        Dim map As New ucMap With {.Dock = DockStyle.Fill}
+        f.Controls.Add(map)
+        f.Show()
+        Dim until = Now.AddSeconds(20)
+        While Not map.GMap1.Overlays.Any(Function(o) overlayId Is Nothing OrElse o.Id = overlayId) AndAlso Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Threading.Thread.Sleep(500)
+        Application.DoEvents()
+        Return map
+    End Function
+
     Private Shared Function Wpt(ident As String, lat As Single, lon As Single) As FPWpt
         ' Reached by an airway: the map marks every waypoint not reached direct ("DCT").
         Return New FPWpt(ident, New GeoPoint(lat, lon), FPWaypointType.Waypoint) With {.Via = "V27"}
@@ -95,17 +111,7 @@ Public Class MapTests
                 Assert.True(FlightData.Init())
                 gGPSFlightPlan = Nothing
                 Using f As New Form With {.Size = New Size(800, 600)}
-                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
-                    f.Controls.Add(map)
-                    f.Show()
-                    ' The map's load worker defines its overlays, then joins the plan-changed event.
-                    Dim until = Now.AddSeconds(20)
-                    While map.GMap1.Overlays.Count = 0 AndAlso Now < until
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(50)
-                    End While
-                    Threading.Thread.Sleep(500)
-                    Application.DoEvents()
+                    Dim map = ShowMap(f)
                     Dim plan = FlightPlanTests.BayPlan()
                     plan.Route.Last.Via = "V27"
                     gOnGPSFlightPlanChanged(plan)
@@ -127,14 +133,7 @@ Public Class MapTests
                 Assert.True(FlightData.Init())
                 gGPSFlightPlan = Nothing
                 Using f As New Form With {.Size = New Size(800, 600)}
-                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
-                    f.Controls.Add(map)
-                    f.Show()
-                    Dim until = Now.AddSeconds(20)
-                    While Not map.GMap1.Overlays.Any(Function(o) o.Id = "airportfaf") AndAlso Now < until
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(50)
-                    End While
+                    Dim map = ShowMap(f, "airportfaf")
                     Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
                                                   .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
                     plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
@@ -176,16 +175,7 @@ Public Class MapTests
                 Assert.True(FlightData.Init())
                 gGPSFlightPlan = Nothing
                 Using f As New Form With {.Size = New Size(800, 600)}
-                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
-                    f.Controls.Add(map)
-                    f.Show()
-                    Dim until = Now.AddSeconds(20)
-                    While map.GMap1.Overlays.Count = 0 AndAlso Now < until
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(50)
-                    End While
-                    Threading.Thread.Sleep(500)
-                    Application.DoEvents()
+                    Dim map = ShowMap(f)
                     ' The route list shows the plan's route.
                     map.bsFltPlanRoute.DataMember = "Route"
                     Dim plan = FlightPlanTests.BayPlan()
@@ -227,16 +217,7 @@ Public Class MapTests
             Sub()
                 Assert.True(FlightData.Init())
                 Using f As New Form With {.Size = New Size(800, 600)}
-                    Dim map As New ucMap With {.Dock = DockStyle.Fill}
-                    f.Controls.Add(map)
-                    f.Show()
-                    Dim until = Now.AddSeconds(20)
-                    While Not map.GMap1.Overlays.Any(Function(o) o.Id = "controlcoll") AndAlso Now < until
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(50)
-                    End While
-                    Threading.Thread.Sleep(500)
-                    Application.DoEvents()
+                    Dim map = ShowMap(f, "controlcoll")
                     map.GMap1.Zoom = 9
                     map.GMap1.Position = New PointLatLng(37.6, -122.1)
                     map.btnIntersection.PerformClick()

@@ -23,6 +23,33 @@ Public Class RadioStackTests
         Press(display)
     End Sub
 
+    ' The altimeter setting typed on the number pad in inches: 2992 sets 29.92; a single digit or
+    ' nothing does not read as a setting and leaves it as it was.
+    <Fact>
+    Public Sub AltimeterTypedOnThePadIsSetOrRefused()
+        RunWithin(60,
+            Sub()
+                Dim units = gUnitsOfMeasure
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Using main As New frmP2AMain
+                        main.Show()
+                        Application.DoEvents()
+                        gUnitsOfMeasure = InternationalUnitValue.US
+                        EnterOnPad(main.btnAltimeter, "2992")
+                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
+                        EnterOnPad(main.btnAltimeter, "3")
+                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
+                        EnterOnPad(main.btnAltimeter, "")
+                        Assert.Equal(29.92F, gAcft.AltimeterSetting, 2)
+                    End Using
+                Finally
+                    gUnitsOfMeasure = units
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
+
     ' The autopilot window: heading 270 and V/S +700 typed on the number pad reach the simulator
     ' as typed, V/S -700 with the pad's +/- key; an altitude bump up, then one down, each step from
     ' the altitude shown; heading down held (its click repeats) steps 1, then down to the next five.
