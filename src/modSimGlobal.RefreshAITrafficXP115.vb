@@ -60,14 +60,16 @@ Partial Public Module modSimGlobal
                 ' the departed aircraft.
                 RaiseEvent gAITrafficRemoved()
 
-                'Add the removed aircraft to the RemovedTraffic lists and take them out of the traffic lists
-                gRemovedAirborneTraffic.AddRange(From Acft In AcftToRemove Where Acft.OnGround = False Select Acft)
+                'Put the removed aircraft in the RemovedTraffic lists (in place of the last refresh's), take them out of the traffic lists and report them
+                gRemovedAirborneTraffic = (From Acft In AcftToRemove Where Acft.OnGround = False Select Acft).ToList
 
                 ' Aircraft are matched by reference against the whole removed list.
                 If gRemovedAirborneTraffic.Count > 0 Then gTrafficAirborne.RemoveAll(Function(t) gRemovedAirborneTraffic.Contains(t))
-                gRemovedGroundTraffic.AddRange(From Acft In AcftToRemove Where Acft.OnGround = True Select Acft)
+                gRemovedGroundTraffic = (From Acft In AcftToRemove Where Acft.OnGround = True Select Acft).ToList
 
                 If gRemovedGroundTraffic.Count > 0 Then gTrafficGround.RemoveAll(Function(t) gRemovedGroundTraffic.Contains(t))
+                If gRemovedAirborneTraffic.Count > 0 Then RaiseEvent gAIAirborneTrafficRemoved()
+                If gRemovedGroundTraffic.Count > 0 Then RaiseEvent gAIGroundTrafficRemoved()
 
             End If
 
@@ -105,12 +107,12 @@ Partial Public Module modSimGlobal
                 gTrafficGround.AddRange(gNewGroundTraffic)
 
                 'Aircraft that moved between ground and air are removed from their previous list
-                gRemovedAirborneTraffic.AddRange(From a In gTrafficAirborne Where a.OnGround = True Select a)
+                gRemovedAirborneTraffic = (From a In gTrafficAirborne Where a.OnGround = True Select a).ToList
                 ' This also drops new ground arrivals that came from the airborne list, since they
                 ' are already in gNewGroundTraffic.
                 gTrafficAirborne.RemoveAll(Function(t) t.OnGround = True)
 
-                gRemovedGroundTraffic.AddRange(From a In gTrafficGround Where a.OnGround = False Select a)
+                gRemovedGroundTraffic = (From a In gTrafficGround Where a.OnGround = False Select a).ToList
                 gTrafficGround.RemoveAll(Function(t) t.OnGround = False)
 
                 'Finally bubble up the events
