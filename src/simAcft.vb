@@ -856,9 +856,9 @@ Public Class simAcft
 
         If (Airport IsNot Nothing) AndAlso (Airport.Position IsNot Nothing) AndAlso (Not Airport.Position.IsEmpty) Then
             Dim theBearing As String = gAcft.getCompassBearingFromPosition(Airport.Position)
-            theString &= "{0} {1}, {2} {3}." & SpokenDistance(theDistance) & "" & theBearing & "" & Airport.SpokenName & ""
+            theString &= String.Format("{0} {1}, {2} {3}.", SpokenDistance(theDistance), "miles", theBearing, "of " & Airport.SpokenName)
         Else
-            theString &= "{0} {1}, {2} {3}." & SpokenDistance(theDistance) & "" & Airport.SpokenName & ""
+            theString &= String.Format("{0} {1}, {2} {3}.", SpokenDistance(theDistance), "miles", "from", Airport.SpokenName)
         End If
 
         Return theString

@@ -31,4 +31,21 @@ Public Class RadioWindowTests
                 End Try
             End Sub)
     End Sub
+
+    ' The controller's bearing and distance to an airport (the cleared-for-approach call) is a
+    ' sentence: from the aircraft parked at San Francisco, so many miles southwest of Oakland.
+    <Fact>
+    Public Sub BearingAndDistanceToAnAirportIsASentence()
+        RunWithin(30,
+            Sub()
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim oakland = FlightData.GetAirport("KOAK")
+                    Assert.Equal(SpokenDistance(gAcft(oakland.Position)) & " miles, Southwest of " & oakland.SpokenName & ".",
+                                 gAcft.GetBearingAndDistanceToAirport(oakland))
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
 End Class
