@@ -295,6 +295,9 @@ Partial Public Class ucMap
                                  Math.Min(220, gGPSFlightPlan.PlanGrndSpeed) * gGPSFlightPlan.VectorStartLeadSeconds / 3600) 'calc centerpoint that is xx seconds away 
                         DisplayGPSApproach(center, 0)
                     End If
+                ElseIf plan IsNot Nothing Then
+                    ' The preferred approach plan is drawn as it is, without a lead-in point.
+                    DrawGMapNETApproach(plan.ActiveWaypoints, Me.gAirportFAFOverlay, stdpen, goldpen, 6, FPbrush)
                 End If
             End If
         End If

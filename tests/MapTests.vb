@@ -231,4 +231,40 @@ Public Class MapTests
                 End Using
             End Sub)
     End Sub
+
+    ' Showing the approach on the airport diagram for an IFR plan with no approach of its own draws
+    ' the airport's preferred approach to the arrival runway (28L, from MENLO), and leaves the plan
+    ' without one.
+    <Fact>
+    Public Sub PreferredApproachIsDrawnWhenThePlanHasNone()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGPSFlightPlan = Nothing
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map = ShowMap(f, "airportfaf")
+                    Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
+                                                  .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
+                    plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+                    For Each appr In plan.DestinationAirport.FINALApproaches
+                        appr.ActiveAPPRTransition = Nothing
+                    Next
+                    Dim apt = plan.DestinationAirport
+                    Dim keptIFR = apt.IFRArrivalRunway, keptActive = apt.ActiveArrivalRunway
+                    Try
+                        apt.SetIFRArrivalRunway(apt.GetRunway("28L"), True)
+                        plan.BuildFPRoute(True)
+                        gGPSFlightPlan = plan
+                        map.GetType.GetMethod("DisplayAirportDiagram", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, Type.EmptyTypes, Nothing).Invoke(map, Nothing)
+                        Dim faf = map.GMap1.Overlays.Single(Function(o) o.Id = "airportfaf")
+                        Assert.True(faf.Routes.Single.Points.Count > 1)
+                        Assert.Null(plan.ActiveApproachPlan)
+                    Finally
+                        gGPSFlightPlan = Nothing
+                        apt.IFRArrivalRunway = keptIFR
+                        apt.ActiveArrivalRunway = keptActive
+                    End Try
+                End Using
+            End Sub)
+    End Sub
 End Class
