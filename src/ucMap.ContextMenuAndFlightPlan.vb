@@ -200,8 +200,8 @@ Partial Public Class ucMap
             GMapClearOverlay(GMap1, ExtendedRunwayCLOverlay)
             GMapClearOverlay(GMap1, MissedApprOverlay)
 
-            ' The traffic overlay is cleared on each redraw. Only aircraft queued since the last
-            ' add get markers again.
+            ' The surface traffic overlay is cleared on each redraw. The AI traffic markers are on
+            ' the ground and airborne overlays, which the redraw leaves as they are.
             ClearGMapTrafficOverlay()
             If curFltPL Is Nothing Then Exit Sub
 

@@ -267,4 +267,25 @@ Public Class MapTests
                 End Using
             End Sub)
     End Sub
+
+    ' A ground AI aircraft's marker stays on the map when the flight plan is drawn again.
+    <Fact>
+    Public Sub TrafficMarkerStaysWhenThePlanIsDrawnAgain()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGPSFlightPlan = Nothing
+                Using f As New Form With {.Size = New Size(800, 600)}
+                    Dim map = ShowMap(f, "aisurface")
+                    Dim ai As New simAIAcft(New AIInfoXP With {.id = 5, .Position = New GeoPoint(37.6211F, -122.3752F), .OnGnd = True})
+                    gNewGroundTraffic = New List(Of simAIAcft) From {ai}
+                    map.GetType.GetMethod("AddAITrafficToOverlays", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(map, Nothing)
+                    Assert.Contains(map.GMap1.Overlays, Function(o) o.Markers.Contains(ai.Marker))
+
+                    gOnGPSFlightPlanChanged(FlightPlanTests.BayPlan())
+                    Assert.Contains(map.GMap1.Overlays, Function(o) o.Markers.Contains(ai.Marker))
+                    gGPSFlightPlan = Nothing
+                End Using
+            End Sub)
+    End Sub
 End Class
