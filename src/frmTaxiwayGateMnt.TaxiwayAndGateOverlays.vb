@@ -177,13 +177,12 @@ Partial Public Class frmTaxiwayGateMnt
     End Sub
     Private Sub AddTaxiRoute(txp As TaxiPath, pn As Pen, takeHead As Boolean)
 
-        ' Only two-point paths are drawn here; anything else returns without drawing.
-        If txp Is Nothing OrElse txp.TaxiPoints Is Nothing OrElse txp.TaxiPoints.Count <> 2 Then
+        ' A path of two or more points is drawn as one route through all its points.
+        If txp Is Nothing OrElse txp.TaxiPoints Is Nothing OrElse txp.TaxiPoints.Count < 2 Then
             Exit Sub
         End If
         Try
-            Dim route = New GMapRoute({txp.TaxiPoints(0).PositionLatLon.Value,
-                                       txp.TaxiPoints(1).PositionLatLon.Value}, txp.Name)
+            Dim route = New GMapRoute(txp.TaxiPoints.Select(Function(t) t.PositionLatLon.Value).ToList, txp.Name)
             route.IsHitTestVisible = True
             route.Tag = txp
             route.Stroke = pn

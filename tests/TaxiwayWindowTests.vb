@@ -82,6 +82,35 @@ Public Class TaxiwayWindowTests
             End Sub)
     End Sub
 
+    ' A taxi path of three points, shown with Show Taxiways, is drawn as one green route through
+    ' all three.
+    <Fact>
+    Public Sub TaxiPathOfThreePointsIsDrawnThroughAllThree()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gTaxiMntAptCode = "KSFO"
+                Using f As New frmTaxiwayGateMnt()
+                    f.Show()
+                    Application.DoEvents()
+                    f.tabsMain.SelectedTab = f.tabMap
+                    Dim path As New TaxiPath With {.Name = "Z"}
+                    For Each p In f.CurAirport.TaxiPoints.Take(3)
+                        path.TaxiPoints.Add(p)
+                    Next
+                    f.CurAirport.TaxiPaths.Add(path)
+                    Try
+                        If f.btnShowHideTaxiways.Text = "Hide Taxiways" Then f.btnShowHideTaxiways.PerformClick()
+                        f.btnShowHideTaxiways.PerformClick()
+                        Dim drawn = f.GMap1.Overlays.Single(Function(o) o.Id = "Taxiways").Routes.Where(Function(r) r.Tag Is path)
+                        Assert.Equal(3, drawn.Single.Points.Count)
+                    Finally
+                        f.CurAirport.TaxiPaths.Remove(path)
+                    End Try
+                End Using
+            End Sub)
+    End Sub
+
     ' An unknown code typed after Oakland, then San Francisco: the window shows San Francisco's
     ' runways, controllers and gates.
     <Fact>
