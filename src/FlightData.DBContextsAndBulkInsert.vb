@@ -220,9 +220,10 @@ Partial Public Class FlightData
                 bulkCopy.WriteToServer(table)
             End Using
         Catch ex As Exception
-            ' Any failure is only traced; the caller gets no exception and cannot tell whether
-            ' rows were written.
+            ' Any failure is traced and passed on, so the caller does not go on as if the rows
+            ' were written.
             Trace.WriteLine("Bulk import error: " & ex.ToString)
+            Throw
         End Try
 
     End Sub

@@ -274,6 +274,20 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' The navigation data's bulk insert (FlightData.BulkInsert, which copies the centre controllers'
+    ' airspaces and links after emptying their tables) passes on a failure: rows the database
+    ' refuses, the same link twice, raise the error and nothing is written.
+    <Fact>
+    Public Sub NavigationDataBulkInsertPassesOnRefusedRows()
+        Dim links As New List(Of AirspaceATCController) From {
+            New AirspaceATCController With {.Airspace_Id = 90000, .ATCController_Id = 7},
+            New AirspaceATCController With {.Airspace_Id = 90000, .ATCController_Id = 7}}
+        Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+            Assert.ThrowsAny(Of Exception)(Sub() FlightData.BulkInsert(db.Database.Connection.ConnectionString, "AirspaceATCController", links))
+            Assert.Equal(0, db.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM AirspaceATCController WHERE Airspace_Id = 90000").Single)
+        End Using
+    End Sub
+
     Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
         Dim xy = Function(p As String) p.Split(" "c)
         Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
