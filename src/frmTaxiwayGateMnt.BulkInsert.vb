@@ -26,8 +26,8 @@ Partial Public Class frmTaxiwayGateMnt
     ''' <summary>
     ''' Rows are written as (TaxiPaths_Id, TaxiPoints_Id) pairs. The mapping is by ordinal, so the
     ''' destination table must have the path column first and the point column second. The column
-    ''' name arguments only name the DataTable columns. Errors are traced and not rethrown, so the
-    ''' caller cannot tell that the insert failed.
+    ''' name arguments only name the DataTable columns. Errors are traced and passed on to the
+    ''' caller.
     ''' </summary>
     Public Sub BulkInsertManyToManyTable(ByVal Connection As String, ByVal tableName As String, ByVal FirstColName As String, ByVal SecondColName As String, ByVal list As List(Of TaxiPathTaxiPoint))
 
@@ -77,6 +77,7 @@ Partial Public Class frmTaxiwayGateMnt
 
         Catch ex As Exception
             Trace.WriteLine("BulkInsertMany2Many Error: " + ex.ToString)
+            Throw
         End Try
 
 
@@ -86,7 +87,7 @@ Partial Public Class frmTaxiwayGateMnt
     ''' <summary>
     ''' Properties of T become columns mapped by name. The DataTable column name, the property name
     ''' and the destination column must match. The mapping names are case-sensitive. Any exception
-    ''' is only traced.
+    ''' is traced and passed on to the caller.
     ''' </summary>
     Public Sub BulkInsert(Of T)(ByVal connection As String, ByVal tableName As String, ByVal list As IList(Of T))
 
@@ -271,6 +272,7 @@ WHERE(OBJECTPROPERTY(SC.[OBJECT_ID], 'IsView') = 0 AND SC.is_computed = 0) AND I
 
         Catch ex As Exception
             Trace.WriteLine("BulkInsert Error: " + ex.ToString)
+            Throw
         End Try
 
     End Sub

@@ -288,6 +288,26 @@ Public Class TaxiwayImportTests
         End Using
     End Sub
 
+    ' The taxiway window's bulk inserts, which the centre and taxiway imports call after removing
+    ' the rows they replace, pass on a failure: rows the database refuses, the same centre link or
+    ' the same path-point link twice, raise the error (the centre import then shows it instead of
+    ' "Center import completed.") and nothing is written.
+    <Fact>
+    Public Sub TaxiwayWindowBulkInsertsPassOnRefusedRows()
+        WithWindow("KSFO", Path.GetTempPath(),
+            Sub(f)
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim cs = db.Database.Connection.ConnectionString
+                    Dim link = New AirspaceATCController With {.Airspace_Id = 90000, .ATCController_Id = 7}
+                    Assert.ThrowsAny(Of Exception)(Sub() f.BulkInsert(cs, "AirspaceATCController", {link, link}))
+                    Dim pathPoint = New TaxiPathTaxiPoint With {.TaxiPaths_Id = 90000, .TaxiPoints_Id = 7}
+                    Assert.ThrowsAny(Of Exception)(Sub() f.BulkInsertManyToManyTable(cs, "TaxiPathTaxiPoint", "TaxiPaths_Id", "TaxiPoints_Id", New List(Of TaxiPathTaxiPoint) From {pathPoint, pathPoint}))
+                    Assert.Equal(0, db.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM AirspaceATCController WHERE Airspace_Id = 90000").Single)
+                    Assert.Equal(0, db.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM TaxiPathTaxiPoint WHERE TaxiPaths_Id = 90000").Single)
+                End Using
+            End Sub)
+    End Sub
+
     Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
         Dim xy = Function(p As String) p.Split(" "c)
         Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
