@@ -174,15 +174,12 @@ Select(Function(a) CType(a, Attribute)).FirstOrDefault
 
                                             Dim ForeignKeyColName As String = prop.Name & "_Id"
                                             ' A related object is mapped to a "<Name>_Id" column
-                                            ' only when this query returns at least one row for
-                                            ' tableName and that column name.
-                                            Dim tabCol = FlightData.DB_Base.Database.SqlQuery(Of String)("select " + " MC.NAME As ColumnName
+                                            ' only when this query finds that column, stored (not
+                                            ' computed), in the table tableName.
+                                            Dim tabCol = FlightData.DB_Base.Database.SqlQuery(Of String)("select " + " SC.NAME As ColumnName
 from [INFORMATION_SCHEMA].[COLUMNS] As IC
-Left Outer Join SYS.COLUMNS As SC ON IC.TABLE_NAME = SC.[OBJECT_ID]
-
-INNER JOIN SYS.COMPUTED_COLUMNS MC ON SC.[OBJECT_ID] = MC.[OBJECT_ID]
-	LEFT JOIN SYS.CHECK_CONSTRAINTS CC ON IC.CONSTRAINT_SCHEMA = CC.CONSTRAINT_SCHEMA AND CC.PARENT_OBJECT_ID = MC.[OBJECT_ID]
-WHERE(OBJECTPROPERTY(SC.[OBJECT_ID], 'IsView') = 0 AND SC.is_computed = 0) AND IC.TABLE_NAME = @TableName AND MC.NAME = @ForeignKeyColName",
+INNER JOIN SYS.COLUMNS As SC ON OBJECT_ID(QUOTENAME(IC.TABLE_SCHEMA) + '.' + QUOTENAME(IC.TABLE_NAME)) = SC.[OBJECT_ID] AND SC.NAME = IC.COLUMN_NAME
+WHERE(OBJECTPROPERTY(SC.[OBJECT_ID], 'IsView') = 0 AND SC.is_computed = 0) AND IC.TABLE_NAME = @TableName AND IC.COLUMN_NAME = @ForeignKeyColName",
                                                                                                     New SqlParameter("@TableName", tableName),
                                                                                                     New SqlParameter("@ForeignKeyColName", ForeignKeyColName))
 
