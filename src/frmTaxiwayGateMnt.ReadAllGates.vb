@@ -218,10 +218,10 @@ Partial Public Class frmTaxiwayGateMnt
             Try
                 If mBaseDb.Database.Connection.State <> ConnectionState.Open Then mBaseDb.Database.Connection.Open()
 
-                Dim rowsAffected = mBaseDb.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gate', RESEED, 0)")
+                Dim rowsAffected = mBaseDb.Database.ExecuteSqlCommand("DBCC CHECKIDENT ('Gates', RESEED, 0)")
 
                 ' Every gate row is removed; newGates is the complete replacement set.
-                mBaseDb.Database.ExecuteSqlCommand("DELETE FROM Gate")
+                mBaseDb.Database.ExecuteSqlCommand("DELETE FROM Gates")
                 Dim connectionString = mBaseDb.Database.Connection.ConnectionString
 
                 BulkInsertWithAutoIncrementId(connectionString, "Gates", newGates)
