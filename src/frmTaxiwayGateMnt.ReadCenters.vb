@@ -115,9 +115,9 @@ Partial Public Class frmTaxiwayGateMnt
                             centersLoaded = airspacesProcessed
                             worker.ReportProgress(CInt(airspacesProcessed / chunk))
                         End If
-                        ' The controller position is the center of this airspace's boundary
-                        ' points.
-                        If controllerList.Count > 0 Then
+                        ' The controller this airspace added (the last link is this airspace's)
+                        ' is placed at the center of the airspace's boundary points.
+                        If airspaceControllerList.Count > 0 AndAlso airspaceControllerList.Last.Airspace_Id = airspace.Id Then
                             ' set position for the controller
                             Dim center = GetBoundaryCenterPoint(airspaceBoundaryPoints)
                             ' update the last controller's setting, which relates to the airspace

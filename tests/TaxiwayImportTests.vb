@@ -226,6 +226,29 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' A centre without a controller of its own, after one with, leaves that controller where its own
+    ' airspace puts it.
+    <Fact>
+    Public Sub ArtccImportPlacesEachControllerInItsOwnAirspace()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim centres = Path.Combine(folder, "test_earthcenters.xml")
+        File.WriteAllText(centres, "<EarthCenters><PolygonParent>" &
+            Centre("ZOA", "127.8", "Oakland Center", "37.9 -122.4", "38.8 -123.8", "38.8 -121.0", "37.0 -121.0", "37.0 -123.8") &
+            "<Center Name=""ZLA"" Type=""ARTCC""><Polygon Latitude=""35.5"" Longitude=""-119.0""/>" &
+            "<BoundaryPoint Latitude=""37.0"" Longitude=""-121.0""/><BoundaryPoint Latitude=""34.0"" Longitude=""-117.5""/><BoundaryPoint Latitude=""34.0"" Longitude=""-121.0""/></Center>" &
+            "</PolygonParent></EarthCenters>")
+        WithWindow("KSFO", centres,
+            Sub(f)
+                f.tabsFunctionSelect.SelectedTab = f.tabAirspace
+                f.btnImportARTCCs.PerformClick()
+                WaitFor(f.bkgwkrReadCenters, "Center Import")
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim zoa = db.ATCControllers.Single(Function(c) c.Name = "Oakland Center")
+                    Assert.InRange(zoa.Position.Latitude.Value, 37.8F, 38.0F)
+                End Using
+            End Sub)
+    End Sub
+
     ' An earth-centres XML without its PolygonParent element is not read: the import says so (no
     ' completion message) and the centre controllers stored before it stay.
     <Fact>
