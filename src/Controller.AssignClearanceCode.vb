@@ -147,10 +147,11 @@ Partial Public Class Controller
                 gATCFlightPlan.DepartureAirport.ActiveDepartureRunway = gATC.AssignedRunway
             End If
 
-            ' Runway precedence: unless a forced selection is on, the departure airport's active
-            ' runway wins. With a forced selection, the ATC plan's SID runway wins, then the GPS
-            ' plan's SID runway, then the GPS departure airport's active runway.
-            If gATCFlightPlan.DepartureAirport.ActiveDepartureRunway.Name <> gATC.AssignedRunway.Name Then
+            ' Runway precedence, also when no runway is assigned yet (as when airborne): unless a
+            ' forced selection is on, the departure airport's active runway wins. With a forced
+            ' selection, the ATC plan's SID runway wins, then the GPS plan's SID runway, then the
+            ' GPS departure airport's active runway.
+            If gATC.AssignedRunway Is Nothing OrElse gATCFlightPlan.DepartureAirport.ActiveDepartureRunway.Name <> gATC.AssignedRunway.Name Then
 
                 If (Not gForcePilotRunwaySelect) AndAlso (Not gForceDepRwy) Then
 

@@ -361,4 +361,18 @@ Public Class ControllerStepTests
                 Assert.Equal("", CStr(args(0)))
             End Sub)
     End Sub
+
+    ' Just off the ground with no runway assigned, an IFR clearance asked of the tower is given,
+    ' with a squawk.
+    <Fact>
+    Public Sub AirborneClearanceWithNoRunwayAssignedIsGiven()
+        InSession(
+            Sub()
+                MoveTo(New GeoPoint(37.55F, -122.3F), 2000)
+                gATC.AssignedRunway = Nothing
+                gRadioStack.Com1Freq = 120.5F
+                Dim cs = getPhoneticCallSign(False)
+                Assert.Contains("Squawk", Say("Tower " & cs & " request IFR clearance"))
+            End Sub)
+    End Sub
 End Class
