@@ -158,9 +158,10 @@ Partial Public Class Airport
 			Return 0.0
 		End Get
 		Set(ByVal value As Double)
-			' Position must already exist here, unlike in the getter, which returns 0.0 when it is
+			' A missing Position is created here, as the getter reads it as 0.0 when it is
 			' Nothing. The change is raised under the name Position, so bindings to Position
 			' refresh.
+			If Me.Position Is Nothing Then Me.Position = New GeoPoint
 			Me.Position.Longitude = value
 			If _positionPoint Is Nothing Then _positionPoint = New GMap.NET.PointLatLng
 			If _positionPoint IsNot Nothing Then _positionPoint.Lng = value
@@ -176,7 +177,8 @@ Partial Public Class Airport
 			Return 0.0
 		End Get
 		Set(ByVal value As Double)
-			' Position must already exist here; the change is raised under the name Position.
+			' A missing Position is created here; the change is raised under the name Position.
+			If Me.Position Is Nothing Then Me.Position = New GeoPoint
 			Me.Position.Latitude = value
 			If _positionPoint Is Nothing Then _positionPoint = New GMap.NET.PointLatLng
 			If _positionPoint IsNot Nothing Then _positionPoint.Lat = value
