@@ -389,7 +389,7 @@ SkipSTARCheck:
                             Dim Wpt As FPWpt = mActiveApproachPlan.ActiveWaypoints.First
                             Dim ReconcilePos As GeoPoint = FP.DepartureAirport.Position
                             If PrevWpt IsNot Nothing Then ReconcilePos = PrevWpt.Position
-                            If AndSTARPlan.ActiveWaypoints.Last.Identifier = Wpt.Identifier Then
+                            If AndSTARPlan.ActiveWaypoints.Last.Identifier <> Wpt.Identifier Then
                                 Dim DistToNewApp As Single = ReconcilePos(AndSTARPlan.ActiveWaypoints.FirstOrDefault.Position) + AndSTARPlan.TotalDistance + mActiveApproachPlan.TotalDistance
                                 Dim DistToOrigApp As Single = ReconcilePos(mActiveApproachPlan.ActiveWaypoints.FirstOrDefault.Position) + mActiveApproachPlan.TotalDistance
                                 If DistToNewApp > 1.25 * DistToOrigApp Then
