@@ -3,7 +3,7 @@ Imports System.Xml.Serialization
 
 Public Class URLManager
     ''' <summary>
-    ''' The FlightLesson folder must already exist before Save runs, because StreamWriter does not
+    ''' Save creates the FlightLesson folder when it is missing, because StreamWriter does not
     ''' create missing folders.
     ''' </summary>
     Private FileName As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\FlightLesson\LessonManager.xml"
@@ -58,6 +58,7 @@ Public Class URLManager
     End Sub
 
     Public Sub Save()
+        Directory.CreateDirectory(Path.GetDirectoryName(FileName))
         Dim writer As New StreamWriter(FileName)
         _serializer.Serialize(writer, theURLList)
         writer.Close()

@@ -167,4 +167,21 @@ Public Class SettingsRoundTripTests
                 End Try
             End Sub)
     End Sub
+
+    ' The first site saved, with no folder for the saved sites' file yet, is saved and read again.
+    <Fact>
+    Public Sub FirstSavedSiteCreatesItsFolder()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
+        Try
+            Dim mgr As New URLManager
+            GetType(URLManager).GetField("FileName", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(mgr, IO.Path.Combine(folder, "LessonManager.xml"))
+            mgr.AddURL(New URLObject With {.Name = "Charts", .URL = "http://charts.example/"})
+            mgr.Save()
+            mgr.DeleteURL(mgr.GetURLByName("Charts"))
+            mgr.Load()
+            Assert.NotNull(mgr.GetURLByName("Charts"))
+        Finally
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
