@@ -38,7 +38,9 @@ Partial Public Class FltPlan
             wpts(iEnd).TargetAltitude = CruiseAltitude
             TOCWaypoint = wpts(iEnd)
         Else
-            For i As Integer = Start To iEnd
+            ' A SID ending at the route's first waypoint leaves Start at 0; that waypoint has no
+            ' previous one to climb from, so the climb starts at the next.
+            For i As Integer = Math.Max(Start, 1) To iEnd
                 If wpts(i).TrackDistance = 0 AndAlso i > 0 Then wpts(i).TrackDistance = wpts(i - 1).Position(wpts(i).Position)
                 ' Leg time in minutes is distance over speed times 60. For example, 20 nm at 240
                 ' kt gives 5 minutes, and at 2000 fpm that adds 10000 ft.

@@ -396,4 +396,19 @@ Public Class FlightPlanTests
                 End Try
             End Sub)
     End Sub
+
+    ' A departure whose SID ends at the route's first waypoint (its other fixes bypassed) climbs
+    ' from there: the next fix is given an altitude, the first keeps its own.
+    <Fact>
+    Public Sub ClimbFromASIDEndingAtTheRouteStart()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                plan.ActiveSIDPlan = New SIDPlan With {.ActiveWaypoints = New List(Of FPWpt) From {plan.Route.First}}
+                plan.Route(0).TargetAltitude = 13
+                plan.CalculateClimb()
+                Assert.Equal(13, plan.Route(0).TargetAltitude)
+                Assert.InRange(plan.Route(1).TargetAltitude, 13, 6000)
+            End Sub)
+    End Sub
 End Class
