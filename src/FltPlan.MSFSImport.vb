@@ -114,8 +114,8 @@ Partial Public Class FltPlan
                                 Dim sidTransition As String = lastSidNode.Attributes("id").Value
                                 ' The runway number is padded to two digits and only the
                                 ' designator's first letter is appended, e.g. "9" with "LEFT"
-                                ' gives "RW09L".
-                                Dim sidRunway As String = "RW" & lastSidNode("RunwayNumberFP").InnerText.PadLeft(2, "0"c)
+                                ' gives "09L", the form of the navigation data's runway names.
+                                Dim sidRunway As String = lastSidNode("RunwayNumberFP").InnerText.PadLeft(2, "0"c)
                                 If lastSidNode("RunwayDesignatorFP") IsNot Nothing Then
                                     Dim sidRwyDesignator As String = lastSidNode("RunwayDesignatorFP").InnerText
                                     If Not String.IsNullOrEmpty(sidRwyDesignator) Then
@@ -138,7 +138,7 @@ Partial Public Class FltPlan
                             If starPlan IsNot Nothing Then
                                 'Getting transition and runway
                                 Dim starTransition As String = lastStarNode.Attributes("id").Value
-                                Dim starRunway As String = "RW" & lastStarNode("RunwayNumberFP").InnerText.PadLeft(2, "0"c)
+                                Dim starRunway As String = lastStarNode("RunwayNumberFP").InnerText.PadLeft(2, "0"c)
                                 If lastStarNode("RunwayDesignatorFP") IsNot Nothing Then
                                     Dim starRwyDesignator As String = lastStarNode("RunwayDesignatorFP").InnerText
                                     If Not String.IsNullOrEmpty(starRwyDesignator) Then
@@ -165,7 +165,7 @@ Partial Public Class FltPlan
                 ' Only the first waypoint whose ApproachFix text converts to True is used.
                 If lastApprWpt.Count > 0 Then
                     Dim approachType = lastApprWpt.First()("ApproachTypeFP").InnerText
-                    Dim apprRunway As String = "RW" & CStr(lastApprWpt.First()("RunwayNumberFP").InnerText).PadLeft(2, "0"c)
+                    Dim apprRunway As String = CStr(lastApprWpt.First()("RunwayNumberFP").InnerText).PadLeft(2, "0"c)
                     If lastApprWpt.First()("RunwayDesignatorFP") IsNot Nothing Then
                         Dim apprRwyDesignator = lastApprWpt.First()("RunwayDesignatorFP").InnerText
                         If Not String.IsNullOrEmpty(CStr(apprRwyDesignator)) Then
@@ -176,7 +176,7 @@ Partial Public Class FltPlan
                     End If
                     ' The runway string and approach type must both match exactly. Otherwise
                     ' ActiveApproachPlan is left as it was.
-                    Dim finalAppr = (From appr In DestinationAirport.FINALApproaches Where appr.RunwayName = apprRunway AndAlso appr.ApproachType = approachType Select appr).FirstOrDefault
+                    Dim finalAppr = (From appr In DestinationAirport.FINALApproaches Where appr.RunwayName = apprRunway AndAlso appr.TypeName = approachType Select appr).FirstOrDefault
                     If finalAppr IsNot Nothing Then
                         ' Picks the first transition for that runway whose name is also a route
                         ' waypoint id. With none, an empty transition name is passed.

@@ -411,4 +411,63 @@ Public Class FlightPlanTests
                 Assert.InRange(plan.Route(1).TargetAltitude, 13, 6000)
             End Sub)
     End Sub
+
+    ' A simulator plan (format 3.2) with flight procedures, SID/STAR waypoints exported (the
+    ' setting that loads them): its SID (the first Departure waypoint's name, runway 28 RIGHT of
+    ' the last) and its ILS approach (runway 28 LEFT of its approach fixes, via the route's MENLO)
+    ' are loaded from the navigation data, whose runways are named 28R and 28L.
+    <Fact>
+    Public Sub SimulatorPlanLoadsItsSIDAndApproach()
+        RunWithin(30,
+            Sub()
+                gExportSIDSTARWaypoints = True
+                Try
+                    Dim departure = ImportedSimulatorPlan("KSFO", "KSJC",
+                        PlnWaypoint("SAU", "VOR", "N37° 51' 19.10"",W122° 31' 22.20"",14", "Departure", "<DepartureFP>SSTIK4</DepartureFP>"),
+                        PlnWaypoint("SSTIK", "INTERSECTION", "N37° 55' 59.88"",W123° 3' 0.00"",0", "Departure", "<RunwayNumberFP>28</RunwayNumberFP><RunwayDesignatorFP>RIGHT</RunwayDesignatorFP>"))
+                    Assert.Equal({"KSFO", "CA520", "SAU", "SSTIK"}, departure.ActiveSIDPlan.ActiveWaypoints.Select(Function(w) w.Identifier))
+                    Dim arrival = ApproachPlanFromSanJose()
+                    Assert.Equal("ILS 28L I28L", arrival.ActiveApproachPlan.FINALApproach.FullName)
+                    Assert.Equal({"KSJC", "MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, arrival.Route.Select(Function(w) w.Identifier).Where(Function(i) i <> "TOD"))
+                Finally
+                    gExportSIDSTARWaypoints = False
+                End Try
+            End Sub)
+    End Sub
+
+    ''' <summary>A simulator plan from San Jose via MENLO, its fixes DUMBA and AXMUL those of the ILS 28 LEFT approach to San Francisco.</summary>
+    Private Shared Function ApproachPlanFromSanJose() As FltPlan
+        Dim ils = "<ApproachTypeFP>ILS</ApproachTypeFP><RunwayNumberFP>28</RunwayNumberFP><RunwayDesignatorFP>LEFT</RunwayDesignatorFP>"
+        Return ImportedSimulatorPlan("KSJC", "KSFO",
+            PlnWaypoint("MENLO", "INTERSECTION", "N37° 27' 50.04"",W122° 9' 11.88"",0"),
+            PlnWaypoint("DUMBA", "INTERSECTION", "N37° 32' 4.67"",W122° 10' 2.64"",0", procedure:=ils),
+            PlnWaypoint("AXMUL", "INTERSECTION", "N37° 34' 7.54"",W122° 15' 5.76"",0", procedure:=ils))
+    End Function
+
+    ''' <summary>
+    ''' The plan imported from a simulator plan file of format 3.2 between the airports, through the
+    ''' waypoints given, at 6000 ft.
+    ''' </summary>
+    Private Shared Function ImportedSimulatorPlan(departure As String, destination As String, ParamArray waypoints As String()) As FltPlan
+        Assert.True(FlightData.Init())
+        Dim airports = New Dictionary(Of String, String) From {{"KSFO", "N37° 37' 8.30"",W122° 22' 29.60"",13"}, {"KSJC", "N37° 21' 45.36"",W121° 55' 44.76"",62"}}
+        Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".pln")
+        Try
+            IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""UTF-8""?><SimBase.Document Type=""AceXML"" version=""1,0""><FlightPlan.FlightPlan>" &
+                "<FormatVersion>3.2</FormatVersion><FlightRules>IFR</FlightRules><CruisingAlt>6000</CruisingAlt><DepartureID>" & departure & "</DepartureID><DestinationID>" & destination & "</DestinationID>" &
+                PlnWaypoint(departure, "AIRPORT", airports(departure), "Airport") & String.Concat(waypoints) & PlnWaypoint(destination, "AIRPORT", airports(destination), "Airport") &
+                "</FlightPlan.FlightPlan></SimBase.Document>")
+            Dim plan As New FltPlan With {.PlanGrndSpeed = 120}
+            plan.ImportFromFS_P3D(file)
+            Return plan
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Function
+
+    ''' <summary>A waypoint of a simulator plan of format 3.2: its kind, position and procedure elements (an approach's make it an approach fix).</summary>
+    Private Shared Function PlnWaypoint(id As String, kind As String, position As String, Optional type As String = "Intersection", Optional procedure As String = "") As String
+        Return "<ATCWaypoint id=""" & id & """><ATCWaypointType>" & type & "</ATCWaypointType><WorldPosition>" & kind & "</WorldPosition><BasePosition>" & position & "</BasePosition>" &
+            "<ApproachFix>" & procedure.Contains("ApproachTypeFP") & "</ApproachFix>" & procedure & "</ATCWaypoint>"
+    End Function
 End Class
