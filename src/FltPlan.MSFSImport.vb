@@ -186,16 +186,18 @@ Partial Public Class FltPlan
                         Else
                             ActiveApproachPlan = DestinationAirport.GetApproachPlan(CStr(approachType), apprRunway, "")
                         End If
-                        If ActiveApproachPlan IsNot Nothing Then
+                        If ActiveApproachPlan IsNot Nothing AndAlso modP2AGlobals.gExportSIDSTARWaypoints Then
                             Dim apprWptIds = (From w In ActiveApproachPlan.ActiveWaypoints Select w.Identifier).ToList
                             ' Waypoints that belong to the chosen approach are dropped so they are
-                            ' not added again as en-route waypoints.
+                            ' not added again as en-route waypoints. Without the flag the approach
+                            ' is not kept (below), so they stay in the route, as SID and STAR
+                            ' waypoints do.
                             wptList.RemoveAll(Function(x) apprWptIds.Contains(x.Attributes("id").Value))
                         End If
                     End If
                 End If
-                ' The approach lookup above runs whatever this flag holds, so its waypoints are
-                ' already gone from wptList. Clearing the plan here does not put them back.
+                ' The approach lookup above runs whatever this flag holds; without it the plan
+                ' found is dropped here, and its waypoints were left in wptList.
                 If Not modP2AGlobals.gExportSIDSTARWaypoints Then
                     ActiveApproachPlan = Nothing
                 End If

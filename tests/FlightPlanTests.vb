@@ -435,6 +435,19 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' The same plan with the approach, SID/STAR waypoints not exported (the setting's default):
+    ' no approach is loaded and its fixes stay in the route as the file gives them.
+    <Fact>
+    Public Sub SimulatorPlanWithoutProceduresKeepsTheApproachFixes()
+        RunWithin(30,
+            Sub()
+                gExportSIDSTARWaypoints = False
+                Dim arrival = ApproachPlanFromSanJose()
+                Assert.Null(arrival.ActiveApproachPlan)
+                Assert.Equal({"KSJC", "MENLO", "DUMBA", "AXMUL", "KSFO"}, arrival.Route.Select(Function(w) w.Identifier).Where(Function(i) i <> "TOD"))
+            End Sub)
+    End Sub
+
     ''' <summary>A simulator plan from San Jose via MENLO, its fixes DUMBA and AXMUL those of the ILS 28 LEFT approach to San Francisco.</summary>
     Private Shared Function ApproachPlanFromSanJose() As FltPlan
         Dim ils = "<ApproachTypeFP>ILS</ApproachTypeFP><RunwayNumberFP>28</RunwayNumberFP><RunwayDesignatorFP>LEFT</RunwayDesignatorFP>"
