@@ -280,9 +280,10 @@ Partial Public Class FltPlan
                                 Case "SID"
                                     SIDName = pairs(1)
                                 Case "RUNWAY", "DEPRWY"
-                                    DepartureRW = pairs(1)
+                                    ' The file names runways RW28R, the navigation data 28R.
+                                    DepartureRW = pairs(1).Replace("RW", "")
                                 Case "APPRWY", "DESRWY"
-                                    ApproachRW = pairs(1)
+                                    ApproachRW = pairs(1).Replace("RW", "")
                                 Case "STAR"
                                     STARName = pairs(1)
                                 Case "STARTRANS"
@@ -381,7 +382,7 @@ Partial Public Class FltPlan
                     'Now that all data has been read, fill in all off the proc related data
                     If String.IsNullOrEmpty(SIDName) = False Then
                         ActiveSIDPlan = New SIDPlan
-                        ActiveSIDPlan.InitSID(DepartureAirport, SIDName, DepartureRW, SIDEntry)
+                        ActiveSIDPlan.InitSID(DepartureAirport, SIDName, SIDEntry, DepartureRW)
                     End If
 
                     If String.IsNullOrEmpty(STARName) = False Then

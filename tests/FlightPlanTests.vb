@@ -483,4 +483,31 @@ Public Class FlightPlanTests
         Return "<ATCWaypoint id=""" & id & """><ATCWaypointType>" & type & "</ATCWaypointType><WorldPosition>" & kind & "</WorldPosition><BasePosition>" & position & "</BasePosition>" &
             "<ApproachFix>" & procedure.Contains("ApproachTypeFP") & "</ApproachFix>" & procedure & "</ATCWaypoint>"
     End Function
+
+    ' An X-Plane 11 plan's procedures, their runways named as the format names them (RW28R): the
+    ' SID of its departure runway and transition, the approach with its transition.
+    <Fact>
+    Public Sub XPlane11PlanLoadsItsSIDAndApproach()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim import = Function(procedures As String()) As FltPlan
+                                 Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+                                 Try
+                                     IO.File.WriteAllLines(file, {"I", "1100 Version", "CYCLE 2012"}.Concat(procedures).Concat({"NUMENR 2",
+                                         "1 KSFO ADEP 13.000000 37.618972 -122.374889", "1 KSJC ADES 62.000000 37.362600 -121.929100"}))
+                                     Dim plan As New FltPlan
+                                     plan.ImportFromXPlane11FMSFile(file)
+                                     Return plan
+                                 Finally
+                                     IO.File.Delete(file)
+                                 End Try
+                             End Function
+                Dim departure = import({"ADEP KSFO", "DEPRWY RW28R", "SID SSTIK4", "SIDTRANS SSTIK", "ADES KSJC"})
+                Assert.Equal({"KSFO", "CA520", "SAU", "SSTIK", "KSJC"}, departure.Route.Select(Function(w) w.Identifier))
+                Dim arrival = import({"ADEP KSJC", "ADES KSFO", "DESRWY RW28L", "APP I28L", "APPTRANS MENLO"})
+                Assert.Equal("ILS 28L I28L", arrival.ActiveApproachPlan.FINALApproach.FullName)
+                Assert.Equal({"MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, arrival.Route.Skip(1).Select(Function(w) w.Identifier))
+            End Sub)
+    End Sub
 End Class
