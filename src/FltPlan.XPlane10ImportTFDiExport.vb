@@ -193,7 +193,7 @@ Partial Public Class FltPlan
                                         If Me.DepartureAirport Is Nothing Then
                                             localeobj = SetDepartureAirport(localeairport, False)
                                             If localeobj IsNot Nothing Then
-                                                localeobj.AirportVariationInFltPlan = arrLine(2)
+                                                localeobj.TargetAltitude = arrLine(2)
                                                 Me.Route.Add(localeobj)
                                             End If
                                         Else

@@ -510,4 +510,29 @@ Public Class FlightPlanTests
                 Assert.Equal({"MENLO", "DUMBA", "AXMUL", "RW28L", "KSFO"}, arrival.Route.Skip(1).Select(Function(w) w.Identifier))
             End Sub)
     End Sub
+
+    ' An X-Plane 10 plan (its second line "3 version"): its fixes, each line's kind, name,
+    ' altitude and coordinates, come in order between its airports.
+    <Fact>
+    Public Sub XPlane10PlanImportsItsFixes()
+        RunWithin(30, Sub() Assert.Equal({"KSFO", "OSI", "MENLO", "KSJC"}, XPlane10Plan().Route.Select(Function(w) w.Identifier)))
+    End Sub
+
+    ''' <summary>An X-Plane 10 plan from San Francisco via OSI and MENLO, at 6000 ft, to San Jose.</summary>
+    Private Shared Function XPlane10Plan() As FltPlan
+        Assert.True(FlightData.Init())
+        Dim file = Path.Combine(Path.GetTempPath, "P2ATest-" & Guid.NewGuid.ToString("N") & ".fms")
+        Try
+            IO.File.WriteAllLines(file, {"I", "3 version", "1", "3",
+                "1 KSFO 13.000000 37.618972 -122.374889",
+                "3 OSI 6000.000000 37.392500 -122.281300",
+                "11 MENLO 6000.000000 37.463900 -122.153300",
+                "1 KSJC 62.000000 37.362600 -121.929100"})
+            Dim plan As New FltPlan
+            plan.ImportFromXPlaneFMSFile(file)
+            Return plan
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Function
 End Class
