@@ -234,9 +234,9 @@ Partial Public Class FltPlan
                     For i = 1 To Me.ActiveRouteWpts.Count - 1
                         Me.ActiveRouteWpts(i).TrackDistance = Geo.GetDistanceNM(Me.ActiveRouteWpts(i).Position, Me.ActiveRouteWpts(i - 1).Position)
                     Next
-                    ' Cruise altitude is taken from the highest-indexed route waypoint, not from
-                    ' the highest altitude.
-                    Dim last_global_wpt As FPWpt = Me.Route.OrderBy(Function(x) x.IndexInPlan).Select(Function(y) y).LastOrDefault
+                    ' Cruise altitude is the highest altitude the file gives an en-route waypoint
+                    ' (Route holds only the airports here, the destination last at its elevation).
+                    Dim last_global_wpt As FPWpt = Me.ActiveRouteWpts.OrderBy(Function(x) x.TargetAltitude).Select(Function(y) y).LastOrDefault
                     If last_global_wpt IsNot Nothing Then
                         Me.CruiseAltitude = last_global_wpt.TargetAltitude
                     End If

@@ -518,6 +518,13 @@ Public Class FlightPlanTests
         RunWithin(30, Sub() Assert.Equal({"KSFO", "OSI", "MENLO", "KSJC"}, XPlane10Plan().Route.Select(Function(w) w.Identifier)))
     End Sub
 
+    ' An X-Plane 10 plan cruises at the altitude its fixes are flown at, not at the destination
+    ' line's (the airport's elevation).
+    <Fact>
+    Public Sub XPlane10PlanCruisesAtItsFixesAltitude()
+        RunWithin(30, Sub() Assert.Equal(6000, XPlane10Plan().CruiseAltitude))
+    End Sub
+
     ''' <summary>An X-Plane 10 plan from San Francisco via OSI and MENLO, at 6000 ft, to San Jose.</summary>
     Private Shared Function XPlane10Plan() As FltPlan
         Assert.True(FlightData.Init())
