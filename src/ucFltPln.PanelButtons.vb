@@ -82,7 +82,7 @@ Partial Public Class ucFltPln
         Dim fp As New FltPlan
         Select Case IO.Path.GetExtension(sFile).ToLower
             Case ".fms"
-                fp.ImportFromXPlane11FMSFile(sFile)
+                fp.ImportFromXPlaneFMSFile(sFile)
             Case ".flp"
                 fp.ImportFromAerosoft_FLP(sFile)
             Case Else
