@@ -44,8 +44,8 @@ Partial Public Module modP2ADataGlobal
                 If gAcft IsNot Nothing Then
                     ' Last resort: among controllers for the nearest airport, the one with the
                     ' smallest absolute heading from the aircraft. Nothing is returned when none
-                    ' match.
-                    ctl = ATC_Cntrls.OrderBy(Function(pr) Math.Abs(pr.RadioID.AssociatedAirport.HeadingFrom(gAcft.Position))).Where(Function(pr) pr.RadioID.AssociatedAirport Is gAcft.NearestAirport).Select(Function(pr) pr).FirstOrDefault
+                    ' match. A controller without an airport (a centre) sorts as heading 0.
+                    ctl = ATC_Cntrls.OrderBy(Function(pr) Math.Abs(If(pr.RadioID.AssociatedAirport?.HeadingFrom(gAcft.Position), 0))).Where(Function(pr) pr.RadioID.AssociatedAirport Is gAcft.NearestAirport).Select(Function(pr) pr).FirstOrDefault
                 End If
             End If
 

@@ -25,4 +25,27 @@ Public Class NavDatabaseTests
                 Assert.Equal("KSJC", FlightData.GetAirport("SJC", True).ICAO_Code)
             End Sub)
     End Sub
+
+    ' Of two controllers heard near San Francisco, the airport's tower and the centre (whose radio
+    ' has no airport), with none assigned yet, the tower is the one kept: the centre is sorted
+    ' without reading the heading of an airport it does not have.
+    <Fact>
+    Public Sub NearbyTowerIsChosenOverTheCentre()
+        RunWithin(30,
+            Sub()
+                Dim atc As ATC = Nothing
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    LetTheSimulatorLinkRun()
+                    atc = gATC
+                    gATC = Nothing
+                    Dim tower As New ATCController With {.ICAO = "KSFO"}
+                    Dim centre As New ATCController With {.ICAO = "ZOA"}
+                    Assert.Same(tower, ResolveMultiControllerType(New List(Of ATCController) From {centre, tower}))
+                Finally
+                    If atc IsNot Nothing Then gATC = atc
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
 End Class
