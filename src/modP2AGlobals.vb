@@ -599,11 +599,14 @@ Module modP2AGlobals
         Dim HundredsRemainder As Integer = Math.Truncate((input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder) / 100) * 100
         If HundredsRemainder > 0 Then sb.Append(IIf(sb.Length > 0, " ", "") & GenerateSmallNumberPhonetic(HundredsRemainder / 100) & " Hundred ")
         Dim TensRemainder As Integer = Math.Truncate((input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder - HundredsRemainder) / 10) * 10
-        If TensRemainder <> 0 Then sb.Append(GenerateMediumNumberPhonetic(TensRemainder))
+        ' The remainders are whole place values (40, not 4). A round ten is said by
+        ' GenerateMediumNumberPhonetic ("Four-zero"); otherwise the tens digit, or the teen, is said
+        ' below digit by digit, so 42 is "Four Two" and 15 "One Five".
+        If TensRemainder <> 0 AndAlso Math.Truncate(input) Mod 10 = 0 Then sb.Append(GenerateMediumNumberPhonetic(TensRemainder))
 
-        Select Case TensRemainder Mod 10
+        Select Case If(Math.Truncate(input) Mod 10 = 0, 0, TensRemainder \ 10)
             Case 1
-                Select Case RoundToNearest(input - MillionsRemainder * 1000000 - HundredThousandsRemainder * 100000 - ThousandsRemainder * 1000 - HundredsRemainder * 100, 1)
+                Select Case RoundToNearest(input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder - HundredsRemainder, 1)
                     Case 11 : sb.Append(" One One ")
                     Case 12 : sb.Append(" One Two ")
                     Case 13 : sb.Append(" One Three ")
@@ -629,7 +632,7 @@ Module modP2AGlobals
 
         If TensRemainder > 10 OrElse TensRemainder = 0 Then
 
-            Select Case RoundToNearest(input - MillionsRemainder * 1000000 - HundredThousandsRemainder * 100000 - ThousandsRemainder * 1000 - HundredsRemainder * 100 - TensRemainder * 10, 1)
+            Select Case RoundToNearest(input - MillionsRemainder - HundredThousandsRemainder - ThousandsRemainder - HundredsRemainder - TensRemainder, 1)
                 Case 1 : sb.Append("One")
                 Case 2 : sb.Append("Two")
                 Case 3 : sb.Append("Three")

@@ -38,4 +38,17 @@ Public Class SpeechTests
                 End Try
             End Sub)
     End Sub
+
+    ' Numbers as the controllers say them (distances, gusts, taxiway numbers, altitudes): the last
+    ' two digits digit by digit, so a teen or a tens digit with units is not lost or misread.
+    <Theory>
+    <InlineData(7, "Seven")>
+    <InlineData(15, "One Five")>
+    <InlineData(40, "Four-zero")>
+    <InlineData(42, "Four Two")>
+    <InlineData(130, "One Hundred Three-zero")>
+    <InlineData(2507, "Two Thousand Five Hundred Seven")>
+    Public Sub NumbersAreSpokenDigitByDigitBelowAHundred(number As Integer, spoken As String)
+        Assert.Equal(spoken, String.Join(" ", GenerateNumberPhonetic(number).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
+    End Sub
 End Class
