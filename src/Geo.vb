@@ -724,9 +724,10 @@ Public Class Geo
         Dim arcStartRad As Integer = StartRadial
         ' GetTurnToCourseDegrees rounds this delta to the nearest 5°.
         Dim StartEndDelta As Integer = GetTurnToCourseDegrees(StartRadial, CInt(EndRadial))
+        ' Turning against the shorter way goes the long way round: right from 0 to 270 is 270°.
         If (StartEndDelta < 0 AndAlso TurnDir = TurnDirection.TurnRight) OrElse (StartEndDelta > 0 AndAlso
                       TurnDir = TurnDirection.TurnLeft) Then
-            StartEndDelta = CInt(StartEndDelta * -1)
+            StartEndDelta -= Math.Sign(StartEndDelta) * 360
         End If
         ' Example: a 60° arc in 10° steps gives 6 points.
         Dim NumPts = Math.Round(Math.Abs(StartEndDelta) / DegreesOfArcBetweenPts, 0)

@@ -48,4 +48,15 @@ Public Class NavDatabaseTests
                 End Try
             End Sub)
     End Sub
+
+    ' A DME arc flown to the right from the 360 radial to the 270 radial goes the long way round,
+    ' through east and south, and ends on the 270 radial.
+    <Fact>
+    Public Sub RightArcAgainstTheShortWayEndsOnItsRadial()
+        Dim centre As New GeoPoint With {.Latitude = 37.6155, .Longitude = -122.3892}
+        Dim arc = Geo.GetDMEArcRoute(centre, 360, TurnDirection.TurnRight, 270, 10, 10)
+        Assert.Equal(27, arc.Count)
+        Assert.Equal(180, Geo.GetTrueCourseDegrees(centre, arc(17)))
+        Assert.Equal(270, Geo.GetTrueCourseDegrees(centre, arc.Last))
+    End Sub
 End Class
