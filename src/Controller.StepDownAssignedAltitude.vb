@@ -225,7 +225,7 @@ Partial Public Class Controller
         ' For turns over 45 degrees, place the vector point at the end of the modelled turn arc;
         ' smaller turns start from the current position.
         If Math.Abs(turnDegrees) > 45 Then
-            turnEnd = GetTurnArc(Nothing, gAcft.MagHeading, gAcft.Position, nextWpt.Track, turn, gAcft.GSKts, magVar, 3).Last.Position
+            turnEnd = GetTurnArc(Nothing, CInt((gAcft.MagHeading + magVar + 360) Mod 360), gAcft.Position, CInt((nextWpt.Track + magVar + 360) Mod 360), turn, gAcft.GSKts, magVar, 3).Last.Position
         Else
             turnEnd = gAcft.Position
         End If

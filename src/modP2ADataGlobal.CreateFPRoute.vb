@@ -174,7 +174,7 @@ Partial Public Module modP2ADataGlobal
                                         If LastArrWpt.Track <> 0 Then
                                             If CType(LastArrWpt.Tag, TERP_Leg).Type <> 4 Then
                                                 If Math.Abs(Geo.TurnToBearingDegrees(LastArrWpt.Track, Track)) > 120 Then
-                                                    Dim ArcArray As List(Of FPWpt) = GetTurnArc(Leg, LastArrWpt.Track, wptPos, Track, CType(Leg.TurnDirection, TurnDirection), 230, Apt.MagVar.Value, 3)
+                                                    Dim ArcArray As List(Of FPWpt) = GetTurnArc(Leg, CInt((LastArrWpt.Track + Apt.MagVar + 360) Mod 360), wptPos, CInt((Track + Apt.MagVar + 360) Mod 360), CType(Leg.TurnDirection, TurnDirection), 230, Apt.MagVar.Value, 3)
                                                     CreateFPRoute.AddRange(ArcArray)
                                                 End If
                                             End If

@@ -147,7 +147,8 @@ Partial Public Module modP2ADataGlobal
         Dim startPT As GeoPoint
         Dim endPT As GeoPoint
 
-
+        ' The courses are true, as the radials below; MagVar only gives the arc points' magnetic
+        ' tracks.
         Select Case TurnDir
             Case TurnDirection.TurnLeft
                 ' The offset is 90 degrees left of the outbound course at turn radius, which puts
@@ -160,9 +161,9 @@ Partial Public Module modP2ADataGlobal
 
             Case TurnDirection.TurnRight
                 ' Adding 360 keeps the bearing non-negative before Mod.
-                startPT = Geo.GetLatLonOfRadialDistanceNM(OBStartPos, (OBCourse + 90 + MagVar + 360) Mod 360, radiusNM)
+                startPT = Geo.GetLatLonOfRadialDistanceNM(OBStartPos, (OBCourse + 90 + 360) Mod 360, radiusNM)
 
-                endPT = Geo.GetLatLonOfRadialDistanceNM(startPT, (OBCourse - 90 + 360 + TurnDeg + MagVar) Mod 360, radiusNM)
+                endPT = Geo.GetLatLonOfRadialDistanceNM(startPT, (OBCourse - 90 + 360 + TurnDeg) Mod 360, radiusNM)
         End Select
 
         ' startPT is passed as the arc centre and OBStartPos as the arc's first point, so the arc

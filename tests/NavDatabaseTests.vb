@@ -59,4 +59,15 @@ Public Class NavDatabaseTests
         Assert.Equal(180, Geo.GetTrueCourseDegrees(centre, arc(17)))
         Assert.Equal(270, Geo.GetTrueCourseDegrees(centre, arc.Last))
     End Sub
+
+    ' A 180° turn from north to south ends two turn radii abeam its start, to the east turning
+    ' right as to the west turning left, whatever the variation given for the arc's tracks.
+    <Fact>
+    Public Sub TurnArcsEndAbeamTheirStartWithAVariation()
+        Dim start As New GeoPoint With {.Latitude = 37.6155, .Longitude = -122.3892}
+        Dim rightEnd = GetTurnArc(Nothing, 360, start, 180, TurnDirection.TurnRight, 150, 10, 3).Last.Position
+        Dim leftEnd = GetTurnArc(Nothing, 360, start, 180, TurnDirection.TurnLeft, 150, 10, 3).Last.Position
+        Assert.Equal(90, Geo.GetTrueCourseDegrees(start, rightEnd))
+        Assert.Equal(270, Geo.GetTrueCourseDegrees(start, leftEnd))
+    End Sub
 End Class
