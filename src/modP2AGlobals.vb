@@ -559,8 +559,10 @@ Module modP2AGlobals
             Case 9
                 sb.Append("Niner-zero")
         End Select
-        ' From 21 on, the units digit follows the tens word. 20 and the teens skip this step.
+        ' From 21 on, the units digit follows the tens digit, so 23 gives "Two Three" (the tens
+        ' word keeps its "-zero" only for a round ten). 20 and the teens skip this step.
         If input > 20 Then
+            If input Mod 10 <> 0 Then sb.Replace("-zero", " ")
             Select Case (Val(input.ToString.Last))
                 Case 1 : sb.Append("One ")
                 Case 2 : sb.Append("Two ")

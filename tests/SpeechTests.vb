@@ -51,4 +51,13 @@ Public Class SpeechTests
     Public Sub NumbersAreSpokenDigitByDigitBelowAHundred(number As Integer, spoken As String)
         Assert.Equal(spoken, String.Join(" ", GenerateNumberPhonetic(number).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
     End Sub
+
+    ' Two digits with a units digit after a tens word, as in a time or an airline call sign's
+    ' numbers, are said digit by digit too: 23 is not "Two-zero" run into "Three".
+    <Fact>
+    Public Sub TwoDigitNumbersKeepTheirTensDigitAlone()
+        Assert.Equal("Two Three", GenerateMediumNumberPhonetic(23).Trim)
+        Assert.Equal("Four-zero", GenerateMediumNumberPhonetic(40).Trim)
+        Assert.Equal("One four Three Five zulu", GenerateTimePhonetic("14:35", True))
+    End Sub
 End Class
