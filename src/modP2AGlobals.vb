@@ -415,7 +415,7 @@ Module modP2AGlobals
         If hoursStr.First = "0" OrElse hoursStr.Length = 1 Then sb.Append("Zero ")
         sb.Append(GenerateMediumNumberPhonetic(CInt(hoursStr)) & " ")
         If minutesStr.First = "0" OrElse minutesStr.Length = 1 Then sb.Append("Zero ")
-        sb.Append(GenerateMediumNumberPhonetic(CInt(minutesStr)))
+        sb.Append(GenerateMediumNumberPhonetic(CInt(minutesStr)).Trim & " ")
 
         If isZulu Then
             sb.Append("zulu")

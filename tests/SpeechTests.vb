@@ -59,5 +59,6 @@ Public Class SpeechTests
         Assert.Equal("Two Three", GenerateMediumNumberPhonetic(23).Trim)
         Assert.Equal("Four-zero", GenerateMediumNumberPhonetic(40).Trim)
         Assert.Equal("One four Three Five zulu", GenerateTimePhonetic("14:35", True))
+        Assert.Equal("One four One two zulu", GenerateTimePhonetic("14:12", True))
     End Sub
 End Class
