@@ -512,17 +512,16 @@ Public Class FlightPlanTests
     End Sub
 
     ' An X-Plane 10 plan (its second line "3 version"): its fixes, each line's kind, name,
-    ' altitude and coordinates, come in order between its airports.
+    ' altitude and coordinates, come in order between its airports, and it cruises at the altitude
+    ' its fixes are flown at, not at the destination line's (the airport's elevation).
     <Fact>
-    Public Sub XPlane10PlanImportsItsFixes()
-        RunWithin(30, Sub() Assert.Equal({"KSFO", "OSI", "MENLO", "KSJC"}, XPlane10Plan().Route.Select(Function(w) w.Identifier)))
-    End Sub
-
-    ' An X-Plane 10 plan cruises at the altitude its fixes are flown at, not at the destination
-    ' line's (the airport's elevation).
-    <Fact>
-    Public Sub XPlane10PlanCruisesAtItsFixesAltitude()
-        RunWithin(30, Sub() Assert.Equal(6000, XPlane10Plan().CruiseAltitude))
+    Public Sub XPlane10PlanImportsItsFixesAndCruise()
+        RunWithin(30,
+            Sub()
+                Dim plan = XPlane10Plan()
+                Assert.Equal({"KSFO", "OSI", "MENLO", "KSJC"}, plan.Route.Select(Function(w) w.Identifier))
+                Assert.Equal(6000, plan.CruiseAltitude)
+            End Sub)
     End Sub
 
     ''' <summary>An X-Plane 10 plan from San Francisco via OSI and MENLO, at 6000 ft, to San Jose.</summary>

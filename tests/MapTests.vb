@@ -14,6 +14,21 @@ Public Class MapTests
         Return map
     End Function
 
+    ''' <summary>
+    ''' An IFR plan from San Jose via MENLO to San Francisco. The airport's approaches are shared: a
+    ''' transition an earlier test made active (ILS 28L via MENLO) would be kept, so their transitions
+    ''' are cleared.
+    ''' </summary>
+    Private Shared Function PlanFromSanJoseViaMenlo() As FltPlan
+        Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
+                                      .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
+        plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
+        For Each appr In plan.DestinationAirport.FINALApproaches
+            appr.ActiveAPPRTransition = Nothing
+        Next
+        Return plan
+    End Function
+
     ''' <summary>Shows the map pane in the form and waits until its load worker has defined its overlays
     ''' (the one named, when a name is given); it then joins the plan-changed event.</summary>
     Private Shared Function ShowMap(f As Form, Optional overlayId As String = Nothing) As ucMap
@@ -134,15 +149,9 @@ Public Class MapTests
                 gGPSFlightPlan = Nothing
                 Using f As New Form With {.Size = New Size(800, 600)}
                     Dim map = ShowMap(f, "airportfaf")
-                    Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
-                                                  .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
-                    plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
-                    ' The airport's approaches are shared: a transition an earlier test made active (ILS 28L
-                    ' via MENLO) would be kept, so the approach is set up without one, and AXMUL, in its
-                    ' final approach, draws the final approach only.
-                    For Each appr In plan.DestinationAirport.FINALApproaches
-                        appr.ActiveAPPRTransition = Nothing
-                    Next
+                    ' Without a transition, AXMUL, in the approach's final approach, draws the final
+                    ' approach only.
+                    Dim plan = PlanFromSanJoseViaMenlo()
                     plan.ActiveApproachPlan = plan.DestinationAirport.GetPreferredApproachPlan("28L", plan.Route.Last)
                     plan.BuildFPRoute(True)
                     gGPSFlightPlan = plan
@@ -243,12 +252,7 @@ Public Class MapTests
                 gGPSFlightPlan = Nothing
                 Using f As New Form With {.Size = New Size(800, 600)}
                     Dim map = ShowMap(f, "airportfaf")
-                    Dim plan As New FltPlan With {.Type = FlightPlanType.IFR, .PlanGrndSpeed = 120, .CruiseAltitude = 6000,
-                                                  .DepartureAirport = FlightData.GetAirport("KSJC"), .DestinationAirport = FlightData.GetAirport("KSFO")}
-                    plan.AddWaypoint("MENLO", New GeoPoint(37.46F, -122.15F))
-                    For Each appr In plan.DestinationAirport.FINALApproaches
-                        appr.ActiveAPPRTransition = Nothing
-                    Next
+                    Dim plan = PlanFromSanJoseViaMenlo()
                     Dim apt = plan.DestinationAirport
                     Dim keptIFR = apt.IFRArrivalRunway, keptActive = apt.ActiveArrivalRunway
                     Try
