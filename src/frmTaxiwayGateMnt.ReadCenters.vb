@@ -126,10 +126,12 @@ Partial Public Class frmTaxiwayGateMnt
                             ' is there already an airspace centered at this location?
                             Dim dups = (From a In airspaceList Where a.CenterPoint.Latitude = center.Latitude AndAlso a.CenterPoint.Longitude = center.Longitude).ToList
                             ' An airspace with the same center already exists. The last link is
-                            ' moved to it and the new airspace is dropped from the insert list.
+                            ' moved to it and the new airspace and its boundary points are dropped
+                            ' from the insert lists.
                             If dups.Count > 0 Then
                                 airspaceControllerList.Last.Airspace_Id = dups(0).Id
                                 airspaceList.Remove(airspace)
+                                boundaryPointList.RemoveAll(Function(b) b.AirspaceId = airspace.Id)
                             Else
                                 airspace.CenterPoint = center
                             End If

@@ -249,6 +249,27 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' Two centres with the same boundary, so the same computed centre, store one airspace: the
+    ' boundary points of the one dropped go with it, and no point is stored without its airspace.
+    <Fact>
+    Public Sub ArtccImportOfTwoCentresWithOneCentreLeavesNoPointWithoutItsAirspace()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim centres = Path.Combine(folder, "test_earthcenters.xml")
+        File.WriteAllText(centres, "<EarthCenters><PolygonParent>" &
+            Centre("ZOA", "127.8", "Oakland Center", "37.9 -122.4", "38.8 -123.8", "38.8 -121.0", "37.0 -121.0", "37.0 -123.8") &
+            Centre("ZOB", "128.1", "Oakland East", "37.8 -122.3", "38.8 -123.8", "38.8 -121.0", "37.0 -121.0", "37.0 -123.8") &
+            "</PolygonParent></EarthCenters>")
+        WithWindow("KSFO", centres,
+            Sub(f)
+                f.tabsFunctionSelect.SelectedTab = f.tabAirspace
+                f.btnImportARTCCs.PerformClick()
+                WaitFor(f.bkgwkrReadCenters, "Center Import")
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Assert.Equal(0, db.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM BoundaryPoints WHERE AirspaceId NOT IN (SELECT Id FROM Airspaces)").Single)
+                End Using
+            End Sub)
+    End Sub
+
     ' An earth-centres XML without its PolygonParent element is not read: the import says so (no
     ' completion message) and the centre controllers stored before it stay.
     <Fact>
