@@ -96,8 +96,9 @@ Partial Public Class frmTaxiwayGateMnt
                 bulkCopy.WriteToServer(table)
             End Using
         Catch ex As Exception
-            ' Failures are only traced, so the caller goes on and reports 100%.
+            ' Failures are traced and passed on to the caller.
             Trace.WriteLine("Exception bulk insert table - " & ex.ToString)
+            Throw
         End Try
     End Sub
 
@@ -229,7 +230,10 @@ Partial Public Class frmTaxiwayGateMnt
                 GateProcessed = newGates.Count
                 bkgWorker.ReportProgress(100)
             Catch ex As Exception
+                ' Errors are traced, shown to the user and passed on to the worker's completion.
                 Trace.WriteLine("Exception saving GateProcessed - " & ex.ToString)
+                MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle), "Gate Import")
+                Throw
             End Try
 
         Else

@@ -352,6 +352,20 @@ Public Class TaxiwayImportTests
             End Sub)
     End Sub
 
+    ' The all-gates import's bulk insert, which follows the removal of every gate, passes on a
+    ' failure: rows the database refuses (the same centre link twice) raise the error, so the
+    ' import no longer reports 100% with nothing written.
+    <Fact>
+    Public Sub GateImportBulkInsertPassesOnRefusedRows()
+        WithWindow("KSFO", Path.GetTempPath(),
+            Sub(f)
+                Using db As New P2ADataModelContainer(FlightData.BaseDB_ConnectionString)
+                    Dim link = New AirspaceATCController With {.Airspace_Id = 90000, .ATCController_Id = 7}
+                    Assert.ThrowsAny(Of Exception)(Sub() f.BulkInsertWithAutoIncrementId(db.Database.Connection.ConnectionString, "AirspaceATCController", {link, link}))
+                End Using
+            End Sub)
+    End Sub
+
     Private Shared Function Centre(name As String, freq As String, title As String, centrePoint As String, ParamArray points As String()) As String
         Dim xy = Function(p As String) p.Split(" "c)
         Return "<Center Name=""" & name & """ Type=""ARTCC""><Polygon Latitude=""" & xy(centrePoint)(0) & """ Longitude=""" & xy(centrePoint)(1) & """/>" &
