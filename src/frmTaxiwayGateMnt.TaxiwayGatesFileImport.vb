@@ -205,7 +205,9 @@ Partial Public Class frmTaxiwayGateMnt
         gTaxiMntImportInProgress = False
         ' A failed read was shown to the user by the worker; it is not reported as completed.
         If e.Error IsNot Nothing Then Exit Sub
-        mBaseDb.Database.ExecuteSqlCommand("create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);")
+        ' The index is made by the first completed import only; a later import finds it and goes on.
+        mBaseDb.Database.ExecuteSqlCommand("IF NOT EXISTS (SELECT * FROM sys.indexes WHERE name = @IndexName AND object_id = OBJECT_ID(@TableName)) create index iAPTAirport_File_ICAO on APTAirport_File(ICAO);",
+                                           New SqlParameter("@IndexName", "iAPTAirport_File_ICAO"), New SqlParameter("@TableName", "APTAirport_File"))
         Dim savedCount As Integer = mBaseDb.SaveChanges()
         Dim result As MsgBoxResult = MsgBox("Import of All Taxiways has completed.", MsgBoxStyle.MsgBoxSetForeground Or CType(&H40000, MsgBoxStyle))
         HideGates()
