@@ -342,13 +342,14 @@ Partial Public Class FltPlan
             For i = 1 To tWptList.Count - 2
                 Dim nWpt As FPWpt
                 ' A token longer than seven characters is passed over, and the following token is
-                ' handled in this pass instead.
+                ' handled in this pass instead; a skip that reaches the destination ends the loop.
                 If tWptList.Item(i).Length() > 7 Then
                     i += 1
                 End If
                 If tWptList.Item(i).Trim.ToUpper = "DCT" Then
                     i += 1
                 End If
+                If i > tWptList.Count - 2 Then Exit For
                 nWpt = Nothing
 
                 ' Fix lookup is nearest to the last added waypoint, or to the departure airport,

@@ -205,6 +205,25 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' A pasted real-world plan whose last route token is DCT does not take its destination as a
+    ' fix of its route, even where a fix shares the destination's name.
+    <Fact>
+    Public Sub PastedPlanEndingInDirectKeepsTheDestinationOffItsFixes()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim namesake As New NavFix With {.Identifier = "KSJC", .Position = New GeoPoint(37.3626F, -121.9291F)}
+                FlightData.NavFixes.Add(namesake)
+                Try
+                    Dim plan As New FltPlan
+                    Assert.True(plan.ImportPFPXFltPlan("KSFO-OSI-DCT-KSJC"))
+                    Assert.Equal({"OSI"}, plan.ActiveRouteWpts.Select(Function(w) w.Identifier))
+                Finally
+                    FlightData.NavFixes.Remove(namesake)
+                End Try
+            End Sub)
+    End Sub
+
     ' A FltPlanGo plan pasted one entry a line, as a text editor copies it (CR LF), imports with its
     ' fix and both airports.
     <Fact>
