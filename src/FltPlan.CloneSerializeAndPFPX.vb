@@ -93,8 +93,8 @@ Partial Public Class FltPlan
             Return Nothing
         Finally
             ' SerializeAToMS leaves its stream in tFltPlnMS, so the copy's source stream is
-            ' released here on every path.
-            Me.tFltPlnMS.Dispose()
+            ' released here on every path where one was made.
+            Me.tFltPlnMS?.Dispose()
 
         End Try
 

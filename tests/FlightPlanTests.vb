@@ -251,6 +251,18 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' A plan that cannot be saved for copying (it has no list of route fixes) gives no copy, and no
+    ' error.
+    <Fact>
+    Public Sub CloneOfAPlanThatCannotBeSavedGivesNothing()
+        RunWithin(30,
+            Sub()
+                Dim plan = BayPlan()
+                plan.ActiveRouteWpts = Nothing
+                Assert.Null(plan.Clone(False))
+            End Sub)
+    End Sub
+
     ' An Aerosoft FLP plan's route leg (from fix, airway, to fix) imports as its two fixes between
     ' the airports.
     <Fact>
