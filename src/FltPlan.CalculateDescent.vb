@@ -18,8 +18,9 @@ Partial Public Class FltPlan
         If EndWpt Is Nothing Then Exit Sub
         If StartWpt Is Nothing Then Exit Sub
 
-        ' Any exception ends the calculation silently. Changes already made to Route, the
-        ' waypoints and TODDistance stay in place.
+        ' Any exception is traced and ends the calculation with no TODWaypoint, which the caller
+        ' reads as a failed descent. Changes already made to Route, the waypoints and
+        ' TODDistance stay in place.
         Try
             HaveToCalculateDescent = False
             TODWaypoint = Nothing
@@ -747,6 +748,8 @@ ContinueClb:
 
 
         Catch ex As Exception
+            Trace.WriteLine("CalculateDescent error: " & ex.ToString)
+            TODWaypoint = Nothing
         End Try
 
     End Sub
