@@ -98,7 +98,7 @@ Partial Public Class FltPlan
                 ' With the next waypoint at 6000 and a rate of 1000, 5 minutes gives 11000,
                 ' rounded to thousands. 2.7 minutes gives 8700, rounded to 8500. Math.Round sends
                 ' halves to the even step, so 8750 becomes 9000 and 8250 becomes 8000.
-                Dim targetAlt = wptlst(i + 1).TargetAltitude + (m_DescentRate * estDur)
+                Dim targetAlt = wptlst(i + 1).TargetAltitude + (Me.DescentRate * estDur)
 
                 If targetAlt > 10000 Then
                     wptlst(i).TargetAltitude = Math.Min(dwpt.TargetAltitude, Math.Round(targetAlt / 1000, 0) * 1000)

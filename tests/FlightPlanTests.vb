@@ -376,6 +376,28 @@ Public Class FlightPlanTests
             End Sub)
     End Sub
 
+    ' The arrival constraints climb back from a STAR's last fix at the plan's descent rate: with
+    ' the fix at 11000 ft, 20 NM flown at 240 kt (5 min) at 1000 ft/min puts the fix before at 16000.
+    <Fact>
+    Public Sub ArrivalFixesClimbBackAtThePlansDescentRate()
+        Assert.Equal(16000, ArrivalAltitudeBeforeTheLastFix(0))
+    End Sub
+
+    ''' <summary>
+    ''' The altitude the arrival constraints give a STAR's middle fix (240 kt) when the plan flies
+    ''' 300 kt at 1000 ft/min and the fixes are 20 NM apart, the last at 11000 ft.
+    ''' </summary>
+    Private Shared Function ArrivalAltitudeBeforeTheLastFix(optimalAltitude As Integer) As Integer
+        Dim plan As New FltPlan With {.PlanGrndSpeed = 300, .DescentRate = 1000}
+        Dim star As New STARPlan
+        star.ActiveWaypoints.AddRange({New FPWpt With {.Identifier = "A", .TargetAltitude = 30000},
+                                       New FPWpt With {.Identifier = "B", .TargetSpeed = 240, .TrackDistance = 20},
+                                       New FPWpt With {.Identifier = "C", .TargetAltitude = 11000, .TrackDistance = 20}})
+        plan.SetActiveSTARPlan(star)
+        GetType(FltPlan).GetMethod("ApplyArrvConstraints", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(plan, {star.ActiveWaypoints(0), optimalAltitude})
+        Return star.ActiveWaypoints(1).TargetAltitude
+    End Function
+
     ''' <summary>The route of the plan that the paste window imports from the text pasted in the format.</summary>
     Private Shared Function PastedRoute(format As String, text As String) As String()
         Assert.True(FlightData.Init())
