@@ -89,9 +89,11 @@ Partial Public Class FltPlan
                 Dim estDur = (wptlst(i + 1).TrackDistance / spd2use) * 60
 
                 'MODIFIED AS THE IDEA OF SEPARATION
+                ' With an optimal altitude given, a leg into a fix above 10000 ft (or an optimal
+                ' altitude below the transition altitude) is timed at the plan's speed instead.
                 If optimAlt > 0 Then
                     If wptlst(i + 1).TargetAltitude > 10000 OrElse optimAlt < entryAlt Then
-                        estDur = ((wptlst(i + 1).TrackDistance / optimAlt) * 60)
+                        estDur = ((wptlst(i + 1).TrackDistance / Me.PlanGrndSpeed) * 60)
                     End If
                 End If
 

@@ -383,6 +383,13 @@ Public Class FlightPlanTests
         Assert.Equal(16000, ArrivalAltitudeBeforeTheLastFix(0))
     End Sub
 
+    ' With an optimal altitude given and the next fix above 10000 ft, the leg is timed at the plan's
+    ' speed: 20 NM at 300 kt (4 min) at 1000 ft/min puts the fix before the 11000 ft fix at 15000.
+    <Fact>
+    Public Sub ArrivalLegAbove10000FtIsTimedAtThePlansSpeed()
+        Assert.Equal(15000, ArrivalAltitudeBeforeTheLastFix(15000))
+    End Sub
+
     ''' <summary>
     ''' The altitude the arrival constraints give a STAR's middle fix (240 kt) when the plan flies
     ''' 300 kt at 1000 ft/min and the fixes are 20 NM apart, the last at 11000 ft.
