@@ -441,8 +441,8 @@ Public Class Geo
                 ' query is then repeated on an offset line while the counter stays within
                 ' PathWidthNM.
                 While fDist >= TotalDistToGo AndAlso fDistOffsetLeft <= PathWidthNM
-                    Dim LeftStartPos = GetLatLonOfRadialDistanceNM(StartPos, BearingToEndPos + 90, SampleIntervalNM)
-                    Dim LeftEndPos = GetLatLonOfRadialDistanceNM(EndPos, BearingToEndPos - 90, SampleIntervalNM)
+                    Dim LeftStartPos = GetLatLonOfRadialDistanceNM(StartPos, BearingToEndPos + 90, fDistOffsetLeft)
+                    Dim LeftEndPos = GetLatLonOfRadialDistanceNM(EndPos, BearingToEndPos + 90, fDistOffsetLeft)
                     fDist = svc.FindDistanceToElevationAlongPathFeet(LeftStartPos.Latitude, LeftStartPos.Longitude,
                                                                      LeftEndPos.Latitude, LeftEndPos.Longitude, ElevFt, PathWidthNM, SampleIntervalNM)
                     fDistOffsetLeft += SampleIntervalNM
@@ -450,8 +450,8 @@ Public Class Geo
                 If fDist < TotalDistToGo Then Return fDist
                 fDistOffsetLeft = SampleIntervalNM
                 While fDist >= TotalDistToGo AndAlso fDistOffsetLeft <= PathWidthNM
-                    Dim RightStartPos = GetLatLonOfRadialDistanceNM(StartPos, BearingToEndPos - 90, SampleIntervalNM)
-                    Dim RightEndPos = GetLatLonOfRadialDistanceNM(EndPos, BearingToEndPos + 90, SampleIntervalNM)
+                    Dim RightStartPos = GetLatLonOfRadialDistanceNM(StartPos, BearingToEndPos - 90, fDistOffsetLeft)
+                    Dim RightEndPos = GetLatLonOfRadialDistanceNM(EndPos, BearingToEndPos - 90, fDistOffsetLeft)
                     fDist = svc.FindDistanceToElevationAlongPathFeet(RightStartPos.Latitude, RightStartPos.Longitude,
                                                                      RightEndPos.Latitude, RightEndPos.Longitude, ElevFt, PathWidthNM, SampleIntervalNM)
                     fDistOffsetLeft += SampleIntervalNM

@@ -70,4 +70,16 @@ Public Class NavDatabaseTests
         Assert.Equal(90, Geo.GetTrueCourseDegrees(start, rightEnd))
         Assert.Equal(270, Geo.GetTrueCourseDegrees(start, leftEnd))
     End Sub
+
+    ' A height not found on the centerline of a 0.5 NM wide path is looked for on lines one sample
+    ' interval (0.1 NM) further out each time: the elevation service finds it 12 NM along only on
+    ' the line 0.2 NM to one side (its start more than 0.003° of longitude off the centerline).
+    <Fact>
+    Public Sub ElevationIsSoughtFurtherOutAcrossThePath()
+        Dim start As New GeoPoint With {.Latitude = 37.0, .Longitude = -122.0}
+        Dim dest As New GeoPoint With {.Latitude = 37.5, .Longitude = -122.0}
+        Using New ElevationServiceStandIn(Function(op, args) If(Math.Abs(args("lon1") + 122.0) > 0.003, 12.0F, 99.0F))
+            Assert.Equal(12.0F, Geo.FindDistanceNMToElevationFt(start, dest, 1000, 0.5, 0.1))
+        End Using
+    End Sub
 End Class

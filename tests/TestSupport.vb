@@ -191,3 +191,44 @@ Friend Module SessionSupport
         Return String.Join(" ", replies)
     End Function
 End Module
+
+''' <summary>
+''' A stand-in for the elevation web service, listening where tests/App.config's ElevSvcSoap
+''' endpoint points until disposed: each SOAP call is answered with what answer gives for the
+''' operation's name and its arguments (lat, lon, lat1 ... sampleIntervalNM).
+''' </summary>
+Friend NotInheritable Class ElevationServiceStandIn
+    Implements IDisposable
+    Private ReadOnly listener As New Net.HttpListener
+
+    Sub New(answer As Func(Of String, Dictionary(Of String, Double), Single))
+        listener.Prefixes.Add("http://127.0.0.1:8735/P2AElevSvc/")
+        listener.Start()
+        Dim serve As New Threading.Thread(
+            Sub()
+                Try
+                    Do
+                        Dim ctx = listener.GetContext()
+                        Dim request = New IO.StreamReader(ctx.Request.InputStream).ReadToEnd()
+                        Dim op = Text.RegularExpressions.Regex.Match(ctx.Request.Headers("SOAPAction"), "(\w+)""?$").Groups(1).Value
+                        Dim args = Text.RegularExpressions.Regex.Matches(request, "<(?:\w+:)?(\w+)[^>]*>(-?[\d.E+-]+)</").Cast(Of Text.RegularExpressions.Match).
+                            ToDictionary(Function(m) m.Groups(1).Value, Function(m) Double.Parse(m.Groups(2).Value, Globalization.CultureInfo.InvariantCulture))
+                        Dim result = answer(op, args).ToString(Globalization.CultureInfo.InvariantCulture)
+                        Dim body = Text.Encoding.UTF8.GetBytes(
+                            $"<s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/""><s:Body><{op}Response xmlns=""http://tempuri.org/"">" &
+                            $"<{op}Result>{result}</{op}Result></{op}Response></s:Body></s:Envelope>")
+                        ctx.Response.ContentType = "text/xml; charset=utf-8"
+                        ctx.Response.ContentLength64 = body.Length
+                        ctx.Response.OutputStream.Write(body, 0, body.Length)
+                        ctx.Response.Close()
+                    Loop
+                Catch ex As Exception When Not listener.IsListening
+                End Try
+            End Sub) With {.IsBackground = True}
+        serve.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Close()
+    End Sub
+End Class
