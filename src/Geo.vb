@@ -504,7 +504,7 @@ Public Class Geo
         ' Rounds to the nearest 100 ft and adds 100. Example: 2340 becomes 2400.
         MaxElevFt = CInt(Math.Round(MaxElevFt / 100, 0) * 100 + 100)
         If gUnitsOfMeasure = InternationalUnitValue.Metric Then
-            GetMaxElevationAlongPathManually = CInt(Math.Round((MaxElevFt / 0.3281), 0) * 10)
+            GetMaxElevationAlongPathManually = CInt(Math.Round((MaxElevFt / 32.8084), 0) * 10)
         Else
             GetMaxElevationAlongPathManually = MaxElevFt
         End If

@@ -82,4 +82,20 @@ Public Class NavDatabaseTests
             Assert.Equal(12.0F, Geo.FindDistanceNMToElevationFt(start, dest, 1000, 0.5, 0.1))
         End Using
     End Sub
+
+    ' With metric units, a highest elevation of 1000 ft along the path (rounded up to 1100 ft) is
+    ' given as 340 m, to the nearest 10 m.
+    <Fact>
+    Public Sub MetricMaximumElevationIsInMetres()
+        Dim units = gUnitsOfMeasure
+        Try
+            gUnitsOfMeasure = InternationalUnitValue.Metric
+            Using New ElevationServiceStandIn(Function(op, args) 1000.0F)
+                Dim start As New GeoPoint With {.Latitude = 37.0, .Longitude = -122.0}
+                Assert.Equal(340, Geo.GetMaxElevationAlongPathManually(start, 360, 0.2, 0.1))
+            End Using
+        Finally
+            gUnitsOfMeasure = units
+        End Try
+    End Sub
 End Class
