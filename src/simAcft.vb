@@ -218,8 +218,8 @@ Public Class simAcft
 
     ''' <summary>
     ''' Estimates where the aircraft will be after the given seconds at current ground speed by
-    ''' walking the flight plan from the next waypoint. Returns Nothing when there is no plan, an
-    ''' empty route or no next waypoint.
+    ''' flying to the next waypoint and walking the flight plan on from there. Returns Nothing when
+    ''' there is no plan, an empty route or no next waypoint.
     ''' </summary>
     ReadOnly Property PositionAlongRouteInSeconds(ByVal seconds As Integer) As GeoPoint
         Get
@@ -229,9 +229,10 @@ Public Class simAcft
             Dim wpt0 As FPWpt = wpt
             Dim sec As Integer = seconds
             Dim secTo As Single = SecondsTo(wpt.Position)
-            ' Each pass uses up the time to reach wpt and moves one leg on, so wpt0 and wpt always
-            ' bound the leg that holds the remaining seconds. When ground speed is zero, SecondsTo
-            ' gives Single.MaxValue and the loop never runs.
+            ' Each pass uses up the time to reach wpt and moves one leg on, so after a pass wpt0
+            ' and wpt bound the leg that holds the remaining seconds; with no pass both are the
+            ' next waypoint and the seconds end before reaching it. When ground speed is zero,
+            ' SecondsTo gives Single.MaxValue and the loop never runs.
             While secTo < sec
                 sec -= secTo
                 wpt0 = wpt
@@ -245,10 +246,12 @@ Public Class simAcft
                 Return wpt.Position
             End If
 
-            ' The remaining seconds become nautical miles along wpt's track from wpt0. For
+            ' The remaining seconds become nautical miles along wpt's track from wpt0, or, when
+            ' wpt is still ahead (wpt0 is wpt), along the course from the aircraft to wpt. For
             ' example, 30 s at 4 NM/min gives 2 NM.
             Dim dist As Single = sec * GSNMperMin / 60.0
-            Dim routePos As GeoPoint = Geo.GetLatLonOfRadialDistanceNM(wpt0.Position, wpt.Track, dist)
+            Dim routePos As GeoPoint = If(wpt0 Is wpt, Geo.GetLatLonOfRadialDistanceNM(Position, Geo.GetTrueCourseDegrees(Position, wpt.Position), dist),
+                                          Geo.GetLatLonOfRadialDistanceNM(wpt0.Position, wpt.Track, dist))
             Return routePos
         End Get
     End Property

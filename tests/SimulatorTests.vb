@@ -121,4 +121,33 @@ Public Class SimulatorTests
                 End Try
             End Sub)
     End Sub
+
+    ' Flying at 120 kt towards OSI, the next waypoint of the plan from San Francisco, the aircraft
+    ' is a minute later 2 NM on from where it is, and 2 NM nearer OSI.
+    <Fact>
+    Public Sub PositionAMinuteAlongTheRouteIsShortOfTheNextWaypoint()
+        RunWithin(30,
+            Sub()
+                SimulatedSim.Reset()
+                SimulatedSim.Latitude = 37.6155 : SimulatedSim.Longitude = -122.3892
+                SimulatedSim.OnGround = False : SimulatedSim.AltitudeFeet = 3000
+                SimulatedSim.HeadingTrue = 159 : SimulatedSim.GroundSpeedKnots = 120
+                gSim = New P2ASimulatorFSUIPC
+                Try
+                    gSim.Init()
+                    gATCFlightPlan = FlightPlanTests.BayPlan()
+                    Dim osi = gATCFlightPlan.Route.Single(Function(w) w.Identifier = "OSI")
+                    gATCFlightPlan.NextWaypoint = osi
+                    Dim acft As New simAcft
+                    Dim later = acft.PositionAlongRouteInSeconds(60)
+                    Assert.Equal(2.0, Geo.GetDistanceNM(acft.Position, later), 1)
+                    Assert.Equal(Geo.GetDistanceNM(acft.Position, osi.Position) - 2.0, Geo.GetDistanceNM(later, osi.Position), 1)
+                Finally
+                    gATCFlightPlan = Nothing
+                    gSim.ShutDown()
+                    gSim = Nothing
+                    SimulatedSim.Reset()
+                End Try
+            End Sub)
+    End Sub
 End Class
