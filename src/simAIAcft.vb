@@ -616,9 +616,14 @@ Public Class simAIAcft
     ''' Called once per simulator second, and only for aircraft with a positive Id. The first call
     ''' only stores a copy of the position and raises no event. Later calls raise
     ''' AITrafficPositionChanged when Matches with 4 fails. The OnGround read at the end refreshes
-    ''' the airborne state and may raise AITrafficAirborneChanged.
+    ''' the airborne state and may raise AITrafficAirborneChanged. An aircraft no traffic list holds
+    ''' any more has been dropped, and it leaves the timer here instead.
     ''' </summary>
     Private Sub checkPositionChanged()
+        If Not gTrafficAirborne.Concat(gTrafficGround).Concat(AllAITraffic).Any(Function(a) a Is Me) Then
+            RemoveHandler gSimSecondTimerFired, AddressOf checkPositionChanged
+            Return
+        End If
         If Me.Id > 0 Then
             If Not Me.Position.Matches(_CheckedPosition, 4) Then
                 If _CheckedPosition Is Nothing Then

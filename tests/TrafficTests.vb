@@ -98,4 +98,31 @@ Public Class TrafficTests
                 End Try
             End Sub)
     End Sub
+
+    ' An AI aircraft that has left the simulator, once dropped from the traffic lists, no longer
+    ' listens to the simulator's second ticks.
+    <Fact>
+    Public Sub TrafficThatLeftStopsListeningToTheSimulatorSecond()
+        RunWithin(30,
+            Sub()
+                Dim ticks = GetType(simAIAcft).Assembly.GetType("P2A2021.modP2AEventGlobal").
+                    GetField("gSimSecondTimerFiredEvent", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+                Dim listening = Function() If(CType(ticks.GetValue(Nothing), [Delegate])?.GetInvocationList(), {}).
+                    Any(Function(h) TypeOf h.Target Is simAIAcft AndAlso CType(h.Target, simAIAcft).Id = 12)
+                Try
+                    StartSessionAtSanFrancisco(withPlan:=False)
+                    Dim ai As New FSUIPC.SimulatedAIPlane With {.ID = 12, .Latitude = 37.6235, .Longitude = -122.3752, .AltitudeFeet = 13, .OnGround = True, .ATCIdentifier = "UAL14"}
+                    FSUIPC.SimulatedSim.AITraffic.Add(ai)
+                    LetTheSimulatorLinkRun()
+                    Assert.True(listening())
+                    FSUIPC.SimulatedSim.AITraffic.Remove(ai)
+                    LetTheSimulatorLinkRun()
+                    LetTheSimulatorLinkRun()
+                    Assert.DoesNotContain(gTrafficGround, Function(a) a.Id = 12)
+                    Assert.False(listening())
+                Finally
+                    EndSession()
+                End Try
+            End Sub)
+    End Sub
 End Class
