@@ -246,12 +246,12 @@ Public Class simAcft
                 Return wpt.Position
             End If
 
-            ' The remaining seconds become nautical miles along wpt's track from wpt0, or, when
-            ' wpt is still ahead (wpt0 is wpt), along the course from the aircraft to wpt. For
-            ' example, 30 s at 4 NM/min gives 2 NM.
+            ' The remaining seconds become nautical miles along the true course from wpt0 to wpt
+            ' (wpt's track is magnetic), or, when wpt is still ahead (wpt0 is wpt), along the course
+            ' from the aircraft to wpt. For example, 30 s at 4 NM/min gives 2 NM.
             Dim dist As Single = sec * GSNMperMin / 60.0
             Dim routePos As GeoPoint = If(wpt0 Is wpt, Geo.GetLatLonOfRadialDistanceNM(Position, Geo.GetTrueCourseDegrees(Position, wpt.Position), dist),
-                                          Geo.GetLatLonOfRadialDistanceNM(wpt0.Position, wpt.Track, dist))
+                                          Geo.GetLatLonOfRadialDistanceNM(wpt0.Position, Geo.GetTrueCourseDegrees(wpt0.Position, wpt.Position), dist))
             Return routePos
         End Get
     End Property

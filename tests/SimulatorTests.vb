@@ -150,4 +150,33 @@ Public Class SimulatorTests
                 End Try
             End Sub)
     End Sub
+
+    ' Flying at 120 kt towards OSI, the aircraft is five minutes after passing OSI 10 NM on along
+    ' the next leg, to San Jose.
+    <Fact>
+    Public Sub PositionPastTheNextWaypointIsOnTheFollowingLeg()
+        RunWithin(30,
+            Sub()
+                SimulatedSim.Reset()
+                SimulatedSim.Latitude = 37.6155 : SimulatedSim.Longitude = -122.3892
+                SimulatedSim.OnGround = False : SimulatedSim.AltitudeFeet = 3000
+                SimulatedSim.HeadingTrue = 159 : SimulatedSim.GroundSpeedKnots = 120
+                gSim = New P2ASimulatorFSUIPC
+                Try
+                    gSim.Init()
+                    gATCFlightPlan = FlightPlanTests.BayPlan()
+                    Dim osi = gATCFlightPlan.Route.Single(Function(w) w.Identifier = "OSI")
+                    gATCFlightPlan.NextWaypoint = osi
+                    Dim acft As New simAcft
+                    Dim later = acft.PositionAlongRouteInSeconds(CInt(acft.SecondsTo(osi.Position)) + 300)
+                    Assert.Equal(10.0, Geo.GetDistanceNM(osi.Position, later), 1)
+                    Assert.Equal(Geo.GetDistanceNM(osi.Position, osi.NextWaypoint.Position) - 10.0, Geo.GetDistanceNM(later, osi.NextWaypoint.Position), 1)
+                Finally
+                    gATCFlightPlan = Nothing
+                    gSim.ShutDown()
+                    gSim = Nothing
+                    SimulatedSim.Reset()
+                End Try
+            End Sub)
+    End Sub
 End Class
