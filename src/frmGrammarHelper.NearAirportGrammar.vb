@@ -130,14 +130,26 @@ Partial Public Class frmGrammarHelper
                 End If
 
                 If Not GrammarDoc.Rules.Contains("AffirmativePhrases") Then
-                    Dim pattern As New SrgsItem("AFFIRMATIVE (?<AffirmativePhrases>PHRASES|WORDS)")
+                    ' AFFIRMATIVE PHRASES or WORDS; the last word is kept under the AffirmativePhrases key.
+                    Dim phrases As New SrgsItem("PHRASES")
+                    phrases.Add(New SrgsSemanticInterpretationTag("out.AffirmativePhrases=""PHRASES"";"))
+                    Dim words As New SrgsItem("WORDS")
+                    words.Add(New SrgsSemanticInterpretationTag("out.AffirmativePhrases=""WORDS"";"))
+                    Dim pattern As New SrgsItem("AFFIRMATIVE")
+                    pattern.Add(New SrgsOneOf(phrases, words))
                     Dim Rule As New SrgsRule("AffirmativePhrases", pattern)
                     Rule.Scope = SrgsRuleScope.Public
                     GrammarDoc.Rules.Add(Rule)
                 End If
 
                 If Not GrammarDoc.Rules.Contains("NegativePhrases") Then
-                    Dim pattern As New SrgsItem("NEGATIVE (?<NegativePhrases>PHRASES|WORDS)")
+                    ' NEGATIVE PHRASES or WORDS; the last word is kept under the NegativePhrases key.
+                    Dim phrases As New SrgsItem("PHRASES")
+                    phrases.Add(New SrgsSemanticInterpretationTag("out.NegativePhrases=""PHRASES"";"))
+                    Dim words As New SrgsItem("WORDS")
+                    words.Add(New SrgsSemanticInterpretationTag("out.NegativePhrases=""WORDS"";"))
+                    Dim pattern As New SrgsItem("NEGATIVE")
+                    pattern.Add(New SrgsOneOf(phrases, words))
                     Dim Rule As New SrgsRule("NegativePhrases", pattern)
                     Rule.Scope = SrgsRuleScope.Public
                     GrammarDoc.Rules.Add(Rule)

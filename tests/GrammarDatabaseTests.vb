@@ -19,6 +19,34 @@ Public Class GrammarDatabaseTests
         End Using
     End Sub
 
+    ' The grammar helper's practice grammar has an AffirmativePhrases rule: "affirmative" and then
+    ' "phrases" or "words", the word said kept under the AffirmativePhrases key.
+    <Fact>
+    Public Sub PracticeGrammarHearsAffirmativePhrasesWithItsKey()
+        RunWithin(60,
+            Sub()
+                Assert.True(FlightData.Init())
+                gGrammarDirectory = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Grammar") & IO.Path.DirectorySeparatorChar
+                IO.Directory.CreateDirectory(gGrammarDirectory)
+                gCallSign = New CallSign
+                gCallSign.Load()
+                Using helper As New frmGrammarHelper, engine As New SpeechRecognitionEngine, practice As New SpeechRecognitionEngine
+                    helper.GetType.GetMethod("CreateNearAirportGrammar", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(helper, {engine})
+                    While engine.Grammars.Count = 0 OrElse Not engine.Grammars(0).Loaded
+                        Application.DoEvents()
+                    End While
+                    ' The rule alone, as the recogniser would hear it were it the grammar's root.
+                    Dim rules = DirectCast(GetType(Grammar).GetField("Document", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(engine.Grammars(0)), SrgsGrammar.SrgsDocument).Rules
+                    Dim alone As New SrgsGrammar.SrgsDocument
+                    alone.Rules.Add(rules("AffirmativePhrases"))
+                    practice.LoadGrammar(New Grammar(alone))
+                    Dim result = practice.EmulateRecognize("affirmative words")
+                    Assert.NotNull(result)
+                    Assert.Equal("WORDS", result.Semantics("AffirmativePhrases").Value)
+                End Using
+            End Sub)
+    End Sub
+
     ' DB Maint's grammar manager lists the phrases stored for the chosen controller, type and name,
     ' the chosen one decoded as the sentence said (the user's call sign for ****); a phrase added
     ' and saved is listed when the manager is opened again.

@@ -27,7 +27,7 @@ Namespace System.Speech.Recognition.SrgsGrammar
     Public Class SrgsSemanticInterpretationTag
         Inherits SrgsElement
         Friend Property Script As String
-        Friend Sub New(script As String)
+        Public Sub New(script As String)
             Me.Script = script
         End Sub
     End Class
