@@ -507,7 +507,8 @@ Partial Public Class frmGrammarMgr
 
         phDat.LastChanged = Now
 
-        m_GrmrDataMgr.GrmrDataItems.Add(phDat)
+        ' A phrase found by name above is already listed and is only updated.
+        If Not m_GrmrDataMgr.GrmrDataItems.Contains(phDat) Then m_GrmrDataMgr.GrmrDataItems.Add(phDat)
 
     End Sub
 

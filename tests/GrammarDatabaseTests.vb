@@ -88,6 +88,24 @@ Public Class GrammarDatabaseTests
             End Sub)
     End Sub
 
+    ' Saving a phrase whose name is already listed updates that phrase rather than listing it again.
+    <Fact>
+    Public Sub SavingAListedPhraseKeepsItOnce()
+        RunWithin(60,
+            Sub()
+                Using f As New frmGrammarMgr
+                    f.Show()
+                    f.cbControllerNames.SelectedItem = ATCControllerType.ClearanceDelivery
+                    f.cbPhraseTypes.SelectedItem = SpeechInteractionType.Request
+                    f.cbPhraseNames.SelectedItem = "say_again"
+                    Dim items = DirectCast(f.GetType.GetProperty("m_GrmrDataMgr", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f), GrmrDataMgr).GrmrDataItems
+                    Dim before = items.Count
+                    f.GetType.GetMethod("SavePhraseData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {f, EventArgs.Empty})
+                    Assert.Equal(before, items.Count)
+                End Using
+            End Sub)
+    End Sub
+
     ' Saving the grammar to the database while the grammar folder holds no Pilot2ATC.grxml is
     ' refused with a message, and the grammar stored there stays.
     <Fact>
