@@ -104,10 +104,11 @@ Partial Public Class Controller
                     icao = "K" & icao
                 End If
 
-                ' This only applies on the ground, more than 5 from the planned departure airport,
-                ' and when the nearest airport is a different one. This branch also skips the GPS
-                ' clone check below.
+                ' This only applies on the ground, more than 5 from the planned departure airport
+                ' (a plan without one skips it), and when the nearest airport is a different one.
+                ' This branch also skips the GPS clone check below.
                 If gATCFlightPlan IsNot Nothing _
+                    AndAlso gATCFlightPlan.DepartureAirport IsNot Nothing _
                     AndAlso gAcft.Position(gATCFlightPlan.DepartureAirport.Position) > 5 _
                     AndAlso gAcft.OnGround _
                     AndAlso icao <> gAcft.NearestLandAirport.ICAO_Code Then
@@ -142,8 +143,10 @@ Partial Public Class Controller
                 End If
             End If
 
-            ' This gives the airport an active runway before the name comparison below.
-            If gATCFlightPlan.DepartureAirport.ActiveDepartureRunway Is Nothing Then
+            ' This gives the airport an active runway before the name comparison below. A plan
+            ' without a departure airport skips this and the precedence below, and keeps the
+            ' runway set up above.
+            If gATCFlightPlan.DepartureAirport IsNot Nothing AndAlso gATCFlightPlan.DepartureAirport.ActiveDepartureRunway Is Nothing Then
                 gATCFlightPlan.DepartureAirport.ActiveDepartureRunway = gATC.AssignedRunway
             End If
 
@@ -151,7 +154,7 @@ Partial Public Class Controller
             ' forced selection is on, the departure airport's active runway wins. With a forced
             ' selection, the ATC plan's SID runway wins, then the GPS plan's SID runway, then the
             ' GPS departure airport's active runway.
-            If gATC.AssignedRunway Is Nothing OrElse gATCFlightPlan.DepartureAirport.ActiveDepartureRunway.Name <> gATC.AssignedRunway.Name Then
+            If gATCFlightPlan.DepartureAirport IsNot Nothing AndAlso (gATC.AssignedRunway Is Nothing OrElse gATCFlightPlan.DepartureAirport.ActiveDepartureRunway.Name <> gATC.AssignedRunway.Name) Then
 
                 If (Not gForcePilotRunwaySelect) AndAlso (Not gForceDepRwy) Then
 
@@ -282,7 +285,7 @@ Partial Public Class Controller
                     If gATC.AssignedAltitude <= 0 Then
                         gATC.AssignedAltitude = CalculateBearingBasedAltitude(gATCFlightPlan.CruiseAltitude / 2, gATCFlightPlan.RouteBearing, False, True)
                     End If
-                    If gATC.AssignedAltitude < gATCFlightPlan.DepartureAirport.Elevation + gMinEnrouteAGL Then
+                    If gATCFlightPlan.DepartureAirport IsNot Nothing AndAlso gATC.AssignedAltitude < gATCFlightPlan.DepartureAirport.Elevation + gMinEnrouteAGL Then
                         ' This raises the altitude to field elevation plus gMinEnrouteAGL, rounded
                         ' to the nearest thousand. For example, 1200 + 1500 = 2700, which becomes
                         ' 3000.

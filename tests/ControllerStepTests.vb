@@ -375,4 +375,18 @@ Public Class ControllerStepTests
                 Assert.Contains("Squawk", Say("Tower " & cs & " request IFR clearance"))
             End Sub)
     End Sub
+
+    ' A plan filed without a departure airport (taken off, as a departure code not found does):
+    ' the clearance asked of Clearance Delivery is given, with a squawk.
+    <Fact>
+    Public Sub ClearanceForAPlanWithoutADepartureAirportIsGiven()
+        InSession(
+            Sub()
+                gATCFlightPlan.RemoveDepartureAirport("KSFO")
+                gATCFlightPlan.AddWaypoint("SJC", New GeoPoint(37.37F, -121.95F))
+                gATCFlightPlan.FileFltPlan()
+                Dim cs = getPhoneticCallSign(False)
+                Assert.Contains("Squawk", Say("Clearance Delivery " & cs & " request IFR clearance"))
+            End Sub)
+    End Sub
 End Class
