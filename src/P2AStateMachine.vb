@@ -2219,7 +2219,7 @@ SkipNext:
             mblnCheckingGADist = True
             If Not HandledTriggers.Contains("Reached1MileFinal") AndAlso gATC.AssignedApproach IsNot Nothing AndAlso Not ({ApproachType.VFRPattern, ApproachType.VFROverheadPattern}.Contains(gATC.AssignedApproach.Type)) Then
                 If gAcft.GetDistanceToGeoPoint(gATC.AssignedRunway.Position) <= gGoAroundDistance Then
-                    If Math.Abs(gAcft.MagHeading - gATC.AssignedRunway.Heading.Value) < 20 Then
+                    If Math.Abs(Geo.TurnToBearingDegrees(gAcft.MagHeading, gATC.AssignedRunway.Heading.Value)) < 20 Then
                         gATCListener.ATCController.RespondToFlightTrigger(FlightTrigger.ReachedFinalGoAroundDistance)
                         Exit Sub
                     End If

@@ -389,4 +389,25 @@ Public Class ControllerStepTests
                 Assert.Contains("Squawk", Say("Clearance Delivery " & cs & " request IFR clearance"))
             End Sub)
     End Sub
+
+    ' On an instrument approach to runway 01R with the tower, at the go-around distance, with no
+    ' landing clearance and the heading just left of north (the runway's some 15 degrees to the
+    ' right): the flight is sent around.
+    <Fact>
+    Public Sub GoAroundDistanceReachedJustLeftOfNorthSendsTheFlightAround()
+        InSession(
+            Sub()
+                Dim ksfo = FlightData.GetAirport("KSFO")
+                Dim rwy = ksfo.GetRunway("01R")
+                gATC.AssignedRunway = rwy
+                gATC.AssignedApproach = New ApproachPlan With {.Airport = ksfo, .Type = ApproachType.ILS}
+                FSUIPC.SimulatedSim.HeadingTrue = CSng(rwy.Heading.Value + ksfo.MagVar.Value - 15)
+                gRadioStack.Com1Freq = 120.5F
+                MoveTo(Geo.GetLatLonOfRadialDistanceNM(rwy.Position, CSng(rwy.Heading.Value + ksfo.MagVar.Value) + 180, 0.5F), 300)
+                gATCFlt.State.State = FlightState.ClearedForApproach
+                Assert.InRange(gAcft.MagHeading, 340, 360)
+                gATCFlt.State.CheckReachedGoAroundDistance()
+                Assert.Equal(FlightState.MissedApproach, gATCFlt.State.State)
+            End Sub)
+    End Sub
 End Class
