@@ -383,8 +383,9 @@ Partial Public Class Airport
         Get
             If (mActiveDepartureRunway Is Nothing OrElse (mActiveDepartureRunway IsNot Nothing AndAlso mActiveApproachRunway IsNot Nothing AndAlso Geo.TurnToBearingDegrees(mActiveApproachRunway.Heading, mActiveDepartureRunway.Heading) > 5)) Then
 
-                ' The pilot's runway is used here only when gForceDepRwy is set.
-                If UserSelectedDepRwy IsNot Nothing AndAlso gForceDepRwy Then
+                ' The pilot's runway is kept when gForceDepRwy or gForcePilotRunwaySelect is set,
+                ' as SetIFRDepartureRunway and SetVFRDepartureRunway choose it.
+                If UserSelectedDepRwy IsNot Nothing AndAlso (gForceDepRwy OrElse gForcePilotRunwaySelect) Then
                     mActiveDepartureRunway = UserSelectedDepRwy
                 Else
                     mActiveDepartureRunway = GetDepartureRunway()

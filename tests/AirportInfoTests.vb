@@ -55,4 +55,28 @@ Public Class AirportInfoTests
                 End Using
             End Sub)
     End Sub
+
+    ' With the pilot's runway selection forced (the setting's default), the departure runway the
+    ' pilot chose, 01R, stays San Francisco's active departure runway while 28R is its arrival runway.
+    <Fact>
+    Public Sub PilotSelectedDepartureRunwayStaysAcrossTheArrivalFlow()
+        RunWithin(30,
+            Sub()
+                Assert.True(FlightData.Init())
+                Dim ksfo = FlightData.GetAirport("KSFO", True, True)
+                Dim forced = gForcePilotRunwaySelect
+                Try
+                    gForcePilotRunwaySelect = True
+                    ksfo.ActiveArrivalRunway = ksfo.GetRunway("28R")
+                    ksfo.UserSelectedDepRwy = ksfo.GetRunway("01R")
+                    ksfo.SetIFRDepartureRunway()
+                    Assert.Equal("01R", ksfo.ActiveDepartureRunway.Name)
+                Finally
+                    gForcePilotRunwaySelect = forced
+                    ksfo.UserSelectedDepRwy = Nothing
+                    ksfo.ActiveArrivalRunway = Nothing
+                    ksfo.ActiveDepartureRunway = Nothing
+                End Try
+            End Sub)
+    End Sub
 End Class
