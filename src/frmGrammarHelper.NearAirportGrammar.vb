@@ -131,12 +131,8 @@ Partial Public Class frmGrammarHelper
 
                 If Not GrammarDoc.Rules.Contains("AffirmativePhrases") Then
                     ' AFFIRMATIVE PHRASES or WORDS; the last word is kept under the AffirmativePhrases key.
-                    Dim phrases As New SrgsItem("PHRASES")
-                    phrases.Add(New SrgsSemanticInterpretationTag("out.AffirmativePhrases=""PHRASES"";"))
-                    Dim words As New SrgsItem("WORDS")
-                    words.Add(New SrgsSemanticInterpretationTag("out.AffirmativePhrases=""WORDS"";"))
                     Dim pattern As New SrgsItem("AFFIRMATIVE")
-                    pattern.Add(New SrgsOneOf(phrases, words))
+                    pattern.Add(PhrasesOrWords("AffirmativePhrases"))
                     Dim Rule As New SrgsRule("AffirmativePhrases", pattern)
                     Rule.Scope = SrgsRuleScope.Public
                     GrammarDoc.Rules.Add(Rule)
@@ -144,12 +140,8 @@ Partial Public Class frmGrammarHelper
 
                 If Not GrammarDoc.Rules.Contains("NegativePhrases") Then
                     ' NEGATIVE PHRASES or WORDS; the last word is kept under the NegativePhrases key.
-                    Dim phrases As New SrgsItem("PHRASES")
-                    phrases.Add(New SrgsSemanticInterpretationTag("out.NegativePhrases=""PHRASES"";"))
-                    Dim words As New SrgsItem("WORDS")
-                    words.Add(New SrgsSemanticInterpretationTag("out.NegativePhrases=""WORDS"";"))
                     Dim pattern As New SrgsItem("NEGATIVE")
-                    pattern.Add(New SrgsOneOf(phrases, words))
+                    pattern.Add(PhrasesOrWords("NegativePhrases"))
                     Dim Rule As New SrgsRule("NegativePhrases", pattern)
                     Rule.Scope = SrgsRuleScope.Public
                     GrammarDoc.Rules.Add(Rule)
@@ -206,6 +198,15 @@ Partial Public Class frmGrammarHelper
         End Try
 
     End Sub
+
+    ''' <summary>PHRASES or WORDS, the word said kept under the given semantic key.</summary>
+    Private Shared Function PhrasesOrWords(key As String) As SrgsOneOf
+        Dim phrases As New SrgsItem("PHRASES")
+        phrases.Add(New SrgsSemanticInterpretationTag("out." & key & "=""PHRASES"";"))
+        Dim words As New SrgsItem("WORDS")
+        words.Add(New SrgsSemanticInterpretationTag("out." & key & "=""WORDS"";"))
+        Return New SrgsOneOf(phrases, words)
+    End Function
 
     ''' <summary>
     ''' Generates a grammar rule by reviewing the airports available within the range of the passed airports.
