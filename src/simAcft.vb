@@ -250,8 +250,8 @@ Public Class simAcft
             ' (wpt's track is magnetic), or, when wpt is still ahead (wpt0 is wpt), along the course
             ' from the aircraft to wpt. For example, 30 s at 4 NM/min gives 2 NM.
             Dim dist As Single = sec * GSNMperMin / 60.0
-            Dim routePos As GeoPoint = If(wpt0 Is wpt, Geo.GetLatLonOfRadialDistanceNM(Position, Geo.GetTrueCourseDegrees(Position, wpt.Position), dist),
-                                          Geo.GetLatLonOfRadialDistanceNM(wpt0.Position, Geo.GetTrueCourseDegrees(wpt0.Position, wpt.Position), dist))
+            Dim fromPos As GeoPoint = If(wpt0 Is wpt, Position, wpt0.Position)
+            Dim routePos As GeoPoint = Geo.GetLatLonOfRadialDistanceNM(fromPos, Geo.GetTrueCourseDegrees(fromPos, wpt.Position), dist)
             Return routePos
         End Get
     End Property
