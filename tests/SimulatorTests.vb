@@ -126,28 +126,11 @@ Public Class SimulatorTests
     ' is a minute later 2 NM on from where it is, and 2 NM nearer OSI.
     <Fact>
     Public Sub PositionAMinuteAlongTheRouteIsShortOfTheNextWaypoint()
-        RunWithin(30,
-            Sub()
-                SimulatedSim.Reset()
-                SimulatedSim.Latitude = 37.6155 : SimulatedSim.Longitude = -122.3892
-                SimulatedSim.OnGround = False : SimulatedSim.AltitudeFeet = 3000
-                SimulatedSim.HeadingTrue = 159 : SimulatedSim.GroundSpeedKnots = 120
-                gSim = New P2ASimulatorFSUIPC
-                Try
-                    gSim.Init()
-                    gATCFlightPlan = FlightPlanTests.BayPlan()
-                    Dim osi = gATCFlightPlan.Route.Single(Function(w) w.Identifier = "OSI")
-                    gATCFlightPlan.NextWaypoint = osi
-                    Dim acft As New simAcft
-                    Dim later = acft.PositionAlongRouteInSeconds(60)
-                    Assert.Equal(2.0, Geo.GetDistanceNM(acft.Position, later), 1)
-                    Assert.Equal(Geo.GetDistanceNM(acft.Position, osi.Position) - 2.0, Geo.GetDistanceNM(later, osi.Position), 1)
-                Finally
-                    gATCFlightPlan = Nothing
-                    gSim.ShutDown()
-                    gSim = Nothing
-                    SimulatedSim.Reset()
-                End Try
+        FlyingTowardsOSI(
+            Sub(acft, osi)
+                Dim later = acft.PositionAlongRouteInSeconds(60)
+                Assert.Equal(2.0, Geo.GetDistanceNM(acft.Position, later), 1)
+                Assert.Equal(Geo.GetDistanceNM(acft.Position, osi.Position) - 2.0, Geo.GetDistanceNM(later, osi.Position), 1)
             End Sub)
     End Sub
 
@@ -155,6 +138,19 @@ Public Class SimulatorTests
     ' the next leg, to San Jose.
     <Fact>
     Public Sub PositionPastTheNextWaypointIsOnTheFollowingLeg()
+        FlyingTowardsOSI(
+            Sub(acft, osi)
+                Dim later = acft.PositionAlongRouteInSeconds(CInt(acft.SecondsTo(osi.Position)) + 300)
+                Assert.Equal(10.0, Geo.GetDistanceNM(osi.Position, later), 1)
+                Assert.Equal(Geo.GetDistanceNM(osi.Position, osi.NextWaypoint.Position) - 10.0, Geo.GetDistanceNM(later, osi.NextWaypoint.Position), 1)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Runs check with the aircraft airborne off San Francisco at 120 kt, OSI the next waypoint of
+    ''' the ATC plan from San Francisco.
+    ''' </summary>
+    Private Shared Sub FlyingTowardsOSI(check As Action(Of simAcft, FPWpt))
         RunWithin(30,
             Sub()
                 SimulatedSim.Reset()
@@ -167,10 +163,7 @@ Public Class SimulatorTests
                     gATCFlightPlan = FlightPlanTests.BayPlan()
                     Dim osi = gATCFlightPlan.Route.Single(Function(w) w.Identifier = "OSI")
                     gATCFlightPlan.NextWaypoint = osi
-                    Dim acft As New simAcft
-                    Dim later = acft.PositionAlongRouteInSeconds(CInt(acft.SecondsTo(osi.Position)) + 300)
-                    Assert.Equal(10.0, Geo.GetDistanceNM(osi.Position, later), 1)
-                    Assert.Equal(Geo.GetDistanceNM(osi.Position, osi.NextWaypoint.Position) - 10.0, Geo.GetDistanceNM(later, osi.NextWaypoint.Position), 1)
+                    check(New simAcft, osi)
                 Finally
                     gATCFlightPlan = Nothing
                     gSim.ShutDown()
